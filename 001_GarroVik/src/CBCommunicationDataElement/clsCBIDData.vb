@@ -1,0 +1,56 @@
+Imports GarroVik.Communication.Base
+
+Namespace CBCommunicationDataElement
+    Partial Public Class clsCBIDData
+        Inherits clsCBIDDataAbstract
+
+        Private ReadOnly oConnDeviceClassType As GarroVik.Communication.Base.DataTypes.EDeviceClasses
+        Private ReadOnly oConnDeviceType As GarroVik.Communication.Base.DataTypes.EDevice
+
+        ''' <summary>
+        ''' The chained call must come first; the ReadOnly fields may still be assigned afterwards
+        ''' inside a constructor.
+        ''' </summary>
+        Public Sub New(ByVal oConnectedControlboxInfo As GarroVik.CommHigh.clsConnectedControlboxInfo)
+            Me.New(oConnectedControlboxInfo.SessionData)
+
+            oConnDeviceClassType = oConnectedControlboxInfo.Controlbox.DeviceClassType
+            oConnDeviceType = oConnectedControlboxInfo.Controlbox.DeviceType
+
+        End Sub
+
+        ''' <summary>
+        ''' The device class is looked up from the device type rather than passed in.
+        ''' </summary>
+        Public Sub New(ByVal oConnDeviceType As GarroVik.Communication.Base.DataTypes.EDevice, ByVal oSessionData As GarroVik.ObjectData.ISessionData)
+            Me.New(oSessionData)
+
+            ' Me. is required because the parameter shadows the field; without it the parameter is
+            ' assigned to itself and the field keeps its default.
+            Me.oConnDeviceType = oConnDeviceType
+            oConnDeviceClassType = CB.ControlBox.GetDeviceTypeClassEnum(oConnDeviceType)
+
+        End Sub
+
+        ''' <summary>
+        ''' Class and type are stored as given, with no check that they match.
+        ''' </summary>
+        Public Sub New(ByVal oConnDeviceClassType As GarroVik.Communication.Base.DataTypes.EDeviceClasses, ByVal oConnDeviceType As GarroVik.Communication.Base.DataTypes.EDevice, ByVal oSessionData As GarroVik.ObjectData.ISessionData)
+            Me.New(oSessionData)
+
+            Me.oConnDeviceClassType = oConnDeviceClassType
+            Me.oConnDeviceType = oConnDeviceType
+
+        End Sub
+
+        ''' <summary>
+        ''' Enthält die Session-Daten.
+        ''' </summary>
+        ''' <value>Enthält die Session-Daten.</value>
+        ''' <returns>Enthält die Session-Daten.</returns>
+        ''' <remarks>Enthält die Session-Daten.</remarks>
+        Private Property SessionData() As GarroVik.ObjectData.ISessionData
+
+
+    End Class
+End Namespace

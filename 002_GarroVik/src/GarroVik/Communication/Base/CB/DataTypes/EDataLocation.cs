@@ -1,0 +1,71 @@
+namespace GarroVik.Communication.Base.CB.DataTypes
+{
+    /// <summary>
+    /// ControlBox Data Location enum
+    /// This enum switches the different address of a device
+    /// Only used in 5.9
+    /// </summary>
+    [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Always)]
+    public enum EDataLocation : byte
+    {
+        /// <summary>
+        /// RAM
+        /// </summary>
+        RAM                     = 0,
+
+        /// <summary>
+        /// GOLBAL Parameter
+        /// </summary>
+        PARAMETER_GLOBAL        = 1,
+
+        /// <summary>
+        /// ID
+        /// </summary>
+        ID                      = 2,
+
+        /// <summary>
+        /// LOCAL Parameter
+        /// </summary>
+        PARAMETER_LOCAL         = 3,
+
+        /// <summary>
+        /// FAULT MEMORY
+        /// </summary>
+        FAULT_MEMORY            = 4,
+
+        /// <summary>
+        /// FLASH
+        /// </summary>
+        FLASH                   = 5,
+
+        /// <summary>
+        /// Runtime parameters
+        /// </summary>
+        PARAMETER_RUNTIME       = 6,
+
+        /// <summary>
+        /// EEPROM
+        /// </summary>
+        EEPROM                  = 7,
+
+        /// <summary>
+        /// Production Test Parameters
+        /// </summary>
+        PRODUCTION_TEST_PARAMETER = 16,
+
+        /// <summary>
+        /// Production Test Readout results
+        /// </summary>
+        PRODUCTION_TEST_RESULTS   = 17,
+
+        /// <summary>
+        /// Factory Parameters
+        /// </summary>
+        FACTORY_PARAMETER         = 9, 
+
+        /// <summary>
+        /// Adaptive Parameters / LogicDrive 
+        /// </summary>
+        LOGICDRIVE_ADAPTIVE       = 10
+    }
+}

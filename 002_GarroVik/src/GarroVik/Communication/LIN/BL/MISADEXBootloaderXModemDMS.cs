@@ -1,0 +1,104 @@
+using System;
+using System.ComponentModel;
+using System.IO.Ports;
+using System.Runtime.CompilerServices;
+using System.Windows.Forms;
+using GarroVik.Communication.Base.BL;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.Base.DataTypes.Debug;
+using GarroVik.Communication.Base.Utilities;
+using GarroVik.Communication.LIN.BL.Base;
+using GarroVik.Communication.Wrapper.Base.DataTypes;
+using GarroVik.Communication.Wrapper.Interfaces;
+using GarroVik.Communication.Wrapper.LIN;
+using GarroVik.Communication.Wrapper.LIN.DataTypes;
+
+namespace GarroVik.Communication.LIN.BL
+{
+    [EditorBrowsable(EditorBrowsableState.Always)]
+    public class MISADEXBootloaderXModemDMS : UnknownMISADEXBootloaderOnLIN
+    {
+        private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null,
+            [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "",
+            [CallerLineNumber] int callingLineNum = -1)
+        {
+            // Passes this instance's port so each log line names its adapter.
+            ShowAndLogDebugMessageStatic(s, iDebugLevel, Serial, e, filePath, memberName, callingLineNum);
+        }
+
+        private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port,
+            Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "",
+            [CallerLineNumber] int callingLineNum = -1)
+        {
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => { return s; }), iDebugLevel, port, e, filePath,
+                memberName, callingLineNum);
+        }
+
+        private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port,
+            Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "",
+            [CallerLineNumber] int callingLineNum = -1)
+        {
+            ShowAndLogDebugMessage(new Lazy<string>(() => { return C_DEBUG_NAME; }),
+                new Lazy<string>(() => { return GetThreadID(); }), s, iDebugLevel, port, e, filePath, memberName,
+                callingLineNum);
+        }
+
+        private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, byte[] data, [CallerFilePath] string filePath = "",
+            [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
+        {
+            // The hex dump is built lazily; a null or empty array is logged as "null|empty".
+            ShowAndLogDebugMessageStatic(
+                new Lazy<string>(() => { return s + " : " + (data != null && data.Length > 0 ? BitConverter.ToString(data) : "null|empty"); }),
+                iDebugLevel,
+                Serial, null, filePath, memberName, callingLineNum);
+        }
+
+        #region constructor/destructor
+
+        public MISADEXBootloaderXModemDMS(ISharedPortWrapperLIN oSerialInterfaceInstance, byte bNodeAddress) : base(
+            oSerialInterfaceInstance, bNodeAddress)
+        {
+        }
+
+        public MISADEXBootloaderXModemDMS(ISharedPortWrapperLIN oSerialInterfaceInstance, byte bNodeAddress,
+            Action<string> dInfoUpdate, Action<int> dPercentageUpdate) :
+            base(oSerialInterfaceInstance, bNodeAddress, dInfoUpdate, dPercentageUpdate)
+        {
+        }
+
+        public MISADEXBootloaderXModemDMS(ISharedPortWrapperLIN oSerialInterfaceInstance,
+            Action<string> dInfoUpdate, Action<int> dPercentageUpdate) :
+            base(oSerialInterfaceInstance, dInfoUpdate, dPercentageUpdate)
+        {
+        }
+
+        /// <summary>
+        /// The finalizer disconnects as a fallback and swallows every exception, because an
+        /// exception thrown from a finalizer would end the process.
+        /// </summary>
+        ~MISADEXBootloaderXModemDMS()
+        {
+            try
+            {
+                this.Disconnect();
+            }
+            catch (Exception)
+            {
+            }
+        }
+        #endregion
+        #region properties
+
+        private static string C_DEBUG_NAME = "MISADEX_BL_XMODEM_DMS";
+
+        #endregion
+
+        /// <summary>
+        /// These override the base values used while flashing; the write timeout is shorter than
+        /// the read timeout here.
+        /// </summary>
+        internal override int FlashBaudRate { get; set; } = 115200;
+        internal override int FlashReadTimeout { get; set; } = 30;
+        internal override int FlashWriteTimeout { get; set; } = 10;
+    }
+}

@@ -1,0 +1,23 @@
+Imports System.ComponentModel
+
+Namespace Garrovik.Communication
+
+    ''' <summary>
+    ''' Only the enum value and C_CONTROLBOX_IDENTIFIER go to the base class. The -1/-2 strings are
+    ''' not read here.
+    ''' </summary>
+    <EditorBrowsableAttribute(EditorBrowsableState.Always)> _
+    Public Class SMARTneoKBV2 : Inherits UnknownXCPControlbox
+
+        Friend Shared C_CONTROLBOX_IDENTIFIER As String = "SMARTneo2G-KB"
+        Friend Shared C_CONTROLBOX_KB1_IDENTIFIER As String = "SMARTneo2G-KB-1"
+        Friend Shared C_CONTROLBOX_KB2_IDENTIFIER As String = "SMARTneo2G-KB-2"
+        Friend Shared C_CONTROLBOX_ENUM As EnumDevice = Communication.EnumDevice.SMARTneoKBV2
+
+        Sub New(ByVal oSerialInterfaceInstance As IPortWrapper)
+            MyBase.New(oSerialInterfaceInstance, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,200 @@
+namespace GarroVik.Communication.UART.Accessory
+{
+	using GarroVik.Communication.Base.Accessory;
+	using GarroVik.Communication.Base.DataTypes;
+	using GarroVik.Communication.Wrapper.Interfaces;
+	using System;
+	using System.ComponentModel;
+	using System.Threading;
+
+	[EditorBrowsable(EditorBrowsableState.Always)]
+	public class HSCOV : UnknownDORTERIOControlUnit
+	{
+		internal const string C_CONTROLBOX_IDENTIFIER = "HSC-OV";
+
+		internal const GarroVik.Communication.Base.DataTypes.EDevice C_CONTROLBOX_ENUM = GarroVik.Communication.Base.DataTypes.EDevice.HSCOV;
+
+		internal const GarroVik.Communication.Base.DataTypes.EDeviceClasses C_DEVICECLASS_TYPE = GarroVik.Communication.Base.DataTypes.EDeviceClasses.DORTERIOHandsetDevices;
+
+		private byte[] CMD_SIMULATED_ISALIVE = new byte[3]
+		{
+			147,
+			39,
+			0
+		};
+
+		private byte[] CMD_ANSWER_SIMULATED_ISALIVE = new byte[2]
+		{
+			151,
+			178
+		};
+
+		private int CMD_ANSWER_SIMULATED_ISALIVE_LENGTH;
+
+		public HSCOV(IPortWrapper oSerialInterfaceInstance)
+			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSCOV, "HSC-OV")
+		{
+			// The expected reply length is the low nibble of the first answer byte: 151 & 0xF = 7.
+			// Only the first 2 of those 7 bytes are compared.
+			CMD_ANSWER_SIMULATED_ISALIVE_LENGTH = (CMD_ANSWER_SIMULATED_ISALIVE[0] & 0xF);
+		}
+
+		public override EBootloaderClasses SupportedBootloader => HSCOV.SupportedBootloaderStatic;
+
+		public static EBootloaderClasses SupportedBootloaderStatic => EBootloaderClasses.LD__R8C_STM32_FM4_STM8;
+
+		internal override bool SupportIdentifyCommand => false;
+
+		public override bool IsAlive()
+		{
+			return IsAlive(UnknownDORTERIOControlUnit.EControlTypeID.OTHER);
+		}
+
+		public override SCommunicationError GetVersion(out GarroVik.Communication.Base.CB.DataTypes.StructVersionInfo SVersionInfo)
+		{
+			return GetVersion(UnknownDORTERIOControlUnit.EControlTypeID.OTHER, out SVersionInfo);
+		}
+
+		internal string GetVersionSimple()
+		{
+			return GetVersionSimple(UnknownDORTERIOControlUnit.EControlTypeID.OTHER);
+		}
+
+		/// <summary>
+		/// Only the OTHER type ID is handled. Any other ID returns false without touching the port.
+		/// </summary>
+		protected virtual bool IsAlive(UnknownDORTERIOControlUnit.EControlTypeID oControlyTypeID, bool bCheck2DigitsVersion = false)
+		{
+			bool flag = false;
+			if (oControlyTypeID != UnknownDORTERIOControlUnit.EControlTypeID.OTHER)
+			{
+				return false;
+			}
+			try
+			{
+				InitSerialInterface();
+			}
+			catch (Exception)
+			{
+				return false;
+			}
+			int readTimeout = ReadTimeout;
+			int transferRetriesRawPacket = TransferRetriesRawPacket;
+			int transferRetriesData = TransferRetriesData;
+			try
+			{
+				// A short 100 ms timeout with 2 raw retries and no data retries keeps the probe
+				// quick when nothing answers.
+				ReadTimeout = 100;
+			}
+			catch (Exception)
+			{
+				return false;
+			}
+			TransferRetriesRawPacket = 2;
+			TransferRetriesData = 0;
+			flag = ReadSimulatedIsAlive();
+			// The caller's timeout and retry settings are restored after the probe. If restoring
+			// the timeout throws, false is returned and the retry counts are left at the probe
+			// values.
+			try
+			{
+				ReadTimeout = readTimeout;
+			}
+			catch (Exception)
+			{
+				return false;
+			}
+			TransferRetriesRawPacket = transferRetriesRawPacket;
+			TransferRetriesData = transferRetriesData;
+			return flag;
+		}
+
+		private bool ReadSimulatedIsAlive()
+		{
+			SCommunicationError sCommunicationError = new SCommunicationError();
+			byte[] bData = CMD_SIMULATED_ISALIVE;
+			byte[] array = new byte[CMD_ANSWER_SIMULATED_ISALIVE_LENGTH];
+			if (InitSerialInterfaceInternal().IsError)
+			{
+				return false;
+			}
+			sCommunicationError = TransferData(bData, bData.Length, out array, CMD_ANSWER_SIMULATED_ISALIVE_LENGTH, true);
+			if (!sCommunicationError.IsError)
+			{
+				// A reply of the wrong length counts as not alive, even when the transfer itself
+				// succeeded.
+				if (sCommunicationError.AffectedDataBytesOrElements != CMD_ANSWER_SIMULATED_ISALIVE_LENGTH)
+				{
+					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+				}
+				else
+				{
+					for (int i = 0; i < CMD_ANSWER_SIMULATED_ISALIVE.Length; i++)
+					{
+						if (array[i] != CMD_ANSWER_SIMULATED_ISALIVE[i])
+						{
+							return false;
+						}
+					}
+					return true;
+				}
+			}
+			_ = sCommunicationError.IsError;
+			return false;
+		}
+
+		/// <summary>
+		/// Sends the HSCOV-specific bootloader command and checks the reply against both the HSCOV
+		/// answer and the generic answer.
+		/// </summary>
+		public override SCommunicationError EnterBootloader()
+		{
+			SCommunicationError sCommunicationError = new SCommunicationError();
+			byte[] bData = new byte[CMD_ENTER_BOOTLOADER_HSCOV_LENGTH];
+			byte[] array = new byte[CMD_ANSWER_ENTER_BOOTLOADER_LENGTH];
+			bData = CMD_ENTER_BOOTLOADER_HSCOV;
+			sCommunicationError = TransferData(bData, CMD_ENTER_BOOTLOADER_HSCOV_LENGTH, out array, CMD_ANSWER_ENTER_BOOTLOADER_LENGTH, true);
+			if (!sCommunicationError.IsError)
+			{
+				// A wrong reply length is reported as an invalid response, carrying the received
+				// bytes.
+				if (sCommunicationError.AffectedDataBytesOrElements != CMD_ANSWER_ENTER_BOOTLOADER_LENGTH)
+				{
+					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+				}
+				else
+				{
+					bool flag = true;
+					for (int i = 0; i < CMD_ANSWER_ENTER_BOOTLOADER_LENGTH; i++)
+					{
+						if (array[i] != CMD_ANSWER_ENTER_BOOTLOADER_HSCOV[i])
+						{
+							flag = false;
+						}
+					}
+					if (!flag)
+					{
+						for (int j = 0; j < CMD_ANSWER_ENTER_BOOTLOADER_LENGTH; j++)
+						{
+							if (array[j] != CMD_ANSWER_ENTER_BOOTLOADER[j])
+							{
+								flag = false;
+							}
+						}
+					}
+					// After an accepted reply, waits 1025 ms before returning.
+					if (flag)
+					{
+						Thread.Sleep(1025);
+					}
+					else
+					{
+						sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+					}
+				}
+			}
+			return sCommunicationError;
+		}
+	}
+}

@@ -1,0 +1,226 @@
+namespace GarroVik.Communication.UART.Accessory
+{
+	using GarroVik.Communication.Base.Accessory;
+	using GarroVik.Communication.Base.DataTypes;
+	using GarroVik.Communication.Wrapper.Adapter;
+	using GarroVik.Communication.Wrapper.Interfaces;
+	using System;
+	using System.ComponentModel;
+	using System.Threading;
+
+	[EditorBrowsable(EditorBrowsableState.Always)]
+	public class HSTOUCH : UnknownDORTERIOControlUnit
+	{
+		internal const string C_CONTROLBOX_IDENTIFIER = "HSTOUCH";
+
+		internal const GarroVik.Communication.Base.DataTypes.EDevice C_CONTROLBOX_ENUM = GarroVik.Communication.Base.DataTypes.EDevice.HSTOUCH;
+
+		internal const GarroVik.Communication.Base.DataTypes.EDeviceClasses C_DEVICECLASS_TYPE = GarroVik.Communication.Base.DataTypes.EDeviceClasses.DORTERIOHandsetDevices;
+
+		public HSTOUCH(IPortWrapper oSerialInterfaceInstance, bool bIsCANDevice)
+			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH, "HSTOUCH")
+		{
+			// The CAN flag decides the default bus type: CAN when set, UART otherwise.
+			GarroVik.Communication.Base.DataTypes.EBUSType eBUSType = (bIsCANDevice ? EBUSType.CAN : EBUSType.UART);
+			IsCANDevice = bIsCANDevice;
+			BusType = eBUSType;
+		}
+
+		/// <summary>
+		/// Lets the CAN flag and the bus type be set independently.
+		/// </summary>
+		public HSTOUCH(IPortWrapper oSerialInterfaceInstance, bool bIsCANDevice, EBUSType oBusType)
+			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH, "HSTOUCH")
+		{
+			IsCANDevice = bIsCANDevice;
+			BusType = oBusType;
+		}
+
+		public override EBootloaderClasses SupportedBootloader => HSTOUCH.SupportedBootloaderStatic;
+
+		/// <summary>
+		/// Either PIC bootloader variant is accepted.
+		/// </summary>
+		public static EBootloaderClasses SupportedBootloaderStatic => EBootloaderClasses.PIC | EBootloaderClasses.PIC_HSBUS;
+
+		protected override SCommunicationError InitSerialInterfaceInternal()
+		{
+			new SCommunicationError();
+			// The adapter is switched to HS bus handset mode on every init. The returned result is
+			// always no error.
+			USB2LOGICdrive.SwitchMode(oSerial, USB2LOGICdrive.EUSB2LogicDriveMode.USB2HSBUS, USB2LOGICdrive.EUSB2LogicDriveHSBusMode.HANDSET);
+			return new SCommunicationError();
+		}
+
+		internal override bool SupportIdentifyCommand => false;
+
+		public override bool IsAlive()
+		{
+			// The second argument is true only for the non-CAN variant.
+			return base.IsAlive(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH, !IsCANDevice);
+		}
+
+		public override SCommunicationError GetVersion(out GarroVik.Communication.Base.CB.DataTypes.StructVersionInfo SVersionInfo)
+		{
+			// Old two-digit PC software version numbering is accepted for this device.
+			return GetVersion(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH, out SVersionInfo, IsCANDevice, allowOld2DigitsPCSWVersionNumbering: true);
+		}
+
+		internal string GetVersionSimpleOld2Digits()
+		{
+			return GetVersionSimpleOld2Digits(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH);
+		}
+
+		internal string GetVersionSimple()
+		{
+			return GetVersionSimple(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH);
+		}
+
+		private SCommunicationError SendPCConnected()
+		{
+			new SCommunicationError();
+			byte[] bData = CMD_SET_CONNECT_PC;
+			byte[] aReadData = new byte[1];
+			SCommunicationError result = TransferData(bData, CMD_SET_CONNECT_PC_LENGTH, out aReadData);
+			// Gives the handset 100 ms after the PC-connected command before anything else is
+			// sent.
+			Thread.Sleep(100);
+			return result;
+		}
+
+		private SCommunicationError SendPCDisconnect()
+		{
+			new SCommunicationError();
+			byte[] bData = CMD_SET_DISCONNECT_PC;
+			byte[] aReadData = new byte[1];
+			return TransferData(bData, CMD_SET_DISCONNECT_PC_LENGTH, out aReadData);
+		}
+
+		public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
+		{
+			SCommunicationError sCommunicationError = new SCommunicationError();
+			sCommunicationError = base.Read(out aReadData, lAddress, iBytesToRead);
+			if (sCommunicationError.IsError)
+			{
+				return sCommunicationError;
+			}
+			// The parameter structure is checked only when the full requested byte count came
+			// back. Shorter reads pass through unchecked.
+			if (sCommunicationError.AffectedDataBytesOrElements == iBytesToRead && !HSTOUCH.CheckParameterStructure(aReadData))
+			{
+				return new SCommunicationError(ECommunicationError.ERROR_DATA_CHECKSUM);
+			}
+			return sCommunicationError;
+		}
+
+		/// <summary>
+		/// Same rules as in the Paddle driver: byte 0 must be 202, the size must be 1 to 252 and
+		/// fit in the array, and both XOR checksums must match.
+		/// </summary>
+		public static bool CheckParameterStructure(byte[] aReadData)
+		{
+			byte b = 0;
+			if (aReadData.Length != 0 && aReadData[0] == 202)
+			{
+				int iSizeImmunityParameter = 0;
+				int parameterImageSizeUsed = HSTOUCH.GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+				if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
+				{
+					byte b2 = 0;
+					// b2 ends as the byte right after the XORed range, which is the main checksum
+					// byte.
+					for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
+					{
+						b = (byte)(b ^ aReadData[i]);
+						b2 = aReadData[i + 1];
+					}
+					byte b3 = 0;
+					byte b4 = 0;
+					if (iSizeImmunityParameter > 0)
+					{
+						for (int j = 0; j < iSizeImmunityParameter - 1; j++)
+						{
+							b3 = (byte)(b3 ^ aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j]);
+						}
+						b4 = aReadData[parameterImageSizeUsed - 1];
+					}
+					// With no tail block, b3 and b4 are both 0, so only the main checksum decides.
+					if (b != b2 || b3 != b4)
+					{
+						return false;
+					}
+				}
+				else
+				{
+					return false;
+				}
+			}
+			else
+			{
+				return false;
+			}
+			return true;
+		}
+
+		public static int GetParameterImageSizeUsed(byte[] aReadData)
+		{
+			int iSizeImmunityParameter = 0;
+			return HSTOUCH.GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+		}
+
+		/// <summary>
+		/// Example: 202, a count of 1, then one block whose second byte is 2 gives 2 + 10 + 6 = 18,
+		/// or 26 with a valid 8-byte tail. Indexing past the end is caught and gives -1, and sizes
+		/// above 254 give -2.
+		/// </summary>
+		public static int GetParameterImageSizeUsed(byte[] aReadData, ref int iSizeImmunityParameter)
+		{
+			int num = -1;
+			try
+			{
+				if (aReadData.Length >= 4 && aReadData[0] == 202)
+				{
+					int num2 = aReadData[1];
+					num = 1;
+					num++;
+					for (int j = 1; j <= num2; j++)
+					{
+						int num3 = aReadData[num + 1];
+						num += 2 + 4 * num3;
+					}
+					num += 5;
+					num++;
+					int num4 = 8;
+					// Without room for the 8-byte tail, the size excludes it and
+					// iSizeImmunityParameter keeps its incoming value.
+					if (aReadData.Length >= num + num4)
+					{
+						byte b = 0;
+						for (int i = 0; i < num4 - 1; i++)
+						{
+							b = (byte)(b ^ aReadData[num + i]);
+						}
+						if (b == aReadData[num + num4 - 1])
+						{
+							num += num4;
+							iSizeImmunityParameter = num4;
+						}
+						else
+						{
+							iSizeImmunityParameter = 0;
+						}
+					}
+				}
+			}
+			catch (Exception)
+			{
+				num = -1;
+			}
+			if (num > 254)
+			{
+				return -2;
+			}
+			return num;
+		}
+	}
+}

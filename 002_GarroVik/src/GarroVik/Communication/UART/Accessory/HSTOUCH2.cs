@@ -1,0 +1,240 @@
+using GarroVik.Communication.Base.Accessory;
+using GarroVik.Communication.Base.CB.DataTypes;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.Wrapper.Interfaces;
+using System;
+using System.ComponentModel;
+
+namespace GarroVik.Communication.UART.Accessory;
+
+/// <summary>
+/// Handset reached over the UART line. It wakes the unit on init and uses the Cypress bootloader
+/// class.
+/// </summary>
+[EditorBrowsable(EditorBrowsableState.Always)]
+public class HSTOUCH2 : UnknownDORTERIOControlUnit
+{
+    internal const string C_CONTROLBOX_IDENTIFIER = "HSTOUCH";
+
+    internal const EDevice C_CONTROLBOX_ENUM = EDevice.HSTOUCH_UI;
+
+    internal const EDeviceClasses C_DEVICECLASS_TYPE = EDeviceClasses.DORTERIOHandsetDevices;
+
+    public HSTOUCH2(IPortWrapper oSerialInterfaceInstance)
+        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH_UI, "HSTOUCH")
+    {
+        // The one-argument constructor always selects UART. Use the other overload to pick a
+        // different bus type.
+        EBUSType busType = EBUSType.UART;
+        IsCANDevice = false;
+        BusType = busType;
+    }
+
+    public HSTOUCH2(IPortWrapper oSerialInterfaceInstance, EBUSType oBusType)
+        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH_UI, "HSTOUCH")
+    {
+        IsCANDevice = false;
+        BusType = oBusType;
+    }
+
+    public override EBootloaderClasses SupportedBootloader
+    {
+        get
+        {
+            return SupportedBootloaderStatic;
+        }
+    }
+
+    public static EBootloaderClasses SupportedBootloaderStatic
+    {
+        get
+        {
+            return EBootloaderClasses.LD_CYPRESS;
+        }
+    }
+
+    /// <summary>
+    /// Init only wakes the handset and always reports NoError, because the wake-up frame expects no
+    /// reply.
+    /// </summary>
+    protected override SCommunicationError InitSerialInterfaceInternal()
+    {
+        WakeUp();
+        return new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "InitSerialInterfaceInternal", 106);
+    }
+
+    internal override bool SupportIdentifyCommand => false;
+
+    /// <summary>
+    /// Sends five 0xFE bytes and reads zero reply bytes. The final true argument is passed through
+    /// to TransferData unchanged.
+    /// </summary>
+    private void WakeUp()
+    {
+        TransferData(new byte[5] { 254, 254, 254, 254, 254 }, 5, out byte[] _, 0, true);
+    }
+
+    public override bool IsAlive()
+    {
+        return IsAlive(EControlTypeID.HSTOUCH2, false);
+    }
+
+    public override SCommunicationError GetVersion(out StructVersionInfo SVersionInfo)
+    {
+        return GetVersion(EControlTypeID.HSTOUCH2, out SVersionInfo, false, false);
+    }
+
+    internal string GetVersionSimpleOld2Digits()
+    {
+        return null;
+    }
+
+    internal string GetVersionSimple()
+    {
+        return GetVersionSimple(EControlTypeID.HSTOUCH2);
+    }
+
+    /// <summary>
+    /// Waits DISCONNECT_DELAY after the request so the handset can drop off the line before
+    /// anything else is sent. The base result is returned even if it is an error.
+    /// </summary>
+    public override SCommunicationError EnterBootloader()
+    {
+        SCommunicationError result = base.EnterBootloader();
+        System.Threading.Thread.Sleep(DISCONNECT_DELAY);
+        return result;
+    }
+
+    private SCommunicationError SendPCConnected()
+    {
+        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "SendPCConnected", 184);
+        byte[] data = CMD_SET_CONNECT_PC;
+        SCommunicationError result = TransferData(data, CMD_SET_CONNECT_PC_LENGTH, out byte[] _, 0, false);
+        // Gives the handset 100 ms after the connect command before the next transfer.
+        System.Threading.Thread.Sleep(100);
+        return result;
+    }
+
+    private SCommunicationError SendPCDisconnect()
+    {
+        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "SendPCDisconnect", 202);
+        byte[] data = CMD_SET_DISCONNECT_PC;
+        return TransferData(data, CMD_SET_DISCONNECT_PC_LENGTH, out byte[] _, 0, false);
+    }
+
+    public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
+    {
+        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "Read", 226);
+        return base.Read(out aReadData, lAddress, iBytesToRead);
+    }
+
+    /// <summary>
+    /// An image is valid only if it starts with marker 202, its computed size fits within aReadData
+    /// and is in 1..252, and both XOR checks pass. An empty array returns false; a null array
+    /// throws.
+    /// </summary>
+    public static bool CheckParameterStructure(byte[] aReadData)
+    {
+        byte b = 0;
+        if (aReadData.Length != 0 && aReadData[0] == 202)
+        {
+            int iSizeImmunityParameter = 0;
+            int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+            if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
+            {
+                byte b2 = 0;
+                // XOR covers the main part except its last byte. b2 ends up holding that last byte
+                // (index size minus immunity minus 1), which is the stored checksum.
+                for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
+                {
+                    b ^= aReadData[i];
+                    b2 = aReadData[i + 1];
+                }
+                byte b3 = 0;
+                byte b4 = 0;
+                // The optional 8-byte immunity block carries its own checksum: the XOR of its
+                // first 7 bytes must equal its 8th byte, which is the image's final byte.
+                if (iSizeImmunityParameter > 0)
+                {
+                    for (int j = 0; j < iSizeImmunityParameter - 1; j++)
+                    {
+                        b3 ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
+                    }
+                    b4 = aReadData[parameterImageSizeUsed - 1];
+                }
+                if (b != b2 || b3 != b4)
+                {
+                    return false;
+                }
+                return true;
+            }
+            return false;
+        }
+        return false;
+    }
+
+    public static int GetParameterImageSizeUsed(byte[] aReadData)
+    {
+        int iSizeImmunityParameter = 0;
+        return GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+    }
+
+    /// <summary>
+    /// Walks the image layout to find how many bytes it uses. Byte 0 is marker 202 and byte 1 is
+    /// the group count. Groups start at offset 2, each 2 + 4 * entries bytes long, with the entry
+    /// count in the group's second byte. Six bytes follow the groups. Example: one group with 2
+    /// entries gives 2 + 10 + 6 = 18. With a valid immunity block the result is 26.
+    /// </summary>
+    public static int GetParameterImageSizeUsed(byte[] aReadData, ref int iSizeImmunityParameter)
+    {
+        int num = -1;
+        try
+        {
+            // Fewer than 4 bytes or a wrong marker leaves the result at -1.
+            if (aReadData.Length >= 4 && aReadData[0] == 202)
+            {
+                int num2 = aReadData[1];
+                num = 1;
+                num++;
+                for (int i = 1; i <= num2; i++)
+                {
+                    int num3 = aReadData[num + 1];
+                    num += 2 + 4 * num3;
+                }
+                num += 5;
+                num++;
+                int num4 = 8;
+                // The immunity block is counted only when all 8 bytes are present and its XOR
+                // matches. Otherwise iSizeImmunityParameter is 0 and the size excludes it.
+                if (aReadData.Length >= num + num4)
+                {
+                    byte b = 0;
+                    for (int j = 0; j < num4 - 1; j++)
+                    {
+                        b ^= aReadData[num + j];
+                    }
+                    if (b == aReadData[num + num4 - 1])
+                    {
+                        num += num4;
+                        iSizeImmunityParameter = num4;
+                    }
+                    else
+                    {
+                        iSizeImmunityParameter = 0;
+                    }
+                }
+            }
+        }
+        catch (Exception)
+        {
+            num = -1;
+        }
+        // Sizes above 254 give -2 so callers can tell an oversize layout apart from an unreadable
+        // one (-1).
+        if (num > 254)
+        {
+            return -2;
+        }
+        return num;
+    }
+}

@@ -1,0 +1,234 @@
+using GarroVik.Communication.Base.Accessory;
+using GarroVik.Communication.Base.CB.DataTypes;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.Wrapper.Interfaces;
+using System;
+using System.ComponentModel;
+
+namespace GarroVik.Communication.UART.Accessory;
+
+/// <summary>
+/// Touch FX handset on a GD32 controller. It uses the MISADEX UART bootloader and needs no wake-up
+/// frame.
+/// </summary>
+[EditorBrowsable(EditorBrowsableState.Always)]
+public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
+{
+    internal const string C_CONTROLBOX_IDENTIFIER = "Touch FX";
+
+    internal const EDevice C_CONTROLBOX_ENUM = EDevice.TOUCH_FX_GD32_UART;
+
+    internal const EDeviceClasses C_DEVICECLASS_TYPE = EDeviceClasses.DORTERIOHandsetDevices;
+
+    public HSTouchGD32_UART(IPortWrapper oSerialInterfaceInstance)
+        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.TOUCH_FX_GD32_UART, "Touch FX")
+    {
+        // The one-argument constructor always selects UART. Use the other overload to pick a
+        // different bus type.
+        EBUSType busType = EBUSType.UART;
+        IsCANDevice = false;
+        BusType = busType;
+    }
+
+    public HSTouchGD32_UART(IPortWrapper oSerialInterfaceInstance, EBUSType oBusType)
+        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.TOUCH_FX_GD32_UART, "Touch FX")
+    {
+        IsCANDevice = false;
+        BusType = oBusType;
+    }
+
+    public override EBootloaderClasses SupportedBootloader
+    {
+        get
+        {
+            return SupportedBootloaderStatic;
+        }
+    }
+
+    public static EBootloaderClasses SupportedBootloaderStatic
+    {
+        get
+        {
+            return EBootloaderClasses.MISADEX_UART;
+        }
+    }
+
+    /// <summary>
+    /// Unlike HSTOUCH2, nothing is sent on init; NoError is always returned.
+    /// </summary>
+    protected override SCommunicationError InitSerialInterfaceInternal()
+    {
+        return new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "InitSerialInterfaceInternal", 110);
+    }
+
+    internal override bool SupportIdentifyCommand => false;
+
+    public override bool IsAlive()
+    {
+        return IsAlive(EControlTypeID.HSTOUCHGD, false);
+    }
+
+    public override SCommunicationError GetVersion(out StructVersionInfo SVersionInfo)
+    {
+        return GetVersion(EControlTypeID.HSTOUCHGD, out SVersionInfo, false, false);
+    }
+
+    internal string GetVersionSimpleOld2Digits()
+    {
+        return null;
+    }
+
+    internal string GetVersionSimple()
+    {
+        return GetVersionSimple(EControlTypeID.HSTOUCHGD);
+    }
+
+    /// <summary>
+    /// Waits DISCONNECT_DELAY after the request so the handset can drop off the line before further
+    /// traffic. The base result is returned even on error.
+    /// </summary>
+    public override SCommunicationError EnterBootloader()
+    {
+        SCommunicationError result = base.EnterBootloader();
+        System.Threading.Thread.Sleep(DISCONNECT_DELAY);
+        return result;
+    }
+
+    private SCommunicationError SendPCConnected()
+    {
+        byte[] data = CMD_SET_CONNECT_PC;
+        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "SendPCConnected", 185);
+        SCommunicationError result = TransferData(data, CMD_SET_CONNECT_PC_LENGTH, out byte[] _, 0, false);
+        // Gives the handset 100 ms after the connect command before the next transfer.
+        System.Threading.Thread.Sleep(100);
+        return result;
+    }
+
+    private SCommunicationError SendPCDisconnect()
+    {
+        byte[] data = CMD_SET_DISCONNECT_PC;
+        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "SendPCDisconnect", 203);
+        return TransferData(data, CMD_SET_DISCONNECT_PC_LENGTH, out byte[] _, 0, false);
+    }
+
+    public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
+    {
+        SCommunicationError result = new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "Read", 226);
+        result = base.Read(out aReadData, lAddress, iBytesToRead);
+        // Base errors are returned unchanged. On success a fresh NoError result is built that
+        // keeps only the byte count the base read reported.
+        if (result.IsError)
+        {
+            return result;
+        }
+        int affectedDataBytesOrElements = result.AffectedDataBytesOrElements;
+        return new SCommunicationError(ECommunicationError.NoError, affectedDataBytesOrElements, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "Read", 236);
+    }
+
+    /// <summary>
+    /// Same rules as HSTOUCH2: marker 202, size in 1..252 and within the array, and both XOR checks
+    /// must pass. Empty input returns false; null throws.
+    /// </summary>
+    public static bool CheckParameterStructure(byte[] aReadData)
+    {
+        byte b = 0;
+        if (aReadData.Length != 0 && aReadData[0] == 202)
+        {
+            int iSizeImmunityParameter = 0;
+            int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+            if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
+            {
+                byte b2 = 0;
+                // XOR covers the main part except its last byte. b2 finishes as that last byte,
+                // which is the stored checksum.
+                for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
+                {
+                    b ^= aReadData[i];
+                    b2 = aReadData[i + 1];
+                }
+                byte b3 = 0;
+                byte b4 = 0;
+                // When the immunity block is present, the XOR of its first 7 bytes must match its
+                // 8th, the image's final byte.
+                if (iSizeImmunityParameter > 0)
+                {
+                    for (int j = 0; j < iSizeImmunityParameter - 1; j++)
+                    {
+                        b3 ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
+                    }
+                    b4 = aReadData[parameterImageSizeUsed - 1];
+                }
+                if (b != b2 || b3 != b4)
+                {
+                    return false;
+                }
+                return true;
+            }
+            return false;
+        }
+        return false;
+    }
+
+    public static int GetParameterImageSizeUsed(byte[] aReadData)
+    {
+        int iSizeImmunityParameter = 0;
+        return GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
+    }
+
+    /// <summary>
+    /// Layout: marker 202, group count in byte 1, groups from offset 2 each sized 2 + 4 * entries
+    /// (count in the group's second byte), then 6 fixed bytes, then an optional 8-byte immunity
+    /// block. Example: two groups of 1 entry each gives 2 + 6 + 6 + 6 = 20.
+    /// </summary>
+    public static int GetParameterImageSizeUsed(byte[] aReadData, ref int iSizeImmunityParameter)
+    {
+        int num = -1;
+        try
+        {
+            // A short array or wrong marker returns -1.
+            if (aReadData.Length >= 4 && aReadData[0] == 202)
+            {
+                int num2 = aReadData[1];
+                num = 1;
+                num++;
+                for (int i = 1; i <= num2; i++)
+                {
+                    int num3 = aReadData[num + 1];
+                    num += 2 + 4 * num3;
+                }
+                num += 5;
+                num++;
+                int num4 = 8;
+                // The immunity block is only added to the size when all 8 bytes exist and its
+                // checksum matches.
+                if (aReadData.Length >= num + num4)
+                {
+                    byte b = 0;
+                    for (int j = 0; j < num4 - 1; j++)
+                    {
+                        b ^= aReadData[num + j];
+                    }
+                    if (b == aReadData[num + num4 - 1])
+                    {
+                        num += num4;
+                        iSizeImmunityParameter = num4;
+                    }
+                    else
+                    {
+                        iSizeImmunityParameter = 0;
+                    }
+                }
+            }
+        }
+        catch (Exception)
+        {
+            num = -1;
+        }
+        // -2 marks a computed size larger than 254 bytes.
+        if (num > 254)
+        {
+            return -2;
+        }
+        return num;
+    }
+}

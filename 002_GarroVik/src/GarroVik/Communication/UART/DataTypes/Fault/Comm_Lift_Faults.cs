@@ -1,0 +1,3 @@
+namespace GarroVik.Communication.UART.DataTypes.Fault
+{
+}

@@ -1,0 +1,75 @@
+using System.ComponentModel;
+
+namespace GarroVik.Communication.UART.DataTypes.Fault;
+
+[EditorBrowsable(EditorBrowsableState.Always)]
+public enum EFaultGroupNumberDiag
+{
+    /// <summary>
+    /// Values up to 39 are explicit. After that they are positional, so FLT_HWINIT is 40 and
+    /// FLT_DUTYCYCLE is 60.
+    /// </summary>
+    CTINTERNAL = 0,
+    FLT_RELAY_STICKS_MX = 1,
+    FLT_MOSFET_DEFECT_MX = 2,
+    FLT_RELAY_STICKS_OFF_OR_NO_CONT_ON_MX = 3,
+    FLT_RELAY_OFF_OR_MOSFET_NO_CONT_MX = 4,
+    FLT_SC_CH_MX = 5,
+    FLT_IMP_TIMEOUT_MX = 6,
+    FLT_POTENTIAL_SC_CH_MX = 7,
+    FLT_OVERCURRENT_MX = 8,
+    FLT_UNDERCURRENT_MX = 9,
+    FLT_ENDSWTCH_LOWER_MX = 10,
+    FLT_ENDSWTCH_UPPER_MX = 11,
+    FLT_NC_MX = 12,
+    FLT_OVERCURRENT_GX = 13,
+    FLT_SYNC_GX = 14,
+    FLT_ISP_CUTOFF_MX = 15,
+    FLT_ISP_CUTOFF_GX = 16,
+    FLT_ISP_CUTOFF_LCDATA_ANX = 17,
+    FLT_SFTYSWITCH_LOWER_MX = 18,
+    FLT_RESDET_MX = 19,
+    FLT_TOTCURRENT_CUTOFF = 20,
+    FLT_MOTMGMT_POCTL = 21,
+    FLT_SQUEEZELINE = 22,
+    FLT_DEVICE_NC_LOGIC_CONNECTOR_DATA = 23,
+    FLT_AUTHENTICATION = 24,
+    FLT_OCSC_DRIVING_ANY = 25,
+    FLT_VOLTAGE_TOO_LOW = 26,
+    FLT_SELV = 27,
+    FLT_BATTERY_LOW = 28,
+    FLT_BATTERY_NC = 29,
+    FLT_ACTUATOR_CONFIG_CHANGED_GX = 30,
+    FLT_ISP_CONFIG_MX = 31,
+    FLT_ISP_CONFIG_GX = 32,
+    FLT_ISP_CONFIG_LCDATA_ANX = 33,
+    FLT_ISP_CONFIG_GYRO = 34,
+    FLT_RST_SWITCH_OR_POS_GX = 35,
+    FLT_RST_SWITCH_GX = 36,
+    FLT_CRC_FLASH = 37,
+    FLT_CRC_EEPROM = 38,
+    FLT_POWERFAIL_SAVEDATA_ERR = 39,
+    /// <summary>
+    /// Counting continues from 39. Inserting a member here renumbers everything that follows.
+    /// </summary>
+    FLT_HWINIT,
+    FLT_HANDSETDRV_HWINIT,
+    FLT_IMPDETDRV_HWINIT,
+    FLT_MOTDRV_HWINIT,
+    FLT_WATCHDOG_RESET,
+    FLT_TASK_LIFE_CONTROL_RESET,
+    FLT_VCC_LOW,
+    FLT_OSCILLATION_STOP,
+    FLT_CHARGE_PUMP_VOLT,
+    FLT_ASSERT,
+    FLT_SAFETY_STOPCND,
+    FLT_DEFECT_CB_X,
+    FLT_TOO_MANY_SLAVES,
+    FLT_COMLOST,
+    FLT_CAS_PARAM_CHECK,
+    FLT_OVERTEMP_MOSFET,
+    FLT_OVERTEMP_RECTIFIER,
+    FLT_OVERTEMP_MOTOR,
+    FLT_OVERTEMP_POWERSUPPLY,
+    FLT_DUTYCYCLE,
+}

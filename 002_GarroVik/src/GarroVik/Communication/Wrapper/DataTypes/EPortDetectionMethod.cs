@@ -1,0 +1,21 @@
+namespace GarroVik.Communication.Wrapper.DataTypes
+{
+    /// <summary>
+    /// Enumeration to hold the targets for automatic detecting of serial ports
+    /// </summary>
+    public enum EPortDetectionMethod
+    {
+        /// <summary>
+        /// WMI - PnPEntity = HSUSB ... DORTERIO assumption
+        /// </summary>
+        WMI_PnPEntity = 1,
+        /// <summary>
+        /// WMI - SerialPort = DCON ... USB assumption
+        /// </summary>
+        WMI_SerialPort = 2,
+        /// <summary>
+        /// System.IO.Ports.SerialPort.GetPortNames() = Logiclink ... Serial assumption
+        /// </summary>
+        SerialPort_PortNames = 3
+    }
+}

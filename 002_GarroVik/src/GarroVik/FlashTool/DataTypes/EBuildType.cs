@@ -1,0 +1,15 @@
+using System.ComponentModel;
+
+namespace GarroVik.FlashTool.DataTypes
+{
+    [EditorBrowsable(EditorBrowsableState.Always)]
+    public enum EBuildType
+    {
+        /// <summary>
+        /// Unset means UNKNOWN (0).
+        /// </summary>
+        UNKNOWN = 0,
+        DEBUG = 1,
+        RELEASE = 2
+    }
+}

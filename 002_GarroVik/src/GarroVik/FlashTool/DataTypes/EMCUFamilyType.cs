@@ -1,0 +1,30 @@
+using System.ComponentModel;
+
+namespace GarroVik.FlashTool.DataTypes
+{
+    [EditorBrowsable(EditorBrowsableState.Always)]
+    public enum EMCUFamilyType
+    {
+        /// <summary>
+        /// Values are grouped in blocks: 0x0_, 0x2_, 0x4_, 0x6_, 0x7_, 0x8_. New entries go in the
+        /// matching block.
+        /// </summary>
+        UNKNOWN = 0,
+
+        RENESAS_R8C_TINY = 1,
+        RENESAS_RL78 = 2,
+
+        STM32F10X = 0x21,
+        SPANSION_CYPRESS_FM3 = 0x22,
+        SPANSION_CYPRESS_FM4 = 0x23,
+        NRF51 = 0x24,
+        STM32G070 = 0x25,
+
+        PIC18 = 0x41,
+        STM8 = 0x42,
+        INFINEON_TLE = 0x61,
+        CYPRESS_PSOC4 = 0x71,
+        GIGADEVICE32E = 0x81,
+        GIGADEVICE32L = 0x82
+    }
+}

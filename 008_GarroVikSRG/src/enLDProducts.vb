@@ -1,0 +1,17 @@
+''' <summary>
+''' The license record stores ProductID as this enum's integer value, so existing values must keep
+''' their numbers.
+''' </summary>
+Public Enum enLDProducts As Integer
+    DriveTest_Internal = 64512
+    AutoFlasher = 65024
+    Diagnostics = 65488
+    ConfigToolLight = &HFF00
+    ConfigToolLightDriveTest_BckwdComp = &HF00C
+    ConfigToolLightDriveTest = &HFF0C
+    ConfigToolLightDongle = &HFF01
+    ConfigToolLightFlashtool = &HFF0E   'this product fingerprint is used only for activation purposes. It uses the same license key data as the ConfigToolLight.
+    ConfigToolProDriveTest = &HFFFC
+    ConfigToolProFlashTool = &HFFFE
+    ConfigToolPro = &HFFFF
+End Enum

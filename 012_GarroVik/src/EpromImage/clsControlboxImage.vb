@@ -1,0 +1,175 @@
+Imports System.Text
+
+Namespace EpromImage
+
+    ''' <summary>
+    ''' This is the base for one controller image format. Subclasses parse and build the byte image;
+    ''' the overloads here only narrow their input down to a list of parameter sets.
+    ''' </summary>
+    Public MustInherit Class clsControlboxImage
+        Public MustOverride Function parse(oImageType As ObjectData.enFWParameterGroupType, ByVal bImageData As Byte(), oParamSetCollection As ObjectData.clsParameterSetCollection) As enCommunicationErrors
+
+        Public MustOverride Function build(oImageType As ObjectData.enFWParameterGroupType, _
+                                           oPSC As ObjectData.clsParameterSetCollection, _
+                                   lstParameterSet As List(Of ObjectData.clsParameterSet), _
+                                    ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+
+        ''' <summary>
+        ''' Only the first parameter set collection of the firmware is used. Returns False when the
+        ''' firmware has none.
+        ''' </summary>
+        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oFW As ObjectData.clsFirmware, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+            If oFW.ParameterSetCollectionCount > 0 Then
+                Return build(oImageType, oFW.ParameterSetCollectionList.Item(0), btImage, intFreeSpace)
+            Else
+                Return False
+            End If
+        End Function
+
+        ''' <summary>
+        ''' An empty set list returns False, so the list overload is never reached with zero sets
+        ''' from here.
+        ''' </summary>
+        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+            If oPSC.ParameterSetList.Count > 0 Then
+                Return build(oImageType, oPSC, oPSC.ParameterSetList, btImage, intFreeSpace)
+            Else
+                Return False
+            End If
+        End Function
+
+        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, oParameterSet As ObjectData.clsParameterSet, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+            Return build(oImageType, oPSC, New List(Of ObjectData.clsParameterSet) From {oParameterSet}, btImage, intFreeSpace)
+        End Function
+
+        Public MustOverride Function getFWGroupLengths(Optional oFWGroupType As ObjectData.enFWParameterGroupType = ObjectData.enFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
+        Public Overridable Function getMetaData(bMetaData As Byte()) As List(Of ObjectData.clsMetadataElement)
+            Return New List(Of ObjectData.clsMetadataElement)
+        End Function
+        ''' <summary>
+        ''' The bytes are read as ASCII and split on 0x1D into "type:value" records. For example,
+        ''' "3:abc" gives type 3 and value "abc". Only the first colon splits, so a value may itself
+        ''' contain colons.
+        ''' </summary>
+        Public Shared Function parseMetdata(oParameterStructureType As ObjectData.enParameterStructureType, oMetadataScope As ObjectData.enMetadataScope, bMetaData As Byte()) As List(Of ObjectData.clsMetadataElement)
+            Dim lstMetadata As New List(Of ObjectData.clsMetadataElement)
+            Dim oMetaData As ObjectData.clsMetadataElement = Nothing
+
+
+            Dim Fields(1) As String
+
+            Dim strField As String
+
+
+            Dim intMetaType As Integer = 0
+            Dim strMetaValue As String = String.Empty
+
+            Dim strMetaData As String
+            Dim intPos As Integer = 0
+            Dim strHeaderData As String = String.Empty
+            Dim metaDataSplit = Encoding.ASCII.GetString(bMetaData).Split(ChrW(&H1D))
+
+            For Each strMeta As String In metaDataSplit
+
+                intPos = strMeta.IndexOf(":"c)
+                ' A record with no colon, or with the colon first, ends parsing. Later records,
+                ' including a trailing empty one, are dropped.
+                If intPos < 1 Then Exit For
+
+                Fields(0) = strMeta.Substring(0, intPos)
+                Fields(1) = strMeta.Substring(intPos + 1, strMeta.Length - intPos - 1)
+
+                If Fields(0) Is Nothing OrElse Fields(1) Is Nothing Then Exit For
+
+                If Fields.Length > 1 Then
+                    Try
+                        ' A non-numeric type makes CInt throw. The catch skips that one record,
+                        ' and parsing carries on with the next.
+                        intMetaType = CInt(Fields(0))
+                        strMetaValue = Fields(1)
+                        oMetaData = New ObjectData.clsMetadataElement
+                        oMetaData.MetadataType = intMetaType
+                        ' Value is assigned after the template lookup, so the parsed text is what
+                        ' the element keeps.
+                        initMetadataElement(oParameterStructureType, oMetadataScope, oMetaData)
+                        oMetaData.Value = strMetaValue
+
+                        lstMetadata.Add(oMetaData)
+                    Catch EX As Exception
+
+                    End Try
+                End If
+            Next
+
+            Return lstMetadata
+        End Function
+
+        ''' <summary>
+        ''' This copies type, order and name from the template whose type matches. If no template
+        ''' matches, the element keeps only its type. If several match, the last one wins.
+        ''' </summary>
+        Private Shared Sub initMetadataElement(oParameterStructure As ObjectData.enParameterStructureType, oMetadataScope As ObjectData.enMetadataScope, oMetadataElem As ObjectData.clsMetadataElement)
+
+            Dim lstMetadataTemplate As List(Of ObjectData.clsMetadataTemplate) = clsSessionData.getMetadataTemplateList(oParameterStructure, oMetadataScope)
+
+            For Each oMetaTYpe As ObjectData.clsMetadataTemplate In lstMetadataTemplate
+
+                If oMetaTYpe.MetadataTypeEn = oMetadataElem.MetadataType Then
+                    If oMetaTYpe Is Nothing Then
+                        oMetadataElem.ID = -1
+                        oMetadataElem.Value = ""
+                    Else
+                        oMetadataElem.ID = -1
+                        oMetadataElem.MetadataTypeEn = oMetaTYpe.MetadataTypeEn
+                        oMetadataElem.Order = oMetaTYpe.Order
+                        oMetadataElem.Name = oMetaTYpe.Name
+                    End If
+
+                End If
+            Next
+        End Sub
+
+        Default Public MustOverride ReadOnly Property ParameterSet(iParameterSet As Integer) As ObjectData.clsParameterSet
+
+        Public MustOverride ReadOnly Property ParameterSetCollection() As ObjectData.clsParameterSetCollection
+
+        Private bIgnoreCRCErrors As Boolean = False
+        Public Property IgnoreCRCErrors() As Boolean
+            Get
+                Return bIgnoreCRCErrors
+
+            End Get
+            Set(ByVal Value As Boolean)
+                bIgnoreCRCErrors = Value
+            End Set
+        End Property
+
+
+        ''' <summary>
+        ''' This sums iLength bytes starting at iOffset and keeps the low 16 bits as a signed value.
+        ''' For example, a sum of 40000 (0x9C40) returns -25536, and a zero length returns 0. Taking
+        ''' the first two bytes of GetBytes gives the low bits on little-endian machines. The range
+        ''' must lie inside the array, or indexing throws.
+        ''' </summary>
+        Public Function calcCRCasTwoByteSum(ByRef bDataArray As Byte(), ByVal iOffset As Integer, ByVal iLength As Integer) As Integer
+            Dim checksum As Long
+            Dim ii As Integer = 0
+
+            For ii = iOffset To iOffset + iLength - 1
+                checksum += Convert.ToInt64(bDataArray(ii))
+            Next
+
+            Return BitConverter.ToInt16(BitConverter.GetBytes(checksum), 0)
+        End Function
+
+        Public MustOverride Function getParameterValue(oFW As ObjectData.clsFirmware, iParameterSet As Integer, iFK_F_ParameterID As Integer, _
+                                                       iArrayIndex As Integer, iArrayIndexX As Integer, iArrayIndexY As Integer) As Integer
+
+        Public MustOverride ReadOnly Property MagicNumber() As Integer
+        Public MustOverride ReadOnly Property Password() As Integer
+        Public MustOverride ReadOnly Property Branding() As Integer
+        Public MustOverride ReadOnly Property CountPstEntries() As Integer
+
+
+    End Class
+End Namespace
