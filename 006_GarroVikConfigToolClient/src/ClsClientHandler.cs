@@ -120,6 +120,7 @@ namespace GarroVik.ConfigToolClient
             try
             {
                 sCTPath = Path.GetFullPath(sConfigToolPath);
+                bCloseApp = bTriggerAppClose;
             }
             catch (Exception)
             {
