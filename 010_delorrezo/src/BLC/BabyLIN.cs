@@ -391,6 +391,17 @@ namespace de.lorrezo.BLC
         public const int BL_MACRO_EXCEPTIONCODE_IN_RESULT = 156;
 
         /// <summary>
+        /// Bus states that StatusToString turns into text, numbered in the order it lists them.
+        /// </summary>
+        public const int BL_LIN_DISCONNECTED = 0;
+        public const int BL_LIN_SLEEP = 1;
+        public const int BL_LIN_WAKE_UP = 2;
+        public const int BL_LIN_DETECTING_BUS_SPEED = 3;
+        public const int BL_LIN_CONNECTING = 4;
+        public const int BL_LIN_CONNECTED = 5;
+        public const int BL_LIN_DISCONNECTING = 6;
+
+        /// <summary>
         /// Only the file name is shared; each import below puts it under the "BabyLIN-DLL x64\" or
         /// "BabyLIN-DLL x86\" folder. The path is resolved relative to the DLL search path, so both
         /// folders must ship beside the application for either bitness to load.

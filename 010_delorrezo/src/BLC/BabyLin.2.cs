@@ -598,5 +598,169 @@ namespace de.lorrezo.BLC
             BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_dmReadTimeout");
             return ret;
         }
+
+        /// <summary>
+        /// Version of this .net wrapper (the assembly version).
+        /// </summary>
+        public static string GetWrapperVersion()
+        {
+            return typeof(BabyLin).Assembly.GetName().Version.ToString();
+        }
+
+        public static void BLC_getExtendedVersion(ref int major, ref int minor, ref int patch, ref int buildrev)
+        {
+            internal_BLC_getExtendedVersion(ref major, ref minor, ref patch, ref buildrev);
+        }
+        private static void internal_BLC_getExtendedVersion(ref int major, ref int minor, ref int patch, ref int buildrev)
+            { if (IntPtr.Size == 8) { x64_internal_BLC_getExtendedVersion(ref major, ref minor, ref patch, ref buildrev); } else { x86_internal_BLC_getExtendedVersion(ref major, ref minor, ref patch, ref buildrev); } }
+
+        public static string BLC_getVersionString()
+        {
+            return Marshal.PtrToStringAnsi(internal_BLC_getVersionString());
+        }
+        private static IntPtr internal_BLC_getVersionString()
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getVersionString(); } else { return x86_internal_BLC_getVersionString(); } }
+
+        public static int BLC_getBabyLinPortsTimout([Out] BLC_portInfo_t[] portListToBeFilled, ref int pFoundPortCount, int timeoutms)
+        {
+            int ret;
+            ret = internal_BLC_getBabyLinPortsTimout(portListToBeFilled, ref pFoundPortCount, timeoutms);
+            // the result is the number of ports found, only negative values are errors
+            BabyLinException.HandleExceptionThrowingForBLC(IntPtr.Zero, ret, "BLC_getBabyLinPortsTimout", false, ret < 0);
+            return ret;
+        }
+        private static int internal_BLC_getBabyLinPortsTimout([Out] BLC_portInfo_t[] portListToBeFilled, ref int pFoundPortCount, int timeoutms)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getBabyLinPortsTimout(portListToBeFilled, ref pFoundPortCount, timeoutms); } else { return x86_internal_BLC_getBabyLinPortsTimout(portListToBeFilled, ref pFoundPortCount, timeoutms); } }
+
+        public static int BLC_convertUrl(string url, out BLC_portInfo_t portInfo)
+        {
+            int ret;
+            ret = internal_BLC_convertUrl(url, out portInfo);
+            BabyLinException.HandleExceptionThrowingForBLC(IntPtr.Zero, ret, "BLC_convertUrl");
+            return ret;
+        }
+        private static int internal_BLC_convertUrl(string url, out BLC_portInfo_t portInfo)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_convertUrl(url, out portInfo); } else { return x86_internal_BLC_convertUrl(url, out portInfo); } }
+
+        public static IntPtr BLC_open(int port)
+        {
+            IntPtr handle = internal_BLC_open(port);
+            // IntPtr.Zero is the only failure
+            BabyLinException.HandleExceptionThrowingForBLC(handle, 0, "BLC_open", true, handle == IntPtr.Zero);
+            return handle;
+        }
+        private static IntPtr internal_BLC_open(int port)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_open(port); } else { return x86_internal_BLC_open(port); } }
+
+        public static IntPtr BLC_openPort(BLC_portInfo_t portInfo)
+        {
+            IntPtr handle = internal_BLC_openPort(portInfo);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, 0, "BLC_openPort", true, handle == IntPtr.Zero);
+            return handle;
+        }
+        private static IntPtr internal_BLC_openPort(BLC_portInfo_t portInfo)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_openPort(portInfo); } else { return x86_internal_BLC_openPort(portInfo); } }
+
+        public static int BLC_close(IntPtr handle)
+        {
+            int ret;
+            ret = internal_BLC_close(handle);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_close");
+            return ret;
+        }
+        private static int internal_BLC_close(IntPtr handle)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_close(handle); } else { return x86_internal_BLC_close(handle); } }
+
+        public static int BLC_closeAll()
+        {
+            int ret;
+            ret = internal_BLC_closeAll();
+            BabyLinException.HandleExceptionThrowingForBLC(IntPtr.Zero, ret, "BLC_closeAll");
+            return ret;
+        }
+        private static int internal_BLC_closeAll()
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_closeAll(); } else { return x86_internal_BLC_closeAll(); } }
+
+        public static int BLC_flush(IntPtr handle)
+        {
+            int ret;
+            ret = internal_BLC_flush(handle);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_flush");
+            return ret;
+        }
+        private static int internal_BLC_flush(IntPtr handle)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_flush(handle); } else { return x86_internal_BLC_flush(handle); } }
+
+        public static int BLC_Reset(IntPtr handle)
+        {
+            int ret;
+            ret = internal_BLC_Reset(handle);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_Reset");
+            return ret;
+        }
+        private static int internal_BLC_Reset(IntPtr handle)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_Reset(handle); } else { return x86_internal_BLC_Reset(handle); } }
+
+        public static int BLC_getTargetID(IntPtr handle, ref BLC_targetid_t targetID)
+        {
+            int ret;
+            ret = internal_BLC_getTargetID(handle, ref targetID);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_getTargetID");
+            return ret;
+        }
+        private static int internal_BLC_getTargetID(IntPtr handle, ref BLC_targetid_t targetID)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getTargetID(handle, ref targetID); } else { return x86_internal_BLC_getTargetID(handle, ref targetID); } }
+
+        public static int BLC_getChannelCount(IntPtr handle)
+        {
+            int ret;
+            ret = internal_BLC_getChannelCount(handle);
+            // the result is the channel count, only negative values are errors
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_getChannelCount", false, ret < 0);
+            return ret;
+        }
+        private static int internal_BLC_getChannelCount(IntPtr handle)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getChannelCount(handle); } else { return x86_internal_BLC_getChannelCount(handle); } }
+
+        public static IntPtr BLC_getChannelHandle(IntPtr handle, int channelId)
+        {
+            IntPtr channel = internal_BLC_getChannelHandle(handle, channelId);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, 0, "BLC_getChannelHandle", true, channel == IntPtr.Zero);
+            return channel;
+        }
+        private static IntPtr internal_BLC_getChannelHandle(IntPtr handle, int channelId)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getChannelHandle(handle, channelId); } else { return x86_internal_BLC_getChannelHandle(handle, channelId); } }
+
+        public static int BLC_getChannelInfo(IntPtr handle, ref BLC_channelInfo_t pinfo)
+        {
+            int ret;
+            ret = internal_BLC_getChannelInfo(handle, ref pinfo);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_getChannelInfo");
+            return ret;
+        }
+        private static int internal_BLC_getChannelInfo(IntPtr handle, ref BLC_channelInfo_t pinfo)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getChannelInfo(handle, ref pinfo); } else { return x86_internal_BLC_getChannelInfo(handle, ref pinfo); } }
+
+        public static string BLC_getErrorString(int error_code)
+        {
+            // the text belongs to the library and is copied, never freed
+            return Marshal.PtrToStringAnsi(internal_BLC_getErrorString(error_code));
+        }
+        private static IntPtr internal_BLC_getErrorString(int error_code)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_getErrorString(error_code); } else { return x86_internal_BLC_getErrorString(error_code); } }
+
+        /// <summary>
+        /// As with the user data variant, the caller must keep the delegate referenced while it is
+        /// registered; pass null to unregister.
+        /// </summary>
+        public static int BLC_registerJumboFrameCallback(IntPtr handle, CallBackJumboFrameDelegate pCallback)
+        {
+            int ret;
+            ret = internal_BLC_registerJumboFrameCallback(handle, pCallback);
+            BabyLinException.HandleExceptionThrowingForBLC(handle, ret, "BLC_registerJumboFrameCallback");
+            return ret;
+        }
+        private static int internal_BLC_registerJumboFrameCallback(IntPtr handle, CallBackJumboFrameDelegate pCallback)
+            { if (IntPtr.Size == 8) { return x64_internal_BLC_registerJumboFrameCallback(handle, pCallback); } else { return x86_internal_BLC_registerJumboFrameCallback(handle, pCallback); } }
     }
 }

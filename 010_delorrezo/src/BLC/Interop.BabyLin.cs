@@ -413,6 +413,24 @@ namespace de.lorrezo.BLC {
 
 
     /// <summary>
+    /// Reads the bit range of the given width that starts at bit offset of a packed flag word.
+    /// </summary>
+    private static uint GetField(uint mem, int offset, int width)
+    {
+        return (mem >> offset) & (uint)((1UL << width) - 1);
+    }
+
+    /// <summary>
+    /// Writes value into the bit range of the given width that starts at bit offset; the other
+    /// bits of the word keep their value.
+    /// </summary>
+    private static void SetField(ref uint mem, uint value, int offset, int width)
+    {
+        uint mask = (uint)((1UL << width) - 1) << offset;
+        mem = (mem & ~mask) | ((value << offset) & mask);
+    }
+
+    /// <summary>
     /// All flags are packed into one 32-bit word; each property reads or writes a bit range given
     /// as start bit and width. Example: TxShortenSF covers bits 4 and 5, so setting it to 1 writes
     /// 0x10 into the word.
