@@ -300,8 +300,9 @@ namespace GarroVik.Tools2.Utilities
                 // The entry is created before writing, and Finish writes the central directory.
                 // Without Finish the archive could not be read back.
                 oZipOutputStream.PutNextEntry(new ZipEntry(strFileEntryName));
-                // add data and close the stream...
-                oZipOutputStream.Write(System.Text.Encoding.Default.GetBytes(strXMLData), 0, strXMLData.Length);
+                // add data and close the stream (all encoded bytes: a character can take more than one)...
+                byte[] baXMLData = System.Text.Encoding.Default.GetBytes(strXMLData);
+                oZipOutputStream.Write(baXMLData, 0, baXMLData.Length);
                 oZipOutputStream.Finish();
                 oZipOutputStream.Close();
             }
