@@ -12,13 +12,20 @@ public enum ll_device_t : byte
     ll_core,        //!<Core device
     ll_ble_fw,      //!<BLE device application firmware
     ll_ble_fwsd,     //!<BLE device bootloader
-    ll_wifi         //!<WiFi device
+    ll_wifi,         //!<WiFi device
+    // names the communication library uses
+    BLE = ll_ble_fw,
+    WIFI = ll_wifi,
+    ll_device_all = 0xFF
 };
 
 public enum ll_version_t : ushort
 {
     ll_personal = 2,        //!<Tablogic Dot
-    ll_corporate = 3        //!<Tablogic Dot+
+    ll_corporate = 3,        //!<Tablogic Dot+
+    // names the communication library uses
+    STANDARD = ll_personal,
+    COMPACT_ECO_ATMEL = ll_corporate
 };
 
 /// <summary>
@@ -55,7 +62,13 @@ public enum ll_intf : byte
     ll_intf_flag_nfc = 0x02,            //!<NFC interface
     ll_intf_flag_ble = 0x04,            //!<BLE interface
     ll_intf_flag_wifi = 0x08,           //!<WiFi interface
-    ll_intf_flag_logiclink_system = 0x80            //!<Internal, System FW component
+    ll_intf_flag_logiclink_system = 0x80,            //!<Internal, System FW component
+    ll_intf_lin = 0x10,             //!<LIN tunnel
+    ll_intf_may_responde = 0x20,    //!<any interface that may answer (reset after replug)
+    // names the communication library uses
+    USB = ll_intf_flag_usb,
+    INTF_USB = ll_intf_flag_usb,
+    Core = ll_intf_flag_logiclink_system
 };
 
 
@@ -75,7 +88,10 @@ public enum uart_parity : byte
     /// <summary>
     /// Marks the end of the range rather than a parity mode.
     /// </summary>
-    UART_PARITY_LAST = 0x03
+    UART_PARITY_LAST = 0x03,
+    // names the communication library uses
+    ll_uart_none = UART_PARITY_NONE,
+    ll_uart_even = UART_PARITY_EVEN
 };
 /*!< Event type */
 public enum ll_event_t : byte
@@ -186,7 +202,12 @@ public enum ll_event_t : byte
     ll_evt_bulk,
     ll_evt_pir,
     ll_evt_crc_missmatch,
-    ll_evt_s0_state
+    ll_evt_s0_state,
+    ll_event_lin_idle_detected,
+    // names the communication library uses
+    ll_event_lin_rx_frame = ll_evt_LinResponse,
+    ll_event_lin_wakeup = ll_evt_LinWakeUpComplete,
+    ll_event_lin_error = ll_evt_crc_missmatch
 };
 
 public enum ll_led_t : byte
@@ -213,7 +234,8 @@ public enum ll_led_t : byte
     /// <summary>
     /// All bits set, so every LED is selected.
     /// </summary>
-    ll_led_flag_all = 0xFF
+    ll_led_flag_all = 0xFF,
+    LL_LED_CAN = 0x04
 };
 
 /* BLE API possible values */
@@ -503,7 +525,27 @@ public enum ll_status_t
         ll_status_parameter_field_does_not_exists_on_requested_access_level = (0x0030007), //!< Parameters field of structure does not exist on the requested access level
         ll_status_parameter_incompatible_version          = (0x0030008),   //!< Parameters version is incompatible
         ll_status_parameter_incompatible_hw               = (0x0030009),   //!< Parameters are incompatible with the hardware
-        ll_status_parameter_immutable_for_API             = (0x003000A)  //!< Parameter cannot be changed through the API
+        ll_status_parameter_immutable_for_API             = (0x003000A),  //!< Parameter cannot be changed through the API
+        ll_status_parameter_uninitialized                 = (0x0030002),  //!< Parameters field was never set
+
+        // names the communication library uses
+        Ok = ll_status_success,
+        LL_STATUS_OK = ll_status_success,
+        LLSuccess = ll_status_success,
+        SUCCESS = ll_status_success,
+        ll_status_ok = ll_status_success,
+        LL_STATUS_NONE = ll_status_not_initialized,
+        ComNotOperational = ll_status_not_connected,
+        ComNoResponse = ll_status_no_response,
+        ComDeviceAlreadyConnected = ll_status_already_connected,
+        ll_error_already_connected = ll_status_already_connected,
+        ComCanNotSend = ll_status_ll_operation_not_allowed,
+        ParUninitialized = ll_status_parameter_uninitialized,
+        NO_SUCH_INTERFACE = ll_status_ll_data_not_found,
+        ll_error_device_busy = ll_status_busy,
+        ll_error_service_mode = ll_status_ll_command_not_allowed,
+        ll_error_lin = ll_status_error,
+        ll_service_unavailable = ll_status_ll_service_unavailable
     };
     #endregion ENUM general errors
 
@@ -572,7 +614,12 @@ public enum ll_parameter_access_level_t : byte
     ll_parameter_access_ram_active = 0,     //!<Working copy, offered ALWAYS as primary copy by API
     ll_parameter_access_nvm_user = 1,       //!<Documented user interface against NVM memory
     ll_parameter_access_nvm_production = 2,  //!<Undocumented, internal-only interface to manipulate the NVM memory for production purposes
-    ll_parameter_access_hardcoded = 3     //!<Undocumented, internal interface to manipulate hardcoded parameters that doesn't exist in NVM (dynamic values)
+    ll_parameter_access_hardcoded = 3,     //!<Undocumented, internal interface to manipulate hardcoded parameters that doesn't exist in NVM (dynamic values)
+    // names the communication library uses
+    AppRW = ll_parameter_access_ram_active,
+    OemRWE = ll_parameter_access_nvm_user,
+    ProductProtected = ll_parameter_access_nvm_production,
+    HardCoded = ll_parameter_access_hardcoded
 };
 
 public enum ll_parameter_source_t : byte
