@@ -19,11 +19,6 @@ namespace Windows.Data.Xml.Dom
         {
             Document.LoadXml(xml);
         }
-
-        public string GetXml()
-        {
-            return Document.OuterXml;
-        }
     }
 }
 

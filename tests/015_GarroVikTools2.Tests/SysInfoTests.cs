@@ -19,6 +19,5 @@ namespace GarroVik.Tools2.Tests
             Assert.Equal(clsSysInfo.GenerateShortHash("x"), clsSysInfo.GenerateShortHash("x", 17));
             Assert.Equal(32, clsSysInfo.GenerateShortHash("x", 16).Length);
         }
-
     }
 }
