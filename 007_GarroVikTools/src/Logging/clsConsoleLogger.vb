@@ -21,7 +21,7 @@ Public Class clsConsoleLogger
 	Protected Overrides Sub doLog(Of T As ILog)(log As T)
 		' Only clsGeneralLog works here. Any other ILog type fails the cast with an
 		' InvalidCastException.
-		Console.WriteLine(CType(log, clsGeneralLog).ToString())
+		Console.WriteLine(CType(CObj(log), clsGeneralLog).ToString())
 	End Sub
 	
 	''' <summary>

@@ -38,7 +38,7 @@ Public Class clsFileLogger
         ' writers open the file at the same time.
         Using oStream As New System.IO.FileStream(FileName, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.Write)
             Using oWriter As New System.IO.StreamWriter(oStream)
-                oWriter.WriteLine(CType(log, clsGeneralLog).ToString)
+                oWriter.WriteLine(CType(CObj(log), clsGeneralLog).ToString)
                 oWriter.Flush()
                 oWriter.Close()
             End Using

@@ -59,7 +59,7 @@ Public Class clsGeneralLog
         strDetails = ""
 
         If bAquireSysInfo Then
-            strEnvironment = GarroVik.Tools.clsUnhandledExceptionReport.getSysInfoString(False)
+            strEnvironment = GarroVik.Tools.Logging.clsUnhandledExceptionReport.getSysInfoString(False)
         End If
         setIdentifier()
     End Sub
@@ -67,7 +67,7 @@ Public Class clsGeneralLog
     Public Overridable Sub init(ByVal type As enLogType, ByVal status As enLogStatus,
                              ByVal message As String,
                              ByVal details As String,
-                             Optional ByVal bAquireSysInfo As Boolean = True)
+                             Optional ByVal bAquireSysInfo As Boolean = True) Implements ILog.init
         intID = -1
         strApp = "ConfigTool"
 
@@ -78,7 +78,7 @@ Public Class clsGeneralLog
         strMessage = message
         strDetails = details
         If bAquireSysInfo Then
-            strEnvironment = GarroVik.Tools.clsUnhandledExceptionReport.getSysInfoString(False)
+            strEnvironment = GarroVik.Tools.Logging.clsUnhandledExceptionReport.getSysInfoString(False)
         End If
         setIdentifier()
     End Sub
@@ -86,7 +86,7 @@ Public Class clsGeneralLog
     Public Overridable Sub init(ByVal type As enLogType, ByVal status As enLogStatus,
                             ByVal message As String,
                              ByRef ex As Exception,
-                             Optional ByVal bAquireSysInfo As Boolean = True)
+                             Optional ByVal bAquireSysInfo As Boolean = True) Implements ILog.init
         intID = -1
         strApp = "ConfigTool"
 
@@ -96,7 +96,7 @@ Public Class clsGeneralLog
         oType = type
         strMessage = message
         If bAquireSysInfo Then
-            strEnvironment = GarroVik.Tools.clsUnhandledExceptionReport.getSysInfoString(False)
+            strEnvironment = GarroVik.Tools.Logging.clsUnhandledExceptionReport.getSysInfoString(False)
         End If
 
         ' Appends rather than assigns. On a new instance Details holds only the exception chain;
@@ -109,7 +109,7 @@ Public Class clsGeneralLog
     Public Overridable Sub init(ByVal app As String, ByVal type As enLogType, ByVal status As enLogStatus,
                              ByVal message As String,
                              ByVal details As String,
-                             Optional ByVal bAquireSysInfo As Boolean = True)
+                             Optional ByVal bAquireSysInfo As Boolean = True) Implements ILog.init
         intID = -1
         strApp = app
 
@@ -120,7 +120,7 @@ Public Class clsGeneralLog
         strMessage = message
         strDetails = details
         If bAquireSysInfo Then
-            strEnvironment = GarroVik.Tools.clsUnhandledExceptionReport.getSysInfoString(False)
+            strEnvironment = GarroVik.Tools.Logging.clsUnhandledExceptionReport.getSysInfoString(False)
         End If
         setIdentifier()
     End Sub
@@ -131,7 +131,7 @@ Public Class clsGeneralLog
     ''' </summary>
     Public Overridable Sub init(ex As Exception, Optional oType As enLogType = enLogType.ERROR,
                              Optional oStatus As enLogStatus = enLogStatus.FAILURE,
-                             Optional bAquireSysInfo As Boolean = True)
+                             Optional bAquireSysInfo As Boolean = True) Implements ILog.init
         intID = -1
         strApp = ex.Source
         oDate = DateTime.Now
@@ -140,7 +140,7 @@ Public Class clsGeneralLog
         Me.oType = oType
         strMessage = ex.Message
         If bAquireSysInfo Then
-            strEnvironment = GarroVik.Tools.clsUnhandledExceptionReport.getSysInfoString(False)
+            strEnvironment = GarroVik.Tools.Logging.clsUnhandledExceptionReport.getSysInfoString(False)
         End If
 
         strDetails += getExceptionString(ex)

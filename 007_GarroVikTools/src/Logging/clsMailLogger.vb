@@ -165,7 +165,7 @@ Public Class clsMailLogger
   ''' <summary>
   ''' The background thread does not block the caller, and its send errors are swallowed.
   ''' </summary>
-  Protected Overrides Sub doLog(Of T As clsGeneralLog)(ByVal log As T)
+  Protected Overrides Sub doLog(Of T As ILog)(ByVal log As T)
     oLog = log
 
     If UseStandardMailMode Then

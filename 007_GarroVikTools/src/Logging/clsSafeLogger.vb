@@ -23,7 +23,7 @@ Public Class clsSafeLogger
   ''' <summary>
   ''' A Nothing Logger also ends here, as a caught exception.
   ''' </summary>
-  Protected Overrides Sub doLog(Of T As clsGeneralLog)(ByVal log As T)
+  Protected Overrides Sub doLog(Of T As ILog)(ByVal log As T)
     Try
       Logger.Log(log)
     Catch ex As Exception

@@ -45,7 +45,7 @@ Public Class clsStreamLogger
         Me.oWriter.Flush()
     End Sub
 
-    Protected Overrides Sub doLog(Of T As clsGeneralLog)(ByVal log As T)
+    Protected Overrides Sub doLog(Of T As ILog)(ByVal log As T)
         ' Writes one line per entry. After Dispose the writer is Nothing, so this throws.
         Me.oWriter.WriteLine(log.ToString())
     End Sub

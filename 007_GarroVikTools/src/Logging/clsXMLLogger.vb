@@ -37,7 +37,7 @@ Public Class clsXMLLogger
   ''' Each entry reads the whole file, appends one entry, and rewrites the file, so the cost grows
   ''' with the file size.
   ''' </summary>
-  Protected Overrides Sub doLog(Of T As clsGeneralLog)(ByVal log As T)
+  Protected Overrides Sub doLog(Of T As ILog)(ByVal log As T)
 
     Dim logfile As clsXMLLogfile = Nothing
 
