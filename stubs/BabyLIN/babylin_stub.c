@@ -5,9 +5,15 @@
  * simulated LIN bus: each listener (the BabyLIN channel, the LOGIClink stand-in) reads back what
  * went over the bus, its own bytes included, as on a real single-wire bus.
  *
- * Seam for a simulated LIN slave: SimLinBus_setSlave(fn) registers a function that sees every
- * break (len 0) and every block of bytes put on the bus, and returns the bytes it answers with,
- * which then go over the bus as well. Without a slave the bus only echoes.
+ * In LIN slave mode (the mon_* commands) the adapter answers the headers of the IDs given a
+ * response and reports monitored frames through the jumbo frame callback.
+ *
+ * Seam for a simulated LIN device: SimLinBus_setSlave(fn) registers a function that sees every
+ * break (len 0) and every block of bytes a master puts on the bus, and returns the bytes it
+ * answers with, which then go over the bus as well; it runs under the bus lock and must not call
+ * the bus. A simulated master sends from its own thread with SimLinBus_break/SimLinBus_write and
+ * reads the bus as listener 2 (SimLinBus_attach, SimLinBus_read). Without a device the bus only
+ * echoes.
  * Built by stubs/BabyLIN/BabyLIN.targets into libBabyLIN.so; de.lorrezo.dll.config maps the
  * DLL names of the code to it.
  */
@@ -15,6 +21,7 @@
 #include <stdio.h>
 #include <string.h>
 #include <pthread.h>
+#include <stdlib.h>
 #include <time.h>
 
 #define BLC_OK 0
@@ -22,15 +29,18 @@
 #define BLC_NO_CONNECTION (-100003)
 #define BLC_WRONG_PARAMETER (-100008)
 #define BLC_TIMEOUT (-100022)
+#define BLC_CMD_SYNTAX_ERROR (-100005)
+#define BLC_UNKNOWN_COMMAND (-100021)
 
 #define STUB_PORT_NR 1
-#define BUS_LISTENERS 2
+#define BUS_LISTENERS 3 /* 0 BabyLIN channel, 1 LOGIClink stand-in, 2 a simulated device */
 #define FIFO_SIZE 4096
 
 typedef struct { int portNr; int type; char name[256]; char device[256]; } BLC_PORTINFO;
 typedef struct { uint16_t id; uint16_t type; char name[128]; int maxbaudrate; int reserved1, reserved2, reserved3; int associatedWithSectionNr; } BLC_CHANNELINFO;
 typedef struct { uint16_t type, version, build, flags; int serial, heapsize, numofchannels; char name[128]; } BLC_TARGETID;
-typedef void (*jumbo_callback)(void *handle, void *frame);
+typedef struct { uint32_t chId, timestamp; int32_t intime; uint32_t frameId, lenOfData; uint8_t frameData[1024]; int16_t frameFlags, busFlags; uint8_t checksum; } BLC_JUMBOFRAME;
+typedef void (*jumbo_callback)(void *handle, BLC_JUMBOFRAME frame);
 typedef int (*lin_slave)(int isBreak, const uint8_t *data, int len, uint8_t *reply, int replyMax);
 
 /* ---- the simulated LIN bus ---- */
@@ -52,16 +62,77 @@ static void bus_put(const uint8_t *data, int len)
     }
 }
 
+/* LIN slave (monitor) mode of the adapter's LIN channel, set by the mon_* commands: it answers
+   the headers of the IDs given a response (mon_set) and reports the frames of the IDs it
+   monitors (mon_on) through the jumbo frame callback */
+static struct { int active, type; uint8_t resp[64][8]; int respLen[64]; int monitored[64]; jumbo_callback cb; void *handle; } mon;
+/* frame on the bus: 0 idle, 1 break seen, 2 sync seen, 3 PID seen (data follows) */
+static struct { int state; uint8_t pid; uint8_t data[9]; int len; } frame;
+static BLC_JUMBOFRAME report;
+static int reportPending;
+
+static uint8_t lin_checksum(uint8_t pid, const uint8_t *data, int len)
+{
+    unsigned sum = pid;
+    for (int i = 0; i < len; i++) { sum += data[i]; if (sum > 0xFF) sum -= 0xFF; }
+    return (uint8_t)~sum;
+}
+
+static void frame_end(void)
+{
+    int id = frame.pid & 0x3F;
+    if (frame.state == 3 && frame.len >= 2 && mon.active && mon.monitored[id] && mon.cb) {
+        memset(&report, 0, sizeof report);
+        report.chId = 1;
+        report.timestamp = (uint32_t)(clock() / (CLOCKS_PER_SEC / 1000));
+        report.frameId = (uint32_t)id;
+        report.lenOfData = (uint32_t)(frame.len - 1);
+        memcpy(report.frameData, frame.data, frame.len - 1);
+        report.checksum = frame.data[frame.len - 1];
+        report.frameFlags = report.checksum == lin_checksum(frame.pid, frame.data, frame.len - 1) ? 0 : 1;
+        reportPending = 1;
+    }
+    frame.state = 0;
+}
+
+static void frame_track(int isBreak, const uint8_t *data, int len)
+{
+    if (isBreak) { frame_end(); frame.state = 1; return; }
+    for (int i = 0; i < len; i++) {
+        if (frame.state == 1) { frame.state = data[i] == 0x55 ? 2 : 0; continue; }
+        if (frame.state == 2) {
+            int id = data[i] & 0x3F;
+            frame.pid = data[i]; frame.len = 0; frame.state = 3;
+            if (mon.active && mon.respLen[id] > 0) {
+                uint8_t answer[9];
+                memcpy(answer, mon.resp[id], mon.respLen[id]);
+                answer[mon.respLen[id]] = lin_checksum(frame.pid, answer, mon.respLen[id]);
+                bus_put(answer, mon.respLen[id] + 1);
+                frame_track(0, answer, mon.respLen[id] + 1);
+            }
+            continue;
+        }
+        if (frame.state == 3) { frame.data[frame.len++] = data[i]; if (frame.len == 9) frame_end(); }
+    }
+}
+
 /* a break (len 0) or bytes sent by a master; the slave may answer */
 static void bus_send(int isBreak, const uint8_t *data, int len)
 {
     uint8_t reply[FIFO_SIZE];
     pthread_mutex_lock(&bus_lock);
     bus_put(data, len);
+    frame_track(isBreak, data, len);
     int n = slave ? slave(isBreak, data, len, reply, sizeof reply) : 0;
-    if (n > 0) bus_put(reply, n);
+    if (n > 0) { bus_put(reply, n); frame_track(0, reply, n); }
+    BLC_JUMBOFRAME toReport = report;
+    int doReport = reportPending;
+    jumbo_callback cb = mon.cb;
+    void *cbHandle = mon.handle;
+    reportPending = 0;
     pthread_cond_broadcast(&bus_cond);
     pthread_mutex_unlock(&bus_lock);
+    if (doReport && cb) cb(cbHandle, toReport);
 }
 
 /* waits up to timeout_ms until size bytes are there; returns the bytes taken (maybe fewer) */
@@ -102,7 +173,7 @@ int SimLinBus_read(int listener, uint8_t *buf, int size, int timeout_ms)
 }
 
 /* ---- the adapter ---- */
-typedef struct { int id; int type; const char *name; int dm; int baud; int prepared; int reportTimeout, reportBytes; jumbo_callback jumbo; } channel_t;
+typedef struct { int id; int type; const char *name; int dm; int baud; int prepared; int reportTimeout, reportBytes; } channel_t;
 static struct { int open; channel_t ch[2]; } adapter = { 0, { { 0, 99, "Device" }, { 1, 0, "LIN" } } };
 #define PORT_HANDLE ((void *)&adapter)
 #define BUS_BABYLIN 0
@@ -162,7 +233,13 @@ void *BLC_open(int portNr)
     return BLC_openPort(p);
 }
 
-static void stop_dm(channel_t *c) { if (c->dm) bus_attach(BUS_BABYLIN, 0); c->dm = 0; c->prepared = 0; c->jumbo = NULL; }
+static void stop_dm(channel_t *c)
+{
+    if (c->dm) bus_attach(BUS_BABYLIN, 0);
+    c->dm = 0;
+    c->prepared = 0;
+    if (c->type == 0) { pthread_mutex_lock(&bus_lock); memset(&mon, 0, sizeof mon); pthread_mutex_unlock(&bus_lock); }
+}
 
 int BLC_close(void *handle)
 {
@@ -220,18 +297,56 @@ int BLC_Reset(void *handle)
     return BLC_OK;
 }
 
-/* the adapter knows no commands in this stand-in */
+/* the monitor commands of the LIN channel: "mon_set 0x10 0x01 0x02;" and so on */
 int BLC_sendCommand(void *handle, const char *command)
 {
-    if (!lin_channel(handle) && !port_ok(handle)) return BLC_HANDLE_INVALID;
-    return (command && *command) ? -100021 /* BLC_UNKNOWN_COMMAND */ : BLC_WRONG_PARAMETER;
+    channel_t *c = lin_channel(handle);
+    if (!c) return port_ok(handle) ? BLC_WRONG_PARAMETER : BLC_HANDLE_INVALID;
+    if (!command || c->type != 0) return BLC_WRONG_PARAMETER;
+    char buf[512], *tok[12];
+    int n = 0;
+    snprintf(buf, sizeof buf, "%s", command);
+    char *save = NULL;
+    for (char *t = strtok_r(buf, " ;\t\r\n", &save); t && n < 12; t = strtok_r(NULL, " ;\t\r\n", &save)) tok[n++] = t;
+    if (n == 0) return BLC_CMD_SYNTAX_ERROR;
+    long arg[11];
+    for (int i = 1; i < n; i++) {
+        char *end;
+        arg[i - 1] = strtol(tok[i], &end, 0);
+        if (*end) return BLC_CMD_SYNTAX_ERROR;
+    }
+    int args = n - 1, id = args > 0 ? (int)(arg[0] & 0x3F) : 0;
+    int rc = BLC_OK, wake = 0;
+    pthread_mutex_lock(&bus_lock);
+    if (!strcmp(tok[0], "mon_init")) mon.active = 1;
+    else if (!strcmp(tok[0], "mon_type")) { if (args < 1) rc = BLC_CMD_SYNTAX_ERROR; else mon.type = (int)arg[0]; }
+    else if (!strcmp(tok[0], "mon_set")) {
+        if (args < 1 || args > 9) rc = BLC_CMD_SYNTAX_ERROR;
+        else { mon.respLen[id] = args - 1; for (int i = 1; i < args; i++) mon.resp[id][i - 1] = (uint8_t)arg[i]; }
+    }
+    else if (!strcmp(tok[0], "mon_unset")) { if (args < 1) rc = BLC_CMD_SYNTAX_ERROR; else mon.respLen[id] = 0; }
+    else if (!strcmp(tok[0], "mon_on") || !strcmp(tok[0], "mon_off")) {
+        int on = tok[0][5] == 'n';
+        if (args < 1) rc = BLC_CMD_SYNTAX_ERROR;
+        else if (arg[0] == 0xFF) for (int i = 0; i < 64; i++) mon.monitored[i] = on;
+        else mon.monitored[id] = on;
+    }
+    else if (!strcmp(tok[0], "mon_reset")) { jumbo_callback cb = mon.cb; void *h = mon.handle; memset(&mon, 0, sizeof mon); mon.cb = cb; mon.handle = h; }
+    else if (!strcmp(tok[0], "mon_xmit")) wake = 1;
+    else if (strcmp(tok[0], "disframe")) rc = BLC_UNKNOWN_COMMAND;
+    pthread_mutex_unlock(&bus_lock);
+    if (wake) bus_send(1, NULL, 0);
+    return rc;
 }
 
 int BLC_registerJumboFrameCallback(void *handle, jumbo_callback cb)
 {
     channel_t *c = lin_channel(handle);
     if (!c) return BLC_HANDLE_INVALID;
-    c->jumbo = cb;
+    pthread_mutex_lock(&bus_lock);
+    mon.cb = cb;
+    mon.handle = handle;
+    pthread_mutex_unlock(&bus_lock);
     return BLC_OK;
 }
 
