@@ -14,4 +14,14 @@ Public Enum enLDProducts As Integer
     ConfigToolProDriveTest = &HFFFC
     ConfigToolProFlashTool = &HFFFE
     ConfigToolPro = &HFFFF
+    ''' <summary>
+    ''' Names the license loaders use. FirmwareCommonTask + ProductID_Legacy_FirmwareCommonTask is
+    ''' the ConfigTool Light mode (CT_LIGHT); an internal license without a product gets AllSystems.
+    ''' </summary>
+    AllSystems = ConfigToolPro
+    UNDEFINED = 0
+    FirmwareCommonTask = &HF000
+    ProductID_Legacy_FirmwareCommonTask = &HF00
+    CT_LIGHT = ConfigToolLight
+    SWFlashing_UPDCON_2_0 = &HFE20
 End Enum

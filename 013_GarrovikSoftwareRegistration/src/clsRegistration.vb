@@ -108,8 +108,8 @@ Friend Class clsRegistration
         u8Data(6) = u8Data(5)
 
 
-        ' calculate the hardwarelocalID
-        u16HardwareIDValue = getLocalHardwareID_V3()
+        ' calculate the hardwarelocalID of the license version the key is requested for
+        u16HardwareIDValue = getLocalHardwareID(_iRequestKeyLicenseVersion)
 
         ' Combine the hardware ID with the product key checksum
         u8Data(3) = u16HardwareIDValue And &HFF
