@@ -1,4 +1,4 @@
-using GarroVik.NamedPipeHandler;
+﻿using GarroVik.NamedPipeHandler;
 
 using System;
 using System.Collections.Generic;
@@ -388,10 +388,6 @@ namespace GarroVik.ConfigToolClient
                                     iErrorLevel = EnumCommunicationErrors.FILE_NOT_FOUND_ERROR;
                                 }
 
-                                // This overwrites the result set just above, so after a successful
-                                // ExitServer the restart always reports OK, even when the start
-                                // fails or the exe is missing.
-                                iErrorLevel = EnumCommunicationErrors.OK;                                
                             }
                             else
                             {
