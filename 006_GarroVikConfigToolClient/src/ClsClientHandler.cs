@@ -1,4 +1,4 @@
-﻿using GarroVik.NamedPipeHandler;
+using GarroVik.NamedPipeHandler;
 
 using System;
 using System.Collections.Generic;
