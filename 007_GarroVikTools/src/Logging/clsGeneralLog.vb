@@ -301,6 +301,7 @@ Public Class clsGeneralLog
         oRet.Identifier = Identifier
         oRet.LogTime = LogTime
         oRet.LogType = LogType
+        oRet.Message = Message
         oRet.Object = [Object]
         oRet.Status = Status
 

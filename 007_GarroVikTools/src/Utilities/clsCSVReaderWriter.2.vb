@@ -118,9 +118,8 @@ Public Class clsCSVReaderWriter
         ''' </summary>
         Public ReadOnly Property NeedsFlush As Boolean
             Get
-                ' True only when at least two cache entries sit at or after LineCounter. Example:
-                ' Count 5 and LineCounter 2 gives 2 < 4, which is True.
-                Return LineCounter < (Cache.Count - 1)
+                ' True when cache entries sit at or after LineCounter, i.e. are not yet written.
+                Return LineCounter < Cache.Count
             End Get
         End Property
 #End Region
@@ -181,9 +180,8 @@ Public Class clsCSVReaderWriter
                 sw.WriteLine(Cache(Count))
             Next
 
-            ' The counter becomes the last index, not Count. Example: after writing 3 lines,
-            ' LineCounter is 2.
-            LineCounter = Cache.Count - 1
+            ' The counter moves past the last line written, so the next save starts after it.
+            LineCounter = Cache.Count
             sw.Close()
         End Sub
 
@@ -202,9 +200,9 @@ Public Class clsCSVReaderWriter
                     sw.WriteLine(Cache(Count))
                 Next
 
-                ' Clear empties the list in place and does not go through the Cache setter, so
-                ' LineCounter keeps its value.
+                ' The cache starts empty again, so the counter starts at its first line.
                 Cache.Clear()
+                LineCounter = 0
                 sw.Close()
                 bResult = True
 

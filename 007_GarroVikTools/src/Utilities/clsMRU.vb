@@ -229,10 +229,10 @@ Public Class clsMRU
     End Sub
 
     Private Sub doBuildMRU()
-        ' Build the MRU Menu Items
+        ' Build the MRU Menu Items. Items of removed paths are hidden even when none is left.
+        hideAllMRUs()
+        oMRUMenu.Enabled = alMRUList.Count > 0
         If alMRUList.Count > 0 Then
-            oMRUMenu.Enabled = True
-            hideAllMRUs()
             Dim x As Integer
             ' Walks back from the newest entry. (Count − 1) − x is 0 for the newest, so it goes to
             ' item 1; entries sixth from the end and older fall outside the cases and are not
