@@ -260,7 +260,21 @@ Public Class clsSoftwareActivation
         Version_5 = 5
         Version_6 = 6
         Version_7 = 7
+        ' The names 012's licence loader (clsXmlZipFileHandler) uses for the same versions.
+        V0_OldFormat = NotSupported
+        V1 = Version_1
+        V2 = Version_2
+        V3 = Version_3
+        V4 = Version_4
+        V5 = Version_5
+        V6 = Version_6
+        V7 = Version_7
     End Enum
+
+    ''' <summary>
+    ''' Set by 012's licence loader to the trust flag it was called with; the checks here do not read it.
+    ''' </summary>
+    Public Property Trust As Boolean
 
     ''' <summary>
     ''' Expected lengths in characters for the product, activation and request keys.
