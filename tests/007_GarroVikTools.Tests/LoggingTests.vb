@@ -128,6 +128,19 @@ Public Class LoggingTests
     End Sub
 
     <Fact>
+    Public Sub EventLoggerWritesAndReadsBackItsOwnEntries()
+        ' Mono keeps the event log in files under this folder (on Windows: the Windows event log).
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & Path.Combine(Path.GetTempPath(), "garrovik_eventlog_" & Guid.NewGuid().ToString("N")))
+        Dim oLogger As New clsEventLogger("GarroVikTest")
+        oLogger.Log(NewLog(enLogType.WARNING, "event entry"))
+        Dim oLog = oLogger.getLogs().Single()
+        Assert.Equal(enLogType.WARNING, oLog.LogType)
+        Assert.Equal("GarroVikTest", oLog.Application)
+        Assert.StartsWith("event entry", oLog.Message)
+        oLogger.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub MasterLoggerWritesErrorlogXmlBesideTheProgram()
         Dim strFile = clsSysInfo.getStartupPath(True) & "errorlog.xml"
         Dim strMessage = "master " & Guid.NewGuid().ToString("N")
