@@ -1,6 +1,5 @@
 using System.IO.Ports;
 
-using GarroVik.Tools.Communication;
 
 namespace GarroVik
 {
@@ -19,6 +18,10 @@ namespace GarroVik
         {
             STANDARD = 0x00,
             WORKRITE = 0x01,
+            /// <summary>
+            /// The same handset under its newer name (Alvelia, formerly Workrite).
+            /// </summary>
+            ALVELIA = WORKRITE,
             ENDURANCE = 0x02
         };
         public enum EnKey : byte

@@ -5,9 +5,7 @@ using System.Windows.Forms;
 
 using GarroVik.Communication;
 using GarroVik.Tools;
-using GarroVik.Tools.VPSTL;
 using GarroVik.UserControls;
-using GarroVik.UserControls2.EditControl;
 
 namespace GarroVik.HSTouchTool
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.Drawing;
 using GarroVik;
-using ObjectData;
 using GarroVik.UserControls.EnhancedDrawingArea;
 using System.Reflection;
 

@@ -9,15 +9,11 @@ using System.Threading;
 using System.Windows.Forms;
 
 using GarroVik.Communication;
-using Utility = GarroVik.Communication.Wrapper.LD.Utility;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
-using GarroVik.Communication.Wrapper.LD.DataTypes;
 
 using GarroVik.UserControls;
 using GarroVik.UserControls.EnhancedDrawingArea;
-using GarroVik.UserControls.EnhancedDrawingArea.IconFactory.Icons;
 
-using clsMatrix = GarroVik.HSTouchTool.PixelMatrixTools.clsMatrix;
 
 
 namespace GarroVik.HSTouchTool

@@ -19,7 +19,6 @@ using System.ComponentModel.Design;
 using System.Drawing.Design;
 
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.CB.Flashing;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication;
 using GarroVik.Communication.Wrapper;
@@ -28,7 +27,6 @@ using GarroVik.Communication.Wrapper.DataTypes;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using System.Drawing.Text;
 using GarroVik.UserControls.EnhancedDrawingArea;
-using GarroVik.Communication.Base.BL.Flashing;
 #endregion
 
 namespace GarroVik.HSTouchTool

@@ -946,7 +946,7 @@ namespace GarroVik.HSTouchTool {
         /// <summary>
         /// the file path of the application
         /// </summary>
-        private GarroVik.ObjectData.SFilePath FilePath {
+        private GarroVik.Tools.Utilities.SFilePath FilePath {
             get {
                 return this.oFilePath;
             }
@@ -990,7 +990,7 @@ namespace GarroVik.HSTouchTool {
         /// </summary>
         private void NewParameter () {
             // The file path is reset first, so the title no longer shows the old file.
-            FilePath = default (GarroVik.ObjectData.SFilePath);
+            FilePath = default (GarroVik.Tools.Utilities.SFilePath);
 
             // clear corresponding tabs, lists etc.
             this.ClearButtonsPanel ();
@@ -1107,7 +1107,7 @@ namespace GarroVik.HSTouchTool {
                 if (enReturn == enCommunicationErrors.NONE_ERROR) {
                     // The path is stored and added to the recent file list only after a successful
                     // read.
-                    FilePath = new GarroVik.ObjectData.SFilePath (sFilePath, sZIPFilePath, sInnerFileName);
+                    FilePath = new GarroVik.Tools.Utilities.SFilePath (sFilePath, sZIPFilePath, sInnerFileName);
                     this.oMRU.AddMRUFilePath (sFilePath);
                     ShowResults ("Success");
                 } else {

@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.Threading;
 
 using GarroVik.Tools.Utilities;
-using GarroVik.Tools.Communication;
 using GarroVik.ObjectData;
 
 using GarroVik.UserControls.EnhancedDrawingArea;
@@ -586,7 +585,7 @@ namespace GarroVik.HSTouchTool
                 // STANDARD is the default type. If both other radio buttons were somehow checked,
                 // ENDURANCE would win because it is assigned last.
                 oButtonList_DMUIC.DeviceType = EnDMUIHSTouchType.STANDARD;
-                if ( rbLINHSTypeWorkrite.Checked ) { oButtonList_DMUIC.DeviceType = EnDMUIHSTouchType.WORKRITE; }
+                if ( rbLINHSTypeAlvelia.Checked ) { oButtonList_DMUIC.DeviceType = EnDMUIHSTouchType.ALVELIA; }
                 if ( rbLINHSTypeEndurance.Checked ) { oButtonList_DMUIC.DeviceType = EnDMUIHSTouchType.ENDURANCE; }
 
                 oButtonList_DMUIC.LEDIntensityInPercent        = byte.Parse(etbLedIntensityPercentage.Text.Replace(System.Globalization.NumberFormatInfo.CurrentInfo.NumberGroupSeparator, ""));

@@ -8,15 +8,11 @@ using System.Runtime.InteropServices;
 
 using GarroVik.Tools;
 using GarroVik.UserControls;
-using GarroVik.UserControls.UserControlsCapacitveSensor;
 using GarroVik.Communication;
 using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.ObjectData;
 
-using GarroVik.UserControls.Dialogs;
-using GarroVik.UserControls.UserControlsCapacitveSensor._DataTypes;
-using static GarroVik.UserControls.UserControlsCapacitveSensor._DataTypes.clsHSTouchParameter;
 
 namespace GarroVik.HSTouchTool
 {
@@ -27,23 +23,6 @@ namespace GarroVik.HSTouchTool
     {
         #region enums
 
-        /// <summary>
-        /// State machine for call back threads from TC1 synaptic controller
-        /// </summary>
-        public enum EnThreadState
-        {
-            FINISHED_TASK,          //* no task, thread finished
-            SCANNING_POS,           //* scanning task, scanning touch buttons
-            CHECKPROGRAM_TASK,      //* no task, check program version
-            UPLOADING_TASK,         //* upload parameter task
-            DOWNLOADING_TASK,       //* download parameter task
-            VERIFYING_TASK,         //* verify parameter task
-            UPLOADING_HEX_TASK,     //* uploading hex file task
-            VERIFY_Flash_AFTER_WRITE,  //* verify memory after download
-            CONNECTED_UNKNOWN,      //* program connected to unknown device
-            CONNECTED_ISALIVE,      //* program connected to TC1 synaptic controller
-            PERFORMING_TASK_FINISHED//* thread task finished
-        };
 
         #endregion
         #region eventHandler

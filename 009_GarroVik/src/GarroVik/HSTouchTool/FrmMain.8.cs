@@ -7,7 +7,6 @@ using GarroVik.Tools.Utilities;
 
 // UC Controls
 using GarroVik.UserControls;
-using GarroVik.DataPainter;
 using GarroVik.UserControls.EnhancedDrawingArea;
 
 using GarroVik.ObjectData;
@@ -17,12 +16,9 @@ using GarroVik.Communication;
 using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.DataTypes;
 
-using GarroVik.Communication.UART.ControlBox;
-using GarroVik.HSTouchTool.STOUCHUI;
 using System.Threading.Tasks;
 
 using System.Collections.Generic;
-using GarroVik.Communication.UART.ControlBox.DataTypes;
 
 namespace GarroVik.HSTouchTool
 {
@@ -34,20 +30,6 @@ namespace GarroVik.HSTouchTool
         #region Structur
 
         //  Related to COM port
-        private enum EnThreadState
-        {
-            /// <summary>
-            /// Task states shared between the UI thread and the worker. DownloadParameter waits for
-            /// PERFORMING_TASK_FINISHED, which every task method sets in its finally block, and
-            /// resets the state to FINISHED_TASK afterwards.
-            /// </summary>
-            WAIT_4_TASK = 0,
-            DOWNLOADING_TASK = 1,
-            UPLOADING_TASK = 2,
-            VERIFYING_TASK = 3,
-            PERFORMING_TASK_FINISHED = 4,
-            FINISHED_TASK = 5,
-        }
 
         #endregion Structur
 

@@ -5,12 +5,6 @@ using System.IO;
 using System.IO.Ports;
 using System.Globalization;
 using GarroVik.Tools.Utilities;
-using GarroVik.Tools.MemoryTools.iHex;
-using GarroVik.Tools.ErrorReporting;
-using GarroVik.Tools.CRC;
-using Communication;
-using GarroVik.Tools.CommunicationChannel;
-using GarroVik.Tools.SystemTimer;
 using GarroVik.HSTouchTool;
 
 namespace GarroVik.HSTouchTool

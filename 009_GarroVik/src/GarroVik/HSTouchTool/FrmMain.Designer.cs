@@ -115,7 +115,7 @@ namespace GarroVik.HSTouchTool
             this.rbLINHSTypeEndurance = new System.Windows.Forms.RadioButton();
             this.rbHSCTouchUDWRK = new System.Windows.Forms.RadioButton();
             this.rbHSTouchUD = new System.Windows.Forms.RadioButton();
-            this.rbLINHSTypeWorkrite = new System.Windows.Forms.RadioButton();
+            this.rbLINHSTypeAlvelia = new System.Windows.Forms.RadioButton();
             this.rbHSTouchIL = new System.Windows.Forms.RadioButton();
             this.lblPanelBackground = new System.Windows.Forms.Label();
             this.pnlControl = new System.Windows.Forms.Panel();

@@ -15,15 +15,8 @@ using GarroVik.ObjectData;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.CB;
 using GarroVik.UserControls2;
-using GarroVik.Tools.Delegate;
 using ApplicationException = System.ApplicationException;
-using GarroVik.Communication.Legacy.Base.CB;
-using GarroVik.Communication.Extended.Command.BL;
-using GarroVik.Communication.Extended.Command.CB;
 using System.IO;
-using GarroVik.Communication.Extended.Logging;
-using GarroVik.Communication.Extended.Base.BL;
-using GarroVik.Communication.Extended;
 
 namespace GarroVik.HSTouchTool
 {
@@ -168,7 +161,7 @@ namespace GarroVik.HSTouchTool
         /// <summary>
         /// file path to save the configuration of the currently used file
         /// </summary>
-        private SFilePath oFilePath = null;
+        private GarroVik.Tools.Utilities.SFilePath oFilePath;
 
         /// <summary>
         /// MRU handler for the configuration files
@@ -573,7 +566,7 @@ namespace GarroVik.HSTouchTool
         private EnhancedTextbox etbNoiseThresholdWidget1_750kHz;
         private RadioButton rbLINHSTypeStandard;
         private RadioButton rbLINHSTypeEndurance;
-        private RadioButton rbLINHSTypeWorkrite;
+        private RadioButton rbLINHSTypeAlvelia;
         private Label lblGestureArea;
         private Label lblActivityTimeoutBOOT;
         private EnhancedTextbox etbActivityTimeoutBOOT;

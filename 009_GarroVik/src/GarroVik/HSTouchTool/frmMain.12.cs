@@ -1,10 +1,5 @@
 using System.Drawing;
 using System.Windows.Forms;
-using GarroVik.Communication.Lib.HID;
-using GarroVik.Communication.Lib.LIN;
-using GarroVik.HSTouchTool.FormsObjectData.ObjectData_HS;
-using GarroVik.HSTouchTool.FormsObjectData.ObjectData_HS.U_TOUCH_UI;
-using GarroVik.HSTouchTool.Lib;
 using GarroVik.Tools;
 using GarroVik.UserControls.EnhancedDrawingArea;
 
