@@ -508,21 +508,6 @@ Namespace CommHigh
             Return oCommError
         End Function
 
-        ''' <summary>
-        ''' Revision-0 layout: version 1 + product 2 + config 4 + build 1 + name 30 + branding 2 +
-        ''' file name 50 + user/PC 36 + date 16 + valid 1 + CRC 2 = 145 bytes. Revision 1 adds one
-        ''' reserved byte after the product, one after the build number and one after the valid
-        ''' byte, giving 148. Resizing any field means changing these totals and both
-        ''' BuildDongleData and ParseDongleData.
-        ''' </summary>
-        Private Const C_DONGLEDATASIZE_REV0 As Integer = 145 'revision 0: with all as in lpf7 , old dongle 
-        Private Const C_DONGLEDATASIZE_REV2 As Integer = 148 'revision 2: with all as in lpf7 , new dongle same size as revision1
-
-        Private Const C_DONGLEDATA_DISPLAYEDCBNAME_SIZE As Integer = 30
-        Private Const C_DONGLEDATA_FILENAME_SIZE As Integer = 50
-        Private Const C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE As Integer = 36
-        Private Const C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE As Integer = 16
-
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function FormatDongle(oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
             Dim oCommError As New SCommunicationError(ECommunicationError.CE_NONE)

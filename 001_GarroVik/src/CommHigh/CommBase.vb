@@ -27,7 +27,7 @@ Namespace CommHigh
 		Friend Const C_DEFAULT_COMPORT As String = "COM1"
 
 		'''<summary>the handler object for  the ConnectionCheckthread</summary>
-		Private oConnectionCheckThread As clsConnectionCheckThread = Nothing
+		Private oConnectionCheckThread As clsCommConnCheckThread = Nothing
 
 		'''<summary>list of the first controlbox with its bootloader (virtual com-port)</summary>
 		Private lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = New List(Of clsConnectedControlboxInfo)
@@ -120,7 +120,7 @@ Namespace CommHigh
 			End Get
 		End Property
 
-		Public ReadOnly Property ConnectionCheckThread() As clsConnectionCheckThread
+		Public ReadOnly Property ConnectionCheckThread() As clsCommConnCheckThread
 			Get
 				Return oConnectionCheckThread
 			End Get
@@ -421,7 +421,8 @@ Namespace CommHigh
 		End Sub
 
 		Public Sub StartCBCheckThread()
-			' Needs an existing connection check thread. Nothing is created here.
+			' The connection check thread of this port is created on the first start.
+			If Not HasCCThread Then oConnectionCheckThread = New clsCommConnCheckThread(SessionData, COMPort)
 			ConnectionCheckThread.startCBCheckThread()
 		End Sub
 

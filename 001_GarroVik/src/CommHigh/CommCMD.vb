@@ -25,12 +25,14 @@ Namespace CommHigh
 
             oCommBase = LockManager.GetLock(portName, sessionData)
             oCommBase.CommData = oCommData
+            If startConnCheckThread Then oCommBase.StartCBCheckThread()
 
         End Sub
 
         Public Sub New(sessionData As ObjectData.ISessionData, portName As String, startConnCheckThread As Boolean)
 
             oCommBase = LockManager.GetLock(portName, sessionData)
+            If startConnCheckThread Then oCommBase.StartCBCheckThread()
 
         End Sub
 

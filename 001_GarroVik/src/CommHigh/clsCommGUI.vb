@@ -14,12 +14,14 @@ Namespace CommHigh
       oCommBase = LockManager.GetLock(portName, sessionData)
       ' This replaces the CommData on the object returned for the port.
       oCommBase.CommData = oCommData
+      If startConnCheckThread Then oCommBase.StartCBCheckThread()
     End Sub
 
     Public Sub New(sessionData As ISessionData, portName As String, startConnCheckThread As Boolean)
       MyBase.New()
 
       oCommBase = LockManager.GetLock(portName, sessionData)
+      If startConnCheckThread Then oCommBase.StartCBCheckThread()
     End Sub
 
     Public Sub New(sessionData As ISessionData, portName As String)

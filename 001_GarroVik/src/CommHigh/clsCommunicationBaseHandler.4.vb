@@ -26,19 +26,6 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Implements IDisposable
 
     ''' <summary>
-    ''' The revision-0 block is 145 bytes: revision 1, product 2, config version 4, build number 1,
-    ''' displayed name 30, branding 2, file name 50, user/PC 36, date/time 16, valid byte 1, CRC 2.
-    ''' Revision 1 and later add one spare byte after the product, one after the build number and
-    ''' one after the valid byte, which gives 148.
-    ''' </summary>
-    Private Const C_DONGLEDATASIZE_REV0 As Integer = 145
-    Private Const C_DONGLEDATASIZE_REV2 As Integer = 148
-    Private Const C_DONGLEDATA_DISPLAYEDCBNAME_SIZE As Integer = 30
-    Private Const C_DONGLEDATA_FILENAME_SIZE As Integer = 50
-    Private Const C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE As Integer = 36
-    Private Const C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE As Integer = 16
-
-    ''' <summary>
     ''' Only a LOGIClink as the first connected box can unset a parameter; other types get
     ''' kApplInvalidModeOrFunction. Commit runs only when requested and after the unset succeeded.
     ''' </summary>

@@ -65,7 +65,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="bCommit">Ob der Verify-Download commited werden soll, also Image in Serial Flash gespeichert wird (erst ab v2.56)</param>
 		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
-		Public Function verifyImage(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional bCommit As Boolean = False, Optional bDongle As Boolean = False, Optional iVerifyImageSize As Integer = -1) As enCommunicationErrors
+		Public Overloads Function verifyImage(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional bCommit As Boolean = False, Optional bDongle As Boolean = False, Optional iVerifyImageSize As Integer = -1) As enCommunicationErrors
 
 			' This is the single-box form of the list verify. bDongle and iVerifyImageSize
 			' (default -1) pass through to the worker unchanged.

@@ -434,7 +434,7 @@ Namespace CommHigh
         ''' Unlike the public commands, this method does not pause the connection check or take the
         ''' lock. Callers must do both themselves if they need them.
         ''' </summary>
-        Private Function downloadVerifyVersionCheckOfImageAllConnectedControlboxList(bVerify As Boolean, bVersioncheck As Boolean, bUseImageFileInfo As Boolean, bDownwardCompatibilityOnly As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+        Private Overloads Function downloadVerifyVersionCheckOfImageAllConnectedControlboxList(bVerify As Boolean, bVersioncheck As Boolean, bUseImageFileInfo As Boolean, bDownwardCompatibilityOnly As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Return MyBase.downloadVerifyVersionCheckOfImageAllConnectedControlboxList(bVerify, bVersioncheck, bUseImageFileInfo, bDownwardCompatibilityOnly, bSendConnect, dictConnectedControlboxInfoWithErrors, lstConnectedControlboxInfo)
         End Function
     End Class

@@ -488,7 +488,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
 
 #Region "ACBCheckIsAlive"
 
-    Public Function checkCBIsAlive(oCCThreadHandling As enCCThreadHandling, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE) As Boolean
+    Public Overloads Function checkCBIsAlive(oCCThreadHandling As enCCThreadHandling, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE) As Boolean
         Dim bResult As Boolean = False
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
@@ -500,7 +500,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return bResult
     End Function
 
-    Public Function checkCBIsAlive(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE) As Boolean
+    Public Overloads Function checkCBIsAlive(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE) As Boolean
         Dim bResult As Boolean = False
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock

@@ -1254,15 +1254,15 @@ Namespace CommHigh
         Default Public ReadOnly Property FaultEntryParser(ByVal oFWPlatformType As EFirmwareFamily) As GarroVik.CBCommunicationDataElement.clsFaultEntryAbstract
             Get
                 Select Case oFWPlatformType
-                    Case EFirmwareFamily.A5
-                        If Me.oControlboxFaultEntryDataParser Is Nothing OrElse TypeOf Me.oControlboxFaultEntryDataParser IsNot GarroVik.CBCommunicationDataElement.clsFaultEntryData Then
-                            Me.oControlboxFaultEntryDataParser = New GarroVik.CBCommunicationDataElement.clsFaultEntryData()
+                    Case EFirmwareFamily.BasicSFamily
+                        If Me.oControlboxFaultEntryDataParser Is Nothing OrElse TypeOf Me.oControlboxFaultEntryDataParser IsNot GarroVik.CBCommunicationDataElement.clsControlboxFaultEntryData Then
+                            Me.oControlboxFaultEntryDataParser = New GarroVik.CBCommunicationDataElement.clsControlboxFaultEntryData()
                         End If
-                    Case EFirmwareFamily.LDRIVE
+                    Case EFirmwareFamily.LOGICdriveFamily
                         If Me.oControlboxFaultEntryDataParser Is Nothing OrElse TypeOf Me.oControlboxFaultEntryDataParser IsNot GarroVik.CBCommunicationDataElement.clsFaultEntryDataLOGICDrive Then
                             Me.oControlboxFaultEntryDataParser = New GarroVik.CBCommunicationDataElement.clsFaultEntryDataLOGICDrive()
                         End If
-                    Case EFirmwareFamily.LEVER_A6
+                    Case EFirmwareFamily.LOGICdrive2_0Family
                         If Me.oControlboxFaultEntryDataParser Is Nothing OrElse TypeOf Me.oControlboxFaultEntryDataParser IsNot GarroVik.CBCommunicationDataElement.clsFaultEntryDataLOGICDrive2_0 Then
                             Me.oControlboxFaultEntryDataParser = New GarroVik.CBCommunicationDataElement.clsFaultEntryDataLOGICDrive2_0()
                         End If

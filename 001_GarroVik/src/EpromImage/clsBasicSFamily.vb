@@ -81,7 +81,7 @@ Namespace EpromImage
 
         Private oController As ObjectData.IPSCreator
         Private oFirmware As ObjectData.clsFirmware = Nothing
-        Private oHardwareInfo As clsHardwareInfo
+        Private oHardwareInfo As Communication.Base.DataTypes.HardwareInfo
         Private oParamSc As clsParameterSetCollection
         Private lstMetaDataForPSC As New List(Of clsMetadataElement)
 
@@ -127,7 +127,7 @@ Namespace EpromImage
             initHardwareInfo(Me.Firmware)
         End Sub
 
-        Public ReadOnly Property HardwareInfo() As clsHardwareInfo
+        Public ReadOnly Property HardwareInfo() As Communication.Base.DataTypes.HardwareInfo
             Get
                 Return oHardwareInfo
             End Get
@@ -185,12 +185,12 @@ Namespace EpromImage
         ''' Used for identifying RC Offsets etc.
         ''' </summary>
         Private Sub initHardwareInfo(ByVal oFW As ObjectData.clsFirmware)
-            oHardwareInfo = New clsHardwareInfo()
+            oHardwareInfo = New Communication.Base.DataTypes.HardwareInfo()
             With oFW
                 oHardwareInfo.UseAlignment = .Alignment
                 oHardwareInfo.AlignmentLimit = .AlignmentLimit
                 oHardwareInfo.Endian = .EndianEn
-                oHardwareInfo.EpromImageSize = .EpromImageSize
+                oHardwareInfo.MaxEpromImageSize = .EpromImageSize
             End With
         End Sub
 
@@ -377,7 +377,7 @@ Namespace EpromImage
             Next
         End Sub
 
-        Private Sub initPayLoadLCL(ByVal oFirmware As Garrovik.ObjectData.clsFirmware, ByVal oParameterSet As Garrovik.ObjectData.clsParameterSet, ByVal oHwInfo As clsHardwareInfo)
+        Private Sub initPayLoadLCL(ByVal oFirmware As Garrovik.ObjectData.clsFirmware, ByVal oParameterSet As Garrovik.ObjectData.clsParameterSet, ByVal oHwInfo As Communication.Base.DataTypes.HardwareInfo)
             Dim oPayloadObject As clsPayload = Nothing
 
             For Each oFwParamGroup As Garrovik.ObjectData.clsFWParametergroup In oFirmware.FWParameterGroupListLCL
@@ -841,7 +841,7 @@ Namespace EpromImage
             Return buildMft(btImage, intFreeSpace)
         End Function
 
-        Private Sub createMft(ByVal oHW As clsHardwareInfo)
+        Private Sub createMft(ByVal oHW As Communication.Base.DataTypes.HardwareInfo)
             Me.oMft = New clsBasicSMft(oHW)
         End Sub
 

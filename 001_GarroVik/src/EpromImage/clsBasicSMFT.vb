@@ -58,7 +58,7 @@ Namespace EpromImage
         Private _intNumberOfParameterSets As Integer
 
         Private _oParameterSetCollection As clsParameterSetCollection = Nothing
-        Private _oHWInfo As clsHardwareInfo
+        Private _oHWInfo As Communication.Base.DataTypes.HardwareInfo
 
         ''' <summary>
         ''' Bytes up to the end of the last payload group, set by setPointer. getFreeSpace sizes the
@@ -89,7 +89,7 @@ Namespace EpromImage
 
 #Region "Constructor"
 
-        Public Sub New(ByVal oHWInfo As clsHardwareInfo)
+        Public Sub New(ByVal oHWInfo As Communication.Base.DataTypes.HardwareInfo)
             _oHWInfo = oHWInfo
         End Sub
 
@@ -105,7 +105,7 @@ Namespace EpromImage
 
         Public ReadOnly Property ImageSize() As Integer
             Get
-                Return Me.HardwareInfo.EpromImageSize
+                Return Me.HardwareInfo.MaxEpromImageSize
             End Get
         End Property
 
@@ -147,7 +147,7 @@ Namespace EpromImage
             End Get
         End Property
 
-        Private ReadOnly Property HardwareInfo() As clsHardwareInfo
+        Private ReadOnly Property HardwareInfo() As Communication.Base.DataTypes.HardwareInfo
             Get
                 Return _oHWInfo
             End Get
@@ -157,7 +157,7 @@ Namespace EpromImage
 
 #Region "Methods"
 
-        Public Sub init(ByVal oPSC As clsParameterSetCollection, ByVal oHwInfo As clsHardwareInfo)
+        Public Sub init(ByVal oPSC As clsParameterSetCollection, ByVal oHwInfo As Communication.Base.DataTypes.HardwareInfo)
             init(oPSC, oPSC.ParameterSetList, oHwInfo)
         End Sub
 
@@ -166,7 +166,7 @@ Namespace EpromImage
         ''' the position in _arParameterSetIds and the payload array slot for the set. An empty list
         ''' gives an empty ID array and adds nothing.
         ''' </summary>
-        Public Sub init(ByVal oPSC As clsParameterSetCollection, ByVal lstParameterSet As List(Of clsParameterSet), ByVal oHwInfo As clsHardwareInfo)
+        Public Sub init(ByVal oPSC As clsParameterSetCollection, ByVal lstParameterSet As List(Of clsParameterSet), ByVal oHwInfo As Communication.Base.DataTypes.HardwareInfo)
             _oParameterSetCollection = oPSC
             Dim oFirmware As clsFirmware = oPSC.Firmware
 
@@ -574,7 +574,7 @@ Namespace EpromImage
         ''' list. Both lists are created anew on each call, and the payload index is repointed to
         ''' the new instances.
         ''' </summary>
-        Private Sub initPayLoad(ByVal oFirmware As clsFirmware, ByVal oParameterSet As clsParameterSet, ByVal oHwInfo As clsHardwareInfo)
+        Private Sub initPayLoad(ByVal oFirmware As clsFirmware, ByVal oParameterSet As clsParameterSet, ByVal oHwInfo As Communication.Base.DataTypes.HardwareInfo)
             Dim oPayLoad As clsPayload = Nothing
 
             _slPayload = New SortedList(Of Integer, clsPayload)

@@ -7,7 +7,7 @@ Namespace EpromImage
     Public Class clsBasicSMftRowElement
 
         ''' <remarks>Needed for alignment - padding byte cannot be transported inside ecles image structure </remarks>
-        Private oHardwareInfo As clsHardwareInfo
+        Private oHardwareInfo As Communication.Base.DataTypes.HardwareInfo
 
         'In MFT stored variables
         Private _intHandsetNumber As Integer = 0
@@ -24,7 +24,7 @@ Namespace EpromImage
         Private Const I_PSGN As Integer = 8
         Private Const I_POINTER_TO_PARAMETERSET_DEFINITION As Integer = 16
 
-        Public Sub New(ByVal oParameterSet As clsParameterSet, ByVal oHWInfo As clsHardwareInfo, ByVal oParameterSetDefinition As clsBasicSParamSetDefinition)
+        Public Sub New(ByVal oParameterSet As clsParameterSet, ByVal oHWInfo As Communication.Base.DataTypes.HardwareInfo, ByVal oParameterSetDefinition As clsBasicSParamSetDefinition)
             oHardwareInfo = oHWInfo
             _intHandsetNumber = oParameterSet.Handset
             _intUserStick = oParameterSet.UserStickMask
@@ -33,7 +33,7 @@ Namespace EpromImage
         End Sub
 
         ''' <summary>Used for unit tests</summary>
-        Public Sub New(ByVal iGroupCount As Integer, ByVal oHWInfo As clsHardwareInfo, ByVal iHandsetNumber As Integer, ByVal iUserstick As Integer, ByVal iParamSetGroupNumber As Integer, ByVal iPointerToParameterSetDefinition As Integer)
+        Public Sub New(ByVal iGroupCount As Integer, ByVal oHWInfo As Communication.Base.DataTypes.HardwareInfo, ByVal iHandsetNumber As Integer, ByVal iUserstick As Integer, ByVal iParamSetGroupNumber As Integer, ByVal iPointerToParameterSetDefinition As Integer)
             oHardwareInfo = oHWInfo
             _oParameterSetDefinition = New clsBasicSParamSetDefinition(iGroupCount)
             _oParameterSetDefinition.StartAddress = iPointerToParameterSetDefinition
@@ -45,7 +45,7 @@ Namespace EpromImage
         ''' <summary>
         ''' Leaves handset, user stick and group number at 0.
         ''' </summary>
-        Public Sub New(ByVal oHWInfo As clsHardwareInfo, ByVal oParameterSetDefinition As clsBasicSParamSetDefinition)
+        Public Sub New(ByVal oHWInfo As Communication.Base.DataTypes.HardwareInfo, ByVal oParameterSetDefinition As clsBasicSParamSetDefinition)
             oHardwareInfo = oHWInfo
             _oParameterSetDefinition = oParameterSetDefinition
         End Sub

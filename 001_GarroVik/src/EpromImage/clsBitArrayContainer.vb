@@ -18,12 +18,12 @@ Namespace EpromImage
         Private _oDataType As enParameterDataType
         Private _oFwParameterCommon As clsFWParamCommon
         Private _lstChildrenBitArrayContainer As List(Of clsBitArrayContainer)
-        Private _oHardwareInfo As clsHardwareInfo
+        Private _oHardwareInfo As Communication.Base.DataTypes.HardwareInfo
         'SHZ-96
         Private _intArraySize As Integer
 
         'SHZ-96
-        Public Sub New(ByVal oFirmware As clsFirmware, ByVal oFwParameterCommon As clsFWParamCommon, ByVal oParamDataType As enParameterDataType, ByVal intArraySize As Integer, ByVal oHardwareInfo As clsHardwareInfo)
+        Public Sub New(ByVal oFirmware As clsFirmware, ByVal oFwParameterCommon As clsFWParamCommon, ByVal oParamDataType As enParameterDataType, ByVal intArraySize As Integer, ByVal oHardwareInfo As Communication.Base.DataTypes.HardwareInfo)
             _oFW = oFirmware
             _oDataType = oParamDataType
             _oFwParameterCommon = oFwParameterCommon
@@ -34,7 +34,7 @@ Namespace EpromImage
         ''' Complex parameters need this constructor. The other one leaves Children as Nothing, and
         ''' the complex build walks Children.
         ''' </summary>
-        Public Sub New(ByVal oFirmware As clsFirmware, ByVal oFwParameterCommon As clsFWParamCommon, ByVal oParamDataType As enParameterDataType, ByVal intArraySize As Integer, ByVal lstChildrenBitArrayContainer As List(Of clsBitArrayContainer), ByVal oHardwareInfo As clsHardwareInfo)
+        Public Sub New(ByVal oFirmware As clsFirmware, ByVal oFwParameterCommon As clsFWParamCommon, ByVal oParamDataType As enParameterDataType, ByVal intArraySize As Integer, ByVal lstChildrenBitArrayContainer As List(Of clsBitArrayContainer), ByVal oHardwareInfo As Communication.Base.DataTypes.HardwareInfo)
             _oFW = oFirmware
             _oDataType = oParamDataType
             _lstChildrenBitArrayContainer = lstChildrenBitArrayContainer

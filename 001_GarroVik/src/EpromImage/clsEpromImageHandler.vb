@@ -49,11 +49,11 @@ Namespace EpromImage
         ''' </summary>
         Public Function parseEpromImage(ByVal oController As ObjectData.IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal btarEpromImage As Byte(), ByVal oParameterSetCollection As clsParameterSetCollection, Optional ByVal bIgnoreCRCErrors As Boolean = False) As enCommunicationErrors
             Select Case oFWPlatform
-                Case EFirmwareFamily.clsBasicS
+                Case EFirmwareFamily.BasicSFamily
                     oControlboxImage = New clsBasicSFamily(oController, oParameterSetCollection.Firmware)
-                Case EFirmwareFamily.clsLOGICdrive
+                Case EFirmwareFamily.LOGICdriveFamily
                     oControlboxImage = New clsLOGICdriveFamily(oController, oParameterSetCollection.Firmware)
-                Case EFirmwareFamily.clsLOGICdrive2_0
+                Case EFirmwareFamily.LOGICdrive2_0Family
                     oControlboxImage = New clsLOGICdrive2_0Family(oController, oParameterSetCollection.Firmware)
                 Case Else
                     Return enCommunicationErrors.PC_UnsupportedDevice
@@ -68,12 +68,12 @@ Namespace EpromImage
 
         Public Function parseLCLImage(ByVal oController As ObjectData.IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oFirmware As clsFirmware, ByVal btarLCLImage As Byte()) As enCommunicationErrors
             Select Case oFWPlatform
-                Case EFirmwareFamily.clsBasicS
+                Case EFirmwareFamily.BasicSFamily
                     oControlboxImage = New clsBasicSFamily(oController, oFirmware)
-                Case EFirmwareFamily.clsLOGICdrive
+                Case EFirmwareFamily.LOGICdriveFamily
                     ' This handler has no LCL image support for the LOGICdrive family.
                     Return enCommunicationErrors.PC_UnsupportedDevice
-                Case EFirmwareFamily.clsLOGICdrive2_0
+                Case EFirmwareFamily.LOGICdrive2_0Family
                     oControlboxImage = New clsLOGICdrive2_0Family(oController, oFirmware)
                 Case Else
                     Return enCommunicationErrors.PC_UnsupportedDevice
@@ -114,13 +114,13 @@ Namespace EpromImage
             Try
                 For Each enMetadataReduction As enMetadataSizeReduction In enMetadataReductionOptions
                     Select Case oFWPlatform
-                        Case EFirmwareFamily.clsBasicS
+                        Case EFirmwareFamily.BasicSFamily
                             ' A new image object is created on every pass so that nothing left
                             ' over from a failed attempt affects the next one.
                             oControlboxImage = New clsBasicSFamily(oController, oPSC.Firmware)
-                        Case EFirmwareFamily.clsLOGICdrive
+                        Case EFirmwareFamily.LOGICdriveFamily
                             oControlboxImage = New clsLOGICdriveFamily(oController, oPSC.Firmware)
-                        Case EFirmwareFamily.clsLOGICdrive2_0
+                        Case EFirmwareFamily.LOGICdrive2_0Family
                             oControlboxImage = New clsLOGICdrive2_0Family(oController, oPSC.Firmware)
                         Case Else
                             ' An unsupported family fails before anything is built or any

@@ -81,7 +81,7 @@ Public Class clsEpromImageHelper
     Public Shared Function getFWParamGroupAsByteArray(oFirmware As clsFirmware,
                                                       oParameterSet As clsParameterSet,
                                                       oFwGroup As clsFWParametergroup,
-                                                      oHardwareInfo As clsHardwareInfo) As Byte()
+                                                      oHardwareInfo As Communication.Base.DataTypes.HardwareInfo) As Byte()
         Dim alParameterBitArrays As New List(Of clsBitArrayContainer)
         Dim alBitFields As New List(Of clsBitArrayHelper)
 
@@ -98,7 +98,7 @@ Public Class clsEpromImageHelper
         Return alReturn.ToArray
     End Function
 
-    Private Shared Function processBitFields(oFirmware As clsFirmware, alParameterBitArrays As List(Of clsBitArrayContainer), oHardwareInfo As clsHardwareInfo) As List(Of clsBitArrayHelper)
+    Private Shared Function processBitFields(oFirmware As clsFirmware, alParameterBitArrays As List(Of clsBitArrayContainer), oHardwareInfo As Communication.Base.DataTypes.HardwareInfo) As List(Of clsBitArrayHelper)
         Dim oFWParamCommon As clsFWParamCommon = Nothing
         Dim oTempFWParamCommon As clsFWParamCommon = Nothing
         Dim oBitfieldStartFWParamCommon As clsFWParamCommon = Nothing
@@ -219,7 +219,7 @@ Public Class clsEpromImageHelper
     Private Shared Function getParameterGroupBitArrays(oFirmware As clsFirmware,
                                                        oFWParameterGroup As clsFWParametergroup,
                                                        oParameterSet As clsParameterSet,
-                                                       oHardwareInfo As clsHardwareInfo) As List(Of clsBitArrayContainer)
+                                                       oHardwareInfo As Communication.Base.DataTypes.HardwareInfo) As List(Of clsBitArrayContainer)
         Return getParameterBitArrays(oFirmware, Nothing, oFWParameterGroup.FWParameterList, oParameterSet, oHardwareInfo)
     End Function
 
@@ -227,7 +227,7 @@ Public Class clsEpromImageHelper
                                                   oFWParamParent As clsFWParamCommon,
                                                   lstBaseFWParamList As List(Of clsFWParamCommon),
                                                   oParameterSet As clsParameterSet,
-                                                  oHardwareInfo As clsHardwareInfo) As List(Of clsBitArrayContainer)
+                                                  oHardwareInfo As Communication.Base.DataTypes.HardwareInfo) As List(Of clsBitArrayContainer)
         Dim alParameterBitArrays As New List(Of clsBitArrayContainer)
         Dim oParameterBitArrayContainer As clsBitArrayContainer = Nothing
         Dim iCount As Integer
@@ -342,7 +342,7 @@ Public Class clsEpromImageHelper
                                                  oParameterSet As clsParameterSet,
                                                  oParameterCommon As clsFWParamCommon,
                                                  oParameterParent As clsFWParamCommon,
-                                                 oHardwareInfo As clsHardwareInfo) As clsBitArrayContainer
+                                                 oHardwareInfo As Communication.Base.DataTypes.HardwareInfo) As clsBitArrayContainer
         Dim iArraySize As Integer = 1
         Dim iArraySizeDetails As Integer = 0
         Dim iValue As Int64 = 0
