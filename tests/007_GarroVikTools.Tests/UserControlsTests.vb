@@ -20,4 +20,27 @@ Public Class UserControlsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub HandledExceptionReportShowsAnErrorInItsDialog()
+        Dim strShown As String = Nothing
+        Dim oTimer As New Timer With {.Interval = 200}
+        AddHandler oTimer.Tick,
+            Sub()
+                For Each oForm As Form In Application.OpenForms
+                    If TypeOf oForm Is GarroVik.Tools.Logging.ExceptionDialog Then
+                        oTimer.Stop()
+                        strShown = String.Join("|", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text))
+                        oForm.AcceptButton.PerformClick()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        oTimer.Start()
+        GarroVik.Tools.Logging.clsHandledExceptionReport.logLog(Of GarroVik.Tools.Logging.clsGeneralLog)(
+            GarroVik.Tools.Logging.enLogType.ERROR, GarroVik.Tools.Logging.enLogStatus.FAILURE, "Port lost", "COM3 vanished")
+        oTimer.Dispose()
+        Assert.Contains("Port lost", strShown)
+        Assert.Contains("COM3 vanished", strShown)
+    End Sub
+
 End Class
