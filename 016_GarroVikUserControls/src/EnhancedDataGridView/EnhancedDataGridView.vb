@@ -53,8 +53,8 @@ Public Class EnhancedDataGridView
     Private lstSelectionCheckList As New List(Of EnhancedDataGridViewCheckBoxColumn)
 
     Private oGroupTemplate As IEnhancedDataGridGroup
-	Private oGroupComparer As IComparer = New GarroVik.Comparer.NaturalComparer
-	Private oColumnComparer As IComparer = New GarroVik.Comparer.NaturalComparer
+	Private oGroupComparer As IComparer = New GarroVik.Communication.Utilities.NaturalComparer
+	Private oColumnComparer As IComparer = New GarroVik.Communication.Utilities.NaturalComparer
 
 	Private imgIconCollapse As Image
 	Private imgIconExpand As Image
@@ -777,7 +777,7 @@ Public Class EnhancedDataGridView
                 ' before sorting with them. SimpleStringComparer needs none.
                 Me.oDataSource.Sort(New EnhancedDataGridRowStringGroupComparer(Me.GroupTemplate.Column.Index, oDirection, oDataGridViewColumn.Index, Me.SortOrderDirectionDataColumn))
             Case enComparerMethod.GroupNaturalComparer
-                Me.oDataSource.Sort(New EnhancedDataGridRowCompoundGroupComparer(New GarroVik.Comparer.NaturalComparer, Me.GroupTemplate.Column.Index, oDirection, New GarroVik.Comparer.NaturalComparer, oDataGridViewColumn.Index, Me.SortOrderDirectionDataColumn))
+                Me.oDataSource.Sort(New EnhancedDataGridRowCompoundGroupComparer(New GarroVik.Communication.Utilities.NaturalComparer, Me.GroupTemplate.Column.Index, oDirection, New GarroVik.Communication.Utilities.NaturalComparer, oDataGridViewColumn.Index, Me.SortOrderDirectionDataColumn))
             Case enComparerMethod.CompoundComparer
                 ' If either comparer is Nothing, the data is left unsorted, but the grid is still
                 ' refilled below.
@@ -792,9 +792,9 @@ Public Class EnhancedDataGridView
                 ' in the group-comparer position, with NaturalComparer for the data column.
                 Dim oGroupsInSortedOrder As ArrayList = getGroupsInUnsortedOrder()
 
-                Dim oListComparer As GarroVik.Comparer.ListComparer = New GarroVik.Comparer.ListComparer(oGroupsInSortedOrder.ToArray())
+                Dim oListComparer As GarroVik.Communication.Utilities.ListComparer = New GarroVik.Communication.Utilities.ListComparer(oGroupsInSortedOrder.ToArray())
 
-                Dim oComparer As EnhancedDataGridRowCompoundGroupComparer = New EnhancedDataGridRowCompoundGroupComparer(oListComparer, Me.GroupTemplate.ColumnIndex(), oDirection, New GarroVik.Comparer.NaturalComparer, oDataGridViewColumn.Index, Me.SortOrderDirectionDataColumn)
+                Dim oComparer As EnhancedDataGridRowCompoundGroupComparer = New EnhancedDataGridRowCompoundGroupComparer(oListComparer, Me.GroupTemplate.ColumnIndex(), oDirection, New GarroVik.Communication.Utilities.NaturalComparer, oDataGridViewColumn.Index, Me.SortOrderDirectionDataColumn)
 
                 Me.oDataSource.Sort(oComparer)
 

@@ -136,7 +136,7 @@ Public Class EnhancedDataGridViewCheckBoxColumn
     ''' Determines if this column is for HighLightening a row.
     ''' The value is automatically set by GarroVik.UserControls.EnhancedDataGridView.EnhancedDataGridView
     ''' </summary>
-    Property ShouldColumnHightLight() As Boolean
+    Property ShouldColumnHightLight() As Boolean Implements IEnhancedDataGridViewColumn.ShouldColumnHightLight
         Get
             Return bShouldColumnHighLight
         End Get
@@ -205,7 +205,7 @@ Public Class EnhancedDataGridViewImageColumn
     ''' Determines if this column is for HighLightening a row.
     ''' The value is automatically set by GarroVik.UserControls.EnhancedDataGridView.EnhancedDataGridView
     ''' </summary>
-    Property ShouldColumnHightLight() As Boolean
+    Property ShouldColumnHightLight() As Boolean Implements IEnhancedDataGridViewColumn.ShouldColumnHightLight
         Get
             Return bShouldColumnHighLight
         End Get
@@ -301,7 +301,7 @@ Public Class EnhancedDataGridViewColumn
     ''' Determines if this column is for HighLightening a row.
     ''' The value is automatically set by GarroVik.UserControls.EnhancedDataGridView.EnhancedDataGridView
     ''' </summary>
-    Property ShouldColumnHightLight() As Boolean
+    Property ShouldColumnHightLight() As Boolean Implements IEnhancedDataGridViewColumn.ShouldColumnHightLight
         Get
             Return bShouldColumnHighLight
         End Get

@@ -331,7 +331,7 @@ Public MustInherit Class clsDrawObject
         ' Pure virtual function defined in derived classes
     End Sub
 
-    Public Overridable Sub MoveHandleTo(ByVal iPixel As Integer, ByVal oDirection As EnMoveDirection, oPoint As EnPoint)
+    Public Overridable Sub MoveHandleTo(ByVal iPixel As Integer, ByVal oDirection As EnhancedDrawingArea.EnMoveDirection, oPoint As EnhancedDrawingArea.EnPoint)
         ' Pure virtual function defined in derived classes
     End Sub
 

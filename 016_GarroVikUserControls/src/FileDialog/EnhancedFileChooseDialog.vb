@@ -1,5 +1,5 @@
 Option Strict On
-Imports GarroVik.Utilities
+Imports GarroVik.Tools.Utilities
 Namespace FileDialog
 ''' <summary>
 ''' Usercontrol allowing to chose a file via a file opening dialog. The currently chosen file is displayed in a textbox and optionally checked for vaidity
@@ -387,6 +387,7 @@ Public Class EnhancedFileChooseDialog
                             oFileSelection.Path = value
                         End If
                     Else
+                        monitorSelectionFileClone.Path = value
                         If monitorSelectionFileClone.CheckValidity(_dCheckValidFile) Then
                             oFileSelection.Path = value
                         End If

@@ -11,7 +11,7 @@ Public Class EnhancedFileChooseDialogV
 		Private ReadOnly imgValid As Image = My.Resources.plain_green
 		Private ReadOnly imgNotValid As Image = My.Resources.plain_red
 
-		Private oFileSelection As New Utilities.FilePathHandler()
+		Private oFileSelection As New Tools.Utilities.FilePathHandler()
 
 		Private _bConvertToRelativePath As Boolean = False
 		Private _bShowRelativePathCheckbox As Boolean = False
@@ -271,7 +271,7 @@ Public Class EnhancedFileChooseDialogV
 				If (UpdateCheckAndSetSelectedFileIfUserSelected And bUserSelected) Or Not bUserSelected Then
 					' The candidate is checked on a separate handler built from the current one;
 					' only a value that passes is assigned to oFileSelection.
-					Dim oFilePathVerificator As New Utilities.FilePathHandler(oFileSelection)
+					Dim oFilePathVerificator As New Tools.Utilities.FilePathHandler(oFileSelection)
 					If Not ValidPathRequired Then
 						oFileSelection.Path = value
 					Else
@@ -306,7 +306,7 @@ Public Class EnhancedFileChooseDialogV
 			Set(ByVal value As String)
 				' The handler is rebuilt but keeps the relative base folder. This setter never
 				' raises ValidSelectionEvent.
-				oFileSelection = New Utilities.FilePathHandler(oFileSelection.ReleativeBaseDirectory, value)
+				oFileSelection = New Tools.Utilities.FilePathHandler(oFileSelection.ReleativeBaseDirectory, value)
 
 				updateValidityIndicator()
 
@@ -474,7 +474,7 @@ Public Class EnhancedFileChooseDialogV
 		''' empties the selected path
 		''' </summary>
 		Public Sub clearPath()
-			oFileSelection = New Utilities.FilePathHandler()
+			oFileSelection = New Tools.Utilities.FilePathHandler()
 			updateValidityIndicator()
 		End Sub
 
@@ -511,7 +511,7 @@ Public Class EnhancedFileChooseDialogV
 		Private Sub setGUIFilePath(ByVal strFilePath As String)
 			' The character budget allows about 6 pixels per character, using integer division. A
 			' 262-pixel box gives 43 characters.
-			tbFilePath.Text = Utilities.PathHandler.shortenToElipsisString(strFilePath, tbFilePath.Width \ 6, 0.35, "..")
+			tbFilePath.Text = Tools.Utilities.PathHandler.shortenToElipsisString(strFilePath, tbFilePath.Width \ 6, 0.35, "..")
 		End Sub
 
 		''' <summary>
@@ -527,7 +527,7 @@ Public Class EnhancedFileChooseDialogV
 			' absolute path without an existence check here.
 			If Not _dFileOpenDialogDelegate Is Nothing Then
 
-				oFileSelection.PathType = Utilities.PathHandler.EPathType.ABSOLUTE
+				oFileSelection.PathType = Tools.Utilities.PathHandler.EPathType.ABSOLUTE
 				oFileSelection.Path = _dFileOpenDialogDelegate.Invoke()
 			Else
 				If _frmOpenFileDialog Is Nothing Then
@@ -575,13 +575,13 @@ Public Class EnhancedFileChooseDialogV
 					' Note that frmOpenFileDialog.FileName property actually stores the path and file name of the selected file. 
 
 					If My.Computer.FileSystem.FileExists(_frmOpenFileDialog.FileName) Then
-						oFileSelection.PathType = Utilities.PathHandler.EPathType.ABSOLUTE
+						oFileSelection.PathType = Tools.Utilities.PathHandler.EPathType.ABSOLUTE
 						oFileSelection.Path = _frmOpenFileDialog.FileName
 					Else
-						oFileSelection = New Utilities.FilePathHandler("")
+						oFileSelection = New Tools.Utilities.FilePathHandler("")
 					End If
 				Else
-					oFileSelection = New Utilities.FilePathHandler("")
+					oFileSelection = New Tools.Utilities.FilePathHandler("")
 				End If
 			End If
 

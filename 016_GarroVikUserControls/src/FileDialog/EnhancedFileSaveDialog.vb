@@ -250,8 +250,8 @@ Public Class EnhancedFileSaveDialog
                 If Not lstFileExtensions Is Nothing Then
                     Dim oExt As FileExtension
                     For Each oExt In lstFileExtensions
-                        oExt.RemoveEventHandler()
-                        oExt.AddEventHandler()
+                        RemoveHandler oExt.PropertyChanged, AddressOf changedProperties
+                        AddHandler oExt.PropertyChanged, AddressOf changedProperties
                     Next
                 End If
             Catch ex As Exception

@@ -15,7 +15,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
     Private imgValid As Image = My.Resources.plain_green
     Private imgNotValid As Image = My.Resources.plain_red
 
-    Private oFolderSelection As New Utilities.FolderPathHandler(_strDefaultFolderPath)
+    Private oFolderSelection As New Tools.Utilities.FolderPathHandler(_strDefaultFolderPath)
     Private _bConvertToRelativePath As Boolean = False
     Private _bShowRelativePathCheckbox As Boolean = False
 
@@ -189,10 +189,11 @@ Public Class EnhancedFolderChooseSimpleDialogV
             ' Accepted while the user has not picked a folder. After a pick, it is accepted only
             ' if UpdateSetSelectedFolderIfUserSelected allows overwriting that pick.
             If (UpdateSetSelectedFolderIfUserSelected And bUserSelected) Or Not bUserSelected Then
-                Dim oTestFolderSelection As Utilities.FolderPathHandler = New GarroVik.Utilities.FolderPathHandler(oFolderSelection)
+                Dim oTestFolderSelection As Tools.Utilities.FolderPathHandler = New GarroVik.Tools.Utilities.FolderPathHandler(oFolderSelection)
                 If ValidPathRequired = False Then
                     oFolderSelection.Path = value
                 Else
+                    oTestFolderSelection.Path = value
                     If oTestFolderSelection.CheckValidity(Nothing) Then
                         oFolderSelection.Path = value
                     End If
@@ -214,7 +215,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
         End Get
         Private Set(ByVal value As String)
             ' Rebuilds the handler, carrying ReleativeBaseDirectory over to it.
-            oFolderSelection = New Utilities.FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, value)
+            oFolderSelection = New Tools.Utilities.FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, value)
             updateValidityIndicator()
         End Set
     End Property
@@ -240,9 +241,9 @@ Public Class EnhancedFolderChooseSimpleDialogV
             ' A missing folder falls back to the default "c:\". Either way the whole handler is
             ' replaced and the indicator is not refreshed.
             If My.Computer.FileSystem.DirectoryExists(value) Then
-                oFolderSelection = New Utilities.FolderPathHandler(value)
+                oFolderSelection = New Tools.Utilities.FolderPathHandler(value)
             Else
-                oFolderSelection = New Utilities.FolderPathHandler(_strDefaultFolderPath)
+                oFolderSelection = New Tools.Utilities.FolderPathHandler(_strDefaultFolderPath)
             End If
         End Set
     End Property
@@ -314,7 +315,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
     ''' bUserSelected is left unchanged.
     ''' </summary>
     Public Sub clearPath()
-        oFolderSelection = New Utilities.FolderPathHandler(_strDefaultFolderPath)
+        oFolderSelection = New Tools.Utilities.FolderPathHandler(_strDefaultFolderPath)
         updateValidityIndicator()
     End Sub
 
@@ -345,7 +346,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
 
     Private Sub setGUIFilePath(ByVal strFilePath As String)
         ' Assumes roughly 6 px per character: a 260 px box allows 43 characters.
-        tbFilePath.Text = Utilities.PathHandler.shortenToElipsisString(strFilePath, tbFilePath.Width \ 6, 0.35, "..")
+        tbFilePath.Text = Tools.Utilities.PathHandler.shortenToElipsisString(strFilePath, tbFilePath.Width \ 6, 0.35, "..")
     End Sub
 
     Public Sub chooseFolder()
@@ -356,7 +357,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
         Dim arFiles() As System.IO.FileInfo = {}
 
         If (_dFolderBrowserDialogDelegate IsNot Nothing) Then
-            oFolderSelection.PathType = Utilities.PathHandler.EPathType.ABSOLUTE
+            oFolderSelection.PathType = Tools.Utilities.PathHandler.EPathType.ABSOLUTE
             oFolderSelection.Path = _dFolderBrowserDialogDelegate(arFiles)
 
         Else
@@ -381,7 +382,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
             ' the previous selection.
             If _frmFolderBrowserDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If My.Computer.FileSystem.DirectoryExists(_frmFolderBrowserDialog.SelectedPath) Then
-                    oFolderSelection.PathType = Utilities.PathHandler.EPathType.ABSOLUTE
+                    oFolderSelection.PathType = Tools.Utilities.PathHandler.EPathType.ABSOLUTE
                     oFolderSelection.Path = _frmFolderBrowserDialog.SelectedPath
                 Else
                     oFolderSelection.Path = ""

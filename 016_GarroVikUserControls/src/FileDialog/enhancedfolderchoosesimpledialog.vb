@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.IO
 Imports System.Windows.Forms
-Imports GarroVik.Utilities
+Imports GarroVik.Tools.Utilities
 
 Namespace FileDialog
 
@@ -179,6 +179,7 @@ Namespace FileDialog
                     If (Not ValidPathRequired) Then
                         oFolderSelection.Path = value
                     Else
+                        oCheckFolder.Path = value
                         If (oCheckFolder.CheckValidity(Nothing)) Then
                             oFolderSelection.Path = value
                         End If

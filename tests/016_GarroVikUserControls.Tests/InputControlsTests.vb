@@ -1,0 +1,102 @@
+Imports GarroVik.UserControls
+
+''' <summary>
+''' Enhanced text box and enhanced trackbar: typed input checked against the number type, values
+''' committed against min/max, and the trackbar kept in step with the text.
+''' </summary>
+Public Class InputControlsTests
+
+    ''' <summary>
+    ''' Types like the keyboard does: each key goes through the control's key check and lands in the
+    ''' text only when the control does not swallow it.
+    ''' </summary>
+    Private Class KeyboardTextbox
+        Inherits EnhancedTextbox
+
+        Public Sub Type(ByVal sKeys As String)
+            For Each c As Char In sKeys
+                Dim e As New KeyPressEventArgs(c)
+                OnKeyPress(e)
+                If Not e.Handled Then
+                    ' Replaces the selection the way the native box does, without the Text setter.
+                    SelectedText = c.ToString()
+                End If
+            Next
+        End Sub
+    End Class
+
+    Private Function NewDecimalBox() As KeyboardTextbox
+        Dim tb As New KeyboardTextbox()
+        tb._InputDataType = EnhancedTextbox.enInputDataType.SHORT
+        tb._DisplayNumberType = EnhancedTextbox.enNumberType.DECIMAL
+        tb._MinValue = 0
+        tb._MaxValue = 500
+        tb._NumericPrecision = 0
+        tb._UseNumberFormatGroupSeparator = False
+        tb.Text = "0"
+        tb.SelectAll()
+        Return tb
+    End Function
+
+    <Fact>
+    Public Sub TextboxTakesDigitsAndSwallowsLetters()
+        Dim tb As KeyboardTextbox = NewDecimalBox()
+        Dim lstValid As New List(Of String)
+        AddHandler tb.EventValidUserInput, Sub(o, s, b) lstValid.Add(s)
+
+        tb.Type("12x3 ")
+
+        Assert.Equal("123", tb.Text)
+        Assert.Contains("123", lstValid)
+    End Sub
+
+    <Fact>
+    Public Sub TextboxCommitRejectsValueAboveMaximum()
+        Dim tb As KeyboardTextbox = NewDecimalBox()
+        tb.Type("250")
+        tb.checkValidity()
+        Assert.Equal("250", tb.Text)
+        Assert.False(tb._ValueExceeded)
+
+        Dim iExceeded As Integer = 0
+        AddHandler tb.EventValueExeedsLimits, Sub(o, bOnLeave) iExceeded += 1
+        tb.SelectAll()
+        tb.Type("700")
+        tb.checkValidity()
+
+        ' The value is flagged, the error colour shows and the host is told.
+        Assert.True(tb._ValueExceeded)
+        Assert.Equal(1, iExceeded)
+        Assert.Equal(tb._BackColorError, tb.BackColor)
+    End Sub
+
+    <Fact>
+    Public Sub TextboxShowsHexOfDecimalValue()
+        Dim tb As New EnhancedTextbox()
+        tb._InputDataType = EnhancedTextbox.enInputDataType.BYTE
+        tb._DisplayNumberType = EnhancedTextbox.enNumberType.HEXADECIMAL
+        tb.Text = "255"
+        Assert.Equal("FF", tb.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TrackbarFollowsTextAndTextFollowsTrackbar()
+        Using f As New Form()
+            Dim etb As New EnhancedTrackbar()
+            f.Controls.Add(etb)
+            etb._InputDataType = EnhancedTextbox.enInputDataType.SHORT
+            etb._DisplayNumberType = EnhancedTextbox.enNumberType.DECIMAL
+            etb._MinValue = 0
+            etb._MaxValue = 100
+            etb._NumericPrecision = 0
+
+            etb.Text = "40"
+            Assert.Equal(40, etb.TrackbarValue)
+            Assert.Equal(40, etb.InnerTrackbarExport.Value)
+
+            etb.TrackbarValue = 75
+            Assert.Equal("75", etb.Text)
+        End Using
+    End Sub
+
+End Class
