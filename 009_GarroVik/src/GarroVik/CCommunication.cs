@@ -17,34 +17,38 @@ namespace GarroVik
         public enum EnDMUIHSTouchType : byte
         {
             STANDARD = 0x00,
-            WORKRITE = 0x01,
-            /// <summary>
-            /// The same handset under its newer name (Alvelia, formerly Workrite).
-            /// </summary>
-            ALVELIA = WORKRITE,
+            ALVELIA = 0x01,
             ENDURANCE = 0x02
         };
         public enum EnKey : byte
         {
             /// <summary>
-            /// UNKNOWN sits outside the key codes 0x00-0x0C.
+            /// UNKNOWN sits outside the key codes 0x00-0x10.
             /// </summary>
             UNKNOWN = 0xff,
-            UP1 = 0x00,
-            UP2 = 0x01,
-            DOWN1 = 0x02,
-            DOWN2 = 0x03,
+            ARROW_UP = 0x00,
+            ARROW_UP1 = 0x01,
+            ARROW_DOWN = 0x02,
+            ARROW_DOWN1 = 0x03,
 
-            MEMO1 = 0x04,
-            MEMO2 = 0x05,
-            MEMO3 = 0x06,
-            MEMO4 = 0x07,
-            MEMO5 = 0x08,
-            MEMO6 = 0x09,
+            ONE = 0x04,
+            TWO = 0x05,
+            THREE = 0x06,
+            FOUR = 0x07,
+            FIVE = 0x08,
+            SIX = 0x09,
 
-            SKEY = 0x0A,
+            SLEEP = 0x0A,
             USER = 0x0B,
             LIFEBELT = 0x0C,
+
+            /// <summary>
+            /// Function keys of the HSCTOUCH_UD_WRK layout.
+            /// </summary>
+            F1 = 0x0D,
+            F2 = 0x0E,
+            F3 = 0x0F,
+            F4 = 0x10,
         };
         /// <summary>
         /// Values are implicit, so TOUCH is 0 and TOUCH_UI is 1.

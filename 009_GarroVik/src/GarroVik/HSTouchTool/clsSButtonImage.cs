@@ -273,8 +273,8 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         public SButton()
         {
-            // UP1 with all coordinates 0 is the state IsEmpty reports as empty.
-            Key = EnKey.UP1;
+            // ARROW_UP with all coordinates 0 is the state IsEmpty reports as empty.
+            Key = EnKey.ARROW_UP;
             X1 = 0;
             Y1 = 0;
             X2 = 0;
@@ -319,7 +319,7 @@ namespace GarroVik.HSTouchTool
         /// Gets a value indicating whether this instance is empty.
         /// </summary>
         /// <value><c>true</c> if this instance is empty; otherwise, <c>false</c>.</value>
-        public bool IsEmpty { get { return ((Key == EnKey.UP1) && (X1 == 0) && (Y1 == 0) && (X2 == 0) && (Y2 == 0)); } }
+        public bool IsEmpty { get { return ((Key == EnKey.ARROW_UP) && (X1 == 0) && (Y1 == 0) && (X2 == 0) && (Y2 == 0)); } }
 
         /// <summary>
         /// Gets the width.
@@ -408,7 +408,7 @@ namespace GarroVik.HSTouchTool
         /// </returns>
         public override string ToString()
         {
-            // E.g. "UP1 [1,2] .. [5,7]".
+            // E.g. "ARROW_UP [1,2] .. [5,7]".
             return Key.ToString() + " [" + X1.ToString() + "," + Y1.ToString() + "] .. [" + X2.ToString() + "," + Y2.ToString() + "]";
         }
         /// <summary>
