@@ -61,7 +61,7 @@ Namespace CommHigh
 		Private Const C_DONGLEDATA_DONGLEDATA_VALID_SIZE As Integer = 1
 		Private Const C_DONGLEDATA_CRC_SIZE As Integer = 2
 
-		<DllImport("winmm.dll", EntryPoint:="WaveOutSetVolume")>
+		<DllImport("winmm.dll", EntryPoint:="waveOutSetVolume")>
 		Private Shared Function WaveOutSetVolume(ByVal hwo As IntPtr, ByVal dwVolume As UInteger) As Integer
 		End Function
 

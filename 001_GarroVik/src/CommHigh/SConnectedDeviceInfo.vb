@@ -29,8 +29,8 @@ Public Structure SConnectedDeviceInfo
         Implements IComparable, IComparer
 
         Public ConnectionType As enDeviceConnectionType
-        Public DeviceType As EnumDevice
-        Public BootloaderType As EnumBootloader
+        Public DeviceType As Communication.Base.DataTypes.EDevice
+        Public BootloaderType As Communication.Base.DataTypes.EBootloader
         Public DeviceVersion As Version
         Public ConfigVersion As Version
         Public FactoryParameterVersion As Version
@@ -206,7 +206,7 @@ Public Structure SConnectedDeviceInfo
     Public Sub New(ByVal bConnection As Boolean,
                    ByVal oCBTypeEnum As enDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
-                   ByVal oDeviceType As EnumDevice,
+                   ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
                    ByVal sDisplayNameAndVersion As String,
                    Optional ByVal sDeviceID As String = "")
@@ -233,7 +233,7 @@ Public Structure SConnectedDeviceInfo
     Public Sub New(ByVal bConnection As Boolean,
                    ByVal oCBTypeEnum As enDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
-                   ByVal oDeviceType As EnumDevice,
+                   ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
                    ByVal oConfigVersion As Version,
                    ByVal sDisplayNameAndVersion As String,
@@ -258,7 +258,7 @@ Public Structure SConnectedDeviceInfo
     Public Sub New(ByVal bConnection As Boolean,
                    ByVal oCBTypeEnum As enDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
-                   ByVal oDeviceType As EnumDevice,
+                   ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
                    ByVal oConfigVersion As Version,
                    ByVal oFactoryVersion As Version,
@@ -289,7 +289,7 @@ Public Structure SConnectedDeviceInfo
     Public Sub New(ByVal bConnection As Boolean,
                    ByVal oCBTypeEnum As enDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
-                   ByVal oBootloaderType As EnumBootloader,
+                   ByVal oBootloaderType As Communication.Base.DataTypes.EBootloader,
                    ByVal oBootloaderVersion As Version,
                    ByVal sDisplayNameAndVersion As String,
                    Optional ByVal sDeviceID As String = "")
