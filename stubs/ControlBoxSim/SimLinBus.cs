@@ -1,0 +1,176 @@
+// Stand-in for control boxes on a LIN bus: plugs simulated boxes (SimControlBox) into the simulated
+// LIN bus of the BabyLIN stand-in library (libBabyLIN.so, stubs/BabyLIN) through its slave seam
+// SimLinBus_setSlave. It follows each frame (break, sync 0x55, protected identifier, 8 data bytes,
+// enhanced checksum) and answers the headers the master sends:
+//  - service channel (PID 4 command, PID 5 answer): node address + PING, XCP_ON, XCP_OFF, S0,
+//    IDENTIFY, REASSIGN; the answer is node address, ACK/NACK, unique ID hash, flags;
+//  - XCP (PID 8 command, PID 9 answer) for the one box whose XCP channel is on; while its DAQ lists
+//    run, a PID 9 header with no answer pending gets the next DAQ packet.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.InteropServices;
+
+namespace ControlBoxSim
+{
+    public static class SimLinBus
+    {
+        private const byte PID_SERVICE_SEND = 4, PID_SERVICE_REQUEST = 5, PID_XCP_SEND = 8, PID_XCP_REQUEST = 9;
+        private const byte CMD_XCP_ON = 3, CMD_XCP_OFF = 4, CMD_PING = 5, CMD_REASSIGNED = 7, CMD_S0 = 10, CMD_IDENTIFY = 11;
+        private const byte ACK = 255, NACK = 254;
+
+        [UnmanagedFunctionPointer(CallingConvention.Cdecl)]
+        private delegate int SlaveFn(int isBreak, IntPtr data, int len, IntPtr reply, int replyMax);
+
+        [DllImport("BabyLIN")] private static extern void SimLinBus_setSlave(SlaveFn fn);
+
+        private static readonly List<SimControlBox> boxes = new List<SimControlBox>();
+        private static readonly SlaveFn slave = OnBus;   // kept alive while registered
+        private static int state;                        // 0 idle, 1 break, 2 sync, 3 frame data
+        private static byte pid;
+        private static readonly List<byte> frame = new List<byte>();
+        private static byte[] serviceAnswer, xcpAnswer;
+        private static readonly Queue<byte[]> daqPackets = new Queue<byte[]>();
+
+        /// <summary>Puts the boxes on the bus (replacing those before); none takes them off.</summary>
+        public static void Attach(params SimControlBox[] onBus)
+        {
+            lock (boxes)
+            {
+                boxes.Clear();
+                boxes.AddRange(onBus);
+                serviceAnswer = xcpAnswer = null;
+                daqPackets.Clear();
+                state = 0;
+            }
+            SimLinBus_setSlave(onBus.Length > 0 ? slave : null);
+        }
+
+        public static byte ProtectedId(byte id)
+        {
+            int b(int n) => (id >> n) & 1;
+            int p0 = b(0) ^ b(1) ^ b(2) ^ b(4);
+            int p1 = 1 - (b(1) ^ b(3) ^ b(4) ^ b(5));
+            return (byte)(id | (p0 << 6) | (p1 << 7));
+        }
+
+        public static byte Checksum(byte protectedId, IList<byte> data)
+        {
+            int sum = protectedId;
+            foreach (byte d in data) { sum += d; if (sum > 0xFF) sum -= 0xFF; }
+            return (byte)~sum;
+        }
+
+        private static int OnBus(int isBreak, IntPtr data, int len, IntPtr reply, int replyMax)
+        {
+            try
+            {
+                lock (boxes)
+                {
+                    if (isBreak != 0) { state = 1; return 0; }
+                    byte[] bytes = new byte[len];
+                    Marshal.Copy(data, bytes, 0, len);
+                    byte[] answer = null;
+                    foreach (byte b in bytes)
+                    {
+                        switch (state)
+                        {
+                            case 1: state = b == 0x55 ? 2 : 0; break;
+                            case 2:
+                                pid = b;
+                                frame.Clear();
+                                state = 0;
+                                if ((b & 0x3F) == PID_SERVICE_SEND || (b & 0x3F) == PID_XCP_SEND) state = 3;
+                                else answer = Header((byte)(b & 0x3F));
+                                break;
+                            case 3:
+                                frame.Add(b);
+                                if (frame.Count == 9) { state = 0; Received(); }
+                                break;
+                        }
+                    }
+                    if (answer == null || answer.Length + 1 > replyMax) return 0;
+                    byte[] withChecksum = answer.Concat(new[] { Checksum(pid, answer) }).ToArray();
+                    Marshal.Copy(withChecksum, 0, reply, withChecksum.Length);
+                    return withChecksum.Length;
+                }
+            }
+            catch (Exception e)
+            {
+                Console.Error.WriteLine("SimLinBus: " + e);
+                return 0;
+            }
+        }
+
+        /// <summary>A master frame: checked, then handed to the service channel or the open XCP channel.</summary>
+        private static void Received()
+        {
+            byte[] data = frame.Take(8).ToArray();
+            if (frame[8] != Checksum(pid, data)) return;   // a corrupted frame is ignored, as by a LIN slave
+            if ((pid & 0x3F) == PID_SERVICE_SEND) Service(data);
+            else
+            {
+                SimControlBox box = boxes.FirstOrDefault(x => x.XcpOn && x.Answering);
+                xcpAnswer = box?.Handle(data);
+            }
+        }
+
+        private static void Service(byte[] data)
+        {
+            serviceAnswer = null;
+            SimControlBox box = boxes.FirstOrDefault(x => x.NodeAddress == data[0] && x.Answering);
+            if (data[1] == CMD_XCP_ON)
+                foreach (SimControlBox other in boxes.Where(x => x != box)) other.XcpOn = false;
+            if (box == null) return;
+            byte node = box.NodeAddress;
+            byte ack = ACK;
+            switch (data[1])
+            {
+                case CMD_PING:
+                case CMD_IDENTIFY:
+                    break;
+                case CMD_XCP_ON:
+                    box.XcpOn = true;
+                    break;
+                case CMD_XCP_OFF:
+                    box.XcpOn = false;
+                    break;
+                case CMD_S0:
+                    box.ServiceS0();
+                    break;
+                case CMD_REASSIGNED:
+                    if (boxes.Any(x => x != box && x.NodeAddress == data[2])) ack = NACK;
+                    else box.NodeAddress = data[2];
+                    break;
+                default:
+                    ack = NACK;
+                    break;
+            }
+            byte[] hash = BitConverter.GetBytes(box.UniqueIdHash);
+            // byte 6: ping extensions (bit 0 multicast supported: no; bit 1 XCP channel open)
+            serviceAnswer = new byte[] { node, ack, hash[0], hash[1], hash[2], hash[3], (byte)(box.XcpOn ? 2 : 0), 0 };
+        }
+
+        /// <summary>A header that asks the slaves for an answer.</summary>
+        private static byte[] Header(byte id)
+        {
+            byte[] answer = null;
+            if (id == PID_SERVICE_REQUEST) { answer = serviceAnswer; serviceAnswer = null; }
+            if (id == PID_XCP_REQUEST)
+            {
+                answer = xcpAnswer;
+                xcpAnswer = null;
+                if (answer == null)
+                {
+                    SimControlBox box = boxes.FirstOrDefault(x => x.XcpOn);
+                    if (daqPackets.Count == 0 && box != null) foreach (byte[] p in box.SampleDaq()) daqPackets.Enqueue(p);
+                    if (daqPackets.Count > 0) answer = daqPackets.Dequeue();
+                }
+            }
+            if (answer == null) return null;
+            byte[] padded = new byte[8];
+            Array.Copy(answer, padded, Math.Min(8, answer.Length));
+            return padded;
+        }
+    }
+}
