@@ -263,7 +263,7 @@ Namespace CommHigh
                 ' The lambda replaces the pre-built dictionary with the base result, so the
                 ' pre-built one is only the value if the lambda never assigns it.
                 If Not Task.Run(Sub()
-                                    dictReturn = MyBase.getCBIDDataAllConnectedControlboxList(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
+                                    dictReturn = MyBase.getCBIDData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo:=lstConnectedControlboxInfo)
                                 End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     ' On timeout the caller gets an empty dictionary rather than Nothing, so "no
                     ' boxes answered" and "timed out" look the same.
@@ -281,7 +281,7 @@ Namespace CommHigh
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
                 If Not Task.Run(Sub()
-                                    lstReturn = MyBase.getFaultEntriesAllConnectedControlboxList(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
+                                    lstReturn = MyBase.getFaultEntriesData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
                                 End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     ' On timeout an empty list is returned rather than Nothing.
                     lstReturn = New List(Of IDataElement)
@@ -298,7 +298,7 @@ Namespace CommHigh
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
                 If Not Task.Run(Sub()
-                                    lstReturn = MyBase.getFaultEntriesDataAllConnectedControlboxList(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
+                                    lstReturn = MyBase.getFaultEntriesData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
                                 End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     ' On timeout an empty list is returned rather than Nothing.
                     lstReturn = New List(Of IDataElement)
