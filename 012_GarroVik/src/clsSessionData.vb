@@ -34,7 +34,7 @@ Public Class clsSessionData
 
     'these static variables will be set when parameter structure list has been exported to xml
     Private Shared _lstMetadataTemplate As New List(Of clsMetadataTemplate) 'MetadataTemplates
-    Private Shared dicMetadataTemplate As New Dictionary(Of enParameterStructureType, Dictionary(Of enMetadataScope, List(Of clsMetadataTemplate))) 'MetadataTemplates
+    Private Shared dicMetadataTemplate As New Dictionary(Of ObjectData.enParameterStructureType, Dictionary(Of enMetadataScope, List(Of clsMetadataTemplate))) 'MetadataTemplates
 
     Private Shared dicPCParameterCommon As New Dictionary(Of Integer, clsPCParamCommon) 'DIC with PCParameterCommon LD
 
@@ -1340,7 +1340,7 @@ Public Class clsSessionData
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function getFirmware(oFWInterlockFWSelection As enFWInterlockFWSelection) As clsFirmware Implements ISessionData.getFirmware
+    Public Function getFirmware(oFWInterlockFWSelection As ObjectData.enFWInterlockFWSelection) As clsFirmware Implements ISessionData.getFirmware
         If Firmware Is Nothing Then
             Dim oFWLatest As clsFirmware = Nothing
             If getControlbox().getLatestFWRevision(oFWLatest) Then
@@ -1470,7 +1470,7 @@ Public Class clsSessionData
         End Set
     End Property
 
-    Public Shared Function getMetadataTemplateList(oParameterStructureType As enParameterStructureType, oMetadataScope As enMetadataScope) As List(Of clsMetadataTemplate)
+    Public Shared Function getMetadataTemplateList(oParameterStructureType As ObjectData.enParameterStructureType, oMetadataScope As enMetadataScope) As List(Of clsMetadataTemplate)
         If dicMetadataTemplate IsNot Nothing AndAlso dicMetadataTemplate.ContainsKey(oParameterStructureType) AndAlso dicMetadataTemplate(oParameterStructureType).ContainsKey(oMetadataScope) Then
 
             Return dicMetadataTemplate(oParameterStructureType)(oMetadataScope)
@@ -1831,5 +1831,11 @@ Public Class clsSessionData
         End If
     End Function
 #End Region
+
+    ''' <summary>The LD level of the security role in force (0 without one).</summary>
+    Public Function getLDLevel() As Integer Implements ISessionData.getLDLevel
+        If SecurityRole Is Nothing Then Return 0
+        Return SecurityRole.LDLevel
+    End Function
 
 End Class

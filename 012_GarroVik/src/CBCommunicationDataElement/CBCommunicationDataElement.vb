@@ -3,7 +3,10 @@ Imports GarroVik.Communication
 Namespace CBCommunicationDataElement
     Public Interface IDataElement
 
+        ReadOnly Property Name() As String
+        ReadOnly Property FormattedValue() As String
         ReadOnly Property NonParsedValue() As String
+        Property RawData() As Byte()
         ReadOnly Property FormatPattern() As String
         ReadOnly Property IsVisibleByCustomer() As Boolean
         ReadOnly Property IsReadOnly() As Boolean
@@ -33,6 +36,16 @@ Namespace CBCommunicationDataElement
         ReadOnly Property CSVDataHeader() As String
         ReadOnly Property CSVDataUnit() As String
         ReadOnly Property CSVDataValues() As String
+    End Interface
+
+    ''' <summary>
+    ''' A CSV export part of a fault entry: its values by field and the raw bytes they come from.
+    ''' </summary>
+    Public Interface ICSVExportDataElement
+        Inherits ICSVExport
+
+        ReadOnly Property CSVDataElements() As Dictionary(Of System.Enum, String)
+        Property RawData() As Byte()
     End Interface
 
 

@@ -150,7 +150,7 @@ Namespace Comparer
         ''' Overwrites the stored target before comparing, so later calls to doCompare() without
         ''' arguments use this target.
         ''' </summary>
-        Public Function doCompare(ByVal oTargetFirmwareRev As clsFirmware) As Boolean
+        Public Overloads Function doCompare(ByVal oTargetFirmwareRev As clsFirmware) As Boolean
             _oTargetFirmwareRev = oTargetFirmwareRev
             Return Me.doCompare()
         End Function
@@ -160,7 +160,7 @@ Namespace Comparer
         ''' difference is recorded. True means no difference was found, which includes the case
         ''' where nothing was compared.
         ''' </summary>
-        Public Overrides Function doCompare() As Boolean
+        Public Overloads Overrides Function doCompare() As Boolean
             Dim bReturn As Boolean = True
 
             oComparerCollection = createComparerCollection()

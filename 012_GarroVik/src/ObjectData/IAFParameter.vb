@@ -1,6 +1,7 @@
 Namespace ObjectData
     Public Interface IAFParameter
 
+        Property ID() As Integer
         Property Name() As String
         Property Verify() As EnumVerify
         ''' <summary>

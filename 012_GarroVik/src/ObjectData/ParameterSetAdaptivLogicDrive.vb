@@ -1,6 +1,5 @@
 Imports GarroVik.Communication.Communication
-Imports GarroVik.ObjectData.ParameterSetFactoryUnkownOffice.sCalcValue
-Imports GarroVik.ObjectData.ParameterSetFactoryUnkownOffice.sDependentFunction
+Imports GarroVik.ObjectData.ParameterSetFactoryUnkownOffice
 Imports GarroVik.UserControls.EnhancedTextbox
 Namespace ObjectData
     Public Class ParameterSetAdaptivLOGICDrive

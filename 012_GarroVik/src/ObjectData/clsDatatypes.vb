@@ -224,6 +224,13 @@ Namespace ObjectData
         NONE = 0
         PRODUCTYPE = 1
         PRODUCTVARIANT = 2
+        NOT_AVAILABLE = -1
+        PT = 3
+        PV = 4
+        BinaryRevision = 5
+        PRODUCT_TYPE = 6
+        PRODUCT_VARIANT_TYPE = 7
+        PAR_CONTEXT_UNDEFINED = 8
     End Enum
 
     ''' <summary>
@@ -436,5 +443,7 @@ Namespace SQLDBXMLStore
         LogicLinkEnum = 62
         LogicLinkGroup = 63
         LogicLinkProductionParameter = 64
+        LogicDrive2FactoryParameterSetDefinition = 65
+        LogicDrive2FactoryParameter = 66
     End Enum
 End Namespace

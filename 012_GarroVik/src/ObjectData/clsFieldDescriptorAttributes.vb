@@ -296,7 +296,7 @@ Namespace ObjectData
 
 		Private bCloneable As Boolean, bUpdateName As Boolean
 
-		Public Sub New(ByVal cloneable As Boolean, ByVal updateName As Boolean)
+		Public Sub New(ByVal cloneable As Boolean, Optional ByVal updateName As Boolean = False)
 			bCloneable = cloneable
 			bUpdateName = updateName
 		End Sub

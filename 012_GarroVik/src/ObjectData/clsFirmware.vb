@@ -768,7 +768,7 @@ Namespace ObjectData
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Default Public ReadOnly Property FWParameterGroupLists(Optional bLimit2CurrentFWRev As Boolean = True) As List(Of KeyValuePair(Of clsFirmware, List(Of clsFWParametergroup)))
+        Public ReadOnly Property FWParameterGroupLists(Optional bLimit2CurrentFWRev As Boolean = True) As List(Of KeyValuePair(Of clsFirmware, List(Of clsFWParametergroup)))
             Get
                 ' Each list returned in the interlock case pairs every group list with the
                 ' revision that owns it, ordered from Me toward the base. For example, with
@@ -2758,7 +2758,7 @@ Namespace ObjectData
         Public Function getArraySizeForParameter(oParameter As IArrayParameter) As Integer
             Dim intArraySize As Integer = 0
 
-            Select Case oParameter.ArrayEn
+            Select Case oParameter.ArrayParameterEn
                 Case enParameterarray.NUMERIC
                     intArraySize = oParameter.ArraySizeNumeric
                 Case enParameterarray.MOTORGROUP

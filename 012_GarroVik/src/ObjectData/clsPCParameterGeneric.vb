@@ -218,7 +218,7 @@ Namespace ObjectData
             End Set
         End Property
 
-        Public Property ArrayChar() As Char
+        Public Property ArrayChar() As Char Implements IArrayParameter.ArrayParameter
             Get
                 Return o.chrArray
             End Get
@@ -256,7 +256,7 @@ Namespace ObjectData
             End Set
         End Property
 
-        Public Property ArrayEn() As enParameterarray
+        Public Property ArrayEn() As enParameterarray Implements IArrayParameter.ArrayParameterEn
             Get
                 Return o.oArray
             End Get
@@ -326,6 +326,11 @@ Namespace ObjectData
             End Set
         End Property
 
+        ' A PC parameter carries no sign and no bit count of its own; the firmware parameter does.
+        Private Property IArrayParameter_SignedChr As Char = " "c Implements IArrayParameter.SignedChr
+        Private Property IArrayParameter_SignedEn As enSigned = enSigned.NOT_SPECIFIED Implements IArrayParameter.SignedEn
+        Private Property IArrayParameter_Bitcount As Integer = 0 Implements IArrayParameter.Bitcount
+
         Public ReadOnly Property ArraySize(ByVal oFW As clsFirmware) As Integer
             Get
                 ' Asks the given firmware for the size, passing the active object rather than Me.
@@ -333,7 +338,7 @@ Namespace ObjectData
             End Get
         End Property
 
-        Public Property ArraySizeNumeric() As Integer
+        Public Property ArraySizeNumeric() As Integer Implements IArrayParameter.ArraySizeNumeric
             Get
                 Return o.intArraySizeNumeric
             End Get
@@ -347,7 +352,7 @@ Namespace ObjectData
             End Set
         End Property
 
-        Public Property ArraySize_X() As Integer
+        Public Property ArraySize_X() As Integer Implements IArrayParameter.ArraySize_X
             Get
                 Return o.intArraySize_X
             End Get
@@ -361,7 +366,7 @@ Namespace ObjectData
             End Set
         End Property
 
-        Public Property ArraySize_Y() As Integer
+        Public Property ArraySize_Y() As Integer Implements IArrayParameter.ArraySize_Y
             Get
                 Return o.intArraySize_Y
             End Get
@@ -375,7 +380,7 @@ Namespace ObjectData
             End Set
         End Property
 
-        Public ReadOnly Property IsMultiDimensional As Boolean
+        Public ReadOnly Property IsMultiDimensional As Boolean Implements IArrayParameter.IsMultiDimensional
             Get
                 ' A parameter counts as multi-dimensional once X or Y holds more than one slot;
                 ' ArraySize alone does not count.

@@ -1077,13 +1077,13 @@ exitloop:
         'init tablename
         Dim strTableName As String
         ' T returns an empty name when it has no clsClassDescriptorAttribut.
-        Dim caFields() As Object = GetType(T).GetCustomAttributes(GetType(clsClassDescriptorAttribut), False)
+        Dim caFields() As Object = GetType(T).GetCustomAttributes(GetType(clsClassDescriptorAttribute), False)
 
         If (caFields.Length > 0) Then
-            If TypeOf caFields(0) Is clsClassDescriptorAttribut Then
+            If TypeOf caFields(0) Is clsClassDescriptorAttribute Then
 
                 'read attribute
-                Dim cdaInfo As clsClassDescriptorAttribut = DirectCast(caFields(0), clsClassDescriptorAttribut)
+                Dim cdaInfo As clsClassDescriptorAttribute = DirectCast(caFields(0), clsClassDescriptorAttribute)
                 'get tablename
                 strTableName = oDBStructure.getTable(cdaInfo.TableName).TableName
             Else

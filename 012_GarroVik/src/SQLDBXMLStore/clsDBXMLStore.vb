@@ -277,6 +277,15 @@ End Class
 ''' Binds a data class to a table through its enum value.
 ''' </summary>
 <AttributeUsage(AttributeTargets.Class)>
+Public Class clsClassDescriptorAttribut
+    Inherits clsClassDescriptorAttribute
+
+    Public Sub New(ByVal tableNameEnum As enTableNames)
+        MyBase.New(tableNameEnum)
+    End Sub
+End Class
+
+<AttributeUsage(AttributeTargets.Class)>
 Public Class clsClassDescriptorAttribute
     Inherits Attribute
 
@@ -312,7 +321,7 @@ Public Class clsFieldDescriptorAttribute
     Private oTableNameEnum As enTableNames
     Private bIsID As Boolean
 
-    Public Sub New(ByVal fieldName As String, ByVal fieldType As Type, ByVal defaultValue As Object, ByVal primaryKey As Boolean, ByVal tableNameEnum As enTableNames, ByVal isID As Boolean)
+    Public Sub New(ByVal fieldName As String, ByVal fieldType As Type, ByVal defaultValue As Object, Optional ByVal primaryKey As Boolean = False, Optional ByVal tableNameEnum As enTableNames = Nothing, Optional ByVal isID As Boolean = False)
         strFieldName = fieldName
         oFieldType = fieldType
         oTableNameEnum = tableNameEnum
@@ -437,6 +446,14 @@ Public Class clsFieldDescriptorFKAttribute
     ''' Arguments are stored in this order: scope, foreign key name, target table, relation type,
     ''' implicit flag, key name.
     ''' </summary>
+    Public Sub New(ByVal oSope As enScope, ByVal strFK As String, ByVal enTable As enTableNames)
+        Me.New(oSope, strFK, enTable, enRelationType.DefaultRelation)
+    End Sub
+
+    Public Sub New(ByVal oSope As enScope, ByVal strFK As String, ByVal enTable As enTableNames, ByVal enRelationType As enRelationType)
+        Me.New(oSope, strFK, enTable, enRelationType, False, "")
+    End Sub
+
     Public Sub New(ByVal oSope As enScope, ByVal strFK As String, ByVal enTable As enTableNames, ByVal enRelationType As enRelationType, ByVal bImplicitRelation As Boolean, ByVal strKey As String)
 
         _oScope = oSope

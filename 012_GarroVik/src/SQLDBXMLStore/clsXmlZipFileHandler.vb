@@ -93,7 +93,7 @@ Public Class clsXmlZipFileHandler
     End Structure
 
     Public Class clsParameterFile
-        Private oFilePath As GarroVik.ObjectData.SFilePath = Nothing
+        Private oFilePath As GarroVik.Tools.Utilities.SFilePath = Nothing
         Private bSingleSet As Boolean = False
         Private oFirmwarePlatform As GarroVik.Communication.enFirmwareFamily = GarroVik.Communication.enFirmwareFamily.CO
         Private oParameterStructureType As GarroVik.ObjectData.enParameterStructureType = GarroVik.ObjectData.enParameterStructureType.MultiPS
@@ -120,11 +120,11 @@ Public Class clsXmlZipFileHandler
         Private dictFWInterlockFileStoredNonParsableExtendedParameterBlockList As New SortedDictionary(Of Version, clsExtendedParameterBlock)
         Private dictFWInterlockParameterBlocks As New SortedDictionary(Of Version, clsExtendedParameterBlock)
 
-        Public Property FilePath As GarroVik.ObjectData.SFilePath
+        Public Property FilePath As GarroVik.Tools.Utilities.SFilePath
             Get
                 Return Me.oFilePath
             End Get
-            Set(value As GarroVik.ObjectData.SFilePath)
+            Set(value As GarroVik.Tools.Utilities.SFilePath)
                 Me.oFilePath = value
             End Set
         End Property
@@ -662,7 +662,7 @@ Public Class clsXmlZipFileHandler
 
                 If strParameterWithChrNil.Length > 1 Then
                     oParameterFile = New clsParameterFile
-                    oParameterFile.FilePath = New GarroVik.ObjectData.SFilePath(strPath)
+                    oParameterFile.FilePath = New GarroVik.Tools.Utilities.SFilePath(strPath)
                     oParameterFile.SingleSet = clsXMLHelperLPFParameterFile.isSingleExportedSet(oParameterXmlDocument)
 
                     Dim oFirmwarePlatform As Integer = clsXMLHelperLPFParameterFile.getFirmwarePlatform(oParameterXmlDocument)
@@ -1105,7 +1105,7 @@ Public Class clsXmlZipFileHandler
                     If lstParameterSetModificationParameter Is Nothing OrElse lstParameterSetModificationParameter.Count < 1 Then
                         iError = enCommunicationErrors.DATA_NOT_AVAILABLE
                     Else
-                        oParamSetModificationFile.FilePath = New GarroVik.ObjectData.SFilePath(strPath)
+                        oParamSetModificationFile.FilePath = New GarroVik.Tools.Utilities.SFilePath(strPath)
                         oParamSetModificationFile.ParameterModificationParameterList = lstParameterSetModificationParameter
                     End If
                 End If
@@ -1227,7 +1227,7 @@ Public Class clsXmlZipFileHandler
                 Catch ex As Exception
 
                 End Try
-                oDiagnosisData.FilePath = New GarroVik.ObjectData.SFilePath(strPath)
+                oDiagnosisData.FilePath = New GarroVik.Tools.Utilities.SFilePath(strPath)
 
 
             End If

@@ -1,0 +1,105 @@
+Imports Garrovik.SQLDBXMLStore
+
+Namespace ObjectData
+
+    ''' <summary>
+    ''' The parameter description of a LOGIClink device as the LLP file holds it: the device,
+    ''' product variant, config version and parameter layer, with the parameters and groups as
+    ''' child elements.
+    ''' </summary>
+    <clsClassDescriptorAttribut(enTableNames.LogicLinkLLParameterDefinition)>
+    Public Class LOGIClinkLLParameterDefinition
+        Implements ISerializationInterface
+
+        Public Property Parameters As List(Of LOGIClinkParameter) = New List(Of LOGIClinkParameter)
+        Public Property Groups As List(Of LogicLinkGroups) = New List(Of LogicLinkGroups)
+
+        <clsFieldDescriptor("ParameterLayer", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
+        Public Property Parameter_Layer As Communication.LOGIClink.EnumParameterLayer = Communication.LOGIClink.EnumParameterLayer.UNKNOWN
+
+        <clsFieldDescriptor("DeviceType", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
+        Public Property DeviceTypeEn As Communication.Communication.EnumDevice = Communication.Communication.EnumDevice.LOGIClink
+
+        <clsFieldDescriptor("InternalProductVariant", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
+        Public Property InternalProductVariant As Communication.enInternalProductVariant
+
+        <clsFieldDescriptor("ConfigVersion", GetType(String), "", False, enTableNames.LogicLinkLLParameterDefinition, False)>
+        Public Property ConfigVersion As String = ""
+
+        Public ReadOnly Property Version As Version
+            Get
+                Dim oVersion As Version = Nothing
+                If Not System.Version.TryParse(ConfigVersion, oVersion) Then oVersion = New Version(0, 0)
+                Return oVersion
+            End Get
+        End Property
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal lstParameters As List(Of LOGIClinkParameter), ByVal lstGroups As List(Of LogicLinkGroups), ByVal oConfigVersion As Version, ByVal enParameterLayer As Communication.LOGIClink.EnumParameterLayer, Optional ByVal oInternalProductVariant As Communication.enInternalProductVariant = Nothing)
+            Parameters = lstParameters
+            Groups = lstGroups
+            ConfigVersion = If(oConfigVersion Is Nothing, "", oConfigVersion.ToString())
+            Parameter_Layer = enParameterLayer
+            InternalProductVariant = oInternalProductVariant
+        End Sub
+
+        Public Function toXML() As String Implements ISerializationInterface.toXML
+            Dim alParameters As New ArrayList
+            If Parameters IsNot Nothing Then alParameters.AddRange(Parameters)
+            Dim alGroups As New ArrayList
+            If Groups IsNot Nothing Then alGroups.AddRange(Groups)
+            Return clsXmlHelper.getXmlStringFromObject(Me, alParameters, alGroups, Nothing, False, True)
+        End Function
+
+    End Class
+
+    ''' <summary>
+    ''' The named values a LOGIClink parameter may take (value, description, name); in XML one
+    ''' text "value|description|name" per entry, entries split by ";".
+    ''' </summary>
+    <clsClassDescriptorAttribut(enTableNames.LogicLinkEnum)>
+    Public Class LogicLinkEnum
+        Implements ISerializationInterface
+
+        Public Property Enumeration As List(Of Tuple(Of Integer, String, String)) = New List(Of Tuple(Of Integer, String, String))
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal lstEnumeration As List(Of Tuple(Of Integer, String, String)))
+            Enumeration = lstEnumeration
+        End Sub
+
+        <clsFieldDescriptor("Enumeration", GetType(String), "", False, enTableNames.LogicLinkEnum, False)>
+        Public Property EnumerationForXML As String
+            Get
+                Return String.Join(";", Enumeration.Select(Function(e) e.Item1.ToString(Globalization.CultureInfo.InvariantCulture) & "|" & e.Item2 & "|" & e.Item3))
+            End Get
+            Set(value As String)
+                Enumeration = New List(Of Tuple(Of Integer, String, String))
+                If String.IsNullOrEmpty(value) Then Return
+                For Each strEntry As String In value.Split(";"c)
+                    Dim arParts() As String = strEntry.Split("|"c)
+                    If arParts.Length = 3 Then Enumeration.Add(Tuple.Create(CInt(arParts(0)), arParts(1), arParts(2)))
+                Next
+            End Set
+        End Property
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Dim oOther As LogicLinkEnum = TryCast(obj, LogicLinkEnum)
+            Return oOther IsNot Nothing AndAlso Me.EnumerationForXML = oOther.EnumerationForXML
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return EnumerationForXML.GetHashCode()
+        End Function
+
+        Public Function toXML() As String Implements ISerializationInterface.toXML
+            Return clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, Nothing, False, True)
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,41 @@
+Option Explicit On
+Option Strict On
+
+Imports Garrovik.Communication
+
+Namespace ObjectData
+
+    ''' <summary>
+    ''' NOT_DEFINED is last, so a default-initialized field reads as LITTLE_ENDIAN, not NOT_DEFINED.
+    ''' </summary>
+    Public Enum enEndian
+        LITTLE_ENDIAN
+        BIG_ENDIAN
+        NOT_DEFINED
+    End Enum
+
+    Public Enum enFWParameterGroupType
+        LCL
+        [GLOBAL]
+    End Enum
+
+    ''' <summary>
+    ''' NotDefined (-1) and Unknown (0) are separate states; a default-initialized field reads as
+    ''' Unknown.
+    ''' </summary>
+    Public Enum enFirmwarePlatform
+
+        NotDefined = -1
+        Unknown = 0
+        BasicSFamily = 1
+        LogicDriveFamily = 2
+        '
+        ' >> Be sure that you adapt the configuration of the DBMS
+        '
+    End Enum
+
+    Public Enum enFirmwareMemoryMap
+        ParameterBlock = 0
+        FlashDefinitionBlock = 1
+    End Enum
+End Namespace
