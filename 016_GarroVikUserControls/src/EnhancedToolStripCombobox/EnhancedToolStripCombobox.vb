@@ -168,6 +168,7 @@ Public Class EnhancedToolStripCombobox
                                 If oItem.Value IsNot Nothing Then
                                     If oItem.Value.Equals(value) Then
                                         MyBase.SelectedItem = oObject
+                                        Exit For
                                     Else
                                         MyBase.SelectedItem = value
                                     End If

@@ -47,8 +47,7 @@ namespace GarroVik.UserControls2
         /// <summary>
         /// True while the hint is to be shown instead of the (empty) text
         /// </summary>
-        [Browsable(false)]
-        public bool HintVisible
+        private bool HintVisible
         {
             get { return TextLength == 0 && !Focused && sHintText.Length != 0; }
         }

@@ -1,0 +1,169 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using GarroVik.UserControls2;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace GarroVik.UserControls2.Tests
+{
+    /// <summary>
+    /// The controls of GarroVik.UserControls2: searching a grid, the hint text box, the owner-drawn
+    /// tab control, the split check button and the trace listeners.
+    /// </summary>
+    public class UserControls2Tests
+    {
+        private static IEnumerable<T> FindAll<T>(Control parent) where T : Control
+        {
+            foreach (Control c in parent.Controls)
+            {
+                if (c is T t) yield return t;
+                foreach (T inner in FindAll<T>(c)) yield return inner;
+            }
+        }
+
+        private static bool Near(Color a, Color b)
+        {
+            return Math.Abs(a.R - b.R) < 40 && Math.Abs(a.G - b.G) < 40 && Math.Abs(a.B - b.B) < 40;
+        }
+
+        [Fact]
+        public void SearchGridShowsOnlyMatchingRowsAndAllAgainWhenCleared()
+        {
+            using (Form f = new Form())
+            {
+                EnhancedSearchDataGridView grid = new EnhancedSearchDataGridView { AllowUserToAddRows = false };
+                f.Controls.Add(grid);
+                grid.Columns.Add("Port", "Port");
+                grid.Columns.Add("Device", "Device");
+                grid.Rows.Add("COM1", "Control box");
+                grid.Rows.Add("COM3", "Handset");
+                grid.Rows.Add("COM4", "HANDSET touch");
+                f.Show();
+
+                EnhancedHintTextBox tbSearch = FindAll<EnhancedHintTextBox>(grid).Single();
+                List<CheckBox> columnBoxes = FindAll<CheckBox>(grid).Where(cb => cb.Name == "Device").ToList();
+                tbSearch.Text = "handset";
+                // Choosing the column to search in starts the search.
+                columnBoxes.Single().Checked = false;
+                columnBoxes.Single().Checked = true;
+
+                Assert.Equal(new[] { false, true, true }, grid.Rows.Cast<DataGridViewRow>().Select(r => r.Visible));
+
+                tbSearch.Text = "";
+                Assert.All(grid.Rows.Cast<DataGridViewRow>(), r => Assert.True(r.Visible));
+            }
+        }
+
+        private static int RedPixelsOnScreen(Control c)
+        {
+            c.Refresh();
+            Application.DoEvents();
+            using (Bitmap bmp = new Bitmap(c.Width, c.Height))
+            {
+                using (Graphics g = Graphics.FromImage(bmp))
+                    g.CopyFromScreen(c.PointToScreen(Point.Empty), Point.Empty, c.Size);
+                int n = 0;
+                for (int x = 0; x < bmp.Width; x++)
+                    for (int y = 0; y < bmp.Height; y++)
+                    {
+                        Color p = bmp.GetPixel(x, y);
+                        if (p.R > 180 && p.G < 90 && p.B < 90) n++;
+                    }
+                return n;
+            }
+        }
+
+        [Fact]
+        public void HintShowsOnlyWhileTheBoxIsEmpty()
+        {
+            using (Form f = new Form { StartPosition = FormStartPosition.Manual, Location = new Point(10, 10) })
+            {
+                EnhancedHintTextBox tb = new EnhancedHintTextBox { _HintText = "Input search text", Width = 150, _HintColor = Color.Red };
+                Button other = new Button { Top = 40 };
+                f.Controls.Add(tb);
+                f.Controls.Add(other);
+                f.Show();
+                other.Focus();
+
+                Assert.True(RedPixelsOnScreen(tb) > 0);
+                Assert.Equal("", tb.Text);
+                tb.Text = "COM3";
+                Assert.Equal(0, RedPixelsOnScreen(tb));
+            }
+        }
+
+        [Fact]
+        public void TabControlPaintsSelectedTabInItsColour()
+        {
+            using (Form f = new Form { Size = new Size(400, 300) })
+            {
+                EnhancedTabControl tc = new EnhancedTabControl { Size = new Size(300, 200) };
+                tc.TabPages.Add("Parameter");
+                tc.TabPages.Add("Gestures");
+                f.Controls.Add(tc);
+                f.Show();
+                tc.SelectedIndex = 1;
+                using (Bitmap bmp = new Bitmap(tc.Width, tc.Height))
+                {
+                    tc.DrawToBitmap(bmp, new Rectangle(0, 0, tc.Width, tc.Height));
+                    Rectangle r1 = tc.GetTabRect(1);
+                    Rectangle r0 = tc.GetTabRect(0);
+                    Color selected = bmp.GetPixel(r1.X + 4, r1.Bottom - 4);
+                    Color other = bmp.GetPixel(r0.X + 4, r0.Bottom - 4);
+                    Assert.False(Near(selected, other), selected + " / " + other);
+                }
+            }
+        }
+
+        [Fact]
+        public void SplitCheckButtonTogglesOnClick()
+        {
+            EnhancedToolStripSplitCheckButton bt = new EnhancedToolStripSplitCheckButton { CheckOnClick = true };
+            int changes = 0;
+            bt.OnCheckChanged += (s, e) => changes++;
+            bt.PerformButtonClick();
+            Assert.True(bt.Checked);
+            bt.PerformButtonClick();
+            Assert.False(bt.Checked);
+            Assert.Equal(2, changes);
+
+            bt.CheckOnClick = false;
+            bt.PerformButtonClick();
+            Assert.False(bt.Checked);
+        }
+
+        [Fact]
+        public void FileTraceListenerWritesTraceLinesToItsFile()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "trace_" + Guid.NewGuid().ToString("N") + ".log");
+            FileTraceListener listener = new FileTraceListener(file);
+            try
+            {
+                Trace.WriteLine("connected COM3");
+                Trace.WriteLine("parameter upload done");
+            }
+            finally
+            {
+                listener.Close();
+            }
+            string text = File.ReadAllText(file);
+            Assert.Contains("connected COM3", text);
+            Assert.Contains("parameter upload done", text);
+            File.Delete(file);
+        }
+
+        [Fact]
+        public void RingBufferKeepsTheNewestLines()
+        {
+            RingStringBuffer buffer = new RingStringBuffer(3);
+            foreach (string s in new[] { "a", "b", "c", "d" }) buffer.Add(s);
+            Assert.Equal(new[] { "b", "c", "d" }, buffer.GetBuffer().Where(s => s != null).OrderBy(s => s));
+        }
+    }
+}
