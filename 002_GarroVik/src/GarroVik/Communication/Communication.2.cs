@@ -17,6 +17,7 @@ using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.Communication.Wrapper.LogicLink;
 using GarroVik.Communication.CAN.Base;
 using System.Threading.Tasks;
+using EProductType = GarroVik.Communication.USB.EProductType;
 
 namespace GarroVik.Communication
 {

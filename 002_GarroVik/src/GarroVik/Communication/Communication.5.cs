@@ -12,8 +12,6 @@ using GarroVik.Communication.UART.BL;
 using GarroVik.Communication.Wrapper;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.LIN;
-using GarroVik.FlashTool.Base.DataTypes;
-using GarroVik.Utils;
 using GarroVik.Communication.Accessory;
 using GarroVik.Communication.CAN.BL;
 using GarroVik.FlashTool.DataTypes;

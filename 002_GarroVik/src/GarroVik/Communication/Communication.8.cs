@@ -7,40 +7,20 @@ using System.IO.Ports;
 using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.BL.DataTypes;
-using GarroVik.Communication.Base.Delegates;
-using GarroVik.Communication.Base.DL;
-using GarroVik.Communication.Base.DL.DataTypes;
-using GarroVik.Communication.Base.UDS;
-using GarroVik.Communication.Base.Limit2;
-using GarroVik.Communication.Base.Limit2.Classes;
-using GarroVik.Communication.Base.Limit2.Delegates;
-using GarroVik.Communication.Base.Limit2.DataTypes;
-using GarroVik.Communication.Base.Debug;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.Flash;
 
 using GarroVik.Communication.Utilities;
 
 using GarroVik.Communication.Wrapper.Interfaces;
-using GarroVik.Communication.Wrapper.Delegates;
 using GarroVik.Communication.Wrapper.DataTypes;
 using GarroVik.Communication.Wrapper.LogicLink;
-using GarroVik.Communication.Wrapper.SerialPort;
-using GarroVik.Communication.Wrapper.WinUSB;
 using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.Communication.Wrapper.PortList;
 
-using GarroVik.Communication.Interfaces;
 
-using GarroVik.Communication.BL;
-using GarroVik.Communication.RS485;
 using GarroVik.Communication.USB;
-using GarroVik.Communication.Chantal;
-using GarroVik.Communication.Limit2;
-using GarroVik.Communication.UDS;
 
-using Lipowsky.LIN.Devices.Bootloaders;
 
 namespace GarroVik.Communication
 {

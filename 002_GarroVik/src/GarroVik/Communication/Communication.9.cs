@@ -1,9 +1,9 @@
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Utilities;
-using GarroVik.Communication.Utilities.Tokenizing;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System;
 using System.ComponentModel;
+using Debug = GarroVik.Communication.Base.DataTypes.Debug;
 
 namespace GarroVik.Communication
 {

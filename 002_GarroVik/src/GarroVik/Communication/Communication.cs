@@ -18,6 +18,7 @@ using GarroVik.Communication.USB;
 using System.Threading;
 using System.Windows.Forms;
 using GarroVik.Communication.SQLite;
+using EPortType = GarroVik.Communication.Wrapper.Base.DataTypes.EPortType;
 
 namespace GarroVik.Communication
 {
@@ -38,12 +39,12 @@ namespace GarroVik.Communication
         /// Instance form that tags each message with the current port, so console and database
         /// entries name the port in use.
         /// </summary>
-        void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null)
+        void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel = EDebugLevel.INFORMATION, Exception e = null)
        {
              ShowAndLogDebugMessageStatic(s, iDebugLevel, SerialPort, e);
        }
 
-        static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null)
+        static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port = null, Exception e = null)
         {
             // Text is wrapped in Lazy so thread id and message are built only if a console or
             // database sink actually reads them.
@@ -735,7 +736,7 @@ namespace GarroVik.Communication
             UpdateCommInfo(sInfo, "", "");
 
         }
-        internal static void UpdateCommInfo(ECommInfoUpdate sInfo, string sAdditionalInfo, string sDeviceNum)
+        internal static void UpdateCommInfo(ECommInfoUpdate sInfo, string sAdditionalInfo, string sDeviceNum = "")
         {
             if(  CommInfoUpdateDelegate != null)
             {

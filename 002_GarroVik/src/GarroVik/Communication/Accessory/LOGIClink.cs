@@ -1,10 +1,8 @@
 using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.CB.DataTypes;
-using GarroVik.Communication.Base.CB.ExceptionHandling;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.DataTypes.ExceptionHandling;
 using GarroVik.Communication.Utilities;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.LogicLink;
@@ -494,7 +492,7 @@ namespace GarroVik.Communication.Accessory
                 minHWRev = LLfirmwareFileInfo.minHwRev;
                 maxHWRev = LLfirmwareFileInfo.maxHwRev;
                 appVersion = new Version(LLfirmwareFileInfo.app_ver_major, LLfirmwareFileInfo.app_ver_minor, LLfirmwareFileInfo.app_patch_level);
-                deviceType = LLfirmwareFileInfo.deviceToFlash;
+                deviceType = (EInterface)LLfirmwareFileInfo.deviceToFlash;
             }
             else
             {

@@ -10,7 +10,7 @@ using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.CB.DataTypes;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
-using GarroVik.Communication.Base.CB.ControlBoxXCP;
+using static GarroVik.Communication.Base.CB.ControlBoxXCP;
 
 namespace GarroVik.Communication.Accessory
 {
@@ -86,7 +86,8 @@ namespace GarroVik.Communication.Accessory
             CommmitParameterDownload = 0x01,
             GoToBootloader = 0xD2,
             IsAlive = 0x7F,
-            DUT = 0x10
+            DUT = 0x10,
+            SLAVE_DETECTION = 0xD3,
         };
 
         /// <summary>

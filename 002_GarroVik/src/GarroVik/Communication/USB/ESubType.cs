@@ -13,6 +13,8 @@ namespace GarroVik.Communication.USB
         LOGICLINK_HID = 202,
         BABYLIN = 301,
         USNIFF = 401,
-        CHANTAL = 402
+        CHANTAL = 402,
+        LOGICAL_LIN = 501,
+        LOGICAL_LIN_WAKEUP5ms = 502,
     }
 }

@@ -44,7 +44,7 @@ namespace GarroVik.Communication.Utilities
 		#region calculation and conversion routines for byte arrays, integers and strings ---------------------------
 		// This routine converts a byte array to 8-/16-/32-bit integer value.
 		[MethodImplAttribute(MethodImplOptions.Synchronized)]
-		internal static int ConvertByteArray2Int(byte[] bValue, int iStart, int iLength, bool bBigEndian, bool bSigned)
+		internal static int ConvertByteArray2Int(byte[] bValue, int iStart, int iLength, bool bBigEndian = false, bool bSigned = false)
 		{
 			// The buffer length picks the conversion: 1 or 2 bytes use 16-bit conversion, and 3 or
 			// 4 bytes use 32-bit conversion.

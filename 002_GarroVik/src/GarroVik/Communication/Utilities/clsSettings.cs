@@ -644,7 +644,7 @@ namespace GarroVik.Communication.Utilities
             return bReturn;
         }
 
-        public static bool getConfigBoolean(ApplicationSettingsBase oSettings, ESettingsSectionGroup oSectionGroup, String strKey, bool bDefault, bool bMainApp)
+        public static bool getConfigBoolean(ApplicationSettingsBase oSettings, ESettingsSectionGroup oSectionGroup, String strKey, bool bDefault, bool bMainApp = false)
         {
             string sFile = oSettings.GetType().Assembly.Location + ".config";
 

@@ -136,7 +136,7 @@ namespace GarroVik.FlashTool.AppHeader
 
         protected void ShowAndLogDebugMessage(
             string s,
-            EDebugLevel iDebugLevel,
+            EDebugLevel iDebugLevel = EDebugLevel.INFORMATION,
             Exception e = null,
             [CallerFilePath]string filePath = "",
             [CallerMemberName]string memberName = "",

@@ -137,10 +137,10 @@ namespace GarroVik.FlashTool.AppHeader
                 // OSType +8, OSVersion +10, Config +14, Factory +18, Adaptive +22, CASType +26,
                 // CASVersion +27, DORTERIOType +29, DORTERIOVersion +30, product table +32. With padding 0,
                 // every offset from OSVersion onward is one byte lower.
-                AppVersion = getVersion((iTableStartAddress), bBigEndian, (uint)(8 / 2), ref strAppVersionError);
+                AppVersion = getVersion((iTableStartAddress), bBigEndian, (int)(8 / 2), ref strAppVersionError);
 
                 string strDiagVersionError = "";
-                DiagVersion = getVersion((iTableStartAddress) + 3 * 2, bBigEndian, (uint)(4 / 2), ref strDiagVersionError);
+                DiagVersion = getVersion((iTableStartAddress) + 3 * 2, bBigEndian, (int)(4 / 2), ref strDiagVersionError);
 
                 // 2 / 2 makes this a one-byte read. The padding byte follows it on families that
                 // use padding.
@@ -151,19 +151,19 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strOSVersionError = "";
                 OSVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + iUnusedMCUPaddingInMultiproductTablesLength,
-                                       bBigEndian, (uint)(6 / 2), ref strOSVersionError);
+                                       bBigEndian, (int)(6 / 2), ref strOSVersionError);
 
                 string strConfigVersionError = "";
                 ConfigVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength,
-                                       bBigEndian, (uint)(6 / 2), ref strConfigVersionError);
+                                       bBigEndian, (int)(6 / 2), ref strConfigVersionError);
 
                 string strFactoryParameterVersionError = "";
                 FactoryParameterVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4,
-                                       bBigEndian, (uint)(6 / 2), ref strFactoryParameterVersionError);
+                                       bBigEndian, (int)(6 / 2), ref strFactoryParameterVersionError);
 
                 string strAdaptiveParameterVersionError = "";
                 AdaptiveParameterVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4,
-                                       bBigEndian, (uint)(6 / 2), ref strAdaptiveParameterVersionError);
+                                       bBigEndian, (int)(6 / 2), ref strAdaptiveParameterVersionError);
 
                 CASType = (ECASType)Tools.ConvertByteArray2Int(FlashImageData,
                                                         (iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4,
@@ -171,7 +171,7 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strCASVersionError = "";
                 CASVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1,
-                                       bBigEndian, (uint)(4 / 2), ref strCASVersionError);
+                                       bBigEndian, (int)(4 / 2), ref strCASVersionError);
 
                 DORTERIOType = (ELDPType)Tools.ConvertByteArray2Int(FlashImageData,
                                                         (iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1 + 2,
@@ -179,7 +179,7 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strDORTERIOVersionError = "";
                 DORTERIOVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1 + 2 + 1,
-                                       bBigEndian, (uint)(4 / 2), ref strDORTERIOVersionError);
+                                       bBigEndian, (int)(4 / 2), ref strDORTERIOVersionError);
 
                 #region Product Type Info
                 // This offset must stay equal to the DORTERIOVersion offset plus its 2 bytes. If a

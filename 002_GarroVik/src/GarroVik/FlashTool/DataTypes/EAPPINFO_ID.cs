@@ -15,6 +15,7 @@ namespace GarroVik.FlashTool.DataTypes
         Rev3 = (int)0x03,
         Rev4 = (int)0x04,
         Rev5 = (int)0x05,
-        Rev6 = (int)0x06
+        Rev6 = (int)0x06,
+        HARDWARE_ERASE_INDICATOR = Rev0,
     };
 }

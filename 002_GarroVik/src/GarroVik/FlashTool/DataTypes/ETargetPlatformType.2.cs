@@ -28,7 +28,9 @@ namespace GarroVik.FlashTool.DataTypes
 
         CYPRESS = 0x09,
 
-        GIGADEVICE32 = 0x0A
+        GIGADEVICE32 = 0x0A,
+        ARM = 0x3E8,
+        ARM32 = 0x3E9,
         
     }
 }

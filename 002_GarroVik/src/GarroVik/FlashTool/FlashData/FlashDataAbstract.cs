@@ -21,6 +21,9 @@ namespace GarroVik.FlashTool.FlashData
         /// Stays null until a subclass assigns it; SupportedBootloader only resolves from it when
         /// it is set and its AppInfoID is not UNKNOWN.
         /// </summary>
+        /// <summary>Size of one flash block (512 KB); addresses are mapped into the image modulo this size.</summary>
+        protected internal const int C_FLASH_SIZE = 0x80000;
+
         protected internal FlashAppHeaderInfoParser AppHeaderInfoParser = null;
 
         /// <summary>

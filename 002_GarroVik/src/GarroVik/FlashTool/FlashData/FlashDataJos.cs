@@ -3,9 +3,10 @@ using System.ComponentModel;
 using System.Collections.Generic;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.BL.DataTypes;
-using GarroVik.Communication.Base.BL.CypressBootloader;
+using static GarroVik.Communication.Base.BL.CypressBootloader;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.Parser;
+using GarroVik.FlashTool.AppHeader;
 
 namespace GarroVik.FlashTool.FlashData
 {

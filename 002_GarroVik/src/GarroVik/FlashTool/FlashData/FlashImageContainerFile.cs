@@ -6,7 +6,7 @@ using System.Xml;
 using System.Collections.Generic;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.BL.DataTypes;
-using GarroVik.Communication.Base.BL.CypressBootloader;
+using static GarroVik.Communication.Base.BL.CypressBootloader;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.AppHeader;
 using GarroVik.FlashTool.Parser;

@@ -39,7 +39,7 @@ namespace GarroVik.FlashTool.Flasher
         {
             // Wraps the text in a Lazy so every overload ends in the same Lazy-based call. The
             // logging target can then decide whether to build the string at all.
-            ShowAndLogDebugMessageStatic(new(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
@@ -53,7 +53,7 @@ namespace GarroVik.FlashTool.Flasher
             // Builds the hex dump only when the message is actually evaluated. For example, bytes
             // 0x01 0xAB give "text : 01-AB", and a null or zero-length array gives "text :
             // null|empty".
-            ShowAndLogDebugMessageStatic(new(() => { return s + " : " + (data?.Length > 0 ? BitConverter.ToString(data) : "null|empty"); }), iDebugLevel, Bootloader?.Serial, null, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => { return s + " : " + (data?.Length > 0 ? BitConverter.ToString(data) : "null|empty"); }), iDebugLevel, Bootloader?.Serial, null, filePath, memberName, callingLineNum);
         }
 
         #endregion

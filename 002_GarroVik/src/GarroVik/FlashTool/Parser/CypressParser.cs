@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using GarroVik.Communication.Base.BL.CypressBootloader;
+using static GarroVik.Communication.Base.BL.CypressBootloader;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.FlashTool.AppHeader;
 using GarroVik.FlashTool.FlashData;

@@ -1,8 +1,8 @@
 using System;
 using System.ComponentModel;
 using System.IO;
+using static GarroVik.FlashTool.Parser.SolleDex;
 
-using SolleDex;
 using GarroVik.FlashTool.FlashData;
 using GarroVik.Communication.Base.DataTypes;
 

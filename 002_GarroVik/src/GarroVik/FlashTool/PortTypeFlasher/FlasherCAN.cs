@@ -6,23 +6,17 @@ using System.Threading;
 
 using GarroVik.Communication.CAN.BL;
 using GarroVik.Communication.CAN.Base;
-using GarroVik.Communication.Base.Log;
-using GarroVik.Communication.Base.AI;
-using GarroVik.Communication.Base.IF;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.CB.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.XCP;
 using GarroVik.Communication.FlashTool.Interfaces;
 using GarroVik.Communication.UART.Accessory;
 using GarroVik.Communication.Wrapper.Adapter;
-using GarroVik.Communication.Wrapper.BL;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.Flasher;
-using GarroVik.FlashTool.Interfaces;
 using GarroVik.FlashTool.PortTypeFlasher;
 
 namespace GarroVik.FlashTool.PortTypeFlasher

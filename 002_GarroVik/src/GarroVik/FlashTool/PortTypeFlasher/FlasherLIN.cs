@@ -11,16 +11,13 @@ using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.EP;
 using GarroVik.Communication.CAN.BL;
 using GarroVik.Communication.CAN.CB;
-using GarroVik.Communication.FlashTool.Flasher.Logistic;
 using GarroVik.Communication.FlashTool.Interfaces;
 using GarroVik.Communication.LIN.Accessory;
 using GarroVik.Communication.LIN.Base;
 using GarroVik.Communication.LIN.BL;
 using GarroVik.Communication.LIN.CB;
-using GarroVik.Communication.LIN.EP;
 using GarroVik.Communication.UART.Accessory;
 using GarroVik.Communication.Wrapper;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
@@ -29,7 +26,6 @@ using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.FlashTool;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.Flasher;
-using GarroVik.FlashTool.Flasher.Logistic;
 using GarroVik.FlashTool.PortTypeFlasher;
 
 namespace GarroVik.FlashTool.PortTypeFlasher
@@ -589,7 +585,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
 													// returns at once.
 													if ((nBootloaderIndexes + nLastMulticastBL) >= i)
 													{
-														EBootloader oBTL = oComm.Bootloader.GetDeviceType();
+														EBootloaderClasses oBTL = oComm.Bootloader.GetDeviceType();
 
 														oBootloaderClasses = oComm.GetConnectedBootloader(oBTL,
 															false, EDeviceClassifications.ALL);

@@ -113,7 +113,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
 
             // The result decides two things: which bootloader class is assumed, and whether a
             // fresh LOGIClink or an existing ControlBoxes entry is used to enter the bootloader.
-            EDevice iConnectedDevice = oComm.GetConnectedDevice(oLimitToDeviceClass, ignoreVersionNumber: false, out bool _);
+            EDevice iConnectedDevice = oComm.GetConnectedDevice(oLimitToDeviceClass, false, out bool _);
 
             // Rejecting a mismatched image here sets iRetVal, so the loop never runs and the
             // device is never put into its bootloader.

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
-using Lipowsky.LIN;
+using de.lorrezo.BabyLIN;
 using System.Threading;
 using System.Linq;
 using GarroVik.Communication.Base.DataTypes;
@@ -9,7 +9,6 @@ using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.LIN;
-using GarroVik.Communication.Base.Interfaces;
 using GarroVik.Communication.Base.CB;
 using System.ComponentModel;
 using GarroVik.Communication.FlashTool.Interfaces;

@@ -190,10 +190,10 @@ namespace GarroVik.Communication.Base.Accessory
                 // The UnknownDORTERIOControlUnit is a special CB-class: Ist supports all in the following list... and we may add new controlboxes in the future as well, e.g. CBIHSUF.
                 return new List<SDeviceClassification>
                 {
-                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSTOUCH, FlashTool.DataTypes.EProductLine.OFFICE, FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
-                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSCLAZ, FlashTool.DataTypes.EProductLine.OFFICE, FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
-                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSCOV, FlashTool.DataTypes.EProductLine.OFFICE, FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
-                    new SDeviceClassification(EDeviceClasses.PowerSupply, EInternalProductType.NotDefined, EDevice.LOGICpower, FlashTool.DataTypes.EProductLine.OFFICE, FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM)
+                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSTOUCH, GarroVik.FlashTool.DataTypes.EProductLine.OFFICE, GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
+                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSCLAZ, GarroVik.FlashTool.DataTypes.EProductLine.OFFICE, GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
+                    new SDeviceClassification(EDeviceClasses.DORTERIOHandsetDevices, EInternalProductType.NotDefined, EDevice.HSCOV, GarroVik.FlashTool.DataTypes.EProductLine.OFFICE, GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM),
+                    new SDeviceClassification(EDeviceClasses.PowerSupply, EInternalProductType.NotDefined, EDevice.LOGICpower, GarroVik.FlashTool.DataTypes.EProductLine.OFFICE, GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM)
                 };
             }
         }
@@ -485,12 +485,12 @@ namespace GarroVik.Communication.Base.Accessory
             return IsAlive();
         }
 
-        protected SCommunicationError GetVersion(EControlTypeID oControlyTypeID, out StructVersionInfo SVersionInfo, bool bIsCANDevice, bool bCheck2DigitsVersion)
+        protected SCommunicationError GetVersion(EControlTypeID oControlyTypeID, out StructVersionInfo SVersionInfo, bool bIsCANDevice = false, bool bCheck2DigitsVersion = false)
         {
             // Initialize user parameter
             string sVersion, sDisplayName;
-            FlashTool.DataTypes.EProductLine oProductLine = FlashTool.DataTypes.EProductLine.UNKNOWN;
-            FlashTool.DataTypes.EFWPlatformType oFWPlatformType = FlashTool.DataTypes.EFWPlatformType.UNKNOWN;
+            GarroVik.FlashTool.DataTypes.EProductLine oProductLine = GarroVik.FlashTool.DataTypes.EProductLine.UNKNOWN;
+            GarroVik.FlashTool.DataTypes.EFWPlatformType oFWPlatformType = GarroVik.FlashTool.DataTypes.EFWPlatformType.UNKNOWN;
 
             SVersionInfo = new StructVersionInfo(true);
             sDisplayName = GetDeviceTypeName();
@@ -526,19 +526,19 @@ namespace GarroVik.Communication.Base.Accessory
             switch (oControlyTypeID)
             {
                 case EControlTypeID.HSTOUCH:
-                    oProductLine = FlashTool.DataTypes.EProductLine.HANDSET;
-                    oFWPlatformType = FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM;
+                    oProductLine = GarroVik.FlashTool.DataTypes.EProductLine.HANDSET;
+                    oFWPlatformType = GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM;
                     break;
                 case EControlTypeID.HSCLAZ:
-                    oProductLine = FlashTool.DataTypes.EProductLine.HANDSET;
-                    oFWPlatformType = FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM;
+                    oProductLine = GarroVik.FlashTool.DataTypes.EProductLine.HANDSET;
+                    oFWPlatformType = GarroVik.FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM;
                     break;
                 case EControlTypeID.OTHER:
                 case EControlTypeID.HSTOUCH2:
                 case EControlTypeID.HSTOUCHGD:
                 case EControlTypeID.HSPaddleGD:
-                    oProductLine = FlashTool.DataTypes.EProductLine.HANDSET;
-                    oFWPlatformType = FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM;
+                    oProductLine = GarroVik.FlashTool.DataTypes.EProductLine.HANDSET;
+                    oFWPlatformType = GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM;
                     break;
                 default:
                     break;
@@ -1178,7 +1178,7 @@ namespace GarroVik.Communication.Base.Accessory
         /// <param name="aDataToReceive">Buffer to store the response-telegram.</param>
         /// <param name="iDataBytesToReceive">Length of expected telegram without length byte and check sum. Maximum is 15.</param>
         /// <param name="bIncludeLengthByte">(optional, default = true) Indicates that the response-telegram includes the length byte.</param>
-        internal SCommunicationError TransferData(byte[] aDataToSend, int iDataBytesToSend, out byte[] aDataToReceive, int iDataBytesToReceive, bool bIncludeLengthByte = true)
+        internal SCommunicationError TransferData(byte[] aDataToSend, int iDataBytesToSend, out byte[] aDataToReceive, int iDataBytesToReceive = 0, bool bIncludeLengthByte = true)
         {
             return TransferData(oSerial, aDataToSend, iDataBytesToSend, out aDataToReceive, iDataBytesToReceive, iTimeoutRead, bIncludeLengthByte);
         }

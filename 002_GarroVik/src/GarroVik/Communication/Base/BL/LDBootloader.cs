@@ -1,5 +1,4 @@
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.DataTypes.Event;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System;
 using System.ComponentModel;
@@ -7,7 +6,7 @@ using System.IO.Ports;
 using System.Runtime.CompilerServices;
 using System.Threading;
 using System.Windows.Forms;
-using static GarroVik.Communication.Base.DataTypes.Debug;
+using GarroVik.Communication.Base.DataTypes.Debug;
 
 namespace GarroVik.Communication.Base.BL
 {

@@ -4,7 +4,6 @@ using System.Diagnostics;
 using System.Linq;
 using System.Runtime.CompilerServices;
 
-using GarroVik.Communication.Base.Device;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;

@@ -11,7 +11,7 @@ using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.LIN.BL;
-using GarroVik.Communication.LIN.BL.FastLINBootROMBootloader;
+using static GarroVik.Communication.LIN.BL.FastLINBootROMBootloader;
 using GarroVik.Communication.Utilities;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.FlashTool.DataTypes;

@@ -113,8 +113,8 @@ namespace GarroVik.Communication.Base.CB
             }
 
             return new SProduct(EInternalProductType.UNKNOWN, new List<EInternalProductVariant>(),
-                            FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
-                            FlashTool.DataTypes.EProductLine.UNKNOWN);
+                            GarroVik.FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
+                            GarroVik.FlashTool.DataTypes.EProductLine.UNKNOWN);
         }
 
         #region New Static Methods
@@ -1022,9 +1022,9 @@ namespace GarroVik.Communication.Base.CB
             return new SCommunicationError(ECommunicationError.ControlboxCommandNotSupported);
         }
 
-        public virtual SCommunicationError ReadFaultEntries(out List<Fault.StructFaultEntry> SFaultEntries)
+        public virtual SCommunicationError ReadFaultEntries(out List<Base.DataTypes.Fault.StructFaultEntry> SFaultEntries)
         {
-            SFaultEntries = new List<Fault.StructFaultEntry>();
+            SFaultEntries = new List<Base.DataTypes.Fault.StructFaultEntry>();
             return new SCommunicationError(ECommunicationError.ControlboxCommandNotSupported);
         }
 

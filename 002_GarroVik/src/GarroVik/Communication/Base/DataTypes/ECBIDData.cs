@@ -1,7 +1,6 @@
 using System.ComponentModel;
 using System.Runtime.CompilerServices;
 using System.Xml.Serialization;
-using GarroVik.Base.Protocol.Datagram;
 using GarroVik.Communication.Base.DataTypes;
 
 namespace GarroVik.Communication.Base.DataTypes     

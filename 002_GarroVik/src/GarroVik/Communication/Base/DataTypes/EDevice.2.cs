@@ -77,6 +77,10 @@ public enum EDevice
     UnknownXCPOnLIN = 107, // 0x0000006B
     UnknownPDPHandSetDevice = 108, // 0x0000006C
     UnknownPDPAccessoryDevice = 109, // 0x0000006D
+    LIN_Analyser = 0x12D,
+    UnknownLogicB = 0x12E,
+    UnknownLogicK = 0x12F,
+    UnknownLogicS = 0x130,
 }
 
 [EditorBrowsable(EditorBrowsableState.Always)]

@@ -7,4 +7,7 @@ public enum EEndian
     UNKNOWN = -1, // 0xFFFFFFFF
     BigEndian = 0,
     LittleEndian = 1,
+    Big = BigEndian,
+    Little = LittleEndian,
+    UnknownEndian = UNKNOWN,
 }

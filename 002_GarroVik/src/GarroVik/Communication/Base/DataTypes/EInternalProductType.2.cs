@@ -1,4 +1,3 @@
-using GarroVik.BaseUtils.DataTypes;
 using System.ComponentModel;
 
 namespace GarroVik.Communication.Base.DataTypes;

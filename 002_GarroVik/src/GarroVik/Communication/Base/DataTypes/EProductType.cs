@@ -108,5 +108,11 @@ namespace GarroVik.Communication.Base.DataTypes
         /// DMI_BLUE (0x410) sits after the bootloaders but belongs to the 0x4xx family.
         /// </summary>
         DMI_BLUE = 0x0410,
+        BLDC = 0xF0D,
+        BLDCSpecial = 0xF0E,
+        BLDC_V2 = 0xF0F,
+        BLDC_V2Special = 0xF10,
+        FLR = 0xF11,
+        HamsterDrive = 0xF12,
     };
 }

@@ -698,30 +698,30 @@ namespace GarroVik.Communication.Base.DataTypes {
             if (UseLoggingTask) {
                 _ = Task.Run(() => {
                     try {
-                        Communication.ShowAndLogDebugMessage(caller: new Lazy<string>(() => C_DEBUG_NAME),
-                            callerthread: new Lazy<string>(() => localref),
-                            item1: comerr,
-                            item2: new Lazy<string>(() => errstr),
-                            item3: new Lazy<string>(() => stack),
-                            level: Base.DataTypes.Debug.EDebugLevel.ERROR,
-                            file: filePath,
-                            member: memberName,
-                            line: callingLineNum);
+                        Communication.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME),
+                            new Lazy<string>(() => localref),
+                            comerr,
+                            new Lazy<string>(() => errstr),
+                            new Lazy<string>(() => stack),
+                            Base.DataTypes.Debug.EDebugLevel.ERROR,
+                            filePath,
+                            memberName,
+                            callingLineNum);
                     }
                     catch (Exception) {
                     }
                 });
             }
             else {
-                Communication.ShowAndLogDebugMessage(caller: new Lazy<string>(() => C_DEBUG_NAME),
-                    callerthread: new Lazy<string>(() => localref),
-                    item1: comerr,
-                    item2: new Lazy<string>(() => errstr),
-                    item3: new Lazy<string>(() => stack),
-                    level: Base.DataTypes.Debug.EDebugLevel.ERROR,
-                    file: filePath,
-                    member: memberName,
-                    line: callingLineNum);
+                Communication.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME),
+                    new Lazy<string>(() => localref),
+                    comerr,
+                    new Lazy<string>(() => errstr),
+                    new Lazy<string>(() => stack),
+                    Base.DataTypes.Debug.EDebugLevel.ERROR,
+                    filePath,
+                    memberName,
+                    callingLineNum);
             }
         }
         private static bool UseLoggingTask = false;

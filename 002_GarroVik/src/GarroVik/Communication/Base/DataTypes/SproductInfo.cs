@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Text;
 
-using GarroVik.Communication.Base.EA2XX;
 using GarroVik.FlashTool.DataTypes;
 
 namespace GarroVik.Communication.Base.DataTypes

@@ -6,14 +6,13 @@ using System.Linq;
 using System.Runtime.CompilerServices;
 
 using GarroVik.Communication.Wrapper.Base.DataTypes;
-using GarroVik.Communication.Wrapper.Base.Helper;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.Adapter;
 
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.Base.CB.DataTypes;
-using GarroVik.Communication.Base.CB.ControlBoxXCP;
+using static GarroVik.Communication.Base.CB.ControlBoxXCP;
 
 
 namespace GarroVik.Communication.CAN.Accessory

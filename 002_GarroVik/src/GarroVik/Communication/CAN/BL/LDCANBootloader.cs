@@ -95,7 +95,7 @@ namespace GarroVik.Communication.CAN.BL
 
         public override SCommunicationError InitSerialInterface()
         {
-            SCommunicationError oRetVal = new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier());
+            SCommunicationError oRetVal = new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier<object>());
 
             try
             {
@@ -103,7 +103,7 @@ namespace GarroVik.Communication.CAN.BL
                 // calls do not reset the adapter or send another wake-up.
                 if (Serial.ActivePortMode == EPortMode.USB2LD_CAN_BOOTLOADER)
                 {
-                    return new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier());
+                    return new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier<object>());
                 }
                 //Reset Serial-Port
                 Serial.DiscardOutBuffer();
@@ -143,11 +143,11 @@ namespace GarroVik.Communication.CAN.BL
                 return new SCommunicationError(ECommunicationError.SERIAL_INTERFACE_INIT_ERROR, ex);
 
             }
-            return new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier());
+            return new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier<object>());
         }
         internal override SCommunicationError TransferData(EBootloaderCommand oBootloaderCommand, byte[] aDataToSend, int iDataOffsetToSend, int iDataPageSizeOrDataBytesToSend, int iDataPageNumToSend, EEndian oEndian, out byte[] aDataToReceive, int iDataBytesToReceive)
         {
-            SCommunicationError oRetVal = new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier());
+            SCommunicationError oRetVal = new SCommunicationError(ECommunicationError.NO_ERROR, new SCommunicationError.SErrorSpecifier<object>());
             bool bResend = false;
             int iRetry = 0;
             int iWholeRetry = 0;
@@ -167,11 +167,11 @@ namespace GarroVik.Communication.CAN.BL
             // below MaxDataSize. Negative values in either are rejected before any frame is built.
             if ((iLength < 0) | (iLength > MaxDataSize + 1))
             {
-                return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier());
+                return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier<object>());
             }
             if (iDataBytesToReceive < 0 | iDataBytesToReceive > (MaxDataSize - 1))
             {
-                return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier());
+                return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier<object>());
             }
             // bResend is always false here, so the inner per-frame loop runs once and all retries
             // happen through the outer loop, which rebuilds and resends every frame of the
@@ -236,7 +236,7 @@ namespace GarroVik.Communication.CAN.BL
                         _ = CMD_BOOTLOADER_READY.Length;
                         break;
                     default:
-                        return new SCommunicationError(ECommunicationError.FUNCTION_NOT_SUPPORTED, new SCommunicationError.SErrorSpecifier());
+                        return new SCommunicationError(ECommunicationError.FUNCTION_NOT_SUPPORTED, new SCommunicationError.SErrorSpecifier<object>());
                 }
 
 
@@ -249,7 +249,7 @@ namespace GarroVik.Communication.CAN.BL
                 // zero skips this check, which avoids a modulo by zero.
                 if ((iDataPageSizeOrDataBytesToSend > 0) && (iDataOffsetToSend % iDataPageSizeOrDataBytesToSend) != 0)
                 {
-                    return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier());
+                    return new SCommunicationError(ECommunicationError.FUNCTION_INVALID_ARGUMENT, new SCommunicationError.SErrorSpecifier<object>());
                 }
 
                 byte[] btarCheckSumPreparation;
@@ -323,7 +323,7 @@ namespace GarroVik.Communication.CAN.BL
                             Buffer.BlockCopy(CMD_BOOTLOADER_INFO, 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1, CMD_BOOTLOADER_INFO.Length);
                             Buffer.BlockCopy(BitConverter.GetBytes(Convert.ToUInt16(CalculateAdditionalCheckSum(btarTransmitData, btarTransmitData.Length - 1))), 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + CMD_BOOTLOADER_INFO.Length, 1);
                             iDataBytesToReceive = iExpectedMinimumDataBytesToReceive + iCMDHeadLength;
-                            SetTimeout(UnknownLDBootloader.CMDBL_BLINF_Timeout);
+                            SetTimeout(CMDBL_BLINF_Timeout);
                             break;
                         case EBootloaderCommand.CMD_BOOTLOADER_WRITE_RESET_VECTOR:
                         case EBootloaderCommand.CMD_BOOTLOADER_WRITE_PAGE:
@@ -457,10 +457,10 @@ namespace GarroVik.Communication.CAN.BL
                             Buffer.BlockCopy(CMD_BOOTLOADER_READY, 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1, CMD_BOOTLOADER_READY.Length);
                             Buffer.BlockCopy(BitConverter.GetBytes(Convert.ToUInt16(CalculateAdditionalCheckSum(btarTransmitData, btarTransmitData.Length - 1))), 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + CMD_BOOTLOADER_READY.Length, 1);
                             iDataBytesToReceive = iExpectedMinimumDataBytesToReceive + iCMDHeadLength;
-                            SetTimeout(UnknownLDBootloader.CMDBL_COMMAND_READY_Timeout);
+                            SetTimeout(CMDBL_COMMAND_READY_Timeout);
                             break;
                         default:
-                            return new SCommunicationError(ECommunicationError.FUNCTION_NOT_SUPPORTED, new SCommunicationError.SErrorSpecifier());
+                            return new SCommunicationError(ECommunicationError.FUNCTION_NOT_SUPPORTED, new SCommunicationError.SErrorSpecifier<object>());
                     }
 
                     // Intermediate frames expect no reply. btarReceiveData is overwritten by the
@@ -554,12 +554,12 @@ namespace GarroVik.Communication.CAN.BL
             }
             else if (bDataReceivingError)
             {
-                return new SCommunicationError(ECommunicationError.SERIAL_PORT_READ_TIMEOUT, new SCommunicationError.SErrorSpecifier());
+                return new SCommunicationError(ECommunicationError.SERIAL_PORT_READ_TIMEOUT, new SCommunicationError.SErrorSpecifier<object>());
             }
             else
             {
                 // The reported byte count excludes the 4-byte frame head.
-                return new SCommunicationError(oRetVal, iReceivedLength > 0 ? iReceivedLength - iCMDHeadLength : iReceivedLength, new SCommunicationError.SErrorSpecifier());
+                return new SCommunicationError(oRetVal, iReceivedLength > 0 ? iReceivedLength - iCMDHeadLength : iReceivedLength, new SCommunicationError.SErrorSpecifier<object>());
             }
         }
 

@@ -10,6 +10,7 @@ using GarroVik.Communication.Wrapper.Adapter;
 using static GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
+using GarroVik.Communication.Base;
 
 namespace GarroVik.Communication.CAN.BL
 {
@@ -72,8 +73,8 @@ namespace GarroVik.Communication.CAN.BL
 				// The two 100 values are passed to the base InitSerialInterface overload before
 				// connecting; this PS path calls it, while the handset path goes straight to
 				// Connect.
-				InitSerialInterface(Serial, 100, 100);
-				Connect(Serial);
+				USB2LOGICdrive.InitSerialInterface(Serial, 100, 100);
+				USB2LOGICdrive.Connect(Serial);
 
 				// Sending SystemWakeUp (= UartWakeUp) before comopen
 				SendSystemWakeUp(Serial, (int)65000);
@@ -157,7 +158,7 @@ namespace GarroVik.Communication.CAN.BL
 		private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null,
 			[CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
 		{
-			ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => GetThreadID()),
+			S_DEBUG.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => S_DEBUG.GetThreadID()),
 				s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
 		}
 

@@ -10,6 +10,7 @@ using GarroVik.Communication.Wrapper.Adapter;
 using static GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
+using GarroVik.Communication.Base;
 
 namespace GarroVik.Communication.CAN.BL
 {
@@ -75,7 +76,7 @@ namespace GarroVik.Communication.CAN.BL
 
 				// Unlike the PS class, no InitSerialInterface(Serial, 100, 100) call precedes
 				// Connect here.
-				Connect(Serial);
+				USB2LOGICdrive.Connect(Serial);
 
 				// Sending SystemWakeUp (= UartWakeUp) before comopen
 				SendSystemWakeUp(Serial, (int)65000);
@@ -144,7 +145,7 @@ namespace GarroVik.Communication.CAN.BL
 		private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null,
 			[CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
 		{
-			ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => GetThreadID()),
+			S_DEBUG.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => S_DEBUG.GetThreadID()),
 				s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
 		}
 

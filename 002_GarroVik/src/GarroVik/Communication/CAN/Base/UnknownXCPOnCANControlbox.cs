@@ -63,7 +63,7 @@ namespace GarroVik.Communication.CAN.Base
         /// </summary>
         private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            Base.Communication.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => Base.Communication.GetThreadID()), s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            GarroVik.Communication.Communication.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => GarroVik.Communication.Communication.GetThreadID()), s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, byte[] data, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
@@ -467,7 +467,7 @@ namespace GarroVik.Communication.CAN.Base
 
             if (RaiseDoEvents)
             {
-                Base.Communication.GUIUpdate();
+                GarroVik.Communication.Communication.GUIUpdate();
             }
 
             // Senden und Empfangen                

@@ -1,4 +1,3 @@
-using GarroVik.Communication.DAQ.XCP.Definition;
 using System.ComponentModel;
 
 namespace GarroVik.Communication.DAQ.XCP {

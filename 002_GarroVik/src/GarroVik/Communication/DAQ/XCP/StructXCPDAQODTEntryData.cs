@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using GarroVik.Communication.DAQ.XCP.Exceptions;
 using System.ComponentModel;
 
 namespace GarroVik.Communication.DAQ.XCP {

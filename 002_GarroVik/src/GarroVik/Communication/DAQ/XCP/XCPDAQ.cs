@@ -1,6 +1,6 @@
 namespace GarroVik.Communication.DAQ.XCP;
 
-using Communication.Wrapper.Interfaces;
+using GarroVik.Communication.Wrapper.Interfaces;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -859,7 +859,7 @@ public class XCPDAQ
 
     private static void ShowAndLogDebugMessageStatic(string s, GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel iDebugLevel, GarroVik.Communication.Wrapper.Interfaces.IPortIdentifier port, System.Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1) => ShowAndLogDebugMessageStatic(s: new System.Lazy<string>(valueFactory: () => s), iDebugLevel: iDebugLevel, port: port, e: e, filePath: filePath, memberName: memberName, callingLineNum: callingLineNum);
 
-    private static void ShowAndLogDebugMessageStatic(System.Lazy<string> s, GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel iDebugLevel, GarroVik.Communication.Wrapper.Interfaces.IPortIdentifier port, System.Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1) => Communication.ShowAndLogDebugMessage(source: new System.Lazy<string>(valueFactory: () => C_DEBUG_NAME), sourceid: new System.Lazy<string>(valueFactory: () => Communication.GetThreadID()), message: s, debuglvl: iDebugLevel, port: port, e: e, filePath: filePath, memberName: memberName, callingLineNum: callingLineNum);
+    private static void ShowAndLogDebugMessageStatic(System.Lazy<string> s, GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel iDebugLevel, GarroVik.Communication.Wrapper.Interfaces.IPortIdentifier port, System.Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1) => Communication.ShowAndLogDebugMessage(new System.Lazy<string>(valueFactory: () => C_DEBUG_NAME), new System.Lazy<string>(valueFactory: () => Communication.GetThreadID()), s, iDebugLevel, port, e, filePath: filePath, memberName: memberName, callingLineNum: callingLineNum);
 
     private void ShowAndLogDebugMessage(string s, GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel iDebugLevel, byte[] data, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1) => ShowAndLogDebugMessageStatic(s: new System.Lazy<string>(valueFactory: () => s + " : " + (data?.Length > 0 ? BitConverter.ToString(data) : "null|empty")), iDebugLevel: iDebugLevel, e: null, port: null, filePath: filePath, memberName: memberName, callingLineNum: callingLineNum);
 
@@ -2434,7 +2434,7 @@ public class XCPDAQ
 
                                             // Calculate turns the raw integer into the scaled
                                             // value reported to the caller.
-                                            dYValue = oXCPDAQUsedParameter.IXCPDAQParameter.Calculate(i64YValue);
+                                            dYValue = (double)oXCPDAQUsedParameter.IXCPDAQParameter.Calculate(i64YValue);
                                         }
                                         else
                                         {
@@ -2465,7 +2465,7 @@ public class XCPDAQ
                                                     continue;
                                             }
 
-                                            dYValue = oXCPDAQUsedParameter.IXCPDAQParameter.Calculate(u64YValue);
+                                            dYValue = (double)oXCPDAQUsedParameter.IXCPDAQParameter.Calculate(u64YValue);
                                         }
 
                                         // Set: StructDriveTestMeasurementValue

@@ -1,5 +1,4 @@
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.LIN.Accessory.ParameterImages;
 using GarroVik.Communication.Accessory;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System;

@@ -1,7 +1,5 @@
 using GarroVik.Communication.Accessory;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.LIN.Accessory.DataTypes;
-using GarroVik.Communication.LIN.Accessory.ParameterImages;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System.ComponentModel;
 using static GarroVik.Communication.Base.DataTypes.SCommunicationError;

@@ -8,6 +8,7 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.IO.Ports;
 using System.Runtime.CompilerServices;
+using GarroVik.Communication.Wrapper.Base.DataTypes;
 
 namespace GarroVik.Communication.LIN.BL
 {

@@ -6,12 +6,11 @@ using System.Windows.Forms;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.Utilities;
-using GarroVik.Communication.LIN.BL.Base;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.Communication.Wrapper.LIN.DataTypes;
+using GarroVik.Communication.Base;
 
 namespace GarroVik.Communication.LIN.BL
 {
@@ -39,8 +38,8 @@ namespace GarroVik.Communication.LIN.BL
             Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "",
             [CallerLineNumber] int callingLineNum = -1)
         {
-            ShowAndLogDebugMessage(new Lazy<string>(() => { return C_DEBUG_NAME; }),
-                new Lazy<string>(() => { return GetThreadID(); }), s, iDebugLevel, port, e, filePath, memberName,
+            S_DEBUG.ShowAndLogDebugMessage(new Lazy<string>(() => { return C_DEBUG_NAME; }),
+                new Lazy<string>(() => { return S_DEBUG.GetThreadID(); }), s, iDebugLevel, port, e, filePath, memberName,
                 callingLineNum);
         }
 

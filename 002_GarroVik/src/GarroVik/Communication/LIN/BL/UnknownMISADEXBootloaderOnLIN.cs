@@ -9,23 +9,17 @@ using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.DataTypes.Flags;
-using GarroVik.Communication.Base.DataTypes.Log;
 using GarroVik.Communication.LIN.Base;
-using GarroVik.Communication.LIN.Base.DataTypes;
 using GarroVik.Communication.LIN.DataTypes;
 using GarroVik.Communication.Wrapper;
 using GarroVik.Communication.Wrapper.Base;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
-using GarroVik.Communication.Wrapper.Base.DataTypes.Transfer;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.Communication.Wrapper.LIN.DataTypes;
 using GarroVik.FlashTool.DataTypes;
 using System.Diagnostics;
-using Lipowsky.LIN.Devices;
-using GarroVik.Communication.Wrapper.LIN.Main;
-using GarroVik.OutputMediator;
+using de.lorrezo.LIN.Devices;
 
 namespace GarroVik.Communication.LIN.BL
 {

@@ -4,9 +4,6 @@ using GarroVik.Communication.Base.CB.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.Base.DataTypes.Fault;
-using GarroVik.Communication.Base.SpecialInterfaces.FactoryParameter;
-using GarroVik.Communication.Base.SpecialInterfaces.FactoryParameter.XCPOnLIN;
-using GarroVik.Communication.LIN.Base.DataTypes;
 using GarroVik.Communication.LIN.ParameterImage;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using GarroVik.Communication.Wrapper.DataTypes;
@@ -91,9 +88,9 @@ namespace GarroVik.Communication.LIN.Base
 
         static private void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            GarroVik.Communication.Base.Communication.ShowAndLogDebugMessage(
+            GarroVik.Communication.Communication.ShowAndLogDebugMessage(
                 new System.Lazy<string>(() => C_DEBUG_NAME),
-                new Lazy<string>(() => GarroVik.Communication.Base.Communication.GetThreadID()),
+                new Lazy<string>(() => GarroVik.Communication.Communication.GetThreadID()),
                 s,
                 iDebugLevel,
                 port,
@@ -617,7 +614,7 @@ namespace GarroVik.Communication.LIN.Base
             // only block calling thread for a little while
             if (RaiseDoEvents)
             {
-                GarroVik.Communication.Base.Communication.GUIUpdate();
+                GarroVik.Communication.Communication.GUIUpdate();
             }
 
             for (i = 0; i <= this.TransferRetriesData; i++)
@@ -1001,7 +998,7 @@ namespace GarroVik.Communication.LIN.Base
                 return new SCommunicationError(ECommunicationError.MCD_LLD_WRONG_INTERFACE_OR_XCP_SHARED);
             }
 
-            GarroVik.Communication.Base.Communication.UpdateCommInfo(GarroVik.Communication.Base.Communication.ECommInfoUpdate.DEVICE_DETECTION, "XCP LIN SLAVE", "");
+            GarroVik.Communication.Communication.UpdateCommInfo(GarroVik.Communication.Communication.ECommInfoUpdate.DEVICE_DETECTION, "XCP LIN SLAVE", "");
 
             ISharedPortWrapperLIN oSerialLIN = (ISharedPortWrapperLIN)oSerial;
             try
@@ -1018,7 +1015,7 @@ namespace GarroVik.Communication.LIN.Base
                     ShowAndLogDebugMessageStatic("Search For DMSs Slaves", EDebugLevel.INFORMATION, oSerial);
                     int iMaxCount = 8;
                     // MaxExpectedNodes of -1 means no override, so addresses 0..7 are probed.
-                    if (GarroVik.Communication.Base.Communication.MaxExpectedNodes != -1) iMaxCount = GarroVik.Communication.Base.Communication.MaxExpectedNodes;
+                    if (GarroVik.Communication.Communication.MaxExpectedNodes != -1) iMaxCount = GarroVik.Communication.Communication.MaxExpectedNodes;
 
                     for (int iAddress = 0; iAddress < iMaxCount; iAddress++)
                     {
@@ -1032,7 +1029,7 @@ namespace GarroVik.Communication.LIN.Base
                             // search below is then skipped because iRetVal is an error.
                             if (oSerialLIN.BusCollisionDetected)
                             {
-                                GarroVik.Communication.Base.Communication.UpdateCommInfo(GarroVik.Communication.Base.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
+                                GarroVik.Communication.Communication.UpdateCommInfo(GarroVik.Communication.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
                                 oDeviceDetectionError = EMultiDeviceErrors.DUPLICATE_NODE_ADDRESS_ERROR;
                                 iRetVal = new SCommunicationError(ECommunicationError.BUS_COLLISION);
                                 bSupportXCPBroadcast = false;
@@ -1072,7 +1069,7 @@ namespace GarroVik.Communication.LIN.Base
 
                             if (oSerialLIN.BusCollisionDetected)
                             {
-                                GarroVik.Communication.Base.Communication.UpdateCommInfo(GarroVik.Communication.Base.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
+                                GarroVik.Communication.Communication.UpdateCommInfo(GarroVik.Communication.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
                                 oDeviceDetectionError = EMultiDeviceErrors.DUPLICATE_NODE_ADDRESS_ERROR;
                                 iRetVal = new SCommunicationError(ECommunicationError.BUS_COLLISION);
                                 bSupportXCPBroadcast = false;
@@ -1118,7 +1115,7 @@ namespace GarroVik.Communication.LIN.Base
                                         }
                                         else
                                         {
-                                            GarroVik.Communication.Base.Communication.UpdateCommInfo(GarroVik.Communication.Base.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
+                                            GarroVik.Communication.Communication.UpdateCommInfo(GarroVik.Communication.Communication.ECommInfoUpdate.BUS_COLLISION, "XCP LIN", "");
                                             oDeviceDetectionError = EMultiDeviceErrors.DUPLICATE_NODE_ADDRESS_ERROR;
                                             iRetVal = new SCommunicationError(ECommunicationError.BUS_COLLISION);
                                             bSupportXCPBroadcast = false;
@@ -1703,7 +1700,7 @@ namespace GarroVik.Communication.LIN.Base
             {
                 if (animationCounter >= 50)
                 {
-                    GarroVik.Communication.Base.Communication.GUIUpdate();
+                    GarroVik.Communication.Communication.GUIUpdate();
                     animationCounter = 0;
                 }
                 Thread.Sleep(1);

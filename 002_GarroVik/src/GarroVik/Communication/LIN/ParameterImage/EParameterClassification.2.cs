@@ -7,4 +7,5 @@ public enum EParameterClassification
     /// </summary>
     PARAMETER,
     FW_PARAMETER,
+    PC_PARAMETER = PARAMETER,
 }

@@ -157,12 +157,12 @@ public partial class FactoryParameterDMDInline : FactoryParameterDMS
             PCOrder = 3,
             InputControl = EInputControl.COMBOBOX,
             ComboboxElements = new List<Enum>() { 
-                FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
-                FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM, 
-                FlashTool.DataTypes.EFWPlatformType.OFFICE_MODULEKIT, 
-                FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM,
-                FlashTool.DataTypes.EFWPlatformType.HOME_MODULEKIT,
-                FlashTool.DataTypes.EFWPlatformType.HANDSET_PLATFORM,				
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM, 
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_MODULEKIT, 
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM,
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.HOME_MODULEKIT,
+                GarroVik.FlashTool.DataTypes.EFWPlatformType.HANDSET_PLATFORM,				
             },
             EnableComboboxValueInput = true,
             
@@ -203,10 +203,10 @@ public partial class FactoryParameterDMDInline : FactoryParameterDMS
             PCOrder = 4,
             InputControl = EInputControl.COMBOBOX,
             ComboboxElements = new List<Enum>() { 
-                FlashTool.DataTypes.EProductLine.UNKNOWN,
-                FlashTool.DataTypes.EProductLine.OFFICE, 
-                FlashTool.DataTypes.EProductLine.HOME_CARE, 
-                FlashTool.DataTypes.EProductLine.HANDSET
+                GarroVik.FlashTool.DataTypes.EProductLine.UNKNOWN,
+                GarroVik.FlashTool.DataTypes.EProductLine.OFFICE, 
+                GarroVik.FlashTool.DataTypes.EProductLine.HOME_CARE, 
+                GarroVik.FlashTool.DataTypes.EProductLine.HANDSET
             },
             EnableComboboxValueInput = true,
             

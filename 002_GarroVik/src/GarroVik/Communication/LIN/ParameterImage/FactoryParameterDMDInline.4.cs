@@ -4,7 +4,6 @@ namespace GarroVik.Communication.LIN.ParameterImage
     using System.Collections.Generic;
     using System.Linq;
     using System.Runtime.CompilerServices;
-    using GarroVik.Communication.LIN.Devices;
 
     public partial class FactoryParameterDMDInline : FactoryParameterDMS
     {

@@ -2,11 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
-using GarroVik.Communication.Base.TransportFW;
-using GarroVik.Communication.LIN.Base.Monitors;
 using GarroVik.FlashTool.DataTypes;
-using GarroVik.UI.Controls;
-using GarroVik.Communication.Common;
 using GarroVik.Communication.Base.DataTypes;
 
 namespace GarroVik.Communication.LIN.ParameterImage

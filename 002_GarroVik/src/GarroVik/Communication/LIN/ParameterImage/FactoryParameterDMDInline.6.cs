@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.CompilerServices;
-using GarroVik.Communication.LIN.Comm;
 
 namespace GarroVik.Communication.LIN.ParameterImage
 {
@@ -112,7 +111,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                             where !lstBaseParameterFWCalc.Contains(x)
                                             select x);
             lstBaseParameterFWCalc = lstBaseParameterFWCalc.Distinct().ToList();
-            sortedList = SetMinMaxDataTypeLimits(sortedList, hasSignedDataType: true);
+            sortedList = SetMinMaxDataTypeLimits(sortedList, true);
             // Existing entries are replaced, so rebuilding the same version overwrites them
             // instead of throwing on a duplicate key.
             if (oParameterSetDefinitionsDict.ContainsKey(version))

@@ -1,9 +1,8 @@
 using System;
 using System.Collections.Generic;
 
-using Lipowsky.LIN.Devices;
+using de.lorrezo.LIN.Devices;
 
-using GarroVik.Utilities;
 
 namespace GarroVik.Communication.LIN.ParameterImage {
     public partial class FactoryParameterDMDInline : FactoryParameterDMS {

@@ -3,19 +3,14 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
-using GarroVik.Communication.Direction.DataTypes;
 using GarroVik.Communication.LIN.DataTypes;
-using GarroVik.Communication.CommandObject;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System.Diagnostics.CodeAnalysis;
 using System.ComponentModel;
 using System.Threading;
-using GarroVik.Communication.Base.Log;
-using GarroVik.Communication.Wrapper.Ports;
 using GarroVik.Communication.Utilities;
 using System.Runtime.CompilerServices;
-using GarroVik.Communication.Command_2X.Commands.Units;
 using System.Runtime.InteropServices;
 
 namespace GarroVik.Communication.LIN.ParameterImage
@@ -36,12 +31,12 @@ namespace GarroVik.Communication.LIN.ParameterImage
             Init();
         }
 
-        private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
+        private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel = EDebugLevel.INFORMATION, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
             ShowAndLogDebugMessageStatic(s, iDebugLevel, null, e, filePath, memberName, callingLineNum);
         }
 
-        private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
+        private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port = null, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
             ShowAndLogDebugMessageStatic(new Lazy<string>(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }

@@ -1,14 +1,11 @@
-using GarroVik.Communication.Utils;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.InteropServices;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
-using GarroVik.Communication.Frmw_Interfaces;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.CB;
 using GarroVik.Communication.Base;
 
 namespace GarroVik.Communication.LIN.ParameterImage
@@ -17,7 +14,6 @@ namespace GarroVik.Communication.LIN.ParameterImage
     {
         #region declarations
 
-        private SEEPROMImageParsedElements oMFTHeader;
 
         #endregion
 
@@ -269,7 +265,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                 HardwareInfo hwinfo = GetHardwareInfo();
                 // The magic number is the first two bytes and must match the hardware info. Any
                 // mismatch rejects the image before header parsing.
-                if (wMagicNumber == hwinfo.MagicNumber)
+                if (wMagicNumber == (ushort)hwinfo.MagicNumber)
                 {
                     // get Image elements
 

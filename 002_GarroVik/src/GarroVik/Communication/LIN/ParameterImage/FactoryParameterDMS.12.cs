@@ -9,7 +9,7 @@ using System.Diagnostics;
 using System.Linq;
 using System.Threading;
 using Debug = GarroVik.Communication.Base.DataTypes.Debug;
-using Lipowsky.LIN.Devices;
+using de.lorrezo.LIN.Devices;
 using System.ComponentModel;
 using GarroVik.Communication.Utilities;
 using GarroVik.Communication.Base.CB;

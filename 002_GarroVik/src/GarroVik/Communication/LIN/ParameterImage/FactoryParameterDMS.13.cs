@@ -8,13 +8,8 @@ using System.Text;
 using System.Windows.Forms;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using GarroVik.Communication.Base.DataTypes.Parameter;
-using GarroVik.Communication.LIN.Devices;
 using GarroVik.Communication.Utilities;
-using GarroVik.Communication.Wrapper.Connection.DIAG;
 using GarroVik.Communication.Wrapper.Interfaces;
-using GarroVik.Communication.Wrapper.Message;
-using GarroVik.Utilities.Utilities.Drawing;
 
 namespace GarroVik.Communication.LIN.ParameterImage
 {
@@ -25,7 +20,6 @@ namespace GarroVik.Communication.LIN.ParameterImage
         //-------------------------------------------------------------------------------
         // Factory
         //-------------------------------------------------------------------------------
-        private const int C_FACTORY_IMAGE_SIZE = 256;
 
         #endregion
 
@@ -640,7 +634,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
         /// iOffset counts bytes unless bOffsetAsBitOffset is set. A signed value gives its top bit
         /// a weight of -2^(n-1). For example, 4 bits with bits 1..3 set read as -8 + 6 = -2.
         /// </summary>
-        private Int64 ExtractedFirmwareValue64(byte[] bValue, ESigned oSigned, int iOffset, int iBitcount, bool bOffsetAsBitOffset)
+        private Int64 ExtractedFirmwareValue64(byte[] bValue, ESigned oSigned, int iOffset, int iBitcount, bool bOffsetAsBitOffset = true)
         {
             BitArray bitarValue = new BitArray(bValue);
             int loopCnt = iBitcount;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.Exceptions;
 using GarroVik.Communication.Utilities;
 using GarroVik.Communication.LIN.DataTypes;
 

@@ -1,4 +1,3 @@
-using GarroVik.Labor.ParameterLabeling;
 
 namespace GarroVik.Communication.LIN.ParameterImage
 {
@@ -13,16 +12,5 @@ namespace GarroVik.Communication.LIN.ParameterImage
         /// The _factory standard version.
         /// </summary>
         public const string C_FACTORY_STANDARD_VERSION = "1.5.0";
-
-        /// <summary>
-        /// The _factory _ image _ size.
-        /// </summary>
-        private const int C_FACTORY_IMAGE_SIZE = 256; // Size in Bytes
-
-        /// <summary>
-        /// Contains the header data for an Master Factory Template files;
-        /// contains e.g. ApplicationID and VersionID
-        /// </summary>
-        private SEEPROMImageParsedElements oMFTHeader;
     }
 }

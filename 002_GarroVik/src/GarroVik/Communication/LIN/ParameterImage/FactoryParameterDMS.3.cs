@@ -1,9 +1,5 @@
-using GarroVik.Communication.LIN.SubPhysicalBus;
-using GarroVik.Communication.LIN.SubPhysicalBus.Config;
-using GarroVik.Entities;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.LIN.ParameterBuilder;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

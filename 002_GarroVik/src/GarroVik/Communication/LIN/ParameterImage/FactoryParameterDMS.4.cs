@@ -23,7 +23,6 @@ using GarroVik.Communication.Base.DataTypes;
 #region DataTypes
 
 using GarroVik.FlashTool.DataTypes;
-using GarroVik.BaseTypes.DataTypes;
 
 #endregion
 

@@ -1,5 +1,3 @@
-using GarroVik.Communication.LIN.Diagnosis;
-using GarroVik.FlashTool.ParameterHandling;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -163,12 +161,12 @@ namespace GarroVik.Communication.LIN.ParameterImage
             identityElement.InputControl = EInputControl.COMBOBOX;
             identityElement.ComboboxElements = new List<Enum>
 					{
-						FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
-						FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM,
-						FlashTool.DataTypes.EFWPlatformType.OFFICE_MODULEKIT,
-						FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM,
-						FlashTool.DataTypes.EFWPlatformType.HOME_MODULEKIT,
-						FlashTool.DataTypes.EFWPlatformType.HANDSET_PLATFORM
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.UNKNOWN,
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_PLATFORM,
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.OFFICE_MODULEKIT,
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.HOME_CARE_PLATFORM,
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.HOME_MODULEKIT,
+						GarroVik.FlashTool.DataTypes.EFWPlatformType.HANDSET_PLATFORM
 					};
             identityElement.EnableComboboxValueInput = true;
             identityElement.Unit = "";
@@ -203,10 +201,10 @@ namespace GarroVik.Communication.LIN.ParameterImage
             identityElement.InputControl = EInputControl.COMBOBOX;
             identityElement.ComboboxElements = new List<Enum>
 					{
-						FlashTool.DataTypes.EProductLine.UNKNOWN,
-						FlashTool.DataTypes.EProductLine.OFFICE,
-						FlashTool.DataTypes.EProductLine.HOME_CARE,
-						FlashTool.DataTypes.EProductLine.HANDSET
+						GarroVik.FlashTool.DataTypes.EProductLine.UNKNOWN,
+						GarroVik.FlashTool.DataTypes.EProductLine.OFFICE,
+						GarroVik.FlashTool.DataTypes.EProductLine.HOME_CARE,
+						GarroVik.FlashTool.DataTypes.EProductLine.HANDSET
 					};
             identityElement.EnableComboboxValueInput = true;
             identityElement.Unit = "";

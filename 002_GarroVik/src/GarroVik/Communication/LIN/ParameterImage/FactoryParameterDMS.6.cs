@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Linq;
 using GarroVik.FlashTool.DataTypes;
 using System.Runtime.CompilerServices;
-using GarroVik.Communication.Helpers.DataTypes;
 
 
 namespace GarroVik.Communication.LIN.ParameterImage
@@ -25,7 +24,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
 
             Version currentVersion = new Version(1, 2, 0);
             if (!dictFactoryImageSizes.ContainsKey(currentVersion))
-                dictFactoryImageSizes.Add(currentVersion, this.C_FACTORY_IMAGE_SIZE);
+                dictFactoryImageSizes.Add(currentVersion, C_FACTORY_IMAGE_SIZE);
 
             #endregion
 

@@ -1,5 +1,4 @@
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.LIN.Legacy;
 using GarroVik.FlashTool;
 using GarroVik.FlashTool.DataTypes;
 using System;

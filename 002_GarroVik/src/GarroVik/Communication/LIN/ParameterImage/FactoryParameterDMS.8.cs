@@ -6,7 +6,6 @@ using System.Globalization;
 using System.Linq;
 using System.Runtime.CompilerServices;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.ParameterStructDefs;
 using GarroVik.FlashTool.DataTypes;
 
 public partial class FactoryParameterDMS

@@ -1,4 +1,3 @@
-using GarroVik.Communication.Diagnostic;
 using System.ComponentModel;
 
 namespace GarroVik.Communication.LIN.ParameterImage

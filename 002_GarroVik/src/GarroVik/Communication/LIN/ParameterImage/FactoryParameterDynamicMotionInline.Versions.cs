@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using GarroVik.Communication.Base;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.Devices;
 using GarroVik.Communication.LIN.Base;
-using GarroVik.Communication.LIN.Base.DataTypes;
 using GarroVik.FlashTool.DataTypes;
 
 namespace GarroVik.Communication.LIN.ParameterImage

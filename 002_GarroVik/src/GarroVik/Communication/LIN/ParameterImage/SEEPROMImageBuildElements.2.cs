@@ -1,7 +1,7 @@
 using System;
 using System.ComponentModel;
 using GarroVik.Communication.Base.DataTypes;
-using GarroVik.Communication.Base.DataTypes.HardwareInfo;
+using static GarroVik.Communication.Base.DataTypes.HardwareInfo;
 
 namespace GarroVik.Communication.LIN.ParameterImage;
 

@@ -63,7 +63,7 @@ namespace GarroVik.Communication.UART.Accessory
 		public override SCommunicationError GetVersion(out GarroVik.Communication.Base.CB.DataTypes.StructVersionInfo SVersionInfo)
 		{
 			// Old two-digit PC software version numbering is accepted for this device.
-			return GetVersion(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH, out SVersionInfo, IsCANDevice, allowOld2DigitsPCSWVersionNumbering: true);
+			return GetVersion(UnknownDORTERIOControlUnit.EControlTypeID.HSTOUCH, out SVersionInfo, IsCANDevice, true);
 		}
 
 		internal string GetVersionSimpleOld2Digits()

@@ -19,16 +19,11 @@ using GarroVik.Communication.Base.DataTypes.Debug;
 
 using GarroVik.Communication.Base.CB.DataTypes;
 
-using GarroVik.Communication.Base.CB.BusAbstractLayer.Base;
 
-using GarroVik.Communication.Base.CB.Assemblies;
 
 using GarroVik.Communication.Wrapper.Interfaces;
 
-using GarroVik.Communication.Base.CB.BusAbstractLayer.Base.LegacyUART;
-using GarroVik.Communication.Base.CB.BusAbstractLayer.Base.XCP.BLOCKTRANSFER;
 
-using uc = GarroVik.Utility.Conversion.DataConversion.Unsigned;
 
 using GarroVik.FlashTool.DataTypes;
 
@@ -1035,11 +1030,11 @@ namespace GarroVik.Communication.UART.Base
          // The send length must fit the single length byte. Reply data is limited to 254 bytes.
          if ((iDataBytesToSend < 0) || (iDataBytesToSend > 255))
          {
-            return new SCommunicationError(oErrorCode: ECommunicationError.WRONG_DATALENGTH);
+            return new SCommunicationError(ECommunicationError.WRONG_DATALENGTH);
          }
          else if ((iDataBytesToReceive < 0) || (iDataBytesToReceive > 254))
          {
-            return new SCommunicationError(oErrorCode: ECommunicationError.WRONG_DATALENGTH);
+            return new SCommunicationError(ECommunicationError.WRONG_DATALENGTH);
          }
 
          if (iDataBytesToReceive > 0)

@@ -1,4 +1,3 @@
-using GarroVik.Communication.Interfaces;
 using GarroVik.Communication.UART;
 using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.Communication.Base.DataTypes;

@@ -1,7 +1,6 @@
 namespace GarroVik.Communication.UART.CB
 {
     using GarroVik.Communication.Base.DataTypes;
-    using GarroVik.Communication.Interfaces;
     using GarroVik.Communication.UART.Base;
     using GarroVik.Communication.Wrapper.Interfaces;
     

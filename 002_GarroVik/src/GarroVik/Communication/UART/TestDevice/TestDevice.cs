@@ -13,7 +13,7 @@ using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.Base.DataTypes.Fault;
 using GarroVik.Communication.UART.Base;
-using GarroVik.Communication.Base.CB.ControlBoxXCP;
+using static GarroVik.Communication.Base.CB.ControlBoxXCP;
 
 namespace GarroVik.Communication.UART.TestDevice
 {
@@ -38,7 +38,7 @@ namespace GarroVik.Communication.UART.TestDevice
 [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
             // Wraps the ready string in a Lazy so both overloads share one logging path.
-            ShowAndLogDebugMessageStatic(new(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, Wrapper.Interfaces.IPortIdentifier port, Exception e = null,
@@ -53,7 +53,7 @@ namespace GarroVik.Communication.UART.TestDevice
             // Data is shown as BitConverter hex, e.g. "01-A2-FF", and null or empty arrays appear
             // as "null|empty". The text is built inside a Lazy, so the formatting runs only when
             // the logger evaluates it.
-            ShowAndLogDebugMessageStatic(new(() => s + " : " + ((data != null) && (data.Length > 0) ? BitConverter.ToString(data) : "null|empty")), iDebugLevel, null, null, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s + " : " + ((data != null) && (data.Length > 0) ? BitConverter.ToString(data) : "null|empty")), iDebugLevel, null, null, filePath, memberName, callingLineNum);
         }
 
         #region Communication
@@ -184,7 +184,7 @@ namespace GarroVik.Communication.UART.TestDevice
 
             // Only an XCP device is accepted. The port is closed again, so the next retry starts
             // by opening it afresh.
-            if (Comm.GetConnectedDevice(EDeviceClasses.XCPDevices, false, out bool bIsXCPDevice) == EDeviceClasses.None)
+            if (Comm.GetConnectedDevice(EDeviceClasses.XCPDevices, false, out bool bIsXCPDevice) == EDevice.None)
             {
                 Comm.Close();
                 return new(ECommunicationError.NO_XCP_DEVICE_CONNECTED);
@@ -574,7 +574,7 @@ namespace GarroVik.Communication.UART.TestDevice
                 }
             }
 
-            EDeviceClasses tmp = Comm.GetConnectedDevice(EDeviceClasses.XCPDevices, false, out bool bIsXCPDevice);
+            EDevice tmp = Comm.GetConnectedDevice(EDeviceClasses.XCPDevices, false, out bool bIsXCPDevice);
 
             Comm.ControlBox.Connect();
 

@@ -4,7 +4,6 @@ using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.VirtualHandset.DataTypes;
 using GarroVik.Communication.VirtualHandset.DORTERIO.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
-using GarroVik.Utilities.Linq;
 using System;
 using System.Runtime.CompilerServices;
 

@@ -7,7 +7,6 @@ using GarroVik.Communication.Base.DataTypes.Debug;
 using System.Management;
 using System.IO.Ports;
 using GarroVik.Communication.Wrapper.UART;
-using GarroVik.Communication.Base.Interfaces.Debug;
 using GarroVik.Communication.Wrapper.Interfaces;
 using JetBrains.Annotations;
 
@@ -30,7 +29,7 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
             Exception e = null, [System.Runtime.CompilerServices.CallerFilePath] string filePath = "", [System.Runtime.CompilerServices.CallerMemberName] string memberName = "", [System.Runtime.CompilerServices.CallerLineNumber] int callingLineNum = -1)
         {
             // only evaluate strings when debug output is configured accordingly, as this routine is called in the *Received*-Routine that would be called anyway.
-            ShowAndLogDebugMessageStatic(new(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, [CanBeNull] IPortIdentifier port,
@@ -509,7 +508,7 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
             }
           
             // ret carries the number of frames found.
-            return new SCommunicationError(ECommunicationError.OK, ret: ReceivedCommands.Count);
+            return new SCommunicationError(ECommunicationError.OK, ReceivedCommands.Count);
         }
 
         /// <summary>
@@ -782,7 +781,7 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
             // each frame carries.
             Display = oDisplayBuffer;
 
-            return new SCommunicationError(ECommunicationError.OK, ret: 0);
+            return new SCommunicationError(ECommunicationError.OK, 0);
         }
         #endregion
 

@@ -4,7 +4,6 @@ using System.Threading;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using GarroVik.Communication.UART.Base;
-using GarroVik.Communication.Utility;
 using GarroVik.Communication.Wrapper.Interfaces;
 using System.Runtime.CompilerServices;
 

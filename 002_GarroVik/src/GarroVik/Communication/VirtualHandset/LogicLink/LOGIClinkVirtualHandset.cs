@@ -6,7 +6,7 @@ using System.Linq;
 using System.Runtime.Remoting.Messaging;
 using GarroVik.Communication.Base.DataTypes;
 using System.Threading;
-using Lipowsky.LIN;
+using de.lorrezo.BabyLIN;
 using System.Net.NetworkInformation;
 
 namespace GarroVik.Communication.VirtualHandset.LogicLink

@@ -4,9 +4,8 @@ using GarroVik.Communication.Base;
 using GarroVik.Communication.CAN.Base;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Debug;
-using Lipowsky.LIN.Devices;
+using de.lorrezo.LIN.Devices;
 using GarroVik.Communication.UART.Base;
-using GarroVik.Communication.Utility;
 using GarroVik.Communication.VirtualHandset.DataTypes;
 
 namespace GarroVik.Communication.VirtualHandset.PDP

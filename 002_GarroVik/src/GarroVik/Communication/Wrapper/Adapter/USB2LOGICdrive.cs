@@ -14,7 +14,6 @@ using GarroVik.Communication.Wrapper.UART;
 using GarroVik.Communication.Wrapper.Interfaces;
 
 using System.Runtime.CompilerServices; //--------CallerMemberName CallerLineNumber
-using S_DEBUG = GarroVik.Communication.Base.S_DEBUG;
 using GarroVik.Communication.Base.DataTypes.Debug;
 using static GarroVik.Communication.Base.S_DEBUG;
 
@@ -554,7 +553,7 @@ namespace GarroVik.Communication.Wrapper.Adapter
         /// iTime is passed to the adapter as two bytes, in the unit the adapter expects. The answer
         /// is the same two-byte positive response as for other commands.
         /// </summary>
-        public static SCommunicationError SendSystemWakeUp(IPortWrapper oSerial, int iTime) //time is not really measured exactly equal to this time -> so do not use it to measure the time! 
+        public static SCommunicationError SendSystemWakeUp(IPortWrapper oSerial, int iTime = 65000) //time is not really measured exactly equal to this time -> so do not use it to measure the time! 
         {
             SCommunicationError oError = new SCommunicationError(ECommunicationError.CS_OK); //No error yet
 

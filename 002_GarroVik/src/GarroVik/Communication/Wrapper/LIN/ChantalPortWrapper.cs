@@ -91,6 +91,9 @@ namespace GarroVik.Communication.Wrapper.LIN
 			USniff = 9,
 			LIN = 10,
 			SELFSOLOFLASHER = 11,
+			Trace = 12,
+			DAQ = 13,
+			MISC = 14,
 		}
 
 		protected enum EStatus : byte
@@ -110,7 +113,10 @@ namespace GarroVik.Communication.Wrapper.LIN
 			SERVICE = 0x05,
 			SERVICE_QUERY = 0x06,
 			SOLOFLASHER = 0x07,
-			TEST = 0xFF
+			TEST = 0xFF,
+			Service = SERVICE,
+			Test = TEST,
+			TimeStampRead = 0x08,
 		}
 
 		private enum EConfiguration : byte

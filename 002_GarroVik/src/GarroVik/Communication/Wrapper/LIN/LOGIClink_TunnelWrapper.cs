@@ -1,5 +1,4 @@
 using GarroVik.Communication.Base.DataTypes.Debug;
-using Communication;
 using LOGIClinkAPINet;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.LIN.Base;
@@ -27,6 +26,13 @@ namespace GarroVik.Communication.Wrapper.LIN
 	[EditorBrowsable(EditorBrowsableState.Always)]
 	public class LOGIClink_TunnelWrapper : LOGIClink_PortWrapper, ISharedPortWrapperLIN
 	{
+		// Results of Connect(): 1 connected, 0 not, -1 the adapter was reset and the caller may try again.
+		private const int True = 1;
+		private const int False = 0;
+		private const int TryAgain = -1;
+		// LIN frame identifiers have six bits (0..63).
+		private const byte C_SIX_BIT_LIMITATION = 0x3F;
+
 		#region Definitionen
 
 		/// <summary>

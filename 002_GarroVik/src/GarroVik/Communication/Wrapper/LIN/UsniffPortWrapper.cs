@@ -7,7 +7,7 @@ using System.Linq;
 using System.Management;
 using System.Text;
 using System.Threading;
-using static GarroVik.Communication.Base.DataTypes.Debug;
+using GarroVik.Communication.Base.DataTypes.Debug;
 
 namespace GarroVik.Communication.Wrapper.LIN
 {

@@ -340,6 +340,19 @@ namespace GarroVik.Communication.Wrapper.LogicLink
             return oWrapper == null ? LOGIClinkAPINet.ll_status_t.LL_STATUS_NONE : oWrapper.RegisterEvent(ll_Event, bSubscribe);
         }
 
+        public LOGIClinkAPINet.ll_status_t RegisterEvent(LOGIClinkAPINet.ll_event_t ll_Event, LOGIClinkAPINet.ll_event_notify_value eSubscribe)
+        {
+            return RegisterEvent(ll_Event, (byte)eSubscribe);
+        }
+
+        public LOGIClinkAPINet.ll_status_t GetLLSerialNumber(out ulong uSerial, out ushort uHwRev, out LOGIClinkAPINet.ll_version_t enVersion)
+        {
+            uSerial = 0;
+            uHwRev = 0;
+            enVersion = default;
+            return oWrapper == null ? LOGIClinkAPINet.ll_status_t.LL_STATUS_NONE : oWrapper.GetLLSerialNumber(out uSerial, out uHwRev, out enVersion);
+        }
+
         public LOGIClinkAPINet.ll_status_t ResetDevice(LOGIClinkAPINet.ll_intf ll_Interface)
         {
             return oWrapper == null ? LOGIClinkAPINet.ll_status_t.LL_STATUS_NONE : oWrapper.ResetDevice(ll_Interface);

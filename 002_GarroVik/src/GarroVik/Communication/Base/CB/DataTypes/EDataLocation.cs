@@ -66,6 +66,10 @@ namespace GarroVik.Communication.Base.CB.DataTypes
         /// <summary>
         /// Adaptive Parameters / LogicDrive 
         /// </summary>
-        LOGICDRIVE_ADAPTIVE       = 10
+        LOGICDRIVE_ADAPTIVE       = 10,
+        LOCAL_SETTINGS = 0x12,
+        NVDATA = 0x13,
+        RAM_DATA = 0x14,
+        eLocMFS_NonSensitive = 0x15,
     }
 }

@@ -1,5 +1,4 @@
 using System;
-using GarroVik.Communication.Utility;
 using System.ComponentModel;
 
 namespace GarroVik.Communication.Base.DataTypes.Fault

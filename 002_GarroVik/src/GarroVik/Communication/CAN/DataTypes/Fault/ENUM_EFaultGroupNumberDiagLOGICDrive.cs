@@ -67,90 +67,90 @@ namespace GarroVik.Communication.CAN.DataTypes.Fault
         /// Values at 1000 and above are outside the two-digit C-code range used below, so they
         /// cannot clash with a displayed C number.
         /// </summary>
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("cool/hot")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("cool/hot")]
         FLT_VIS_HOT = 1000,        //0x03E8 FLT_ANY_SLAVE_HOT, FLT_MOTOR_OVERCURRENT
 
         /// <summary>
         /// The trailing comments on each member list the detailed fault numbers that map to this
         /// visible fault.
         /// </summary>
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" PAr")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" PAr")]
         FLT_VIS_PAR = 1001,        //0x03E9 FLT_PARAMETER_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("SPLY")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("SPLY")]
         FLT_VIS_SPLY_UNDERVOLTAGE = 1002,      //0x03EA FLT_LOW_MOTOR_SUPPLY_VOLTAGE_ERROR, FLT_POWER_SUPPLY_OVERLOAD, FLT_POWER_SUPPLY_COM_ERROR, 
         //			FLT_POWER_SUPPLY_HSBUS_ERROR, FLT_FACTORY_PARA_ERROR, FLT_POWER_SUPPLY_CHANGE_ERROR, FLT_POWER_SUPPLY_DUMB_BENCH_ERROR,
         //			FLT_POWER_SUPPLY_MULTI_BENCH_ERROR, FLT_POWER_SUPPLY_MULTI_ERROR, FLT_POWER_SUPPLY_COPY_ERROR, 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 67")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 67")]
         FLT_VIS_SPLY_OVERVOLTAGE = 67,  //FLT_POWER_SUPPLY_SELV_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 63")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 63")]
         FLT_VIS_SPLY_TOPOLOGY = 63, //FLT_POWER_SUPPLY_MISMATCH
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 64")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 64")]
         FLT_VIS_SPLY_COPYPROT = 64, //FLT_POWER_SUPPLY_COPY_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 66")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 66")]
         FLT_VIS_HOTPLUG = 66,       //FLT_HOTPLUG_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 80")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 80")]
         FLT_VIS_WEDDING = 80,       //FLT_WEDDING_MOTORCOUNT_ERROR, FLT_WEDDING_INCOMPATIBLE_ERROR, 
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Con")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Con")]
         FLT_VIS_CON = 1003,        //0x03EB FLT_ANY_SLAVE_ERROR, FLT_BUS_ERROR, FLT_COMLOST, FLT_SLAVE_LOST, FLT_MASTER_LOST, 
         //			FLT_POWER_SUPPLY_COM_ERROR, FLT_POWER_SUPPLY_HSBUS_ERROR, FLT_BUS_ID_COLLISION
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" buSY")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" buSY")]
         FLT_VIS_BUSY = 1004,      //0x03EC FLT_DOWNLOAD_IN_PROGRESS_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" ISP")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" ISP")]
         FLT_VIS_ISP = 1005,        //0x03ED FLT_COLLISION_DETECTED
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 70")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 70")]
         FLT_VIS_ANTIPINCH = 70,     //FLT_STRAIN_GAUGE_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 10")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 10")]
         FLT_VIS_MOTION_TIMEOUT = 10,//FLT_MOTION_TIMEOUT
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 15")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 15")]
         FLT_VIS_MOTSAFETY_SPEED = 15,//FLT_OVERSPEED
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 40")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 40")]
         FLT_VIS_POSITION_INVALID = 40,//FLT_POSITION_INVALID_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 45")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 45")]
         FLT_VIS_MOTSAFETY_CURRENT = 45,//FLT_I2T_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 55")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 55")]
         FLT_VIS_MOTSAFETY_POSITION = 55,//FLT_POSITION_DIFFERENCE_ERROR, FLT_POSITION_ALIGNMENT_ERROR, FLT_MISSING_ALIGNMENT_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 68")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 68")]
         FLT_VIS_SPLY_OVERCURRENT = 68,//FLT_POWER_SUPPLY_OVERCURRENT
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute("C 69")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute("C 69")]
         FLT_VIS_KB_REF = 69, //FLT_KB_REFERENCE_MOVEMENT_ERROR, FLT_KB_REFERENCE_MINDISTANCE_ERROR
 
         /// <summary>
         /// Several members share the text " Int" but keep distinct values, so the display text
         /// alone does not identify the member.
         /// </summary>
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
         FLT_VIS_INT = 1006,        //0x03EE FLT_CURRENT_OFFSET_ERROR, FLT_OFFSET_ERROR, FLT_RUNTIME_ERROR1, 
         //			FLT_RUNTIME_ERROR2, FLT_RUNTIME_ERROR3, FLT_DATA_IMAGE_LOST, FLT_SYSTEM_ERROR1, FLT_KB_REFERENCE_MINDISTANCE_ERROR, 
         //			FLT_CD_SETUP_ERROR, FLT_GEAR_OVERLOAD_ERROR, FLT_KB_REFERENCE_MOVEMENT_ERROR, FLT_CYCLIC_VERIFY_ERROR, FLT_STORE_VERIFY_ERROR,
         //			FLT_RUNAWAY_ERROR, FLT_SIMULATED_QUICK_ERROR, FLT_SIMULATED_RAMP_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
         FLT_VIS_DRIVING_RANGE_OVERRUN = 1007, //0x03EF FLT_DRIVING_RANGE_OVERRUN, FLT_BLOCK_LEFT_ERROR, FLT_POSITION_ALIGNMENT_ERROR
         //			FLT_TAKE_POSITION_LOST, FLT_MISSING_ALIGNMENT_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
         FLT_VIS_WATCHDOG = 1008,  //0x03F0 FLT_WATCHDOG_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
         FLT_VIS_ENABLE_TIMEOUT = 1009, //0x03F1 FLT_ENABLE_TIMEOUT_ERROR
 
-        [Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
+        [GarroVik.Communication.Base.DataTypes.Fault.FaultDescriptionAttribute(" Int")]
         FLT_VIS_INT_TAKE_POS_LOST = 1010,  //0x03F2 FLT_TAKE_POSITION_LOST
     }
 }

@@ -81,7 +81,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public SetCBdecide() { }
             public SetCBdecide(byte[] aData)
                 : base(aData) { }
-            public SetCBdecide(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public SetCBdecide(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 
@@ -101,7 +101,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public ClearCBdecide() { }
             public ClearCBdecide(byte[] aData)
                 : base(aData) { }
-            public ClearCBdecide(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public ClearCBdecide(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 
@@ -117,7 +117,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public SetActualHeightContainer() { }
             public SetActualHeightContainer(byte[] aData)
                 : base(aData) { }
-            public SetActualHeightContainer(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public SetActualHeightContainer(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 
@@ -133,7 +133,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public SetActualHeightShelf() { }
             public SetActualHeightShelf(byte[] aData)
                 : base(aData) { }
-            public SetActualHeightShelf(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public SetActualHeightShelf(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 
@@ -160,7 +160,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
                 // 300, and 0xFF, 0xFF gives -1 after the short cast.
                 sHeight = (short)((aData[2] << 8) + aData[3]);
             }
-            public SetHeightXContainer(short sHeight, Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public SetHeightXContainer(short sHeight, GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask)
             {
                 this.sHeight = sHeight;
@@ -190,7 +190,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
                 // packet.
                 sHeight = (short)((aData[2] << 8) + aData[3]);
             }
-            public SetHeightXShelf(short sHeight, Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public SetHeightXShelf(short sHeight, GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) 
             {
                 this.sHeight = sHeight;
@@ -209,7 +209,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public ClearContainer() { }
             public ClearContainer(byte[] aData)
                 : base(aData) { }
-            public ClearContainer(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public ClearContainer(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 
@@ -225,7 +225,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             public ClearShelf() { }
             public ClearShelf(byte[] aData)
                 : base(aData) { }
-            public ClearShelf(Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
+            public ClearShelf(GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups enMotGpMask)
                 : base(enMotGpMask) { }
 
 

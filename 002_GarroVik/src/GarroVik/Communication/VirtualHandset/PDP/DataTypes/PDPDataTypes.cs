@@ -113,7 +113,8 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
     public enum EInputState : byte
     {
         CurrentUserInput = 0x00,
-        ReplayOfLastInput = 0x01
+        ReplayOfLastInput = 0x01,
+        Normal = CurrentUserInput,
     }
 
     public enum EES_Commands : byte

@@ -39,6 +39,10 @@ namespace GarroVik.Communication.Wrapper.Base.DataTypes
         /// <summary>
         /// usniff logging
         /// </summary>
-        USNIFF
+        USNIFF,
+        /// <summary>Names the USB2LOGICdrive adapter checks: a plain serial port and the multiplexer boxes.</summary>
+        SERIAL = SERIALPORT,
+        MULTIPLEX = 100,
+        MULTIPLEX_HEATER = 101,
     }
 }
