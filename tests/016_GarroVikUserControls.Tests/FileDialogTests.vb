@@ -64,6 +64,25 @@ Public Class FileDialogTests
     End Sub
 
     <Fact>
+    Public Sub SaveChooserShowsOnlyPathsTheHostAccepts()
+        Dim sNew As String = Path.Combine(sDir, "export.lpt")
+        Dim lstValid As New List(Of Boolean)
+        Dim d As New EnhancedFileSaveDialog(Function() sFile, Function(p) Directory.Exists(Path.GetDirectoryName(p)))
+        AddHandler d.ValidSelectionEvent, Sub(b) lstValid.Add(b)
+
+        d.SelectedFilePath = sNew
+        Assert.Equal(sNew, d.SelectedFilePath)
+        d.SelectedFilePath = Path.Combine(sDir, "nofolder", "export.lpt")
+        Assert.Equal("", d.SelectedFilePath)
+        Assert.False(d.ValidSelection)
+
+        ' The user's pick through the dialog (here the host's delegate) is reported.
+        d.chooseFileSave()
+        Assert.Equal(sFile, d.SelectedFilePath)
+        Assert.Equal({True}, lstValid)
+    End Sub
+
+    <Fact>
     Public Sub FilterStringListsEachTypeAndAllFiles()
         Dim oBuilder As New GarroVik.UserControls.FileDialogFilterBuilder(New GarroVik.Tools2.UserControls.FilterInfo("Parameter files", "*.lpt", " zip "))
         oBuilder.addAllFileTypes("All files")

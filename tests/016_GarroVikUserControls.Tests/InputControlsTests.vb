@@ -1,5 +1,8 @@
 Imports GarroVik.UserControls
 
+' The forms share one WinForms driver: the tests run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Enhanced text box and enhanced trackbar: typed input checked against the number type, values
 ''' committed against min/max, and the trackbar kept in step with the text.

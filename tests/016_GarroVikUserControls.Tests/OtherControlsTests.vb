@@ -91,6 +91,27 @@ Public Class OtherControlsTests
     End Sub
 
     <Fact>
+    Public Sub FileSelectionDialogReturnsTheChosenFileOrCancel()
+        Dim lstFiles As New List(Of String) From {"parameter.txt", "images.xml", "firmware.hex"}
+        Using dlg As New FileSelectionDialog("Open", "Select file to open", "handset.zip", lstFiles, MessageBoxIcon.None, MessageBoxButtons.OKCancel, FileSelectionDialog.UserDefaultButtonEnum.Button1)
+            dlg.Show()
+            ' Sorted list, first entry preselected.
+            Assert.Equal("firmware.hex", dlg.SelectedFile)
+            Dim lb As ListBox = FindAll(Of ListBox)(dlg).Single()
+            lb.SelectedItem = "parameter.txt"
+            FindAll(Of Button)(dlg).First(Function(b) b.Text = "OK").PerformClick()
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.Equal("parameter.txt", dlg.SelectedFile)
+        End Using
+
+        Using dlgEmpty As New FileSelectionDialog("Open", "Select file to open", "empty.zip", New List(Of String), MessageBoxIcon.None, MessageBoxButtons.OKCancel, FileSelectionDialog.UserDefaultButtonEnum.Button1)
+            dlgEmpty.Show()
+            FindAll(Of Button)(dlgEmpty).First(Function(b) b.Text = "OK").PerformClick()
+            Assert.Equal(DialogResult.Cancel, dlgEmpty.DialogResult)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ToolStripComboboxSelectsByStoredValue()
         Dim cb As New ToolStripCombo()
         cb.Items.Add(New EnhancedToolStripComboboxItem(1, Color.Red))
