@@ -136,7 +136,7 @@ Namespace ObjectData
 
 #Region "Functions"
 
-        Public Function transferDiagnosisCBIDInfo2CBIDInfo(ByVal oControlboxIDData As clsControlboxIDDataAbstract) As IIDElement
+        Public Function transferDiagnosisCBIDInfo2CBIDInfo(ByVal oControlboxIDData As clsCBIDDataAbstract) As IIDElement
             ' The element is looked up by CBInfoID. When no element matches, Nothing is returned
             ' and no data is transferred.
             Dim oCBIDElement As IIDElement = oControlboxIDData.getControlboxIDDataElement(Me.CBInfoID)
@@ -154,9 +154,9 @@ Namespace ObjectData
             oDCBI.ID = -1
             oDCBI.FK_DiagnosisDataID = intFK_DiagnosisDataID
             oDCBI.RawData = oCBIDInfoElement.RawData
-            ' ControlboxID from the source element becomes CBInfoID. This is the key the reverse
+            ' CBID from the source element becomes CBInfoID. This is the key the reverse
             ' transfer uses for its lookup.
-            oDCBI.CBInfoID = oCBIDInfoElement.ControlboxID
+            oDCBI.CBInfoID = oCBIDInfoElement.CBID
             oDCBI.Name = oCBIDInfoElement.Name
             oDCBI.ParsedData = oCBIDInfoElement.FormattedValue
             Return oDCBI

@@ -175,7 +175,16 @@ Public Class clsDiagnosisFaultsData
 
 
 
-    Public Function transferDiagnosisFault2FaultEntry(oFWPlatformType As enFirmwarePlatform, oControlboxFaultEntryData As clsControlboxFaultEntryAbstract) As IFaultElement
+    Public Function transferDiagnosisFault2FaultEntry(oFWPlatformType As enFirmwarePlatform, oControlboxFaultEntryData As clsFaultEntryAbstract) As IFaultElement
+        Return transferDiagnosisFault2FaultEntry(oFWPlatformType, oControlboxFaultEntryData, 0, 0, False)
+    End Function
+
+    ''' <summary>
+    ''' Decodes the stored entry with the fault entry parser. The fault number is the first byte,
+    ''' or the first two bytes on BasicSFamily with diagnosis major version above 0. bDetailed
+    ''' adds the formatted raw data (LD members at LD level 3 or more).
+    ''' </summary>
+    Public Function transferDiagnosisFault2FaultEntry(oFWPlatformType As enFirmwarePlatform, oControlboxFaultEntryData As clsFaultEntryAbstract, iLoggedFaultsSinceClear As Integer, uiOperationTime As UInteger, bDetailed As Boolean) As IFaultElement
 
         ' Never throws: any failure is logged and turned into a no-fault entry for the platform,
         ' so one bad record does not stop a whole diagnosis read.
@@ -183,9 +192,20 @@ Public Class clsDiagnosisFaultsData
 
             ' Decoding depends on the platform, the stored diagnosis version, the raw bytes, the
             ' entry number and the length, so all of these must be persisted for a round trip.
-            Return clsControlboxFaultEntryAbstract.createFaultEntryDiagElement(oFWPlatformType, DiagVersion, RawData, FaultEntryNum, FaultEntryLength, oControlboxFaultEntryData)
+            Dim iFaultNumber As Integer = -1
+            If RawData IsNot Nothing AndAlso RawData.Length > 0 Then
+                If oFWPlatformType = enFirmwarePlatform.BasicSFamily AndAlso DiagVersion.Major > 0 AndAlso RawData.Length > 1 Then
+                    iFaultNumber = clsConvert.convertByteArray2Int32(RawData, 0, 2, False)
+                Else
+                    iFaultNumber = RawData(0)
+                End If
+            End If
+            Dim oElement As New clsFaultEntryDiagElement(CType(CInt(oFWPlatformType), Communication.enFirmwareFamily), DiagVersion, FaultEntryNum, iFaultNumber, FaultEntryLength, RawData, oControlboxFaultEntryData, bDetailed)
+            oElement.LoggedFaultsSinceClear = iLoggedFaultsSinceClear
+            oElement.OperationTime = uiOperationTime
+            Return oElement
         Catch ex As Exception
-            Dim oResult = clsControlboxFaultEntryAbstract.createNoFaultFaultEntryDiagElement(oFWPlatformType)
+            Dim oResult As IFaultElement = New clsFaultEntryDiagElement(CType(CInt(oFWPlatformType), Communication.enFirmwareFamily), New Version(0, 0, 0), -1, -1, 0, Nothing, Nothing)
 
             clsHandledExceptionReport.logLog(Of clsLog)(ex, enLogType.Error, enLogStatus.Handled)
 

@@ -259,7 +259,7 @@ Public Class clsPCParameterGroup
         Dim lstParameters As New List(Of clsPCParamCommon)
         For Each opcc As clsPCParamCommon In lstPCParameterCommon
             If oFW.IsPCParamCommInParameterFirmwareMappingHTOfPCCommID(opcc.ID, True, False) Then
-                Dim oParamFWMapping As clsParameterFWMapping = oFW.getParameterFirmwareMappingHTOfPCCommID(opcc.ID, True, False)
+                Dim oParamFWMapping As clsParameterFirmwareMapping = oFW.getParameterFirmwareMappingHTOfPCCommID(opcc.ID, True, False)
                 lstParameters.Add(opcc)
             End If
         Next
@@ -440,7 +440,7 @@ Public Class clsPCParameterGroup
         If lstPCCs.Count > 0 Then
             For Each opcc As clsPCParamCommon In lstPCCs
                 If oFW.IsPCParamCommInParameterFirmwareMappingHTOfPCCommID(opcc.ID, False, False) Then
-                    Dim oParamFWMapping As clsParameterFWMapping = oFW.getParameterFirmwareMappingHTOfPCCommID(opcc.ID, False, False)
+                    Dim oParamFWMapping As clsParameterFirmwareMapping = oFW.getParameterFirmwareMappingHTOfPCCommID(opcc.ID, False, False)
                     If bCheckVisibleElements Then
                         Dim oGenParameter As clsPCParameterGeneric = oFW.getPCParameterGenericFromPCCommonHT(opcc, False, False)
 
