@@ -159,6 +159,53 @@ namespace GarroVik.UserControls2.Tests
         }
 
         [Fact]
+        public void TraceLinesAppearInTheTextBox()
+        {
+            using (Form f = new Form())
+            {
+                TextBox tb = new TextBox { Multiline = true, Size = new Size(300, 200) };
+                Button other = new Button { Top = 210 };
+                f.Controls.Add(tb);
+                f.Controls.Add(other);
+                f.Show();
+                // While the user is in the box the lines are held back, so the focus is elsewhere.
+                other.Focus();
+                TextBoxTraceListener listener = new TextBoxTraceListener(tb);
+                try
+                {
+                    Trace.WriteLine("download parameter");
+                    Trace.WriteLine("verify ok");
+                    // The box is written on the UI thread, from the message queue.
+                    for (int i = 0; i < 20 && !tb.Text.Contains("verify ok"); i++)
+                        Application.DoEvents();
+                }
+                finally
+                {
+                    Trace.Listeners.Remove(listener);
+                }
+                Assert.Contains("download parameter", tb.Text);
+                Assert.True(tb.Text.IndexOf("download parameter") < tb.Text.IndexOf("verify ok"));
+            }
+        }
+
+        [Fact]
+        public void TreeViewShowsItsNodes()
+        {
+            using (Form f = new Form())
+            {
+                EnhancedTreeView tv = new EnhancedTreeView { Size = new Size(200, 200) };
+                f.Controls.Add(tv);
+                f.Show();
+                TreeNode box = tv.Nodes.Add("Control box");
+                box.Nodes.Add("Handset");
+                box.Expand();
+                Assert.True(tv.IsHandleCreated);
+                Assert.True(box.IsExpanded);
+                Assert.Equal("Handset", tv.Nodes[0].Nodes[0].Text);
+            }
+        }
+
+        [Fact]
         public void RingBufferKeepsTheNewestLines()
         {
             RingStringBuffer buffer = new RingStringBuffer(3);
