@@ -1,8 +1,8 @@
 Imports GarroVik.UserControls
 
 ''' <summary>
-''' Controls that paint themselves: the gradient label and the owner-drawn tab control, drawn to
-''' a bitmap.
+''' Controls that paint themselves: the gradient label, the owner-drawn tab control and the
+''' shape-row progress bar, drawn to a bitmap.
 ''' </summary>
 Public Class PaintedControlsTests
 
@@ -47,6 +47,25 @@ Public Class PaintedControlsTests
                 Assert.True(Near(bmp.GetPixel(r1.X + 4, r1.Bottom - 4), Color.Lime), bmp.GetPixel(r1.X + 4, r1.Bottom - 4).ToString)
                 Assert.True(Near(bmp.GetPixel(r0.X + 4, r0.Bottom - 4), Color.Red), bmp.GetPixel(r0.X + 4, r0.Bottom - 4).ToString)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProgressbarMarksTheShapeAtItsPosition()
+        Using f As New Form()
+            Dim pb As New EnhancedProgressbar() With {.Size = New Size(200, 20), ._IndicatorColor = Color.Orange, ._BackPointColor = Color.White}
+            f.Controls.Add(pb)
+            f.Show()
+            Render(pb).Dispose()
+            pb._Position = 2
+            ' Shapes of 19 px every 22 px from x = 8 (height 20).
+            Using bmp As Bitmap = Render(pb)
+                Assert.True(Near(bmp.GetPixel(8 + 2 * 22 + 9, 10), Color.Orange), bmp.GetPixel(8 + 2 * 22 + 9, 10).ToString)
+                Assert.True(Near(bmp.GetPixel(8 + 9, 10), Color.White), bmp.GetPixel(8 + 9, 10).ToString)
+            End Using
+            ' Positions beyond the row are clamped to it.
+            pb._Position = 1000
+            Assert.Equal(pb._NumPoints, pb._Position)
         End Using
     End Sub
 
