@@ -60,7 +60,7 @@ namespace GarroVik.UserControls2.Tests
             }
         }
 
-        private static int RedPixelsOnScreen(Control c)
+        private static int HintPixelsOnScreen(Control c)
         {
             c.Refresh();
             Application.DoEvents();
@@ -73,28 +73,33 @@ namespace GarroVik.UserControls2.Tests
                     for (int y = 0; y < bmp.Height; y++)
                     {
                         Color p = bmp.GetPixel(x, y);
-                        if (p.R > 180 && p.G < 90 && p.B < 90) n++;
+                        if (p.ToArgb() == SystemColors.GrayText.ToArgb()) n++;
                     }
                 return n;
             }
         }
 
         [Fact]
-        public void HintShowsOnlyWhileTheBoxIsEmpty()
+        public void HintShowsOnlyWhileTheBoxIsEmptyAndNotFocused()
         {
             using (Form f = new Form { StartPosition = FormStartPosition.Manual, Location = new Point(10, 10) })
             {
-                EnhancedHintTextBox tb = new EnhancedHintTextBox { _HintText = "Input search text", Width = 150, _HintColor = Color.Red };
+                EnhancedHintTextBox tb = new EnhancedHintTextBox { _HintText = "Input search text", Width = 150 };
                 Button other = new Button { Top = 40 };
                 f.Controls.Add(tb);
                 f.Controls.Add(other);
                 f.Show();
                 other.Focus();
 
-                Assert.True(RedPixelsOnScreen(tb) > 0);
+                Assert.True(HintPixelsOnScreen(tb) > 0);
                 Assert.Equal("", tb.Text);
                 tb.Text = "COM3";
-                Assert.Equal(0, RedPixelsOnScreen(tb));
+                Assert.Equal(0, HintPixelsOnScreen(tb));
+                tb.Text = "";
+                Assert.True(HintPixelsOnScreen(tb) > 0);
+                // The user is in the box: no hint.
+                tb.Focus();
+                Assert.Equal(0, HintPixelsOnScreen(tb));
             }
         }
 

@@ -14,7 +14,6 @@ namespace GarroVik.UserControls2
         private const int WM_PAINT = 0x000F;
 
         private string sHintText = String.Empty;
-        private Color cHintColor = SystemColors.GrayText;
 
         /// <summary>
         /// Text shown while the box is empty and not focused
@@ -26,20 +25,6 @@ namespace GarroVik.UserControls2
             set
             {
                 sHintText = value ?? String.Empty;
-                Invalidate();
-            }
-        }
-
-        /// <summary>
-        /// Colour of the hint text
-        /// </summary>
-        [Category("Appearance")]
-        public Color _HintColor
-        {
-            get { return cHintColor; }
-            set
-            {
-                cHintColor = value;
                 Invalidate();
             }
         }
@@ -61,7 +46,7 @@ namespace GarroVik.UserControls2
             {
                 using (Graphics g = CreateGraphics())
                 {
-                    TextRenderer.DrawText(g, sHintText, Font, ClientRectangle, cHintColor, BackColor,
+                    TextRenderer.DrawText(g, sHintText, Font, ClientRectangle, SystemColors.GrayText, BackColor,
                         TextFormatFlags.Left | TextFormatFlags.Top | TextFormatFlags.NoPadding);
                 }
             }
