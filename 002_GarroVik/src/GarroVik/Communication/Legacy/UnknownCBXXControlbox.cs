@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.ComponentModel;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.DataTypes;
@@ -21,6 +22,18 @@ namespace GarroVik.Communication.Legacy
             : base(EDeviceClasses.CBXxDevices, oCBType, sCBName)
         {
             this.Serial = oSerialInterfaceInstance;
+        }
+
+        /// <summary>The boxes of this family by the name they report; their product data stands in the VB tables.</summary>
+        public static new Dictionary<EDevice, SProduct> GetSupportedProducts(out Dictionary<string, EDevice> dicSupportedCBNameEnum, out Dictionary<EInternalProductType, Dictionary<EInternalProductVariant, List<SDeviceDisplay>>> dicSupportedCBVariantName)
+        {
+            dicSupportedCBNameEnum = new Dictionary<string, EDevice>
+            {
+                { "CBX-1", EDevice.CBX1 },
+                { "CBX-2", EDevice.CBX2 },
+            };
+            dicSupportedCBVariantName = new Dictionary<EInternalProductType, Dictionary<EInternalProductVariant, List<SDeviceDisplay>>>();
+            return new Dictionary<EDevice, SProduct>();
         }
     }
 }

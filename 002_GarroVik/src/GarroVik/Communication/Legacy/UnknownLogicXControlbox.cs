@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.ComponentModel;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.DataTypes;
@@ -22,6 +23,21 @@ namespace GarroVik.Communication.Legacy
             : base(EDeviceClasses.LogicXDevices, oCBType, sCBName)
         {
             this.Serial = oSerialInterfaceInstance;
+        }
+
+        /// <summary>The boxes of this family by the name they report; their product data stands in the VB tables.</summary>
+        public static new Dictionary<EDevice, SProduct> GetSupportedProducts(out Dictionary<string, EDevice> dicSupportedCBNameEnum, out Dictionary<EInternalProductType, Dictionary<EInternalProductVariant, List<SDeviceDisplay>>> dicSupportedCBVariantName)
+        {
+            dicSupportedCBNameEnum = new Dictionary<string, EDevice>
+            {
+                { "LogicB", EDevice.LogicB },
+                { "LogicK", EDevice.LogicK },
+                { "LogicS", EDevice.LogicS },
+                { "CBX-i", EDevice.CBXI },
+                { "FLEX", EDevice.FLEX },
+            };
+            dicSupportedCBVariantName = new Dictionary<EInternalProductType, Dictionary<EInternalProductVariant, List<SDeviceDisplay>>>();
+            return new Dictionary<EDevice, SProduct>();
         }
     }
 }

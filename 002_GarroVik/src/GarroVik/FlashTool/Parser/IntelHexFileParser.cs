@@ -65,7 +65,7 @@ namespace GarroVik.FlashTool.Parser
             get { return FlashData.AppHeaderInfoParser.AppInfoHeader; }
         }
 
-        public FlashDataAbstract FlashData { get; set; }
+        public FlashDataAbstract FlashData { get; set; } = new GarroVik.FlashTool.FlashData.FlashData();
 
         internal FlashDataAbstract[] FlashDataBlocks
         {

@@ -106,7 +106,7 @@ namespace GarroVik.Communication.Wrapper.Adapter
             bool IsUSB2LOGICDriveInterface = false;
 
             // Only these three port types are probed.
-            if ((oSerial.PortType == EPortType.SERIAL) || (oSerial.PortType == EPortType.MULTIPLEX)|| (oSerial.PortType == EPortType.MULTIPLEX_HEATER))
+            if ((oSerial.PortType == EPortType.SERIALPORT) || (oSerial.PortType == EPortType.MULTIPLEX)|| (oSerial.PortType == EPortType.MULTIPLEX_HEATER))
             {
 
                 // The port is reconfigured, and then switched to mixed mode, before the connect

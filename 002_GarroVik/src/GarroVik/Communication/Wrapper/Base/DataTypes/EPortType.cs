@@ -40,8 +40,7 @@ namespace GarroVik.Communication.Wrapper.Base.DataTypes
         /// usniff logging
         /// </summary>
         USNIFF,
-        /// <summary>Names the USB2LOGICdrive adapter checks: a plain serial port and the multiplexer boxes.</summary>
-        SERIAL = SERIALPORT,
+        /// <summary>Multiplexer boxes the USB2LOGICdrive adapter checks for.</summary>
         MULTIPLEX = 100,
         MULTIPLEX_HEATER = 101,
     }
