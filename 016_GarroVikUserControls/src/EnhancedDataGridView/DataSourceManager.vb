@@ -32,12 +32,6 @@ Namespace EnhancedDataGridView
             End Get
         End Property
 
-        Public ReadOnly Property DataMember() As String
-            Get
-                Return strDataMember
-            End Get
-        End Property
-
         ''' <summary>
         ''' Sorts the rows; the comparer gets the bound items (for a grid source its rows).
         ''' </summary>

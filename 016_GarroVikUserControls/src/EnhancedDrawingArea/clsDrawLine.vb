@@ -12,10 +12,6 @@ Public Class clsDrawLine
 
     Protected lstPoints As New List(Of Point)
 
-    Public Sub New()
-        MyClass.New(0, 0, 1, 0)
-    End Sub
-
     Public Sub New(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         lstPoints.Add(New Point(x1, y1))
         lstPoints.Add(New Point(x2, y2))
@@ -155,14 +151,6 @@ End Class
 ''' </summary>
 Public Class clsDrawPolygon
     Inherits clsDrawLine
-
-    Public Sub New()
-        MyBase.New()
-    End Sub
-
-    Public Sub New(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
-        MyBase.New(x1, y1, x2, y2)
-    End Sub
 
     Friend Sub New(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer,
                    ByVal oDrawingPenType As clsDrawingPens.PenType)

@@ -26,10 +26,6 @@ Public Class clsGraphList
         End Get
     End Property
 
-    Public Function IndexOf(ByVal o As clsDrawObject) As Integer
-        Return lstGraphics.IndexOf(o)
-    End Function
-
     Public ReadOnly Property Selection() As IEnumerable(Of clsDrawObject)
         Get
             Return lstGraphics.Where(Function(o) o.Selected).ToList()
