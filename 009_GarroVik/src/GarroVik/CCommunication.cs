@@ -13,6 +13,12 @@ namespace GarroVik
             HSTOUCH_UD = 0,
             HSTOUCH_IL = 1,
             HSCTOUCH_UD_WRK = 3,
+            /// <summary>
+            /// Layouts the button rules know (USER key) but no radio button selects; the image
+            /// stores only types 0..3.
+            /// </summary>
+            HSCTOUCH = 4,
+            HSCTOUCH_TT_WRK = 5,
         };
         public enum EnDMUIHSTouchType : byte
         {

@@ -346,7 +346,7 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		// 
 		// enhDrawingArea
 		// 
-		this.enhDrawingArea.ActiveTool = UserControls.EnhancedDrawingArea.EnhancedDrawingArea.DrawToolType.Selection;
+		this.enhDrawingArea.ActiveTool = UserControls.EnhancedDrawingArea.EnhancedDrawingArea.DrawToolType.Pointer;
 		this.enhDrawingArea.BackColor = System.Drawing.Color.AliceBlue;
 		this.enhDrawingArea.DrawColor = System.Drawing.Color.Red;
 		this.enhDrawingArea.DrawingPenType = UserControls.EnhancedDrawingArea.clsDrawingPens.PenType.DrawingToolPen;
@@ -508,7 +508,7 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		// elbTools
 		// 
 		this.elbTools._GradientColorTwo = System.Drawing.Color.Transparent;
-		this.elbTools._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.LeftRight;
+		this.elbTools._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.Horizontal;
 		this.elbTools.Font = new System.Drawing.Font("Microsoft Sans Serif", 11.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
 		this.elbTools.Location = new System.Drawing.Point(4, 8);
 		this.elbTools.Name = "elbTools";
@@ -843,15 +843,15 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		this.etbSelfTouchNoiseThreshBlock._BackColorError = System.Drawing.Color.OrangeRed;
 		this.etbSelfTouchNoiseThreshBlock._BackColorNoError = System.Drawing.Color.White;
 		this.etbSelfTouchNoiseThreshBlock._BinaryDigits = -1;
-		this.etbSelfTouchNoiseThreshBlock._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.Numeric;
-		this.etbSelfTouchNoiseThreshBlock._InputDataType = UserControls.EnhancedTextbox.enInputDataType.Numeric;
+		this.etbSelfTouchNoiseThreshBlock._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+		this.etbSelfTouchNoiseThreshBlock._InputDataType = UserControls.EnhancedTextbox.enInputDataType.DECIMAL;
 		this.etbSelfTouchNoiseThreshBlock._MaxLabelTitle = " ";
 		this.etbSelfTouchNoiseThreshBlock._MaxValue = 255D;
 		this.etbSelfTouchNoiseThreshBlock._MidLabelTitle = " ";
 		this.etbSelfTouchNoiseThreshBlock._MinLabelTitle = " ";
 		this.etbSelfTouchNoiseThreshBlock._MinValue = 0D;
 		this.etbSelfTouchNoiseThreshBlock._NumericPrecision = 0;
-		this.etbSelfTouchNoiseThreshBlock._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Static;
+		this.etbSelfTouchNoiseThreshBlock._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Normal;
 		this.etbSelfTouchNoiseThreshBlock._TextValue = "80";
 		this.etbSelfTouchNoiseThreshBlock._TimeSpanWrongKeyError = 250;
 		this.etbSelfTouchNoiseThreshBlock._TrackbarBackColorError = System.Drawing.Color.AliceBlue;
@@ -884,15 +884,15 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		this.etbSendKeyDelay._BackColorError = System.Drawing.Color.OrangeRed;
 		this.etbSendKeyDelay._BackColorNoError = System.Drawing.Color.White;
 		this.etbSendKeyDelay._BinaryDigits = -1;
-		this.etbSendKeyDelay._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.Numeric;
-		this.etbSendKeyDelay._InputDataType = UserControls.EnhancedTextbox.enInputDataType.Numeric;
+		this.etbSendKeyDelay._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+		this.etbSendKeyDelay._InputDataType = UserControls.EnhancedTextbox.enInputDataType.DECIMAL;
 		this.etbSendKeyDelay._MaxLabelTitle = " ";
 		this.etbSendKeyDelay._MaxValue = 100D;
 		this.etbSendKeyDelay._MidLabelTitle = " ";
 		this.etbSendKeyDelay._MinLabelTitle = " ";
 		this.etbSendKeyDelay._MinValue = 0D;
 		this.etbSendKeyDelay._NumericPrecision = 0;
-		this.etbSendKeyDelay._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Static;
+		this.etbSendKeyDelay._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Normal;
 		this.etbSendKeyDelay._TextValue = "15";
 		this.etbSendKeyDelay._TimeSpanWrongKeyError = 250;
 		this.etbSendKeyDelay._TrackbarBackColorError = System.Drawing.Color.AliceBlue;
@@ -915,15 +915,15 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		this.etbSendKeyDelayHighNoise._BackColorError = System.Drawing.Color.OrangeRed;
 		this.etbSendKeyDelayHighNoise._BackColorNoError = System.Drawing.Color.White;
 		this.etbSendKeyDelayHighNoise._BinaryDigits = -1;
-		this.etbSendKeyDelayHighNoise._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.Numeric;
-		this.etbSendKeyDelayHighNoise._InputDataType = UserControls.EnhancedTextbox.enInputDataType.Numeric;
+		this.etbSendKeyDelayHighNoise._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+		this.etbSendKeyDelayHighNoise._InputDataType = UserControls.EnhancedTextbox.enInputDataType.DECIMAL;
 		this.etbSendKeyDelayHighNoise._MaxLabelTitle = " ";
 		this.etbSendKeyDelayHighNoise._MaxValue = 100D;
 		this.etbSendKeyDelayHighNoise._MidLabelTitle = " ";
 		this.etbSendKeyDelayHighNoise._MinLabelTitle = " ";
 		this.etbSendKeyDelayHighNoise._MinValue = 0D;
 		this.etbSendKeyDelayHighNoise._NumericPrecision = 0;
-		this.etbSendKeyDelayHighNoise._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Static;
+		this.etbSendKeyDelayHighNoise._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Normal;
 		this.etbSendKeyDelayHighNoise._TextValue = "30";
 		this.etbSendKeyDelayHighNoise._TimeSpanWrongKeyError = 250;
 		this.etbSendKeyDelayHighNoise._TrackbarBackColorError = System.Drawing.Color.AliceBlue;
@@ -946,15 +946,15 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		this.etbKeyDetectionDelay._BackColorError = System.Drawing.Color.OrangeRed;
 		this.etbKeyDetectionDelay._BackColorNoError = System.Drawing.Color.White;
 		this.etbKeyDetectionDelay._BinaryDigits = -1;
-		this.etbKeyDetectionDelay._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.Numeric;
-		this.etbKeyDetectionDelay._InputDataType = UserControls.EnhancedTextbox.enInputDataType.Numeric;
+		this.etbKeyDetectionDelay._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+		this.etbKeyDetectionDelay._InputDataType = UserControls.EnhancedTextbox.enInputDataType.DECIMAL;
 		this.etbKeyDetectionDelay._MaxLabelTitle = " ";
 		this.etbKeyDetectionDelay._MaxValue = 100D;
 		this.etbKeyDetectionDelay._MidLabelTitle = " ";
 		this.etbKeyDetectionDelay._MinLabelTitle = " ";
 		this.etbKeyDetectionDelay._MinValue = 0D;
 		this.etbKeyDetectionDelay._NumericPrecision = 0;
-		this.etbKeyDetectionDelay._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Static;
+		this.etbKeyDetectionDelay._TextDrawMode = UserControls.EnhancedLabel.TextDrawModeEnum.Normal;
 		this.etbKeyDetectionDelay._TextValue = "40";
 		this.etbKeyDetectionDelay._TimeSpanWrongKeyError = 250;
 		this.etbKeyDetectionDelay._TrackbarBackColorError = System.Drawing.Color.AliceBlue;
@@ -977,8 +977,8 @@ public partial class FrmMain : UserControls.clsDPIAwarenessForm, UserControls.En
 		this.etbKeyHistory._BackColorError = System.Drawing.Color.OrangeRed;
 		this.etbKeyHistory._BackColorNoError = System.Drawing.Color.White;
 		this.etbKeyHistory._BinaryDigits = -1;
-		this.etbKeyHistory._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.Numeric;
-		this.etbKeyHistory._InputDataType = UserControls.EnhancedTextbox.enInputDataType.Numeric;
+		this.etbKeyHistory._DisplayNumberType = UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+		this.etbKeyHistory._InputDataType = UserControls.EnhancedTextbox.enInputDataType.DECIMAL;
 		this.etbKeyHistory._MaxLabelTitle = " ";
 		this.etbKeyHistory._MaxValue = 100D;
 		this.etbKeyHistory._MidLabelTitle = " ";

@@ -18,7 +18,7 @@ namespace GarroVik.HSTouchTool
             this.etbRealStateHistoryLength._BackColorNoError = System.Drawing.Color.White;
             this.etbRealStateHistoryLength._BinaryDigits = -1;
             this.etbRealStateHistoryLength._BinarySpaceCharDividerPosition = 8;
-            this.etbRealStateHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbRealStateHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbRealStateHistoryLength._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbRealStateHistoryLength._MaxValue = 255D;
             this.etbRealStateHistoryLength._MinValue = 0D;
@@ -44,7 +44,7 @@ namespace GarroVik.HSTouchTool
             this.etbAboveThresholdHistoryLength._BackColorNoError = System.Drawing.Color.White;
             this.etbAboveThresholdHistoryLength._BinaryDigits = -1;
             this.etbAboveThresholdHistoryLength._BinarySpaceCharDividerPosition = 8;
-            this.etbAboveThresholdHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbAboveThresholdHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbAboveThresholdHistoryLength._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbAboveThresholdHistoryLength._MaxValue = 255D;
             this.etbAboveThresholdHistoryLength._MinValue = 0D;
@@ -70,7 +70,7 @@ namespace GarroVik.HSTouchTool
             this.etbMinAboveThresholdHystBitCnt._BackColorNoError = System.Drawing.Color.White;
             this.etbMinAboveThresholdHystBitCnt._BinaryDigits = -1;
             this.etbMinAboveThresholdHystBitCnt._BinarySpaceCharDividerPosition = 8;
-            this.etbMinAboveThresholdHystBitCnt._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbMinAboveThresholdHystBitCnt._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbMinAboveThresholdHystBitCnt._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbMinAboveThresholdHystBitCnt._MaxValue = 255D;
             this.etbMinAboveThresholdHystBitCnt._MinValue = 0D;
@@ -105,7 +105,7 @@ namespace GarroVik.HSTouchTool
             this.etbMinAboveThresholdHistoryBitCnt._BackColorNoError = System.Drawing.Color.White;
             this.etbMinAboveThresholdHistoryBitCnt._BinaryDigits = -1;
             this.etbMinAboveThresholdHistoryBitCnt._BinarySpaceCharDividerPosition = 8;
-            this.etbMinAboveThresholdHistoryBitCnt._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbMinAboveThresholdHistoryBitCnt._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbMinAboveThresholdHistoryBitCnt._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbMinAboveThresholdHistoryBitCnt._MaxValue = 255D;
             this.etbMinAboveThresholdHistoryBitCnt._MinValue = 0D;
@@ -131,7 +131,7 @@ namespace GarroVik.HSTouchTool
             this.etbAboveThresholdHystHistoryLength._BackColorNoError = System.Drawing.Color.White;
             this.etbAboveThresholdHystHistoryLength._BinaryDigits = -1;
             this.etbAboveThresholdHystHistoryLength._BinarySpaceCharDividerPosition = 8;
-            this.etbAboveThresholdHystHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbAboveThresholdHystHistoryLength._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbAboveThresholdHystHistoryLength._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbAboveThresholdHystHistoryLength._MaxValue = 255D;
             this.etbAboveThresholdHystHistoryLength._MinValue = 0D;
@@ -282,7 +282,7 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaRequiredTotalDistance._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaRequiredTotalDistance._BinaryDigits = -1;
             this.etbGestureAreaRequiredTotalDistance._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaRequiredTotalDistance._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbGestureAreaRequiredTotalDistance._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbGestureAreaRequiredTotalDistance._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbGestureAreaRequiredTotalDistance._MaxValue = 255D;
             this.etbGestureAreaRequiredTotalDistance._MinValue = 0D;
@@ -308,7 +308,7 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaMaxChangeBetweenMeasurements._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaMaxChangeBetweenMeasurements._BinaryDigits = -1;
             this.etbGestureAreaMaxChangeBetweenMeasurements._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaMaxChangeBetweenMeasurements._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbGestureAreaMaxChangeBetweenMeasurements._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbGestureAreaMaxChangeBetweenMeasurements._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbGestureAreaMaxChangeBetweenMeasurements._MaxValue = 255D;
             this.etbGestureAreaMaxChangeBetweenMeasurements._MinValue = 0D;
@@ -334,7 +334,7 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaMinimalNumberOfSamples._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaMinimalNumberOfSamples._BinaryDigits = -1;
             this.etbGestureAreaMinimalNumberOfSamples._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaMinimalNumberOfSamples._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbGestureAreaMinimalNumberOfSamples._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbGestureAreaMinimalNumberOfSamples._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbGestureAreaMinimalNumberOfSamples._MaxValue = 255D;
             this.etbGestureAreaMinimalNumberOfSamples._MinValue = 0D;
@@ -400,7 +400,7 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaFinishTimeout10ms._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaFinishTimeout10ms._BinaryDigits = -1;
             this.etbGestureAreaFinishTimeout10ms._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaFinishTimeout10ms._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbGestureAreaFinishTimeout10ms._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbGestureAreaFinishTimeout10ms._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbGestureAreaFinishTimeout10ms._MaxValue = 255D;
             this.etbGestureAreaFinishTimeout10ms._MinValue = 0D;
@@ -539,8 +539,8 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaTopLeftX1._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaTopLeftX1._BinaryDigits = -1;
             this.etbGestureAreaTopLeftX1._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaTopLeftX1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbGestureAreaTopLeftX1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT;
+            this.etbGestureAreaTopLeftX1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbGestureAreaTopLeftX1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbGestureAreaTopLeftX1._MaxValue = 255D;
             this.etbGestureAreaTopLeftX1._MinValue = 0D;
             this.etbGestureAreaTopLeftX1._NumericPrecision = 0;
@@ -606,8 +606,8 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaBottomRightY2._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaBottomRightY2._BinaryDigits = -1;
             this.etbGestureAreaBottomRightY2._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaBottomRightY2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbGestureAreaBottomRightY2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT;
+            this.etbGestureAreaBottomRightY2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbGestureAreaBottomRightY2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbGestureAreaBottomRightY2._MaxValue = 255D;
             this.etbGestureAreaBottomRightY2._MinValue = 0D;
             this.etbGestureAreaBottomRightY2._NumericPrecision = 0;
@@ -632,8 +632,8 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaBottomRightX2._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaBottomRightX2._BinaryDigits = -1;
             this.etbGestureAreaBottomRightX2._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaBottomRightX2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbGestureAreaBottomRightX2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT;
+            this.etbGestureAreaBottomRightX2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbGestureAreaBottomRightX2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbGestureAreaBottomRightX2._MaxValue = 255D;
             this.etbGestureAreaBottomRightX2._MinValue = 0D;
             this.etbGestureAreaBottomRightX2._NumericPrecision = 0;
@@ -670,7 +670,7 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaTopLeftY1._BackColorNoError = System.Drawing.Color.White;
             this.etbGestureAreaTopLeftY1._BinaryDigits = -1;
             this.etbGestureAreaTopLeftY1._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaTopLeftY1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
+            this.etbGestureAreaTopLeftY1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbGestureAreaTopLeftY1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.BYTE;
             this.etbGestureAreaTopLeftY1._MaxValue = 255D;
             this.etbGestureAreaTopLeftY1._MinValue = 0D;
@@ -720,8 +720,8 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaHeight._BackColorNoError = System.Drawing.Color.WhiteSmoke;
             this.etbGestureAreaHeight._BinaryDigits = -1;
             this.etbGestureAreaHeight._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaHeight._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbGestureAreaHeight._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT;
+            this.etbGestureAreaHeight._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbGestureAreaHeight._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbGestureAreaHeight._MaxValue = 255D;
             this.etbGestureAreaHeight._MinValue = 0D;
             this.etbGestureAreaHeight._NumericPrecision = 0;
@@ -758,8 +758,8 @@ namespace GarroVik.HSTouchTool
             this.etbGestureAreaWidth._BackColorNoError = System.Drawing.Color.WhiteSmoke;
             this.etbGestureAreaWidth._BinaryDigits = -1;
             this.etbGestureAreaWidth._BinarySpaceCharDividerPosition = 8;
-            this.etbGestureAreaWidth._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbGestureAreaWidth._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT;
+            this.etbGestureAreaWidth._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbGestureAreaWidth._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbGestureAreaWidth._MaxValue = 255D;
             this.etbGestureAreaWidth._MinValue = 0D;
             this.etbGestureAreaWidth._NumericPrecision = 0;

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using GarroVik.UserControls;
 using GarroVik.UserControls.EnhancedDrawingArea;
-using GarroVik.UserControls.EnhancedTextbox;
 
 namespace GarroVik.HSTouchTool
 {
@@ -104,8 +103,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_11._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_11._BinaryDigits = -1;
             this.etbCorr0_1_11._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_11._MaxValue = 65535D;
             this.etbCorr0_1_11._MinValue = 0D;
             this.etbCorr0_1_11._NumericPrecision = 0;
@@ -130,8 +129,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_12._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_12._BinaryDigits = -1;
             this.etbCorr0_1_12._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_12._MaxValue = 65535D;
             this.etbCorr0_1_12._MinValue = 0D;
             this.etbCorr0_1_12._NumericPrecision = 0;
@@ -156,8 +155,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_12._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_12._BinaryDigits = -1;
             this.etbCorr0_2_12._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_12._MaxValue = 65535D;
             this.etbCorr0_2_12._MinValue = 0D;
             this.etbCorr0_2_12._NumericPrecision = 0;
@@ -182,8 +181,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_11._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_11._BinaryDigits = -1;
             this.etbCorr0_0_11._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_11._MaxValue = 65535D;
             this.etbCorr0_0_11._MinValue = 0D;
             this.etbCorr0_0_11._NumericPrecision = 0;
@@ -208,8 +207,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_12._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_12._BinaryDigits = -1;
             this.etbCorr0_0_12._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_12._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_12._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_12._MaxValue = 65535D;
             this.etbCorr0_0_12._MinValue = 0D;
             this.etbCorr0_0_12._NumericPrecision = 0;
@@ -234,8 +233,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_11._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_11._BinaryDigits = -1;
             this.etbCorr0_2_11._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_11._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_11._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_11._MaxValue = 65535D;
             this.etbCorr0_2_11._MinValue = 0D;
             this.etbCorr0_2_11._NumericPrecision = 0;
@@ -260,8 +259,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_6._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_6._BinaryDigits = -1;
             this.etbCorr0_2_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_6._MaxValue = 65535D;
             this.etbCorr0_2_6._MinValue = 0D;
             this.etbCorr0_2_6._NumericPrecision = 0;
@@ -286,8 +285,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_8._BinaryDigits = -1;
             this.etbCorr0_2_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_8._MaxValue = 65535D;
             this.etbCorr0_2_8._MinValue = 0D;
             this.etbCorr0_2_8._NumericPrecision = 0;
@@ -312,8 +311,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_7._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_7._BinaryDigits = -1;
             this.etbCorr0_2_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_7._MaxValue = 65535D;
             this.etbCorr0_2_7._MinValue = 0D;
             this.etbCorr0_2_7._NumericPrecision = 0;
@@ -338,8 +337,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_6._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_6._BinaryDigits = -1;
             this.etbCorr0_1_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_6._MaxValue = 65535D;
             this.etbCorr0_1_6._MinValue = 0D;
             this.etbCorr0_1_6._NumericPrecision = 0;
@@ -364,8 +363,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_8._BinaryDigits = -1;
             this.etbCorr0_1_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_8._MaxValue = 65535D;
             this.etbCorr0_1_8._MinValue = 0D;
             this.etbCorr0_1_8._NumericPrecision = 0;
@@ -390,8 +389,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_7._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_7._BinaryDigits = -1;
             this.etbCorr0_1_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_7._MaxValue = 65535D;
             this.etbCorr0_1_7._MinValue = 0D;
             this.etbCorr0_1_7._NumericPrecision = 0;
@@ -416,8 +415,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_6._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_6._BinaryDigits = -1;
             this.etbCorr0_0_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_6._MaxValue = 65535D;
             this.etbCorr0_0_6._MinValue = 0D;
             this.etbCorr0_0_6._NumericPrecision = 0;
@@ -442,8 +441,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_8._BinaryDigits = -1;
             this.etbCorr0_0_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_8._MaxValue = 65535D;
             this.etbCorr0_0_8._MinValue = 0D;
             this.etbCorr0_0_8._NumericPrecision = 0;
@@ -468,8 +467,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_7._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_7._BinaryDigits = -1;
             this.etbCorr0_0_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_7._MaxValue = 65535D;
             this.etbCorr0_0_7._MinValue = 0D;
             this.etbCorr0_0_7._NumericPrecision = 0;
@@ -494,8 +493,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_3._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_3._BinaryDigits = -1;
             this.etbCorr0_2_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_3._MaxValue = 65535D;
             this.etbCorr0_2_3._MinValue = 0D;
             this.etbCorr0_2_3._NumericPrecision = 0;
@@ -520,8 +519,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_5._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_5._BinaryDigits = -1;
             this.etbCorr0_2_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_5._MaxValue = 65535D;
             this.etbCorr0_2_5._MinValue = 0D;
             this.etbCorr0_2_5._NumericPrecision = 0;
@@ -546,8 +545,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_4._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_4._BinaryDigits = -1;
             this.etbCorr0_2_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_4._MaxValue = 65535D;
             this.etbCorr0_2_4._MinValue = 0D;
             this.etbCorr0_2_4._NumericPrecision = 0;
@@ -572,8 +571,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_3._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_3._BinaryDigits = -1;
             this.etbCorr0_1_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_3._MaxValue = 65535D;
             this.etbCorr0_1_3._MinValue = 0D;
             this.etbCorr0_1_3._NumericPrecision = 0;
@@ -598,8 +597,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_5._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_5._BinaryDigits = -1;
             this.etbCorr0_1_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_5._MaxValue = 65535D;
             this.etbCorr0_1_5._MinValue = 0D;
             this.etbCorr0_1_5._NumericPrecision = 0;
@@ -624,8 +623,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_4._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_4._BinaryDigits = -1;
             this.etbCorr0_1_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_4._MaxValue = 65535D;
             this.etbCorr0_1_4._MinValue = 0D;
             this.etbCorr0_1_4._NumericPrecision = 0;
@@ -650,8 +649,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_3._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_3._BinaryDigits = -1;
             this.etbCorr0_0_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_3._MaxValue = 65535D;
             this.etbCorr0_0_3._MinValue = 0D;
             this.etbCorr0_0_3._NumericPrecision = 0;
@@ -676,8 +675,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_5._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_5._BinaryDigits = -1;
             this.etbCorr0_0_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_5._MaxValue = 65535D;
             this.etbCorr0_0_5._MinValue = 0D;
             this.etbCorr0_0_5._NumericPrecision = 0;
@@ -702,8 +701,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_4._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_4._BinaryDigits = -1;
             this.etbCorr0_0_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_4._MaxValue = 65535D;
             this.etbCorr0_0_4._MinValue = 0D;
             this.etbCorr0_0_4._NumericPrecision = 0;
@@ -728,8 +727,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_9._BinaryDigits = -1;
             this.etbCorr0_1_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_9._MaxValue = 65535D;
             this.etbCorr0_1_9._MinValue = 0D;
             this.etbCorr0_1_9._NumericPrecision = 0;
@@ -754,8 +753,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_10._BinaryDigits = -1;
             this.etbCorr0_1_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_1_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_1_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_10._MaxValue = 65535D;
             this.etbCorr0_1_10._MinValue = 0D;
             this.etbCorr0_1_10._NumericPrecision = 0;
@@ -780,8 +779,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_10._BinaryDigits = -1;
             this.etbCorr0_2_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_10._MaxValue = 65535D;
             this.etbCorr0_2_10._MinValue = 0D;
             this.etbCorr0_2_10._NumericPrecision = 0;
@@ -806,8 +805,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_9._BinaryDigits = -1;
             this.etbCorr0_0_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_9._MaxValue = 65535D;
             this.etbCorr0_0_9._MinValue = 0D;
             this.etbCorr0_0_9._NumericPrecision = 0;
@@ -832,8 +831,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_10._BinaryDigits = -1;
             this.etbCorr0_0_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_0_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_0_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_10._MaxValue = 65535D;
             this.etbCorr0_0_10._MinValue = 0D;
             this.etbCorr0_0_10._NumericPrecision = 0;
@@ -858,8 +857,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_9._BinaryDigits = -1;
             this.etbCorr0_2_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_9._MaxValue = 65535D;
             this.etbCorr0_2_9._MinValue = 0D;
             this.etbCorr0_2_9._NumericPrecision = 0;
@@ -884,8 +883,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_0._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_0._BinaryDigits = -1;
             this.etbCorr0_2_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Dec;
-            this.etbCorr0_2_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINT16;
+            this.etbCorr0_2_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_0._MaxValue = 65535D;
             this.etbCorr0_2_0._MinValue = 0D;
             this.etbCorr0_2_0._NumericPrecision = 0;

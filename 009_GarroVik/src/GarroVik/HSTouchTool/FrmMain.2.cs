@@ -87,10 +87,10 @@ namespace GarroVik.HSTouchTool
             InitializeComponent();
 
             //The object comm make all communications handling
-            oComm = new Communication();
+            oComm = new GarroVik.Communication.Communication();
 
             // Static setting; it affects every Communication instance in the process.
-            Communication.LegacyDeviceDetection = true;
+            GarroVik.Communication.Communication.LegacyDeviceDetection = true;
         }
 
         #endregion
@@ -806,7 +806,7 @@ namespace GarroVik.HSTouchTool
 
                 string strTempQuestion = "Do you want to switch? When you proceed your defined button will be cleared.";
 
-                MessageDialog oMessageDialog = new MessageDialog("", "Clear Defined Buttons?", strTempQuestion, MessageBoxIcon.Asterisk, MessageBoxButtons.OKCancel, MessageDialog.UserDefaultButtonEnum.MessageDialogSecondButton, "", iXSize, iYSize, FormStartPosition.CenterParent, false, ScrollBars.Vertical, ScrollBars.None);
+                MessageDialog oMessageDialog = new MessageDialog("", "Clear Defined Buttons?", strTempQuestion, MessageBoxIcon.Asterisk, MessageBoxButtons.OKCancel, MessageDialog.UserDefaultButtonEnum.Button2, "", iXSize, iYSize, FormStartPosition.CenterParent, false, ScrollBars.Vertical, ScrollBars.None);
                 oMessageDialog.tbQuestion.ScrollBars = ScrollBars.Vertical;
 
                 oDialogResult = oMessageDialog.ShowDialog();

@@ -19,8 +19,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_2._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_2._BinaryDigits = -1;
             this.etbCorr0_2_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_2_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_2_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_2._MaxValue = 65535D;
             this.etbCorr0_2_2._MinValue = 0D;
             this.etbCorr0_2_2._NumericPrecision = 0;
@@ -45,8 +45,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_2_1._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_2_1._BinaryDigits = -1;
             this.etbCorr0_2_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_2_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_2_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_2_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_2_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_2_1._MaxValue = 65535D;
             this.etbCorr0_2_1._MinValue = 0D;
             this.etbCorr0_2_1._NumericPrecision = 0;
@@ -71,8 +71,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_0._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_0._BinaryDigits = -1;
             this.etbCorr0_1_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_1_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_1_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_0._MaxValue = 65535D;
             this.etbCorr0_1_0._MinValue = 0D;
             this.etbCorr0_1_0._NumericPrecision = 0;
@@ -97,8 +97,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_2._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_2._BinaryDigits = -1;
             this.etbCorr0_1_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_1_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_1_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_2._MaxValue = 65535D;
             this.etbCorr0_1_2._MinValue = 0D;
             this.etbCorr0_1_2._NumericPrecision = 0;
@@ -123,8 +123,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_1_1._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_1_1._BinaryDigits = -1;
             this.etbCorr0_1_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_1_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_1_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_1_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_1_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_1_1._MaxValue = 65535D;
             this.etbCorr0_1_1._MinValue = 0D;
             this.etbCorr0_1_1._NumericPrecision = 0;
@@ -149,8 +149,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_0._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_0._BinaryDigits = -1;
             this.etbCorr0_0_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_0_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_0_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_0._MaxValue = 65535D;
             this.etbCorr0_0_0._MinValue = 0D;
             this.etbCorr0_0_0._NumericPrecision = 0;
@@ -175,8 +175,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_2._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_2._BinaryDigits = -1;
             this.etbCorr0_0_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_0_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_0_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_2._MaxValue = 65535D;
             this.etbCorr0_0_2._MinValue = 0D;
             this.etbCorr0_0_2._NumericPrecision = 0;
@@ -201,8 +201,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr0_0_1._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr0_0_1._BinaryDigits = -1;
             this.etbCorr0_0_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr0_0_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr0_0_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr0_0_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr0_0_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr0_0_1._MaxValue = 65535D;
             this.etbCorr0_0_1._MinValue = 0D;
             this.etbCorr0_0_1._NumericPrecision = 0;
@@ -221,7 +221,7 @@ namespace GarroVik.HSTouchTool
             // 
             // enhancedDrawingArea1
             // 
-            this.enhancedDrawingArea1.ActiveTool = GarroVik.UserControls.EnhancedDrawingArea.EnhancedDrawingArea.DrawToolType.dtMove;
+            this.enhancedDrawingArea1.ActiveTool = GarroVik.UserControls.EnhancedDrawingArea.EnhancedDrawingArea.DrawToolType.Pointer;
             this.enhancedDrawingArea1.BackColor = System.Drawing.Color.AliceBlue;
             this.enhancedDrawingArea1.DrawColor = System.Drawing.Color.Red;
             this.enhancedDrawingArea1.DrawingPenType = GarroVik.UserControls.EnhancedDrawingArea.clsDrawingPens.PenType.Pen_Black_Width_1;
@@ -348,8 +348,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_10._BinaryDigits = -1;
             this.etbCorr1_4_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_10._MaxValue = 65535D;
             this.etbCorr1_4_10._MinValue = 0D;
             this.etbCorr1_4_10._NumericPrecision = 0;
@@ -374,8 +374,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_10._BinaryDigits = -1;
             this.etbCorr1_3_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_10._MaxValue = 65535D;
             this.etbCorr1_3_10._MinValue = 0D;
             this.etbCorr1_3_10._NumericPrecision = 0;
@@ -400,8 +400,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_0_10._BinaryDigits = -1;
             this.etbCorr1_0_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_0_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_0_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_0_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_10._MaxValue = 65535D;
             this.etbCorr1_0_10._MinValue = 0D;
             this.etbCorr1_0_10._NumericPrecision = 0;
@@ -426,8 +426,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_2_10._BinaryDigits = -1;
             this.etbCorr1_2_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_2_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_2_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_2_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_10._MaxValue = 65535D;
             this.etbCorr1_2_10._MinValue = 0D;
             this.etbCorr1_2_10._NumericPrecision = 0;
@@ -452,8 +452,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_10._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_1_10._BinaryDigits = -1;
             this.etbCorr1_1_10._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_1_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_1_10._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_1_10._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_10._MaxValue = 65535D;
             this.etbCorr1_1_10._MinValue = 0D;
             this.etbCorr1_1_10._NumericPrecision = 0;
@@ -478,8 +478,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_9._BinaryDigits = -1;
             this.etbCorr1_4_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_9._MaxValue = 65535D;
             this.etbCorr1_4_9._MinValue = 0D;
             this.etbCorr1_4_9._NumericPrecision = 0;
@@ -504,8 +504,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_8._BinaryDigits = -1;
             this.etbCorr1_4_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_8._MaxValue = 65535D;
             this.etbCorr1_4_8._MinValue = 0D;
             this.etbCorr1_4_8._NumericPrecision = 0;
@@ -530,8 +530,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_9._BinaryDigits = -1;
             this.etbCorr1_3_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_9._MaxValue = 65535D;
             this.etbCorr1_3_9._MinValue = 0D;
             this.etbCorr1_3_9._NumericPrecision = 0;
@@ -556,8 +556,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_8._BinaryDigits = -1;
             this.etbCorr1_3_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_8._MaxValue = 65535D;
             this.etbCorr1_3_8._MinValue = 0D;
             this.etbCorr1_3_8._NumericPrecision = 0;
@@ -582,8 +582,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_2_9._BinaryDigits = -1;
             this.etbCorr1_2_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_2_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_2_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_2_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_9._MaxValue = 65535D;
             this.etbCorr1_2_9._MinValue = 0D;
             this.etbCorr1_2_9._NumericPrecision = 0;
@@ -608,8 +608,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_2_8._BinaryDigits = -1;
             this.etbCorr1_2_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_2_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_2_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_2_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_8._MaxValue = 65535D;
             this.etbCorr1_2_8._MinValue = 0D;
             this.etbCorr1_2_8._NumericPrecision = 0;
@@ -634,8 +634,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_1_9._BinaryDigits = -1;
             this.etbCorr1_1_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_1_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_1_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_1_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_9._MaxValue = 65535D;
             this.etbCorr1_1_9._MinValue = 0D;
             this.etbCorr1_1_9._NumericPrecision = 0;
@@ -660,8 +660,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_1_8._BinaryDigits = -1;
             this.etbCorr1_1_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_1_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_1_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_1_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_8._MaxValue = 65535D;
             this.etbCorr1_1_8._MinValue = 0D;
             this.etbCorr1_1_8._NumericPrecision = 0;
@@ -686,8 +686,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_9._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_0_9._BinaryDigits = -1;
             this.etbCorr1_0_9._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_0_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_0_9._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_0_9._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_9._MaxValue = 65535D;
             this.etbCorr1_0_9._MinValue = 0D;
             this.etbCorr1_0_9._NumericPrecision = 0;
@@ -712,8 +712,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_8._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_0_8._BinaryDigits = -1;
             this.etbCorr1_0_8._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_0_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_0_8._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_0_8._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_8._MaxValue = 65535D;
             this.etbCorr1_0_8._MinValue = 0D;
             this.etbCorr1_0_8._NumericPrecision = 0;
@@ -738,8 +738,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_5._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_5._BinaryDigits = -1;
             this.etbCorr1_4_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_5._MaxValue = 65535D;
             this.etbCorr1_4_5._MinValue = 0D;
             this.etbCorr1_4_5._NumericPrecision = 0;
@@ -764,8 +764,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_7._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_7._BinaryDigits = -1;
             this.etbCorr1_4_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_7._MaxValue = 65535D;
             this.etbCorr1_4_7._MinValue = 0D;
             this.etbCorr1_4_7._NumericPrecision = 0;
@@ -790,8 +790,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_6._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_4_6._BinaryDigits = -1;
             this.etbCorr1_4_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_4_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_4_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_4_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_6._MaxValue = 65535D;
             this.etbCorr1_4_6._MinValue = 0D;
             this.etbCorr1_4_6._NumericPrecision = 0;
@@ -816,8 +816,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_5._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_5._BinaryDigits = -1;
             this.etbCorr1_3_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_5._MaxValue = 65535D;
             this.etbCorr1_3_5._MinValue = 0D;
             this.etbCorr1_3_5._NumericPrecision = 0;
@@ -842,8 +842,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_7._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_7._BinaryDigits = -1;
             this.etbCorr1_3_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_7._MaxValue = 65535D;
             this.etbCorr1_3_7._MinValue = 0D;
             this.etbCorr1_3_7._NumericPrecision = 0;
@@ -868,8 +868,8 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_6._BackColorNoError = System.Drawing.Color.White;
             this.etbCorr1_3_6._BinaryDigits = -1;
             this.etbCorr1_3_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Signed;
-            this.etbCorr1_3_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Hex;
+            this.etbCorr1_3_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbCorr1_3_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_6._MaxValue = 65535D;
             this.etbCorr1_3_6._MinValue = 0D;
             this.etbCorr1_3_6._NumericPrecision = 0;

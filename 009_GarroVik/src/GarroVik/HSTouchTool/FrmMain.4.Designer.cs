@@ -197,7 +197,7 @@ namespace GarroVik.HSTouchTool
             // 
             // elbButtonList
             // 
-            this.elbButtonList._GradientMode = GarroVik.UserControls.EnhancedLabel.GradientModeEnum.Glas;
+            this.elbButtonList._GradientMode = GarroVik.UserControls.EnhancedLabel.GradientModeEnum.HorizontalTwoLines;
             this.elbButtonList.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.249999F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.elbButtonList.Location = new System.Drawing.Point(730, 4);
             this.elbButtonList.Name = "elbButtonList";
@@ -248,8 +248,8 @@ namespace GarroVik.HSTouchTool
             this.etbWidth._BackColorNoError = System.Drawing.Color.WhiteSmoke;
             this.etbWidth._BinaryDigits = -1;
             this.etbWidth._BinarySpaceCharDividerPosition = 8;
-            this.etbWidth._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbWidth._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.etbWidth._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbWidth._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.etbWidth._MaxValue = 255D;
             this.etbWidth._MinValue = 0D;
             this.etbWidth._NumericPrecision = 0;
@@ -277,8 +277,8 @@ namespace GarroVik.HSTouchTool
             this.etbHeight._BackColorNoError = System.Drawing.Color.WhiteSmoke;
             this.etbHeight._BinaryDigits = -1;
             this.etbHeight._BinarySpaceCharDividerPosition = 8;
-            this.etbHeight._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbHeight._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.etbHeight._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbHeight._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.etbHeight._MaxValue = 255D;
             this.etbHeight._MinValue = 0D;
             this.etbHeight._NumericPrecision = 0;
@@ -372,8 +372,8 @@ namespace GarroVik.HSTouchTool
             this.etbBottomRightX2._BackColorNoError = System.Drawing.Color.White;
             this.etbBottomRightX2._BinaryDigits = -1;
             this.etbBottomRightX2._BinarySpaceCharDividerPosition = 8;
-            this.etbBottomRightX2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbBottomRightX2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.etbBottomRightX2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbBottomRightX2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.etbBottomRightX2._MaxValue = 255D;
             this.etbBottomRightX2._MinValue = 0D;
             this.etbBottomRightX2._NumericPrecision = 0;
@@ -400,8 +400,8 @@ namespace GarroVik.HSTouchTool
             this.etbBottomRightY2._BackColorNoError = System.Drawing.Color.White;
             this.etbBottomRightY2._BinaryDigits = -1;
             this.etbBottomRightY2._BinarySpaceCharDividerPosition = 8;
-            this.etbBottomRightY2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbBottomRightY2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.etbBottomRightY2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbBottomRightY2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.etbBottomRightY2._MaxValue = 255D;
             this.etbBottomRightY2._MinValue = 0D;
             this.etbBottomRightY2._NumericPrecision = 0;
@@ -429,8 +429,8 @@ namespace GarroVik.HSTouchTool
             this.etbTopLeftY1._BackColorNoError = System.Drawing.Color.White;
             this.etbTopLeftY1._BinaryDigits = -1;
             this.etbTopLeftY1._BinarySpaceCharDividerPosition = 8;
-            this.etbTopLeftY1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbTopLeftY1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.PositiveDigit;
+            this.etbTopLeftY1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbTopLeftY1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.UINTEGER;
             this.etbTopLeftY1._MaxValue = 255D;
             this.etbTopLeftY1._MinValue = 0D;
             this.etbTopLeftY1._NumericPrecision = 0;
@@ -457,8 +457,8 @@ namespace GarroVik.HSTouchTool
             this.etbTopLeftX1._BackColorNoError = System.Drawing.Color.White;
             this.etbTopLeftX1._BinaryDigits = -1;
             this.etbTopLeftX1._BinarySpaceCharDividerPosition = 8;
-            this.etbTopLeftX1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.etbTopLeftX1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.etbTopLeftX1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.etbTopLeftX1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.etbTopLeftX1._MaxValue = 255D;
             this.etbTopLeftX1._MinValue = 0D;
             this.etbTopLeftX1._NumericPrecision = 0;
@@ -664,8 +664,8 @@ namespace GarroVik.HSTouchTool
             this.epbProgress._IndicatorColor = System.Drawing.Color.DarkSlateGray;
             this.epbProgress._PointImage = null;
             this.epbProgress._Position = 0;
-            this.epbProgress._ProgressBoxStyle = GarroVik.UserControls.EnhancedProgressbar.ProgressBorderStyleEnum.Border;
-            this.epbProgress._ProgressType = GarroVik.UserControls.EnhancedProgressbar.ProgressTypeEnum.Volume;
+            this.epbProgress._ProgressBoxStyle = GarroVik.UserControls.EnhancedProgressbar.ProgressBorderStyleEnum.BORDERAROUND;
+            this.epbProgress._ProgressType = GarroVik.UserControls.EnhancedProgressbar.ProgressTypeEnum.BOX;
             this.epbProgress.Location = new System.Drawing.Point(104, 60);
             this.epbProgress.Name = "epbProgress";
             this.epbProgress.Size = new System.Drawing.Size(820, 15);
@@ -709,8 +709,8 @@ namespace GarroVik.HSTouchTool
             this.InnerEnhancedTextbox._BackColorNoError = System.Drawing.Color.White;
             this.InnerEnhancedTextbox._BinaryDigits = -1;
             this.InnerEnhancedTextbox._BinarySpaceCharDividerPosition = 8;
-            this.InnerEnhancedTextbox._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.Decimal;
-            this.InnerEnhancedTextbox._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.Digit;
+            this.InnerEnhancedTextbox._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
+            this.InnerEnhancedTextbox._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.INTEGER;
             this.InnerEnhancedTextbox._MaxValue = 255D;
             this.InnerEnhancedTextbox._MinValue = 0D;
             this.InnerEnhancedTextbox._NumericPrecision = 0;

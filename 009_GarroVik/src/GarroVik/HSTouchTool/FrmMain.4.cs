@@ -1230,7 +1230,7 @@ namespace GarroVik.HSTouchTool
                                                       strFlashImageInfo,
                                                       MessageBoxIcon.Information,
                                                       MessageBoxButtons.OK,
-                                                      MessageDialog.UserDefaultButtonEnum.Second,
+                                                      MessageDialog.UserDefaultButtonEnum.Button2,
                                                       "",
                                                       iWidth,
                                                       iHeight,

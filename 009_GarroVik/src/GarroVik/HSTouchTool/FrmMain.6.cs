@@ -898,7 +898,7 @@ namespace GarroVik.HSTouchTool
                 {
                     stringBuilder.AppendLine("DeviceFamily=" + ((int)eAppGUIState).ToString());
                     stringBuilder.AppendLine("StructureVersion=" + oButtonToSave.StructureVersion.ToString());
-                    stringBuilder.AppendLine("Version=" + c_nParameterVersion.ToString());
+                    stringBuilder.AppendLine("Version=" + C_FILE_VERSION.ToString());
                     stringBuilder.AppendLine("Data=" + stringparameter);
 
                     // Save to File

@@ -430,7 +430,7 @@ namespace GarroVik.HSTouchTool
                 // The device type comes from the controller after the alive check. Uploads are
                 // refused for UNKNOWN and TC0V8.
                 EDevice device = Controlbox.GetDeviceTypeEnum();
-                if ((device != EDevice.UNKNOWN) && (device != EDevice.TC0V8))
+                if ((device != EDevice.Unknown) && (device != EDevice.TC0V8))
                 {
                     //* start uploading thread
                     this.CBConnectionCheckState = EnThreadState.UPLOADING_TASK;

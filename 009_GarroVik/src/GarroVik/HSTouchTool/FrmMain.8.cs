@@ -354,7 +354,7 @@ namespace GarroVik.HSTouchTool
                         }
                     }
                 }
-                else if (Controlbox.GetDeviceTypeEnum() == EDevice.STOUCHUI ||
+                else if (Controlbox.GetDeviceTypeEnum() == EDevice.HSTOUCH_UI ||
                          Controlbox.GetDeviceTypeEnum() == EDevice.STOUCHUI_QSPI_FLASH)
                 {
                     if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
@@ -432,19 +432,18 @@ namespace GarroVik.HSTouchTool
         private Boolean CommConnect()
         {
             Boolean blnConnectionOK = false;
-            EDevice enDeviceFound = EDevice.NONE;
+            EDevice enDeviceFound = EDevice.None;
             Boolean blnSuccessful = false;
 
-            // The first check is made with events unblocked; the check after initialisation blocks
-            // them.
-            if (CheckCBIsAlive(BlockEvents: false) == false)
+            // The first check asks IsAlive; after initialisation the fast IsOnline check follows.
+            if (CheckCBIsAlive(bFastMode: false) == false)
             {
-                enDeviceFound = InitControlbox(EDeviceClasses.DEV_1WIRE, true, ref blnSuccessful);
+                enDeviceFound = InitControlbox(EDeviceClasses.DORTERIOHandsetDevices, true, ref blnSuccessful);
 
                 if (enDeviceFound == EDevice.HSTOUCH ||
                     enDeviceFound == EDevice.STOUCHUI_QSPI_FLASH)
                 {
-                    if (CheckCBIsAlive(BlockEvents: true))
+                    if (CheckCBIsAlive(bFastMode: true))
                     {
                         blnConnectionOK = true;
                     }
@@ -453,9 +452,9 @@ namespace GarroVik.HSTouchTool
                         blnConnectionOK = false;
                     }
                 }
-                else if (enDeviceFound == EDevice.STOUCHUI)
+                else if (enDeviceFound == EDevice.HSTOUCH_UI)
                 {
-                    if (CheckCBIsAlive(BlockEvents: true))
+                    if (CheckCBIsAlive(bFastMode: true))
                     {
                         blnConnectionOK = true;
                     }
@@ -467,7 +466,7 @@ namespace GarroVik.HSTouchTool
                 else if (enDeviceFound == EDevice.SWIPE ||
                          enDeviceFound == EDevice.SWIPE_QSPI_FLASH)
                 {
-                    if (CheckCBIsAlive(BlockEvents: true))
+                    if (CheckCBIsAlive(bFastMode: true))
                     {
                         blnConnectionOK = true;
                     }
@@ -483,7 +482,7 @@ namespace GarroVik.HSTouchTool
             }
             else if (Controlbox.GetDeviceTypeEnum() != EDevice.HSTOUCH &&
                      Controlbox.GetDeviceTypeEnum() != EDevice.STOUCHUI_QSPI_FLASH &&
-                     Controlbox.GetDeviceTypeEnum() != EDevice.STOUCHUI &&
+                     Controlbox.GetDeviceTypeEnum() != EDevice.HSTOUCH_UI &&
                      Controlbox.GetDeviceTypeEnum() != EDevice.SWIPE &&
                      Controlbox.GetDeviceTypeEnum() != EDevice.SWIPE_QSPI_FLASH &&
                      Controlbox.GetDeviceTypeEnum() != EDevice.COMET_ALIVE_COUNTER_QSPI_FLASH &&
@@ -527,7 +526,7 @@ namespace GarroVik.HSTouchTool
                             enError = enCommunicationErrors.COM_CB_COMMAND_DATA_ERROR;
                         }
                     }
-                    else if (Controlbox.GetDeviceTypeEnum() == EDevice.STOUCHUI ||
+                    else if (Controlbox.GetDeviceTypeEnum() == EDevice.HSTOUCH_UI ||
                              Controlbox.GetDeviceTypeEnum() == EDevice.STOUCHUI_QSPI_FLASH)
                     {
                         oButtonImage = new SButtonImageDMUI();
@@ -565,7 +564,7 @@ namespace GarroVik.HSTouchTool
                     iImageMemorySize = (int)iMaxDisplayPixel;
                     break;
 
-                case EDevice.STOUCHUI:
+                case EDevice.HSTOUCH_UI:
                 case EDevice.STOUCHUI_QSPI_FLASH:
                     iImageMemorySize = (int)512;
                     break;
@@ -606,7 +605,7 @@ namespace GarroVik.HSTouchTool
                                 iImageSizeUsed = GarroVik.Communication.UART.Accessory.HSTOUCH.GetParameterImageSizeUsed(aDataRead);
                                 break;
 
-                            case EDevice.STOUCHUI:
+                            case EDevice.HSTOUCH_UI:
                             case EDevice.STOUCHUI_QSPI_FLASH:
                                 // STOUCHUI images are always passed on at their full 512 bytes.
                                 iImageSizeUsed = iImageMemorySize;
@@ -724,7 +723,7 @@ namespace GarroVik.HSTouchTool
             {
                 //  Check the deviceType and structureVersion to the connected CB
                 if (deviceType == EnDeviceFamily.TOUCH_UI &&
-                    Controlbox.DeviceType != EDevice.STOUCHUI &&
+                    Controlbox.DeviceType != EDevice.HSTOUCH_UI &&
                     Controlbox.DeviceType != EDevice.STOUCHUI_QSPI_FLASH)
                 {
                     enError = enCommunicationErrors.COM_CB_DEVICE_ID_ERROR;
@@ -732,7 +731,7 @@ namespace GarroVik.HSTouchTool
                 else
                 {
                     if (deviceType == EnDeviceFamily.TOUCH_UI &&
-                        (Controlbox.DeviceType == EDevice.STOUCHUI ||
+                        (Controlbox.DeviceType == EDevice.HSTOUCH_UI ||
                          Controlbox.DeviceType == EDevice.STOUCHUI_QSPI_FLASH))
                     {
                         // Equality is required, not a minimum version. For example, config 1.2.0
@@ -1159,7 +1158,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private void DrawButtonToolPanel()
         {
-            this.enhDrawingArea.ActiveTool = EnhancedDrawingArea.DrawToolType.DRAW;
+            this.enhDrawingArea.ActiveTool = EnhancedDrawingArea.DrawToolType.Rectangle;
         }
 
         //  ******************************************************************	
@@ -1168,7 +1167,7 @@ namespace GarroVik.HSTouchTool
         /// </summary> 
         private void SelectObjectsToolPanel()
         {
-            this.enhDrawingArea.ActiveTool = EnhancedDrawingArea.DrawToolType.SELECT;
+            this.enhDrawingArea.ActiveTool = EnhancedDrawingArea.DrawToolType.Pointer;
         }
 
         //  ******************************************************************	

@@ -18,7 +18,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private void BtnRemovePanel_Click(object sender, EventArgs e)
         {
-            GarroVik.UserControls.EnhancedDrawingArea.clsDrawObject[] aoList = GetSelectedObjectsPanel();
+            GarroVik.UserControls.EnhancedDrawingArea.clsDrawObject[] aoList = System.Linq.Enumerable.ToArray(GetSelectedObjectsPanel());
             foreach (GarroVik.UserControls.EnhancedDrawingArea.clsDrawObject o in aoList)
             {
                 if (o.Tag != null)
@@ -53,16 +53,16 @@ namespace GarroVik.HSTouchTool
                 switch (e.KeyCode)
                 {
                     case Keys.Left:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.LEFT, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.Start, (int)doCorrectionX);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Left, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.StartpointLeft, (int)doCorrectionX);
                         break;
                     case Keys.Right:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.RIGHT, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.Start, (int)doCorrectionX);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Right, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.StartpointLeft, (int)doCorrectionX);
                         break;
                     case Keys.Up:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.UP, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.Start, (int)doCorrectionY);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Up, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.StartpointLeft, (int)doCorrectionY);
                         break;
                     case Keys.Down:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.DOWN, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.Start, (int)doCorrectionY);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Down, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.StartpointLeft, (int)doCorrectionY);
                         break;
                 }
             }
@@ -72,16 +72,16 @@ namespace GarroVik.HSTouchTool
                 switch (e.KeyCode)
                 {
                     case Keys.Left:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.LEFT, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.End, (int)doCorrectionX);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Left, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.EndpointRight, (int)doCorrectionX);
                         break;
                     case Keys.Right:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.RIGHT, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.End, (int)doCorrectionX);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Right, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.EndpointRight, (int)doCorrectionX);
                         break;
                     case Keys.Up:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.UP, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.End, (int)doCorrectionY);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Up, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.EndpointRight, (int)doCorrectionY);
                         break;
                     case Keys.Down:
-                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.DOWN, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.End, (int)doCorrectionY);
+                        enhDrawingArea.ResizeSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Down, UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnPoint.EndpointRight, (int)doCorrectionY);
                         break;
                 }
             }
@@ -90,16 +90,16 @@ namespace GarroVik.HSTouchTool
                 switch (e.KeyCode)
                 {
                     case Keys.Left:
-                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.LEFT, (int)doCorrectionX);
+                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Left, (int)doCorrectionX);
                         break;
                     case Keys.Right:
-                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.RIGHT, (int)doCorrectionX);
+                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Right, (int)doCorrectionX);
                         break;
                     case Keys.Up:
-                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.UP, (int)doCorrectionY);
+                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Up, (int)doCorrectionY);
                         break;
                     case Keys.Down:
-                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.DOWN, (int)doCorrectionY);
+                        enhDrawingArea.MoveSelectedObjects(UserControls.EnhancedDrawingArea.EnhancedDrawingArea.EnMoveDirection.Down, (int)doCorrectionY);
                         break;
                 }
             }
@@ -339,7 +339,7 @@ namespace GarroVik.HSTouchTool
                 // The save stores the hex text of the current byte image, and the round trip is
                 // judged on that text, not on the bytes.
                 string sCode = GarroVik.Tools.Utilities.clsConvert.convertBytesToHexString(oButtonList.GetByteStream());
-                if (this.SaveLPTParameterFile(sFilename, sCode) == GarroVik.Tools.CommunicationChannel.enCommunicationErrors.NONE)
+                if (this.SaveLPTParameterFile(sFilename, sCode) == enCommunicationErrors.NONE)
                 {
                     string sHexCode = String.Empty;
                     // Now load file again to check if data is the same

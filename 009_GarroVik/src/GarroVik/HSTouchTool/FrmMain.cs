@@ -98,6 +98,10 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private const int C_FILE_VERSION = 3;            // new file format is created! MUST BE CHANGED IF THE FILE FORMAT CHANGES
         /// <summary>
+        /// Extension of the parameter files (without the dot) the open and save dialogs use.
+        /// </summary>
+        private const string c_sLptExtension = "lpt";
+        /// <summary>
         /// Tag names are stored in the files, so they work as a persisted contract. Editing any of
         /// these strings breaks reading files saved with the old spelling, even though the code
         /// still compiles.
@@ -375,7 +379,7 @@ namespace GarroVik.HSTouchTool
         internal Button btnRemove;
         internal Button btnNew;
         internal Button btnAdd;
-        private EnhancedLabel elbButtonList;
+        private GarroVik.UserControls.EnhancedLabel elbButtonList;
         private GroupBox gbNewButton;
         private ComboBox cmbFunctionSelector;
         private PictureBox pbButton;
@@ -429,7 +433,7 @@ namespace GarroVik.HSTouchTool
         private Button btnSelectPanel;
         private Button btnRemovePanel;
         private Button btnClearPanel;
-        private EnhancedLabel elbTools;
+        private GarroVik.UserControls.EnhancedLabel elbTools;
         private Button btnFront;
         private Button btnBack;
         private Label lblLD;
@@ -520,7 +524,7 @@ namespace GarroVik.HSTouchTool
         private EnhancedTextbox etbLedIntensityPercentage;
         private Label lblLedIntensityPercentage;
         private ListView lvGestureAreaList;
-        private EnhancedLabel elbGestureArea;
+        private GarroVik.UserControls.EnhancedLabel elbGestureArea;
         private EnhancedTextbox etbGestureAreaTopLeftX1;
         internal Button button1;
         private Label label5;
