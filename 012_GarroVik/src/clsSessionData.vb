@@ -64,7 +64,7 @@ Public Class clsSessionData
         oUpdate.Tag = clsDisplayUpdateInfo.enDisplayUpdateScope.BUS_COLLISIONS_DETECTED
         updateGUIDisplayUpdate(oUpdate)
     End Sub
-    Public Sub updateGUIDisplayUpdate_BusCollisionError(oCANDeviceError As Communication.IMultiDeviceControlbox.EnumCANError) Implements ISessionData.updateGUIDisplayUpdate_BusCollisionError
+    Public Sub updateGUIDisplayUpdate_BusCollisionError(oCANDeviceError As Communication.IMultiDeviceControlbox.EnumMultiDeviceError) Implements ISessionData.updateGUIDisplayUpdate_BusCollisionError
         Dim oUpdate As New clsDisplayUpdateInfo()
         oUpdate.DisplayUpdateScope = clsDisplayUpdateInfo.enDisplayUpdateScope.BUS_COLLISIONS_DETECTED
         oUpdate.DisplayText = oCANDeviceError.ToString()
@@ -1165,7 +1165,7 @@ Public Class clsSessionData
         Dim oCurrentFW As clsFirmware = getFirmware()
         getFirmwareInterlockBranch = Nothing
         Dim oFirmawareEnd As clsFirmware = oCurrentFW.FWInterlockEndpoint
-        If oFirmawareEnd.ParameterStructureTypeEn = enParameterStructureType.FWInterlock Then
+        If oFirmawareEnd.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock Then
             Dim bEndLoop As Boolean = False
             Do
                 If oFirmawareEnd.Revision = strFWRevision Then
@@ -1193,7 +1193,7 @@ Public Class clsSessionData
         Dim oCurrentFW As clsFirmware = getFirmware()
         getFirmwareInterlockBranch = Nothing
         Dim oFirmawareEnd As clsFirmware = oCurrentFW.FWInterlockEndpoint
-        If oFirmawareEnd.ParameterStructureTypeEn = enParameterStructureType.FWInterlock Then
+        If oFirmawareEnd.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock Then
             Dim bEndLoop As Boolean = False
             Do
                 If oFirmawareEnd.ID = intFirmwareID Then
@@ -1347,22 +1347,22 @@ Public Class clsSessionData
                 Firmware = oFWLatest
             End If
         End If
-        If (Not Firmware Is Nothing) AndAlso (Firmware.ParameterStructureTypeEn = enParameterStructureType.FWInterlock) Then
+        If (Not Firmware Is Nothing) AndAlso (Firmware.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock) Then
             'adapt firmware everytime it is queried if there is a parameterinterlock
             Select Case oFWInterlockFWSelection
-                Case enFWInterlockFWSelection.ActualFW
+                Case ObjectData.enFWInterlockFWSelection.ActualFW
                     'do nothing
-                Case enFWInterlockFWSelection.BaseFW
+                Case ObjectData.enFWInterlockFWSelection.BaseFW
                     Firmware = Firmware.FWInterlockBase
-                Case enFWInterlockFWSelection.EndPointFW
+                Case ObjectData.enFWInterlockFWSelection.EndPointFW
                     Firmware = Firmware.FWInterlockEndpoint
-                Case enFWInterlockFWSelection.CurrentLocalParameterFW
+                Case ObjectData.enFWInterlockFWSelection.CurrentLocalParameterFW
                     'Achtung, kann auch die Original FW sein
                     If Firmware.HasFWInterlockCurrentLCL Then
                         Firmware = Firmware.FWInterlockCurrentLCL
                     End If
 
-                Case enFWInterlockFWSelection.DefinedLocalParameterFW
+                Case ObjectData.enFWInterlockFWSelection.DefinedLocalParameterFW
                     If Firmware.HasFWInterlockLCL Then
                         Firmware = Firmware.FWInterlockLCL
                     End If
@@ -1455,7 +1455,7 @@ Public Class clsSessionData
         End Get
         Set(value As List(Of clsMetadataTemplate))
             _lstMetadataTemplate = value
-            dicMetadataTemplate = New Dictionary(Of enParameterStructureType, Dictionary(Of enMetadataScope, List(Of clsMetadataTemplate)))
+            dicMetadataTemplate = New Dictionary(Of ObjectData.enParameterStructureType, Dictionary(Of enMetadataScope, List(Of clsMetadataTemplate)))
             For Each oMT As clsMetadataTemplate In _lstMetadataTemplate
                 If Not dicMetadataTemplate.ContainsKey(oMT.ParameterStructureEn) Then
                     dicMetadataTemplate.Add(oMT.ParameterStructureEn, New Dictionary(Of enMetadataScope, List(Of clsMetadataTemplate)))

@@ -176,7 +176,7 @@ Namespace Comparer
                                 Dim oFW As ObjectData.clsFirmware = oComparerCollectionElement.Firmware
                                 Dim lstPSC_Src As ObjectData.clsParameterSetCollection = oComparerCollectionElement.ParameterSetCollection
                                 Dim lstPS_Src As ObjectData.clsParameterSet = oComparerCollectionElement.ParameterSet
-                                oFWParamGenPC_Src = lstPS_Src.PC_FWParameterGenericHT(oPCC.ID)
+                                oFWParamGenPC_Src = lstPS_Src.get_PC_FWParameterGenericHT(oPCC.ID)
                                 oPCParamGenPC_Src = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
 
                             End With
@@ -194,7 +194,7 @@ Namespace Comparer
                             Dim oFW As ObjectData.clsFirmware = oComparerCollectionElement.Firmware
                             Dim lstPSC_Src As ObjectData.clsParameterSetCollection = oComparerCollectionElement.ParameterSetCollection
                             Dim lstPS_Src As ObjectData.clsParameterSet = oComparerCollectionElement.ParameterSet
-                            oFWParamGenPC_Src = lstPS_Src.PC_FWParameterGenericHT(oPCC.ID)
+                            oFWParamGenPC_Src = lstPS_Src.get_PC_FWParameterGenericHT(oPCC.ID)
                             oPCParamGenPC_Src = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
                         End With
                     Else
@@ -217,7 +217,7 @@ Namespace Comparer
                                     Dim oFW As ObjectData.clsFirmware = oComparerCollectionElementTgt.Firmware
                                     Dim lstPSC_Tgt As ObjectData.clsParameterSetCollection = oComparerCollectionElementTgt.ParameterSetCollection
                                     Dim lstPS_Tgt As ObjectData.clsParameterSet = oComparerCollectionElementTgt.ParameterSet
-                                    oFWParamGenPC_Tgt = lstPS_Tgt.PC_FWParameterGenericHT(oPCC.ID)
+                                    oFWParamGenPC_Tgt = lstPS_Tgt.get_PC_FWParameterGenericHT(oPCC.ID)
                                     oPCParamGenPC_Tgt = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
                                 End With
                             End If
@@ -237,7 +237,7 @@ Namespace Comparer
                                 Dim oFW As ObjectData.clsFirmware = oComparerCollectionElementTgt.Firmware
                                 Dim lstPSC_Tgt As ObjectData.clsParameterSetCollection = oComparerCollectionElementTgt.ParameterSetCollection
                                 Dim lstPS_Tgt As ObjectData.clsParameterSet = oComparerCollectionElementTgt.ParameterSet
-                                oFWParamGenPC_Tgt = lstPS_Tgt.PC_FWParameterGenericHT(oPCC.ID)
+                                oFWParamGenPC_Tgt = lstPS_Tgt.get_PC_FWParameterGenericHT(oPCC.ID)
                                 oPCParamGenPC_Tgt = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
                             End With
                         Else
@@ -372,7 +372,7 @@ Namespace Comparer
                                     Dim oFW As ObjectData.clsFirmware = oComparerCollectionElementTgt.Firmware
                                     Dim lstPSC_Tgt As ObjectData.clsParameterSetCollection = oComparerCollectionElementTgt.ParameterSetCollection
                                     Dim lstPS_Tgt As ObjectData.clsParameterSet = oComparerCollectionElementTgt.ParameterSet
-                                    oFWParamGenPC_Tgt = lstPS_Tgt.PC_FWParameterGenericHT(oPCC.ID)
+                                    oFWParamGenPC_Tgt = lstPS_Tgt.get_PC_FWParameterGenericHT(oPCC.ID)
                                     oPCParamGenPC_Tgt = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
                                 End With
                             End If
@@ -390,7 +390,7 @@ Namespace Comparer
                                 Dim oFW As ObjectData.clsFirmware = oComparerCollectionElementTgt.Firmware
                                 Dim lstPSC_Tgt As ObjectData.clsParameterSetCollection = oComparerCollectionElementTgt.ParameterSetCollection
                                 Dim lstPS_Tgt As ObjectData.clsParameterSet = oComparerCollectionElementTgt.ParameterSet
-                                oFWParamGenPC_Tgt = lstPS_Tgt.PC_FWParameterGenericHT(oPCC.ID)
+                                oFWParamGenPC_Tgt = lstPS_Tgt.get_PC_FWParameterGenericHT(oPCC.ID)
                                 oPCParamGenPC_Tgt = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
                             End With
                         Else
@@ -2062,7 +2062,7 @@ Namespace Comparer
             ''' </summary>
             Public Function getPCValue(ByVal oPCC As ObjectData.clsPCParamCommon) As String
                 Dim returnString As String = ""
-                Dim oFWParamGenPC As ObjectData.clsFirmwareParameterGeneric = oPS.PC_FWParameterGenericHT(oPCC.ID)
+                Dim oFWParamGenPC As ObjectData.clsFirmwareParameterGeneric = oPS.get_PC_FWParameterGenericHT(oPCC.ID)
                 Dim oPCParamGenPC As ObjectData.clsPCParameterGeneric = oFW.getPCParameterGenericFromPCCommonHT(oPCC, True, False)
 
                 If (oFWParamGenPC IsNot Nothing) And (oPCParamGenPC IsNot Nothing) Then

@@ -37,7 +37,7 @@ Namespace Converter
 
         Private bDesignMode As Boolean = False
 
-        <ComponentModel.Browsable(False)>
+        <System.ComponentModel.Browsable(False)>
         Protected ReadOnly Property DesignMode As Boolean
             Get
                 Return bDesignMode
@@ -290,7 +290,7 @@ Namespace Converter
                         ' layer rather than from the endpoint. oSourcePS likewise keeps the last
                         ' parameter set inspected here, and the removal pass after the main loop
                         ' walks that set.
-                        oParamGenericSrc = oSourcePS.PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
+                        oParamGenericSrc = oSourcePS.get_PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
                         If oParamGenericSrc IsNot Nothing Then
                             oCurrentSrcFirmware = oCurrentFirmware
                             Exit Do
@@ -303,7 +303,7 @@ Namespace Converter
                         End If
                     Loop Until [continue] = True
                 Else
-                    oParamGenericSrc = oSourcePS.PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
+                    oParamGenericSrc = oSourcePS.get_PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
                 End If
 
                 oPCTgtCommon = Me.SessionData.getPCParameterCommonHT(oParamGeneric_Target.PCParameterCommonID)
@@ -588,7 +588,7 @@ Namespace Converter
                         ' has it.
                         Do
                             oParamGenericTgt = oCurrentFirmware.ActiveParameterSetCollection.ParameterSetList(0).
-                                               PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
+                                               get_PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
                             If oParamGenericTgt IsNot Nothing Then
                                 Exit Do
                             End If
@@ -600,7 +600,7 @@ Namespace Converter
                             End If
                         Loop Until [continue] = True
                     Else
-                        oParamGenericTgt = oTargetPS.PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
+                        oParamGenericTgt = oTargetPS.get_PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
                     End If
                     If oParamGenericTgt Is Nothing Then
                         oPCSrcCommon = Me.SessionData.getPCParameterCommonHT(oParamGeneric_Target.PCParameterCommonID)

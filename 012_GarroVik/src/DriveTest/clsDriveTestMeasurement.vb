@@ -418,7 +418,7 @@ Namespace DriveTest
             End Get
         End Property
 
-        Public Overrides Function ToString() As String
+        Public Overrides Function ToString() As String Implements IXCPDAQMeasurement.ToString
             ' A name that is Nothing also compares equal to "" here. With a name, the base text is
             ' used, which appends "*" when any range is defined.
             If DriveTestParameterName <> "" Then

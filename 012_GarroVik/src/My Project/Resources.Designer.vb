@@ -109,6 +109,24 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property export1() As System.Drawing.Bitmap
+            Get
+                Return getBitmap("export1", System.Drawing.Color.SteelBlue)
+            End Get
+        End Property
+
+        Friend ReadOnly Property import2() As System.Drawing.Bitmap
+            Get
+                Return getBitmap("import2", System.Drawing.Color.RoyalBlue)
+            End Get
+        End Property
+
+        Friend ReadOnly Property delete2() As System.Drawing.Bitmap
+            Get
+                Return getBitmap("delete2", System.Drawing.Color.DarkRed)
+            End Get
+        End Property
+
     End Module
 
 End Namespace

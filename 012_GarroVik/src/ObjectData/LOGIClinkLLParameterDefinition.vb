@@ -23,14 +23,22 @@ Namespace ObjectData
         <clsFieldDescriptor("InternalProductVariant", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
         Public Property InternalProductVariant As Communication.enInternalProductVariant
 
-        <clsFieldDescriptor("ConfigVersion", GetType(String), "", False, enTableNames.LogicLinkLLParameterDefinition, False)>
-        Public Property ConfigVersion As String = ""
+        Public Property ConfigVersion As Version = New Version(0, 0)
+
+        <clsFieldDescriptor("ConfigVersion", GetType(String), "0.0", False, enTableNames.LogicLinkLLParameterDefinition, False)>
+        Public Property ConfigVersionText As String
+            Get
+                Return If(ConfigVersion Is Nothing, "", ConfigVersion.ToString())
+            End Get
+            Set(value As String)
+                Dim oVersion As Version = Nothing
+                ConfigVersion = If(System.Version.TryParse(value, oVersion), oVersion, New Version(0, 0))
+            End Set
+        End Property
 
         Public ReadOnly Property Version As Version
             Get
-                Dim oVersion As Version = Nothing
-                If Not System.Version.TryParse(ConfigVersion, oVersion) Then oVersion = New Version(0, 0)
-                Return oVersion
+                Return ConfigVersion
             End Get
         End Property
 
@@ -40,7 +48,7 @@ Namespace ObjectData
         Public Sub New(ByVal lstParameters As List(Of LOGIClinkParameter), ByVal lstGroups As List(Of LogicLinkGroups), ByVal oConfigVersion As Version, ByVal enParameterLayer As Communication.LOGIClink.EnumParameterLayer, Optional ByVal oInternalProductVariant As Communication.enInternalProductVariant = Nothing)
             Parameters = lstParameters
             Groups = lstGroups
-            ConfigVersion = If(oConfigVersion Is Nothing, "", oConfigVersion.ToString())
+            ConfigVersion = oConfigVersion
             Parameter_Layer = enParameterLayer
             InternalProductVariant = oInternalProductVariant
         End Sub

@@ -655,7 +655,7 @@ Public Class LogicLinkParameter
                 ' the text "00000000", which gives 4 bytes.
                 sSourceString = sSourceString.PadLeft(iMaxLength * 2, "0")
             End If
-            aValue = Utilities.clsConvert.convertHexStringToBytes(sSourceString)
+            aValue = Tools.Utilities.clsConvert.convertHexStringToBytes(sSourceString)
             ' Only an exact MaxLength byte count counts as success. Shorter or longer hex text
             ' returns its byte count negated.
             If (aValue.Length = iMaxLength) Then
@@ -1005,7 +1005,7 @@ Public Class LogicLinkParameter
 #Region "Sub routines controls LLP"
     Private Sub TextFieldControl_TextChanged(sender As Object, e As System.EventArgs)
         If (tfEnhancedTextFieldControl IsNot Nothing) Then
-            sValue = Utilities.clsConvert.convertObjectToCulture(tfEnhancedTextFieldControl.Text, GetType(Double), CultureInfo.CurrentCulture.CompareInfo.Name, "de-DE")
+            sValue = Tools.Utilities.clsConvert.convertObjectToCulture(tfEnhancedTextFieldControl.Text, GetType(Double), CultureInfo.CurrentCulture.CompareInfo.Name, "de-DE")
             ' Only the enhanced field clears ParameterNotSet here. For the plain text box this
             ' happens in KeyPress.
             ParameterNotSet = False

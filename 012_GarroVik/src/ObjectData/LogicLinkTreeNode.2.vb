@@ -92,7 +92,7 @@ Public Class LogicLinkTreeNode
 
             ' This returns False only when the node has neither parameters nor child nodes.
             ' Otherwise the node is visible if any parameter's Active_ACL_Layer is not
-            ' Not_Visible, or if any child node is visible, checked recursively.
+            ' None, or if any child node is visible, checked recursively.
             If liParameters Is Nothing OrElse liParameters.Count < 1 Then
                 If liNodes Is Nothing OrElse liNodes.Count < 1 Then
                     Return False
@@ -100,7 +100,7 @@ Public Class LogicLinkTreeNode
             End If
 
             For Each oPara As LogicLinkParameter In liParameters
-                If oPara.Active_ACL_Layer <> ACL_Layer.Not_Visible Then
+                If oPara.Active_ACL_Layer <> enACL_Layout.None Then
                     bVisible = True
                 End If
             Next

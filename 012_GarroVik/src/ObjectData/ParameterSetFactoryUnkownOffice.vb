@@ -129,7 +129,7 @@ Namespace ObjectData
         ''' none. Every header entry uses EnumUserRights.Read and EnumVerify.No.
         ''' </summary>
         Private Sub newHeader()
-            liParameterSet.Add(New MotherParameterSet.sParameterSet("MagicNumber", "MagicNumber", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7006, MotherParameterSet.C_HEADER_VERSION))
+            liParameterSet.Add(New MotherParameterSet.sParameterSet("MagicNumber", "MagicNumber", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7006, MotherParameterSet.C_HEADER_VERSION, -1))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Pointer to Overall CRC", "Pointer to Overall CRC", "", enInputDataType.enmArray, 0, 0, Integer.MaxValue, EnumUserRights.Read, EnumDataSize.Bit32, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7007, MotherParameterSet.C_HEADER_VERSION, -2))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Password", "Password", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7005, MotherParameterSet.C_HEADER_VERSION, -3))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Customer ID", "Customer ID", "", enInputDataType.enmArray, 255, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.Yes, 7004, MotherParameterSet.C_HEADER_VERSION, -4))
@@ -176,7 +176,7 @@ Namespace ObjectData
             ' Bit-register group 7028 holds the switches of C_BITREGISTER_CHILDS in one 32-bit
             ' value, and 21 bits fit in that width. Its sequence number 16 sits between Temp
             ' Offset (15) and Max Mot Cur (17).
-            liParameterSet.Add(New MotherParameterSet.sParameterSet(7028, C_BITREGISTER_CHILDS, 4098, 7028, 16, EnumDataSize.Bit32, liVersion.Last, MotherParameterSet.enumGroupType.CheckBox))
+            liParameterSet.Add(New MotherParameterSet.sParameterSet(7028, C_BITREGISTER_CHILDS, 4098, 7028, 16, EnumDataSize.Bit32, liVersion.Last, MotherParameterSet.enumGroupType.CheckBox, EnumVerify.No))
             ' Same milliamp conversion: 8000 shows as 8 A and the limit 50000 as 50 A. On the next
             ' lines, Const 2000 becomes 2 A and Peak 10000 becomes 10 A.
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Max Mot Cur", "Max Mot Strom", "A", enInputDataType.enmStromInt, 8000, 0, 50000, EnumUserRights.Read, EnumDataSize.Bit32, EnumParameterType.Parameter, EnumVerify.Yes, EnumWriteProtection.No, 7029, liVersion.Last, 17, , False, , New sCalcValue(AddressOf CalcMilliAmperToAmper)))

@@ -182,9 +182,7 @@ Public Class clsBigFlatTable
         Set(value As List(Of clsPCParamCommon))
 
             'Add also the "Not defined" Group with  ID -1 as default 
-            Dim oDefault As New clsPCParamCommon()
-            oDefault.ID = -1
-            oDefault.ParameterName = "NOT_DEFINED"
+            Dim oDefault As New clsPCParamCommon(-1, "NOT_DEFINED")
             lstPCParameterCommons = New List(Of clsPCParamCommon)
             lstPCParameterCommons.Add(oDefault)
 

@@ -38,4 +38,12 @@ Namespace ObjectData
         ParameterBlock = 0
         FlashDefinitionBlock = 1
     End Enum
+    ''' <summary>
+    ''' Which side a parameter set detail of a data-row relation holds (its MappingType, the
+    ''' enPCFWRelationtype code).
+    ''' </summary>
+    Public Enum enMappingtype
+        PCParameter = enPCFWRelationtype.PC_PARAM_IN_DATENZEILE
+        FWParameter = enPCFWRelationtype.FW_PARAM_IN_DATENZEILE
+    End Enum
 End Namespace

@@ -13,6 +13,7 @@ Namespace ObjectData
     ''' an unassigned field reads as.
     ''' </summary>
     Public Enum enBranding
+        Unknown = -1
         Locked = 0
         LD = 255
         LD_FFFFF = 65535
@@ -235,12 +236,14 @@ Namespace ObjectData
 
     ''' <summary>
     ''' Read Or Write = 3 means both rights. Test single rights with And or HasFlag, not
-    ''' equality. There is no zero member for "no access".
+    ''' equality. None (0) means no access.
     ''' </summary>
     <Flags>
     Public Enum enACL_Layout
+        None = 0
         Read = 1
         Write = 2
+        ReadWrite = Read Or Write
     End Enum
 
     ''' <summary>

@@ -125,11 +125,11 @@ Namespace ObjectData
                 Dim blnFirstElement As Boolean = True
 
                 For Each b As Byte In RawData
-                    strNonParsedValues += IIf(blnFirstElement, "", " ") & b.ToString
+                    sNonParsedValues += IIf(blnFirstElement, "", " ") & b.ToString
                     blnFirstElement = False
                 Next
 
-                Return strNonParsedValues
+                Return sNonParsedValues
             End Get
         End Property
 #End Region
@@ -187,6 +187,12 @@ Namespace ObjectData
         End Function
 
 #End Region
+
+        ''' <summary>Decodes the stored bytes with the ID data parser and keeps the text in ParsedData.</summary>
+        Public Sub parseRawData(ByVal oControlboxIDData As clsCBIDDataAbstract)
+            Dim oElement As IIDElement = transferDiagnosisCBIDInfo2CBIDInfo(oControlboxIDData)
+            If oElement IsNot Nothing Then ParsedData = oElement.FormattedValue
+        End Sub
 
     End Class
 End Namespace

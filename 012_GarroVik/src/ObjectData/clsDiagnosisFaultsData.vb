@@ -165,11 +165,11 @@ Public Class clsDiagnosisFaultsData
             For Each bt In RawData
                 ' Each byte is appended in decimal with single spaces between them. For example,
                 ' bytes 1 and 255 add "1 255".
-                strNonParsedValues &= CStr(IIf(blFirst, "", " ")) & bt.ToString
+                sNonParsedValues &= CStr(IIf(blFirst, "", " ")) & bt.ToString
                 blFirst = False
             Next
 
-            Return strNonParsedValues
+            Return sNonParsedValues
         End Get
     End Property
 
@@ -195,7 +195,7 @@ Public Class clsDiagnosisFaultsData
             Dim iFaultNumber As Integer = -1
             If RawData IsNot Nothing AndAlso RawData.Length > 0 Then
                 If oFWPlatformType = enFirmwarePlatform.BasicSFamily AndAlso DiagVersion.Major > 0 AndAlso RawData.Length > 1 Then
-                    iFaultNumber = clsConvert.convertByteArray2Int32(RawData, 0, 2, False)
+                    iFaultNumber = Tools.Utilities.clsConvert.convertByteArray2Int32(RawData, 0, 2, False)
                 Else
                     iFaultNumber = RawData(0)
                 End If
@@ -229,7 +229,7 @@ Public Class clsDiagnosisFaultsData
         ' not "1.2.0".
         oResult.DiagVersionString = oFaultEntryElement.DiagVersion.ToString
         oResult.FaultEntryNum = oFaultEntryElement.FaultEntryNum
-        oResult.FaultEntryFaultNumber = oFaultEntryElement.FaultEntryFaultNum
+        oResult.FaultEntryFaultNumber = oFaultEntryElement.FaultNum
 
         Return oResult
     End Function
@@ -244,5 +244,11 @@ Public Class clsDiagnosisFaultsData
         ' MemberwiseClone is shallow, so the clone shares the same RawData byte array.
         Return MyBase.MemberwiseClone
     End Function
+    ''' <summary>Decodes the stored entry with the fault entry parser and keeps its text in ParsedData.</summary>
+    Public Sub parseRawData(oFWPlatformType As enFirmwarePlatform, oFaultEntryParser As clsFaultEntryAbstract, bDetailed As Boolean)
+        Dim oElement As IFaultElement = transferDiagnosisFault2FaultEntry(oFWPlatformType, oFaultEntryParser, 0, 0, bDetailed)
+        If oElement IsNot Nothing Then ParsedData = oElement.FormattedValue
+    End Sub
+
 End Class
 End Namespace

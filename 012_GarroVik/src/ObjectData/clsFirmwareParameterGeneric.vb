@@ -85,6 +85,36 @@ Namespace ObjectData
             Return arParameterSetDetail3D(i, x, y)
         End Function
 
+        Public Property ChangeLog As IChangeLogInterface.enChangeLog = IChangeLogInterface.enChangeLog.NotChanged
+
+        Private dicVisibleState As New Dictionary(Of String, Boolean)
+
+        ''' <summary>Keeps whether the visibility rules show the element at the 1-based position.</summary>
+        Public Sub setVisibleState(ByVal bVisible As Boolean, ByVal intIndex As Integer, ByVal intArrayIndex_X As Integer, ByVal intArrayIndex_Y As Integer)
+            dicVisibleState(intIndex & "/" & intArrayIndex_X & "/" & intArrayIndex_Y) = bVisible
+        End Sub
+
+        ''' <summary>
+        ''' Limits the 1-based indices to the holder's sizes, as clsPCParameterGeneric does; True
+        ''' when one had to be limited.
+        ''' </summary>
+        Public Function getSafeReadIndices(ByRef intIndex As Integer, ByRef intArrayIndex_X As Integer, ByRef intArrayIndex_Y As Integer) As Boolean
+            Dim bIndex As Boolean = False
+            If intIndex > Current_ArraySize Then intIndex = Current_ArraySize : bIndex = True
+            If intArrayIndex_X > Current_ArraySize_X Then intArrayIndex_X = Current_ArraySize_X : bIndex = True
+            If intArrayIndex_Y > Current_ArraySize_Y Then intArrayIndex_Y = Current_ArraySize_Y : bIndex = True
+            Return bIndex
+        End Function
+
+        ''' <summary>The details, one element each, as the comparer file stores them.</summary>
+        Public Function toXML() As String
+            Return SQLDBXMLStore.clsXmlHelper.getXmlStringFromObjectArray(Of clsParameterSetDetail)(arParameterSetDetail3D)
+        End Function
+
+        Public Function getXMLString(ByRef strArgument As String) As String
+            Return toXML()
+        End Function
+
 #Region "Firmware value helpers"
         ''' <summary>
         ''' The bits the parameter takes in the image; bUseStruct takes the count of an attached

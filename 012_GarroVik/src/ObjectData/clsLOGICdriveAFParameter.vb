@@ -4,8 +4,8 @@ Namespace ObjectData
 
     ''' <summary>
     ''' One parameter of a LOGICdrive adaptive or factory parameter file (LDA, LFP): its ID, name,
-    ''' value text, verify mode and write protection. LOGICdriveParameter adds the controls that
-    ''' edit it.
+    ''' value text, unit, limits, verify mode and write protection. LOGICdriveParameter adds the
+    ''' controls that edit it.
     ''' </summary>
     <clsClassDescriptorAttribut(enTableNames.LogicDriveAFParameter)>
     Public Class clsLOGICdriveAFParameter
@@ -68,6 +68,15 @@ Namespace ObjectData
                 oWriteProtection = value
             End Set
         End Property
+
+        <clsFieldDescriptor("Unit", GetType(String), "", False, enTableNames.LogicDriveAFParameter, False)>
+        Public Property Unit() As String = ""
+
+        <clsFieldDescriptor("Min", GetType(Long), 0, False, enTableNames.LogicDriveAFParameter, False)>
+        Public Property Min() As Long
+
+        <clsFieldDescriptor("Max", GetType(Long), 0, False, enTableNames.LogicDriveAFParameter, False)>
+        Public Property Max() As Long
 
         Public Overrides Function ToString() As String
             Return ID & ": " & Name & " = " & Value

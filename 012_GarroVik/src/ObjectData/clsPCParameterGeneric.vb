@@ -1767,7 +1767,7 @@ Namespace ObjectData
             ' Exports every build in the list, each with its own default value array, and throws
             ' when no builds list exists.
             For Each oBuild As clsPCParameterGeneric In oBuildNrListHelper.getBuildsList.Values
-                Dim strDefaultValue3D As String = clsXmlHelper.getXmlStringFromObjectArray(oBuild.arDefaultValue3D)
+                Dim strDefaultValue3D As String = clsXmlHelper.getXmlStringFromObjectArray(Of clsPCDefaultValue)(oBuild.arDefaultValue3D)
                 oSB.Append(clsXmlHelper.getXmlStringFromObject(oBuild, Nothing, Nothing, strDefaultValue3D, False, True))
             Next
 

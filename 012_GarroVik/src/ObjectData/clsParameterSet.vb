@@ -693,7 +693,7 @@ Public Class clsParameterSet
             lstFWPG = oFW.FWParameterGroupListLCL
         Else
             ' reinit all parameter groups
-            lstFWPG = oFW.get_FWParameterGroupListGlobal(True)
+            lstFWPG = oFW.FWParameterGroupListGlobal(True)
         End If
 
 

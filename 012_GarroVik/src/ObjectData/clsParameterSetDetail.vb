@@ -164,6 +164,13 @@ Namespace ObjectData
             End Set
         End Property
 
+        ''' <summary>The PC value rounded to the given decimal places, as the comparer compares it.</summary>
+        Default Public ReadOnly Property PCValueRounded(ByVal intDecimalPlaces As Integer) As Decimal
+            Get
+                Return Math.Round(PCValueDec, Math.Max(intDecimalPlaces, 0), MidpointRounding.AwayFromZero)
+            End Get
+        End Property
+
         <clsFieldDescriptor("P_Value_Dec", GetType(Decimal), Nothing, False, enTableNames.FWParameterSetDetail, False)> _
                 <clsFieldDescriptorCloneElement(True)> _
         Public Property PCValueDec As Decimal
@@ -286,7 +293,7 @@ Namespace ObjectData
                             Return oPCType
                         End If
                     Catch ex As Exception
-                        clsHandledExceptionReport.logLog(ex)
+                        clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex)
                         Return GetType(Object)
                     End Try
                 Else
@@ -317,7 +324,7 @@ Namespace ObjectData
                 Dim oPCValue As clsPCDefaultValue = Me.DefaultValue
                 ' A missing default is only logged here, and the call below still receives
                 ' Nothing.
-                If oPCValue Is Nothing Then clsHandledExceptionReport.logLog("PCValue not defined for PCParamGenID (Index/Index_X/Index_Y): " & Me.PCParameterGeneric.ID & " (" & Me.intArrayIndex & "/" & Me.intArrayIndex_X & "/" & Me.intArrayIndex_Y & ")")
+                If oPCValue Is Nothing Then clsHandledExceptionReport.logLog(Of Logging.clsLog)("PCValue not defined for PCParamGenID (Index/Index_X/Index_Y): " & Me.PCParameterGeneric.ID & " (" & Me.intArrayIndex & "/" & Me.intArrayIndex_X & "/" & Me.intArrayIndex_Y & ")")
                 Me.setPCValueToDefault(oPCValue, PCValueType)
                 bSuccess = True
             Else
@@ -396,12 +403,12 @@ Namespace ObjectData
 
             ElseIf PCValueType Is GetType(Byte) Then
                 If bByteAsBinaryString Then
-                    strOUT = clsConvert.convertInput2Output(clsConvert.enNumberType.DecNumber, PCValueByte.ToString, clsConvert.enNumberType.BinNumber)
+                    strOUT = clsConvert.convertInput2Output(clsConvert.enNumberType.[DECIMAL], PCValueByte.ToString, clsConvert.enNumberType.BINARY)
                 Else
                     strOUT = PCValueByte.ToString
                 End If
             Else
-                clsHandledExceptionReport.logLog("No type defined in PSD -> getPCValueAsString")
+                clsHandledExceptionReport.logLog(Of Logging.clsLog)("No type defined in PSD -> getPCValueAsString")
                 strOUT = ""
             End If
             Return strOUT
@@ -508,7 +515,7 @@ Namespace ObjectData
                         bSuccess = False
                     End If
                 Catch ex As Exception
-                    clsHandledExceptionReport.logLog(ex)
+                    clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex)
                     bSuccess = False
                 End Try
             End If
@@ -585,7 +592,7 @@ Namespace ObjectData
                             Return False
                         End If
                     Catch ex As Exception
-                        clsHandledExceptionReport.logLog(ex)
+                        clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex)
                         bSuccess = False
                     End Try
                 End If
@@ -629,7 +636,7 @@ Namespace ObjectData
                     End If
                     bSuccess = True
                 Catch ex As Exception
-                    clsHandledExceptionReport.logLog(ex)
+                    clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex)
                     bSuccess = False
                 End Try
             End If

@@ -1319,7 +1319,7 @@ Namespace ObjectData
                 oParamSet = oFW.ActiveParameterSetCollection.ParameterSetList(0)
             End If
 
-            Dim oFWParamGen As clsFirmwareParameterGeneric = oParamSet.FW_FWParameterGenericHT(intFWCommID)
+            Dim oFWParamGen As clsFirmwareParameterGeneric = oParamSet.get_FW_FWParameterGenericHT(intFWCommID)
             oFWParamGen.getSafeReadIndices(intArrayIndex, intArrayIndex_X, intArrayIndex_Y)
 
             Return CStr(oFWParamGen.getParametersetDetail(intArrayIndex, intArrayIndex_X, intArrayIndex_Y).FirmwareValue)
@@ -1336,7 +1336,7 @@ Namespace ObjectData
                 oParamSet = oFW.ActiveParameterSetCollection.ParameterSetList(0)
             End If
 
-            Dim oFirmwareParameter As clsFirmwareParameterGeneric = oParamSet.FW_FWParameterGenericHT(intFWCommID)
+            Dim oFirmwareParameter As clsFirmwareParameterGeneric = oParamSet.get_FW_FWParameterGenericHT(intFWCommID)
             oFirmwareParameter.getSafeReadIndices(intArrayIndex, intArrayIndex_X, intArrayIndex_Y)
 
             ' The name format is "Description(index;X;Y) " with a trailing space, for example
@@ -1392,7 +1392,7 @@ Namespace ObjectData
             Else
                 oParamGeneric = Me.Firmware.getPCParameterGenericHT(intPCextID, True)
             End If
-            Dim oParamDetail As clsFirmwareParameterGeneric = oParamSet.PC_FWParameterGenericHT(oParamGeneric.PCParamCommon.ID)
+            Dim oParamDetail As clsFirmwareParameterGeneric = oParamSet.get_PC_FWParameterGenericHT(oParamGeneric.PCParamCommon.ID)
             oParamGeneric.getSafeReadIndices(intArrayIndex, intArrayIndex_X, intArrayIndex_Y)
 
             Dim oPSD As clsParameterSetDetail = oParamDetail.getParametersetDetail(intArrayIndex, intArrayIndex_X, intArrayIndex_Y)
@@ -1509,7 +1509,7 @@ Namespace ObjectData
                                         oFWParamComm = Me.Firmware.getFWParameterCommonHT(intArgID, True)
                                     End If
 
-                                    Dim oFirmwareParameter As clsFirmwareParameterGeneric = oParamSet.FW_FWParameterGenericHT(intArgID)
+                                    Dim oFirmwareParameter As clsFirmwareParameterGeneric = oParamSet.get_FW_FWParameterGenericHT(intArgID)
 
                                     iArrayIndex = oFWParamComm.ArraySize
                                     iArrayIndex_X = oFWParamComm.ArraySize_X

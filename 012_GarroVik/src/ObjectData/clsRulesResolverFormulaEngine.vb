@@ -53,14 +53,14 @@ Namespace ObjectData
                 oRulesResult.Result = myboolReturn
             Catch ex As Exception
                 Tools.Logging.clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex, Tools.Logging.enLogType.Exception, Tools.Logging.enLogStatus.Error)
-                ParentResolver.IsFormulaValid = False
+                Me.IsFormulaValid = False
                 oRulesResult.Result = False
                 Return False
             End Try
 
             ' A rule that evaluates to False also marks the formula invalid.
-            ParentResolver.IsFormulaValid = myboolReturn
-            ParentResolver.RulesResultList.Add(oRulesResult)
+            Me.IsFormulaValid = myboolReturn
+            Me.RulesResultList.Add(oRulesResult)
             Return myboolReturn
 
         End Function
@@ -88,7 +88,7 @@ Namespace ObjectData
 
             Me.ValueRuleValueReplaceList = New Dictionary(Of String, Object)
             oRulesResult.ResultValueRule = sResult
-            ParentResolver.RulesResultList.Add(oRulesResult)
+            Me.RulesResultList.Add(oRulesResult)
             Return sResult
 
         End Function

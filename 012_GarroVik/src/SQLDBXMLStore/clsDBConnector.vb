@@ -795,7 +795,7 @@ Public MustInherit Class clsDBConnector
                         ' Bytes are written as an unquoted bit literal b'...'.
                         strType = ""
                         If strValue <> "" And strValue <> "null" Then
-                            strValue = "b'" & clsConvert.convertByte2BitsString(strValue) & "'"
+                            strValue = "b'" & clsConvert.convertByte2BitsString(CByte(strValue)) & "'"
                         End If
                     ElseIf fieldType Is GetType(DateTime) Then
                         strType = "'"

@@ -1230,7 +1230,7 @@ Namespace SQLDBXMLStore
         ''' <param name="bBoxIntoCData">Gibt an, ob das Node intern als CDATA abgepackt werden soll.</param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Shared Function getBoxedXmlNode(ByVal strXmlNode As String, ByVal strEnvelop As String, ByVal bBoxIntoCData As Boolean, Optional ByVal strAttributes As String = "") As String
+        Public Shared Function getBoxedXmlNode(ByVal strXmlNode As String, ByVal strEnvelop As String, Optional ByVal bBoxIntoCData As Boolean = False, Optional ByVal strAttributes As String = "") As String
             Dim strReturn As String = String.Empty
 
             ' strAttributes is written only in the CDATA form; the plain form ignores it. ("<a/>",

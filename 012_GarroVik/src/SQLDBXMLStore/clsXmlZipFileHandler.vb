@@ -549,10 +549,10 @@ Public Class clsXmlZipFileHandler
     Public ReadOnly Property IsDefaultXMLConfig(strUsedXMLConfig As String) As Boolean
         Get
             If UsedXMLConfig = C_DEFAULT_XML_CONFIG_NAME Then Return True
-            If clsFileTypes.isValidZippedConfigFile(clsSysInfo.getStartupPath & strUsedXMLConfig) Then
+            If clsFileTypes.isValidZippedConfigFile(clsSysInfo.getStartupPath(True) & strUsedXMLConfig) Then
                 Dim oConfig As New clsConfig
                 Dim iError As Integer
-                iError = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath & strUsedXMLConfig)
+                iError = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath(True) & strUsedXMLConfig)
                 If iError = enCommunicationErrors.OK Then
                     Dim CurrentProductVersion As Version = clsConvert.getParsedVersion(My.Application.Info.Version.ToString, 4)
                     If oConfig.HasCTMinRevison AndAlso CurrentProductVersion < oConfig.CTMinRevision Then Return True
@@ -670,12 +670,12 @@ Public Class clsXmlZipFileHandler
                     oParameterFile.FirmwarePlatform = CType(oFirmwarePlatform, GarroVik.Communication.enFirmwareFamily)
 
                     Dim oParameterStructureType As Integer = clsXMLHelperLPFParameterFile.getParameterStructureType(oParameterXmlDocument)
-                    If oParameterStructureType = enParameterStructureType.NotDefined Then oParameterStructureType = enParameterStructureType.MultiPS
+                    If oParameterStructureType = ObjectData.enParameterStructureType.NotDefined Then oParameterStructureType = ObjectData.enParameterStructureType.MultiPS
                     oParameterFile.ParameterStructureType = oParameterStructureType
 
                     oParameterFile.BrandingID = clsXMLHelperLPFParameterFile.getBrandingForImage(oParameterXmlDocument)
                     oParameterFile.ParameterContext = clsXMLHelperLPFParameterFile.getParameterContext(oParameterXmlDocument)
-                    If oParameterFile.ParameterStructureType = enParameterStructureType.FWInterlock Then
+                    If oParameterFile.ParameterStructureType = ObjectData.enParameterStructureType.FWInterlock Then
 
                         oParameterFile.ControlboxID = clsXMLHelperLPFParameterFile.getControlboxID(oParameterXmlDocument)
                         oParameterFile.FWInterlockActiveConfigVersion = clsXMLHelperLPFParameterFile.getFWInterlockActive(oParameterXmlDocument)
@@ -1680,15 +1680,15 @@ Public Class clsXmlZipFileHandler
                                      Optional ByVal strTPKH As String = "",
                                      Optional ByVal strTPK As String = "") As Boolean
         If Me.checkNewLicenseFileAvailable Then
-            Return Me.loadLicenseFile(oSoftwareActivation, Utilities.clsSysInfo.getStartupPath(True) & "license.ldc", oAppMode, True, bTrust, bUseTPKCheck, strTPKH, strTPK)
+            Return Me.loadLicenseFile(oSoftwareActivation, Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldc", oAppMode, True, bTrust, bUseTPKCheck, strTPKH, strTPK)
         Else
-            Return Me.loadLicenseFile(oSoftwareActivation, Utilities.clsSysInfo.getStartupPath(True) & "license.ldl", oAppMode, False, bTrust, bUseTPKCheck, strTPKH, strTPK)
+            Return Me.loadLicenseFile(oSoftwareActivation, Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldl", oAppMode, False, bTrust, bUseTPKCheck, strTPKH, strTPK)
         End If
 
     End Function
 
     Private Function loadOldLicenseFile(ByVal oSoftwareActivation As GarroVik.SRG.clsSoftwareActivation, ByRef oAppMode As GarroVik.SRG.enLDProducts, Optional bTrust As Boolean = False) As Boolean
-        Return Me.loadLicenseFile(oSoftwareActivation, Utilities.clsSysInfo.getStartupPath(True) & "license.ldl", oAppMode, False, bTrust, False, "", "")
+        Return Me.loadLicenseFile(oSoftwareActivation, Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldl", oAppMode, False, bTrust, False, "", "")
     End Function
 
     Private Function loadLicenseFile(ByVal oSoftwareActivation As GarroVik.SRG.clsSoftwareActivation,
@@ -1994,13 +1994,13 @@ LICENSED:
 
     Public Shared Function renameLicenseFile(Optional ByVal sFileExtension As String = "ldl") As Boolean
         ' rename license file
-        Dim strLicenseFilePath As String = Utilities.clsSysInfo.getStartupPath(True) & "license.ldl"
+        Dim strLicenseFilePath As String = Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldl"
         Dim oLicenseFile As System.IO.FileInfo = New System.IO.FileInfo(strLicenseFilePath)
 
         Dim bResult As Boolean = True
         If oLicenseFile.Exists Then
             Try
-                Dim sNewFilePath As String = Utilities.clsSysInfo.getStartupPath(True) & oLicenseFile.Name & "_" & Now.ToString("yyyyMMdd-HHmmss") & "." & sFileExtension
+                Dim sNewFilePath As String = Tools.Utilities.clsSysInfo.getStartupPath(True) & oLicenseFile.Name & "_" & Now.ToString("yyyyMMdd-HHmmss") & "." & sFileExtension
                 oLicenseFile.MoveTo(sNewFilePath)
             Catch ex As Exception
                 ' Error while renaming the file
@@ -2013,7 +2013,7 @@ LICENSED:
     End Function
 
     Public Function checkNewLicenseFileAvailable() As Boolean
-        Return My.Computer.FileSystem.FileExists(Utilities.clsSysInfo.getStartupPath(True) & "license.ldc")
+        Return My.Computer.FileSystem.FileExists(Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldc")
 
     End Function
 
@@ -2023,8 +2023,8 @@ LICENSED:
 
             ' Check the new license file
 
-            Dim strLicenseFilePath_Old As String = Utilities.clsSysInfo.getStartupPath(True) & "license.ldl"
-            Dim strLicenseFilePath_New As String = Utilities.clsSysInfo.getStartupPath(True) & "license.ldc"
+            Dim strLicenseFilePath_Old As String = Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldl"
+            Dim strLicenseFilePath_New As String = Tools.Utilities.clsSysInfo.getStartupPath(True) & "license.ldc"
             Dim oLicenseFile_Old As System.IO.FileInfo = New System.IO.FileInfo(strLicenseFilePath_Old)
             Dim oLicenseFile_New As System.IO.FileInfo = New System.IO.FileInfo(strLicenseFilePath_New)
             If oLicenseFile_Old.Exists And Not oLicenseFile_New.Exists Then
@@ -2055,7 +2055,7 @@ LICENSED:
         End If
 
 
-        Dim sLicenseFilePath As String = Utilities.clsSysInfo.getStartupPath(True) & sLicenseFileName
+        Dim sLicenseFilePath As String = Tools.Utilities.clsSysInfo.getStartupPath(True) & sLicenseFileName
         ' Remove an existing license file
         Dim oLicenseFile As System.IO.FileInfo = New System.IO.FileInfo(sLicenseFilePath)
         If oLicenseFile.Exists Then
@@ -2696,13 +2696,14 @@ LICENSED:
             ' Check the version window the config was built for
             If bMinMaxVersionRequired Then
 
-                Dim strActualVersion As String = Utilities.clsSysInfo.getShortAppVersionString()
+                Dim strActualVersion As String = Tools.Utilities.clsSysInfo.getShortAppVersionString()
+                Dim iCompResult As Integer
 
-                If Not Utilities.clsConvert.compareVersions(strActualVersion, strMinRequiredVersion, , True) Then
+                If Not Tools.Utilities.clsConvert.compareVersions(strActualVersion, strMinRequiredVersion, iCompResult, True) Then
                     ' Minimum version not reached
                     iError = enCommunicationErrors.SW_UPDATE_REQUIRED_ERROR
                 Else
-                    If Not Utilities.clsConvert.compareVersions(strMaxVersionExcluded, Utilities.clsSysInfo.getShortAppVersionString(), , False) Then
+                    If Not Tools.Utilities.clsConvert.compareVersions(strMaxVersionExcluded, Tools.Utilities.clsSysInfo.getShortAppVersionString(), iCompResult, False) Then
                         ' Maximum version exceeded
                         iError = enCommunicationErrors.SW_UPDATE_REQUIRED_ERROR
                     End If
