@@ -103,7 +103,7 @@ Public Enum enCBIDData
     ''' <summary>
     ''' The attribute does not change numbering; DONGLE_METADATABLOCK stays 83.
     ''' </summary>
-    <ControlBox.IDDefaultIgnore()>
+    <Base.DataTypes.IDDefaultIgnore()>
     DONGLE_METADATABLOCK                                    '1.0.6.9
     CB_DONGLE_PROGRAMMED                                    '1.0.6.9
     CB_DONGLE_PROGRAMMING_TIME                              '1.0.6.9
@@ -140,22 +140,22 @@ Public Enum enCBIDData
     ''' DynamicLengthFieldsAttribute leaves the values of these members sequential, from
     ''' NETWORK_NODE_ID = 121 up to EXTERNAL_DEVICE_LIST = 127.
     ''' </summary>
-    <ControlBox.DynamicLengthFieldsAttribute(24, 2)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(24, 2)>
     NETWORK_NODE_ID                                         '1.0.8.4
-    <ControlBox.DynamicLengthFieldsAttribute(12, 2)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(12, 2)>
     APPLICATION_INFO_BLOCK_HINTS                            '1.0.9.0
     FIRMWARE_IDENTITY                                       '1.3.1.0
-    <ControlBox.DynamicLengthFieldsAttribute(4, 2)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(4, 2)>
     MEMORY_DIAGNOSTICS_NONVOLATILE                          '1.3.1.4
-    <ControlBox.DynamicLengthFieldsAttribute(4, 1)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(4, 1)>
     HANDSET_STATUS_INFO                                     '1.3.1.4
-    <ControlBox.DynamicLengthFieldsAttribute(3, 1)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(3, 1)>
     HANDSET_MENU_CONFIGURATION                              '1.3.1.13
     ''' <summary>
     ''' This is the last member below 224. Members added after it take 128 upward, and 96 of them
     ''' would reach 224 and duplicate DRIVETEST_ACTIVE_ERROR.
     ''' </summary>
-    <ControlBox.DynamicLengthFieldsAttribute(2, 1)>
+    <Base.DataTypes.DynamicLengthFieldsAttribute(2, 1)>
     EXTERNAL_DEVICE_LIST                                    '1.3.1.21, obsolete with 1.3.4.4
     ''' <summary>
     ''' The DRIVETEST IDs run 224 to 234, ending at DRIVETEST_ISP_CH2_BORDERMIN.

@@ -85,5 +85,8 @@ Public Enum enInternalProductType As Integer
   LIBERTY = &H106 'Liberty 1st Generation mit CBCSUSPA-Hardware (verbaut sind aber nur 2 Achsen im Prinzip ist es eine CBCSUSPA).
   SIMPLICITYframe = &H107 ' Simplicity Frame
   VICI_ABF = &H108
+  ''' <summary>Names clsProductVariant uses for the second generation.</summary>
+  SMART_NEO_V2 = SMART_NEO_2G
+  SMART_NEO_PRO_V2 = SMART_NEO_PRO_2G
 End Enum
 End Namespace
