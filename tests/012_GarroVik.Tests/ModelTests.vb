@@ -1,0 +1,90 @@
+Imports System.Threading
+Imports GarroVik
+Imports GarroVik.ObjectData
+Imports GarroVik.DriveTest
+Imports GarroVik.GUICommunication
+
+''' <summary>Formulas, drive-test ranges and the session hub, each through the class the program uses.</summary>
+Public Class ModelTests
+
+    <Fact>
+    Public Sub CalculatorScalesAndMultipliesThroughTheFormulaEngine()
+        Dim oCalc As New clsPCFWCalculatorFormulaEngine
+        oCalc.Scaling = 2
+        oCalc.Multiplier = 10
+        ' PC from FW: value * 2^2, then / 10; FW from PC the other way round.
+        Assert.Equal("12", oCalc.calculateScaling("3", enCalcDirection.PC_FROM_FW_PARAMETERS))
+        Assert.Equal("1.2", oCalc.calculateMultiplier("12", enCalcDirection.PC_FROM_FW_PARAMETERS).Replace(",", "."))
+        Assert.Equal("120", oCalc.calculateMultiplier("12", enCalcDirection.FW_FROM_PC_PARAMETERS))
+        oCalc.Multiplier = 0
+        Assert.Equal("#DIV/0!", oCalc.calculateMultiplier("12", enCalcDirection.PC_FROM_FW_PARAMETERS))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaEngineFollowsSpreadsheetRules()
+        Dim oEngine = clsFormulaEngine.getInstance()
+        Assert.Equal("1", oEngine.calcFormulaEngine("MOD(-5;3)"))
+        Assert.Equal("4", oEngine.calcFormulaEngine("-2^2"))
+        Assert.Equal("odd", oEngine.calcFormulaEngine("If(Mod(7;2)>=1;""odd"";""even"")"))
+        Assert.Equal("1d 01:00", oEngine.calcFormulaEngine("Int(90000/86400) & ""d "" & Text(Int(Mod(90000;86400)/3600);""00"") & "":00"""))
+        Assert.Equal("True", oEngine.calcFormulaEngine("AND(1<2;""a""=""A"")"))
+        ' The branch not taken may hold an error.
+        Assert.Equal("1", oEngine.calcFormulaEngine("IF(TRUE;1;1/0)"))
+        Assert.Equal("#DIV/0!", oEngine.calcFormulaEngine("IF(FALSE;1;1/0)"))
+        Assert.Equal("#NAME?", oEngine.calcFormulaEngine("FOO(1)"))
+        Assert.Null(oEngine.calcFormulaEngine("1+"))
+    End Sub
+
+    <Fact>
+    Public Sub MeasurementIsCheckedAgainstTheInterpolatedOptimalRange()
+        Dim oMeasurement As New clsDriveTestMeasurement(New clsDriveTestParameter With {.ID = 5, .ParameterName = "Current", .ShortName = "I", .Unit = "A"})
+        Dim UP = clsDriveTestMeasurement.enAutoMoveCurrentDirection.UP
+        oMeasurement.RangeCollection.Add(New clsDriveTestRange(1, 5, clsDriveTestRange.enRangeType.OPTIMALRANGE, UP, 2000, 3, 5))
+        oMeasurement.RangeCollection.Add(New clsDriveTestRange(1, 5, clsDriveTestRange.enRangeType.OPTIMALRANGE, UP, 0, 1, 3))
+        Dim oDir As clsDriveTestRangeCollection.enOutOfToleranceDir
+        Dim oRange As clsDriveTestRange = Nothing
+        Assert.False(oMeasurement.isOptRangeLimitExceeded(UP, 1000, 3.5, oRange, oDir))
+        Assert.Equal(2.0, oRange.MinRange)
+        Assert.Equal(4.0, oRange.MaxRange)
+        Assert.True(oMeasurement.isOptRangeLimitExceeded(UP, 1000, 4.5, oDir))
+        Assert.Equal(clsDriveTestRangeCollection.enOutOfToleranceDir.ABOVE, oDir)
+        Assert.True(oMeasurement.isOptRangeLimitExceeded(UP, 3000, 2, oDir))
+        Assert.Equal(clsDriveTestRangeCollection.enOutOfToleranceDir.BELOW, oDir)
+        ' Without ranges for the direction nothing is exceeded.
+        Assert.False(oMeasurement.isOptRangeLimitExceeded(clsDriveTestMeasurement.enAutoMoveCurrentDirection.DOWN, 1000, 99, oDir))
+        Assert.Equal(clsDriveTestRangeCollection.enOutOfToleranceDir.NONE, oDir)
+        ' Statistics keep the first value per time stamp, in every direction and in total.
+        Assert.True(oMeasurement.addStatistics(UP, 10, 1.5))
+        Assert.False(oMeasurement.addStatistics(UP, 10, 9))
+        Assert.Equal(1.5, oMeasurement.StatisticalMeasurementSDictAll(10))
+        Assert.Equal(1, oMeasurement.StatisticalMeasurementSDictUp.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SessionSwitchesControlboxCustomerAndSecurityRoleAndTellsTheGui()
+        Dim oSession As New clsSessionData()
+        Dim oCB As New clsControlbox With {.ID = 4}
+        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 3}, oCB}
+        oSession.Customers = New List(Of clsCustomer) From {New clsCustomer With {.ID = 2, .CustomerKey = "K-2"}}
+        oSession.SecurityRoles = New List(Of clsSecurityrole) From {New clsSecurityrole With {.ID = 9, .UserPwd = GarroVik.Tools2.Utilities.clsCryptor.getMD5Hash("secret")}}
+        Dim oUpdates As New List(Of clsDisplayUpdateInfo)
+        Dim oSignal As New ManualResetEvent(False)
+        oSession.addGUIDisplayUpdateInfoDelegate(Sub(oInfo)
+                                                     SyncLock oUpdates
+                                                         oUpdates.Add(oInfo)
+                                                     End SyncLock
+                                                     oSignal.Set()
+                                                 End Sub)
+
+        Assert.True(oSession.setControlbox(4))
+        Assert.Same(oCB, oSession.getControlbox())
+        Assert.True(oSignal.WaitOne(5000))
+        Assert.False(oSession.setControlbox(5))
+        Assert.True(oSession.setCustomerFromCustomerKey("K-2"))
+        Assert.Equal(2, oSession.Customer.ID)
+        Assert.False(oSession.setSecurityRoleFromPassPhrase("wrong"))
+        Assert.True(oSession.setSecurityRoleFromPassPhrase("secret"))
+        Assert.Equal(9, oSession.SecurityRole.ID)
+    End Sub
+
+End Class
