@@ -281,13 +281,13 @@ Namespace CommHigh
 
 					Case EDeviceClasses.LINSatellite, EDeviceClasses.LINTransceiver
 						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9539))
-					Case EDeviceClasses.Unknown
+					Case EDeviceClasses.None
 						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9541))
 				End Select
 			End If
 			'--------------------------------------------------------------------------------------------------------------------------------------------------
 
-			CheckCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.Unknown)
+			CheckCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.None)
 
 			'--------------------------------------------------------------------------------------------------------------------------------------------------
 			Dim iSize As Integer = 0

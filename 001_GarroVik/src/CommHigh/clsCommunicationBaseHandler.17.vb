@@ -370,7 +370,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                      EDeviceClasses.CB_LIN_KWP_Unknown
                     ' catch this before anyting else
                     nResult = enCommunicationErrors.DEVICE_NOT_SUPPORTED
-                Case EDeviceClasses.Unknown
+                Case EDeviceClasses.None
                     'not allowed configuration
                     nResult = enCommunicationErrors.DEVICE_NOT_SUPPORTED
             End Select

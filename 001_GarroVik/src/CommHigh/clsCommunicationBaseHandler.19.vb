@@ -90,7 +90,7 @@ Namespace CommHigh
 
             ' IsControlboxAlive is read right after this call, so the liveness check must come
             ' first.
-            Me.checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.Unknown)
+            Me.checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.None)
 
             If Not oConnectedControlboxInfo.IsControlboxAlive Then
                 Return False
@@ -618,13 +618,13 @@ Namespace CommHigh
                 Me.CommunicationHelper.Flasher(0).CBCommunicationObject = Me.CBCommunicationObject
 
                 'restore XCP initialization (after firmware download) check if cb is alive
-                checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.Unknown)
+                checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.None)
 
                 If oConnectedControlboxInfo.IsControlboxInitialized Then
                     oConnectedControlboxInfo.Controlbox.Connect()
 
                     'Check if CB is alive
-                    Me.checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.Unknown)
+                    Me.checkCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.None)
 
                 End If
                 ' KillIDCodes is sent through Flasher(0) after it was bound to the current

@@ -298,7 +298,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         ' With Unknown, the device class is chosen from PortType. Any other class passed in
         ' overrides the port-based choice.
-        If oLimitedDetectedDeviceEnumClass = EDeviceClasses.Unknown Then
+        If oLimitedDetectedDeviceEnumClass = EDeviceClasses.None Then
             If PortType = EPortType.USB2LOGICdriveConverter Then
                 'For including LogicDrive and LogicTest, old Code ok
                 oConnectedDevice = CBCommunicationObject.GetConnectedDevice(EDeviceClasses.Controlbox_and_Dongle_and_Debugger, bFastMode, bBusCollisionDetected)
@@ -398,7 +398,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim BusCollisionDetected = False
         ' Unknown lets the port type choose the device class. The collision flag is not looked at
         ' afterwards.
-        initControlboxOpenPort(False, EDeviceClasses.Unknown, BusCollisionDetected)
+        initControlboxOpenPort(False, EDeviceClasses.None, BusCollisionDetected)
 
     End Sub
 
@@ -605,7 +605,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' checks if all control boxes from connected DUT List are alive
     ''' </summary>
     ''' <param name="bFastMode"></param>
-    Protected Function checkCBIsAliveAllConnectedControlboxList(Optional bFastMode As Boolean = False, Optional oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.Unknown, Optional bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional ByRef lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
+    Protected Function checkCBIsAliveAllConnectedControlboxList(Optional bFastMode As Boolean = False, Optional oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.None, Optional bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional ByRef lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
         Dim bResult As Boolean
 
         If lstConnectedControlboxInfo Is Nothing Then
@@ -641,7 +641,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' </summary>
     ''' <param name="oConnectedControlboxInfo"></param>
     ''' <param name="bFastMode"></param>
-    Protected Function checkCBIsAlive(oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional bFastMode As Boolean = False, Optional oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.Unknown) As Boolean
+    Protected Function checkCBIsAlive(oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional bFastMode As Boolean = False, Optional oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.None) As Boolean
         If oConnectedControlboxInfo.IsControlboxInitialized Then
             If bFastMode Then
                 oConnectedControlboxInfo.IsControlboxAlive = oConnectedControlboxInfo.Controlbox.IsOnline

@@ -462,7 +462,7 @@ Namespace CommHigh
 
             'check if alive
             If bCheckIsAlive = True Then
-                checkCBIsAlive(FirstConnectedControlboxInfo, False, EDeviceClasses.UNKNOWN)
+                checkCBIsAlive(FirstConnectedControlboxInfo, False, EDeviceClasses.None)
             End If
 
             'check if HW Calib data sent, otherwise read it from the CB
@@ -524,7 +524,7 @@ Namespace CommHigh
                                 For iWarmUpCount As Integer = 0 To iWarmUpTime - 1
                                     'check if alive
                                     If bCheckIsAlive = True Then
-                                        checkCBIsAlive(FirstConnectedControlboxInfo, False, EDeviceClasses.UNKNOWN)
+                                        checkCBIsAlive(FirstConnectedControlboxInfo, False, EDeviceClasses.None)
                                     End If
 
                                     'wait 1 sec

@@ -163,7 +163,7 @@ Namespace CommHigh
         Public Overloads Function initControlboxOpenPort(Optional bFastMode As Boolean = False) As Boolean
             ' Forwards with eUnknown as the device class. The detected class is then not limited
             ' by the caller.
-            Return initControlboxOpenPort(bFastMode, EDeviceClasses.eUnknown, False)
+            Return initControlboxOpenPort(bFastMode, EDeviceClasses.None, False)
         End Function
 #End Region
 
@@ -182,7 +182,7 @@ Namespace CommHigh
         ''' </remarks>
         Public Overloads Function connectControlbox(ByVal bFastMode As Boolean) As enCommunicationErrors
             ' eUnknown lets the port type choose the device class in the overload below.
-            Return connectControlbox(EDeviceClasses.eUnknown, bFastMode)
+            Return connectControlbox(EDeviceClasses.None, bFastMode)
         End Function
 
         ''' <summary>
@@ -196,7 +196,7 @@ Namespace CommHigh
         ''' &lt;overload nr1=2 nr2=2&gt; 
         ''' </remarks>
         Public Overloads Function connectControlbox(
-                Optional ByVal oDetectedDeviceEnumClass As EDeviceClasses = EDeviceClasses.eUnknown,
+                Optional ByVal oDetectedDeviceEnumClass As EDeviceClasses = EDeviceClasses.None,
                 Optional ByVal bFastMode As Boolean = False
             ) As enCommunicationErrors
 
@@ -210,7 +210,7 @@ Namespace CommHigh
             If Not FirstConnectedControlboxInfo?.Controlbox?.IsOnline() Then
                 ' The port type picks a device class only when the caller did not name one. An
                 ' explicit class is passed through unchanged.
-                If oDetectedDeviceEnumClass = EDeviceClasses.eUnknown Then
+                If oDetectedDeviceEnumClass = EDeviceClasses.None Then
                     Select Case PortType
                         Case EPortType.ETH : oDetectedDeviceEnumClass = EDeviceClasses.eETHCAN
                         Case EPortType.NETFLIX : oDetectedDeviceEnumClass = EDeviceClasses.eNETFLIX
@@ -259,7 +259,7 @@ Namespace CommHigh
         Public Overloads Function connectControlbox(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal bFastMode As Boolean) As enCommunicationErrors
             ' eUnknown is forwarded as the device class. The port is only reopened when the given
             ' box is not alive.
-            Return connectControlbox(oConnectedControlboxInfo, EDeviceClasses.eUnknown, bFastMode)
+            Return connectControlbox(oConnectedControlboxInfo, EDeviceClasses.None, bFastMode)
         End Function
 
         ''' <summary>
@@ -272,7 +272,7 @@ Namespace CommHigh
         ''' </remarks>
         Public Overloads Function connectControlbox(
                 ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
-                Optional ByVal oDetectedDeviceEnumClass As EDeviceClasses = EDeviceClasses.eUnknown,
+                Optional ByVal oDetectedDeviceEnumClass As EDeviceClasses = EDeviceClasses.None,
                 Optional ByVal bFastMode As Boolean = False
             ) As enCommunicationErrors
 
@@ -302,7 +302,7 @@ Namespace CommHigh
 
         Public Overloads Function connectControlboxAllConnectedControlboxList(ByVal bFastMode As Boolean) As enCommunicationErrors
             ' eUnknown is used as the device class for every box in the list.
-            Return connectControlboxAllConnectedControlboxList(EDeviceClasses.eUnknown, bFastMode)
+            Return connectControlboxAllConnectedControlboxList(EDeviceClasses.None, bFastMode)
         End Function
 
         Public Overloads Function disconnectControlbox(Optional ByVal bCloseCOMPort As Boolean = False) As enCommunicationErrors
@@ -372,7 +372,7 @@ Namespace CommHigh
             Return MyBase.checkCBIsAliveAllConnectedControlboxList(bFastMode, oLimitCBClassesCheck, bBreakOnFirstLostDevice, lstAliveControlboxInfo, lstNotAliveControlboxInfo, lstConnectedControlboxInfo)
         End Function
 
-        Public Overloads Function checkCBIsAlive(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByVal bFastMode As Boolean = False, Optional ByVal oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.eUnknown) As Boolean
+        Public Overloads Function checkCBIsAlive(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByVal bFastMode As Boolean = False, Optional ByVal oLimitCBClassesCheck As EDeviceClasses = EDeviceClasses.None) As Boolean
             ' eUnknown as the default class limit is passed on unchanged.
             Return MyBase.checkCBIsAlive(oConnectedControlboxInfo, bFastMode, oLimitCBClassesCheck)
         End Function

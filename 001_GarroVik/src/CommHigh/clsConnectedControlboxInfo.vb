@@ -950,7 +950,7 @@ Namespace CommHigh
         Public Function isCorrectFWRevisionSetForCBComm(ByVal oParameterType As EnumParameterKind, ByVal oAdaptiveFactoryParameterfileVersion As System.Version) As enCommunicationErrors
             Dim oResult As enCommunicationErrors = enCommunicationErrors.none
             ' An unidentified device class cannot host any parameter file type.
-            If Me.Controlbox.DeviceClassType = EDeviceClasses.UNKNOWN Then
+            If Me.Controlbox.DeviceClassType = EDeviceClasses.None Then
                 Return enCommunicationErrors.REQUESTED_PFM_FILETYPE_NOT_SUPPORTED_BY_CB
             Else
                 Try

@@ -46,7 +46,7 @@ Namespace EpromImage
         Protected Overrides Sub initHardwareInfo(oFW As OD.clsFirmware)
             oHardwareInfo = New GarroVik.Communication.Base.DataTypes.HardwareInfo With {
                 .DeviceType = oFW.Controlbox.DeviceTypeEn,
-                .MagicNumber = HardwareInfo.EMagicNumber.LogicDrive,
+                .MagicNumber = HardwareInfo.EMagicNumber.LOGICDRIVE1,
                 .UseAlignment = oFW.Alignment,
                 .AlignmentModel = HardwareInfo.EAlignmentModel.unknown,
                 .AlignmentLimit = oFW.AlignmentLimit,
@@ -186,7 +186,7 @@ Namespace EpromImage
                         oError = enCommunicationErrors.GUIThreadError
                     End Try
 
-                Case HardwareInfo.EFWParameterGroupType.Local
+                Case HardwareInfo.EFWParameterGroupType.LCL
                     Try
                         iNumberOfParamGroups = Firmware.FWParameterGroupListLCL.Count
                         initFwGroupHelperLCL()
@@ -401,7 +401,7 @@ Namespace EpromImage
                             oPayloadDataObject.GroupNumber = oFWParametergroup.Order
                         Next
                     Next
-                Case HardwareInfo.EFWParameterGroupType.Local
+                Case HardwareInfo.EFWParameterGroupType.LCL
                     'add data for local parameters
                     For Each item As KeyValuePair(Of clsFirmware, SortedList(Of Integer, clsFWParametergroup)) In slFwParametergroup
                         If Not slPayload.ContainsKey(Firmware) Then

@@ -63,7 +63,7 @@ Namespace EpromImage
             ' This must be set before parse runs, because the flag lives on the newly created
             ' image object.
             oControlboxImage.IgnoreCRCErrors = bIgnoreCRCErrors
-            Return oControlboxImage.parse(EFWParameterGroupType.Standard, btarEpromImage, oParameterSetCollection)
+            Return oControlboxImage.parse(EFWParameterGroupType.GLOBAL, btarEpromImage, oParameterSetCollection)
         End Function
 
         Public Function parseLCLImage(ByVal oController As ObjectData.IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oFirmware As clsFirmware, ByVal btarLCLImage As Byte()) As enCommunicationErrors
@@ -130,7 +130,7 @@ Namespace EpromImage
                     ' This is set on the caller's collection, which keeps the last level tried
                     ' after the method returns.
                     oPSC.setMetadataSizeReductionLevel(enMetadataReduction)
-                    bResult = oControlboxImage.build(EFWParameterGroupType.Standard, oPSC, lstPSList, btImage, intFreeSpace)
+                    bResult = oControlboxImage.build(EFWParameterGroupType.GLOBAL, oPSC, lstPSList, btImage, intFreeSpace)
                     ' If reduction is not allowed, only the first level is attempted.
                     If Not bReduceMetadataIfNecessary OrElse bResult Then
                         Exit For
@@ -141,7 +141,7 @@ Namespace EpromImage
                 ' The rebuild reuses the image object from the final pass.
                 If bDeleteMetadataIfNecessary And Not bResult Then
                     oPSC.deleteAllMetadata(False)
-                    bResult = oControlboxImage.build(EFWParameterGroupType.Standard, oPSC, lstPSList, btImage, intFreeSpace)
+                    bResult = oControlboxImage.build(EFWParameterGroupType.GLOBAL, oPSC, lstPSList, btImage, intFreeSpace)
                 End If
 
             Catch ex As Exception
@@ -160,12 +160,12 @@ Namespace EpromImage
         ''' 
         ''' Used to set the bytes that HEX files will use. It is always better to send an already stitched array, as some of these functions can't retrieve the NonPsets lengths
         ''' </summary>
-        Public Function getFWGroupLengths(ByVal oController As IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oFW As clsFirmware, ByRef btImage() As Byte, Optional oFWGroupType As EFWParameterGroupType = EFWParameterGroupType.Standard, Optional ByRef slGroupLengthList As SortedList(Of Integer, Integer) = Nothing) As Integer
+        Public Function getFWGroupLengths(ByVal oController As IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oFW As clsFirmware, ByRef btImage() As Byte, Optional oFWGroupType As EFWParameterGroupType = EFWParameterGroupType.GLOBAL, Optional ByRef slGroupLengthList As SortedList(Of Integer, Integer) = Nothing) As Integer
             Return getFWGroupLengths(oController, oFWPlatform, oFW.ActiveParameterSetCollection, btImage, oFWGroupType, slGroupLengthList)
         End Function
 
 
-        Public Function getFWGroupLengths(ByVal oController As IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oPSC As clsParameterSetCollection, ByRef btImage() As Byte, Optional oFWGroupType As EFWParameterGroupType = EFWParameterGroupType.Standard, Optional ByRef slGroupLengthList As SortedList(Of Integer, Integer) = Nothing) As Integer
+        Public Function getFWGroupLengths(ByVal oController As IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oPSC As clsParameterSetCollection, ByRef btImage() As Byte, Optional oFWGroupType As EFWParameterGroupType = EFWParameterGroupType.GLOBAL, Optional ByRef slGroupLengthList As SortedList(Of Integer, Integer) = Nothing) As Integer
             ' A missing collection returns 0 and leaves btImage and slGroupLengthList untouched.
             If oPSC Is Nothing Then Return 0
             'Sets the controlBoxImage.

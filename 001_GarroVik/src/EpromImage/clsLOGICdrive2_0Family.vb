@@ -22,7 +22,7 @@ Namespace EpromImage
         'Format in MFT
         Friend oImageType As HardwareInfo.EFWParameterGroupType = HardwareInfo.EFWParameterGroupType.global
         Private iImageVersion As Integer = 0
-        Private oAlignmentModel As HardwareInfo.EAlignmentModel = HardwareInfo.EAlignmentModel.None
+        Private oAlignmentModel As HardwareInfo.EAlignmentModel = HardwareInfo.EAlignmentModel.UNKNOWN
         Private iAlignmentLimit As Integer = 0
         Private oConfigVersion As Version = New Version(0, 0, 0, 0)
         Private bConfigVersionApplicable As Boolean = False
@@ -71,7 +71,7 @@ Namespace EpromImage
                      .DeviceType = oFW.Controlbox.DeviceTypeEn,
                      .MagicNumber = HardwareInfo.EMagicNumber.eFeatureSet,
                      .UseAlignment = oFW.Alignment,
-                     .AlignmentModel = HardwareInfo.EAlignmentModel.None,
+                     .AlignmentModel = HardwareInfo.EAlignmentModel.UNKNOWN,
                      .AlignmentLimit = oFW.AlignmentLimit,
                      .Endian = oFW.EndianEn,
                      .MaxEpromImageSize = oFW.EpromImageSize,
@@ -198,7 +198,7 @@ Namespace EpromImage
                 Case HardwareInfo.EFWParameterGroupType.factory
                     Throw New NotImplementedException("FACTORY image build")
 
-                Case HardwareInfo.EFWParameterGroupType.local
+                Case HardwareInfo.EFWParameterGroupType.LCL
                     Try
                         Me.iNumberOfParamGroups = Me.Firmware.FWParameterGroupListLCL().Count
                         initFwGroupHelper(Me.Firmware.FWParameterGroupListLCL())
@@ -292,7 +292,7 @@ Namespace EpromImage
                         iTempOffset += grouphelper.GroupLength
                         oPayload.GroupNumber = fwParamgroup.Order
                     Next
-                Case HardwareInfo.EFWParameterGroupType.local
+                Case HardwareInfo.EFWParameterGroupType.LCL
                     For Each fwParamgroup As clsFWParametergroup In Me.slFwParametergroup.Values
                         ' Local images have no header, so starts accumulate from 0 by payload
                         ' length. Every local group order must already be in slPayloadLCL, which
@@ -419,7 +419,7 @@ Namespace EpromImage
                         Me.iNumberOfParamGroups = Me.Firmware.FWParameterGroupListGlobal(True).Count
                     Case HardwareInfo.EFWParameterGroupType.factory
                         Throw New NotImplementedException("FACTORY image build")
-                    Case HardwareInfo.EFWParameterGroupType.local
+                    Case HardwareInfo.EFWParameterGroupType.LCL
                         initFwGroupHelper(Me.Firmware.FWParameterGroupListLCL)
                         Me.iNumberOfParamGroups = Me.Firmware.FWParameterGroupListLCL().Count
                     Case Else
