@@ -118,18 +118,13 @@ namespace GarroVik.Communication.Base.CB
             return XCPConnect(eMode, out oConnectInfo, 1);
         }
 
-        /// <summary>CONNECT, sent up to iCommandCounter times until the box answers.</summary>
+        /// <summary>CONNECT; on a serial port the command goes out iCommandCounter times in a row (wake-up burst).</summary>
         internal SCommunicationError XCPConnect(EConnectMode eMode, out StructConnectInfo oConnectInfo, int iCommandCounter)
         {
             oConnectInfo = this.SConnectInfo;
             SCommunicationError oError = PreXCPConnectHook();
             if (oError.IsError) return oError;
-            byte[] r = new byte[0];
-            for (int i = 0; i < Math.Max(1, iCommandCounter); i++)
-            {
-                oError = XCPCommand(CC_CONNECT, new byte[] { (byte)eMode }, out r, 8);
-                if (!oError.IsError) break;
-            }
+            oError = XCPCommand(CC_CONNECT, new byte[] { (byte)eMode }, out byte[] r, 8, iCommandCounter);
             if (!oError.IsError && r.Length >= 8)
             {
                 oConnectInfo = new StructConnectInfo
@@ -143,6 +138,21 @@ namespace GarroVik.Communication.Base.CB
                 };
             }
             return oError;
+        }
+
+        public override SCommunicationError Connect()
+        {
+            return XCPConnect(this.oConnectMode, out this.SConnectInfo);
+        }
+
+        public override SCommunicationError Disconnect()
+        {
+            return XCPDisconnect();
+        }
+
+        public override bool IsAlive()
+        {
+            return !XCPConnect(this.oConnectMode, out this.SConnectInfo).IsError;
         }
 
         internal SCommunicationError XCPDisconnect()
@@ -225,7 +235,8 @@ namespace GarroVik.Communication.Base.CB
         /// </summary>
         internal SCommunicationError XCPUnlockProtectedRessource(ERESOURCE eResource, byte[] aSeedPattern, ESeedType eSeedType)
         {
-            SCommunicationError oError = XCPCommand(CC_GET_SEED, new byte[] { 0x00, (byte)eResource }, out byte[] r, 8);
+            // The answer holds the seed length and a four byte seed.
+            SCommunicationError oError = XCPCommand(CC_GET_SEED, new byte[] { 0x00, (byte)eResource }, out byte[] r, 6);
             if (oError.IsError) return oError;
             int iSeedLength = (r.Length > 1) ? r[1] : 0;
             if (iSeedLength == 0)

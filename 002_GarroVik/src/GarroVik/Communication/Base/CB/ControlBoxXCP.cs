@@ -272,11 +272,83 @@ namespace GarroVik.Communication.Base.CB
             return TransferData(aDataToSend, iDataBytesToSend, out aDataToReceive, iDataBytesToReceive, 0);
         }
 
-        /// <summary>Raw bus packet exchange below TransferData.</summary>
+        /// <summary>
+        /// Raw packet exchange on the port below TransferData: writes iBytesToSend bytes and reads
+        /// iBytesToReceive bytes within the read timeout (the count read is AffectedDataBytesOrElements).
+        /// An XCP error frame of a serial box ([2][0xFE][code][sum]) ends the read early and is reported
+        /// as ERROR_MESSAGE packet info with its code. The LIN classes put their own bus below.
+        /// </summary>
         internal virtual SCommunicationError TransferRawPacket(byte[] aPacketToSend, int iBytesToSend, out byte[] aPacketToReceive, int iBytesToReceive)
         {
-            aPacketToReceive = new byte[0];
-            return new SCommunicationError(ECommunicationError.NOT_IMPLEMENTED);
+            aPacketToReceive = new byte[Math.Max(0, iBytesToReceive)];
+            try
+            {
+                if (!this.DontClearBuffer)
+                {
+                    Serial.DiscardInBuffer();
+                }
+                if (iBytesToSend > 0)
+                {
+                    Serial.Write(aPacketToSend, 0, iBytesToSend);
+                }
+                if (iBytesToReceive <= 0)
+                {
+                    return new SCommunicationError(ECommunicationError.OK, 0);
+                }
+                int iNeed = iBytesToReceive;
+                int iGot = 0;
+                DateTime dtDeadline = DateTime.Now.AddMilliseconds(this.iTimeoutRead);
+                while (iGot < iNeed && DateTime.Now < dtDeadline)
+                {
+                    int iAvailable = Serial.BytesToRead;
+                    if (iAvailable <= 0)
+                    {
+                        System.Threading.Thread.Sleep(1);
+                        continue;
+                    }
+                    int iRead = Serial.Read(out byte[] aChunk, 0, Math.Min(iAvailable, iNeed - iGot));
+                    Array.Copy(aChunk, 0, aPacketToReceive, iGot, iRead);
+                    iGot += iRead;
+                    if (iGot >= 2 && aPacketToReceive[0] == 2 && aPacketToReceive[1] == PID_ERR && iNeed > 4)
+                    {
+                        iNeed = 4;
+                    }
+                }
+                if (iNeed == 4 && iBytesToReceive > 4 && iGot >= 3)
+                {
+                    SPacketInfo oInfo = new SPacketInfo(this.DeviceClassType, EPacketType.ERROR_MESSAGE, (EXCPErrorPacketCode)aPacketToReceive[2], new byte[] { aPacketToReceive[2] });
+                    return new SCommunicationError(ECommunicationError.RECEIVE_ERRORPACKET, iGot, oInfo);
+                }
+                if (iGot < iNeed)
+                {
+                    return new SCommunicationError(ECommunicationError.RECEIVE_TIMEOUT, iGot);
+                }
+                return new SCommunicationError(ECommunicationError.OK, iGot);
+            }
+            catch (Exception e)
+            {
+                return new SCommunicationError(ECommunicationError.GeneralIOError, e);
+            }
+        }
+
+        /// <summary>Waits until the port holds iBytesToReceive bytes: the ms waited, or -1 after the read timeout.</summary>
+        public override long WaitForBytesReceived(int iBytesToReceive)
+        {
+            return WaitForBytesReceived(iBytesToReceive, this.iTimeoutRead);
+        }
+
+        public override long WaitForBytesReceived(int iBytesToReceive, int iTimeout)
+        {
+            DateTime dtStart = DateTime.Now;
+            while (Serial.BytesToRead < iBytesToReceive)
+            {
+                if ((DateTime.Now - dtStart).TotalMilliseconds >= iTimeout)
+                {
+                    return -1;
+                }
+                System.Threading.Thread.Sleep(1);
+            }
+            return (long)(DateTime.Now - dtStart).TotalMilliseconds;
         }
 
         /// <summary>Reads one packet the box sends on its own (DAQ/event packets).</summary>
@@ -343,14 +415,17 @@ namespace GarroVik.Communication.Base.CB
             return new SCommunicationError(ECommunicationError.READ_WRITE_RESPONSE_ERROR);
         }
 
-        /// <summary>Sends one command (code + parameters) and checks the response of iBytesToReceive.</summary>
-        protected SCommunicationError XCPCommand(byte bCommand, byte[] aParameters, out byte[] aResponse, int iBytesToReceive)
+        /// <summary>
+        /// Sends one command (code + parameters; on a serial port iBurstCount copies in a row) and checks
+        /// the response of iBytesToReceive bytes.
+        /// </summary>
+        protected SCommunicationError XCPCommand(byte bCommand, byte[] aParameters, out byte[] aResponse, int iBytesToReceive, int iBurstCount = 0)
         {
             aParameters ??= new byte[0];
             byte[] aPacket = new byte[aParameters.Length + 1];
             aPacket[0] = bCommand;
             aParameters.CopyTo(aPacket, 1);
-            SCommunicationError oError = TransferData(aPacket, aPacket.Length, out aResponse, iBytesToReceive, 0);
+            SCommunicationError oError = TransferData(aPacket, aPacket.Length, out aResponse, iBytesToReceive, iBurstCount);
             return CheckResponse(oError, aResponse);
         }
 
