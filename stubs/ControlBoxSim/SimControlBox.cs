@@ -61,8 +61,8 @@ namespace ControlBoxSim
             for (int i = 0; i < Eeprom.Length; i++) Eeprom[i] = (byte)(i * 7);
             ParameterLimits[0x10] = (0, 100);
             ParameterLimits[0x11] = (10, 200);
-            LogFault(0x0102, 3);
-            LogFault(0x0207, 1);
+            LogFault(0x12, 3);
+            LogFault(0x27, 1);
             WriteRam16(RAM_POSITION, 500);
             WriteRam16(RAM_CURRENT, 0);
             WriteRam16(RAM_TEMPERATURE, 25);
@@ -104,24 +104,26 @@ namespace ControlBoxSim
         private uint ticks;
 
         // DAQ lists: list → ODTs → entries (size, address extension, address)
-        private class DaqList { public List<List<(byte Size, byte Ext, long Address)>> Odts = new List<List<(byte, byte, long)>>(); public bool Selected, Running; public byte FirstPid; }
+        private class DaqList { public List<List<(byte Size, byte Ext, long Address)>> Odts = new List<List<(byte, byte, long)>>(); public bool Selected, Running, Timestamp; public byte FirstPid; }
         private List<DaqList> daqLists = new List<DaqList>();
         private (int List, int Odt, int Entry) daqPtr;
         private bool daqRunning;
 
         private void SetId(int id, params byte[] data) { IdData[id] = data; }
 
-        public void LogFault(ushort code, byte count)
+        public void LogFault(byte number, byte count)
         {
             lock (sync)
             {
+                // entry: size (2 bytes), operating hours (2), fault number, occurrences, temperature, position (2)
                 byte[] entry = new byte[16];
-                entry[0] = 16; entry[1] = 0;                       // entry size (first two bytes)
-                entry[2] = (byte)code; entry[3] = (byte)(code >> 8);
-                entry[4] = count;
-                uint time = 3600u * (uint)(FaultLog.Count + 1) + ticks;
-                BitConverter.GetBytes(time).CopyTo(entry, 5);
-                entry[9] = ReadRam(RAM_TEMPERATURE);
+                entry[0] = 16; entry[1] = 0;
+                int hours = 100 * (FaultLog.Count + 1) + (int)(ticks / 3600);
+                entry[2] = (byte)hours; entry[3] = (byte)(hours >> 8);
+                entry[4] = number;
+                entry[5] = count;
+                entry[6] = ReadRam(RAM_TEMPERATURE);
+                entry[7] = Ram[RAM_POSITION]; entry[8] = Ram[RAM_POSITION + 1];
                 FaultLog.Add(entry);
                 TotalFaultsSinceClear++;
                 UpdateFaultIds();
@@ -160,6 +162,7 @@ namespace ControlBoxSim
         {
             lock (sync)
             {
+                if (Environment.GetEnvironmentVariable("SIMLOG") != null) Console.Error.WriteLine("box " + NodeAddress + " <- " + BitConverter.ToString(cmd));
                 if (!Answering || cmd.Length == 0) return null;
                 if (cmd[0] == CONNECT)
                 {
@@ -260,7 +263,12 @@ namespace ControlBoxSim
                         return Ok();
                     }
                 case SET_DAQ_LIST_MODE:
-                    return List(c, 2) == null ? Error(ERR_OUT_OF_RANGE) : Ok();
+                    {
+                        DaqList list = List(c, 2);
+                        if (list == null) return Error(ERR_OUT_OF_RANGE);
+                        list.Timestamp = (c[1] & 0x10) != 0;
+                        return Ok();
+                    }
                 case START_STOP_DAQ_LIST:
                     {
                         DaqList list = List(c, 2);
@@ -285,9 +293,9 @@ namespace ControlBoxSim
                 case GET_DAQ_CLOCK:
                     return Ok(0, 0, 0).Concat(BitConverter.GetBytes(ticks)).ToArray();
                 case GET_DAQ_PROCESSOR_INFO:
-                    return Ok(0x01, 16, 0, 1, 0, 0, 0x00);
+                    return Ok(0x11, 16, 0, 5, 0, 0, 0x00);     // dynamic, time stamps; 16 lists, 5 events, absolute ODT numbers
                 case GET_DAQ_RESOLUTION_INFO:
-                    return Ok(1, 4, 1, 4, 0x00, 0, 0);
+                    return Ok(1, 4, 1, 4, 0x62, 1, 0);         // time stamp 2 bytes, unit 1 ms, 1 tick
                 default:
                     return Error(ERR_CMD_UNKNOWN);
             }
@@ -305,25 +313,32 @@ namespace ControlBoxSim
             daqRunning = false;
         }
 
+        /// <summary>Cycle of the DAQ event: the box samples its lists at most this often.</summary>
+        public int DaqPeriodMs { get; set; } = 50;
+        private DateTime nextSample;
+
         /// <summary>True while at least one DAQ list runs.</summary>
         public bool DaqRunning { get { lock (sync) return daqRunning; } }
 
         /// <summary>
-        /// Samples the running DAQ lists once: one data packet per ODT (its absolute number, then the
-        /// values its entries point at), after one cycle of the box's own values.
+        /// Samples the running DAQ lists once per DAQ cycle: one data packet per ODT (its absolute
+        /// number, the time stamp in the first ODT of a list with time stamps, then the values its
+        /// entries point at), after one cycle of the box's own values; nothing between two cycles.
         /// </summary>
         public List<byte[]> SampleDaq()
         {
             lock (sync)
             {
                 var packets = new List<byte[]>();
-                if (!daqRunning || !Answering) return packets;
+                if (!daqRunning || !Answering || DateTime.Now < nextSample) return packets;
+                nextSample = DateTime.Now.AddMilliseconds(DaqPeriodMs);
                 Tick();
                 foreach (DaqList list in daqLists.Where(l => l.Running))
                 {
                     for (int o = 0; o < list.Odts.Count; o++)
                     {
                         var dto = new List<byte> { (byte)(list.FirstPid + o) };
+                        if (o == 0 && list.Timestamp) dto.AddRange(new[] { (byte)ticks, (byte)(ticks >> 8) });
                         foreach (var entry in list.Odts[o]) dto.AddRange(Ram.Skip((int)entry.Address).Take(entry.Size));
                         packets.Add(dto.ToArray());
                     }

@@ -3,7 +3,9 @@
 // SimLinBus_setSlave. It follows each frame (break, sync 0x55, protected identifier, 8 data bytes,
 // enhanced checksum) and answers the headers the master sends:
 //  - service channel (PID 4 command, PID 5 answer): node address + PING, XCP_ON, XCP_OFF, S0,
-//    IDENTIFY, REASSIGN; the answer is node address, ACK/NACK, unique ID hash, flags;
+//    IDENTIFY, REASSIGN; the answer is node address, ACK/NACK, unique ID hash, flags; boxes that
+//    share an address answer at once and collide (the bus carries the AND of their frames, so the
+//    checksum fails); a broadcast (node 255) S0 resets every box;
 //  - XCP (PID 8 command, PID 9 answer) for the one box whose XCP channel is on; while its DAQ lists
 //    run, a PID 9 header with no answer pending gets the next DAQ packet.
 using System;
@@ -17,7 +19,7 @@ namespace ControlBoxSim
     {
         private const byte PID_SERVICE_SEND = 4, PID_SERVICE_REQUEST = 5, PID_XCP_SEND = 8, PID_XCP_REQUEST = 9;
         private const byte CMD_XCP_ON = 3, CMD_XCP_OFF = 4, CMD_PING = 5, CMD_REASSIGNED = 7, CMD_S0 = 10, CMD_IDENTIFY = 11;
-        private const byte ACK = 255, NACK = 254;
+        private const byte ACK = 255, NACK = 254, BROADCAST = 255;
 
         [UnmanagedFunctionPointer(CallingConvention.Cdecl)]
         private delegate int SlaveFn(int isBreak, IntPtr data, int len, IntPtr reply, int replyMax);
@@ -89,10 +91,9 @@ namespace ControlBoxSim
                                 break;
                         }
                     }
-                    if (answer == null || answer.Length + 1 > replyMax) return 0;
-                    byte[] withChecksum = answer.Concat(new[] { Checksum(pid, answer) }).ToArray();
-                    Marshal.Copy(withChecksum, 0, reply, withChecksum.Length);
-                    return withChecksum.Length;
+                    if (answer == null || answer.Length > replyMax) return 0;
+                    Marshal.Copy(answer, 0, reply, answer.Length);
+                    return answer.Length;
                 }
             }
             catch (Exception e)
@@ -111,17 +112,27 @@ namespace ControlBoxSim
             else
             {
                 SimControlBox box = boxes.FirstOrDefault(x => x.XcpOn && x.Answering);
-                xcpAnswer = box?.Handle(data);
+                xcpAnswer = Frame(PID_XCP_REQUEST, box?.Handle(data));
             }
         }
 
         private static void Service(byte[] data)
         {
             serviceAnswer = null;
-            SimControlBox box = boxes.FirstOrDefault(x => x.NodeAddress == data[0] && x.Answering);
+            if (data[0] == BROADCAST)
+            {
+                if (data[1] == CMD_S0) foreach (SimControlBox each in boxes) each.ServiceS0();
+                return;   // nobody answers a broadcast
+            }
             if (data[1] == CMD_XCP_ON)
-                foreach (SimControlBox other in boxes.Where(x => x != box)) other.XcpOn = false;
-            if (box == null) return;
+                foreach (SimControlBox other in boxes.Where(x => x.NodeAddress != data[0])) other.XcpOn = false;
+            // every box with that address answers; two at once collide on the wired-AND bus
+            foreach (SimControlBox box in boxes.Where(x => x.NodeAddress == data[0] && x.Answering).ToList())
+                serviceAnswer = Collide(serviceAnswer, Frame(PID_SERVICE_REQUEST, ServiceCommand(box, data)));
+        }
+
+        private static byte[] ServiceCommand(SimControlBox box, byte[] data)
+        {
             byte node = box.NodeAddress;
             byte ack = ACK;
             switch (data[1])
@@ -148,10 +159,27 @@ namespace ControlBoxSim
             }
             byte[] hash = BitConverter.GetBytes(box.UniqueIdHash);
             // byte 6: ping extensions (bit 0 multicast supported: no; bit 1 XCP channel open)
-            serviceAnswer = new byte[] { node, ack, hash[0], hash[1], hash[2], hash[3], (byte)(box.XcpOn ? 2 : 0), 0 };
+            return new byte[] { node, ack, hash[0], hash[1], hash[2], hash[3], (byte)(box.XcpOn ? 2 : 0), 0 };
         }
 
-        /// <summary>A header that asks the slaves for an answer.</summary>
+        /// <summary>The answer frame for a request PID: 8 data bytes (padded) and the checksum.</summary>
+        private static byte[] Frame(byte id, byte[] answer)
+        {
+            if (answer == null) return null;
+            byte[] frame = new byte[9];
+            Array.Copy(answer, frame, Math.Min(8, answer.Length));
+            frame[8] = Checksum(ProtectedId(id), frame.Take(8).ToList());
+            return frame;
+        }
+
+        /// <summary>Two slaves sending at once: a dominant (0) bit wins, so the bus carries the AND of both frames.</summary>
+        private static byte[] Collide(byte[] a, byte[] b)
+        {
+            if (a == null) return b;
+            return a.Zip(b, (x, y) => (byte)(x & y)).ToArray();
+        }
+
+        /// <summary>A header that asks the slaves for an answer: the answer frame, or null when none is due.</summary>
         private static byte[] Header(byte id)
         {
             byte[] answer = null;
@@ -160,17 +188,14 @@ namespace ControlBoxSim
             {
                 answer = xcpAnswer;
                 xcpAnswer = null;
-                if (answer == null)
+                SimControlBox box = boxes.FirstOrDefault(x => x.XcpOn);
+                if (answer == null && box != null)
                 {
-                    SimControlBox box = boxes.FirstOrDefault(x => x.XcpOn);
-                    if (daqPackets.Count == 0 && box != null) foreach (byte[] p in box.SampleDaq()) daqPackets.Enqueue(p);
-                    if (daqPackets.Count > 0) answer = daqPackets.Dequeue();
+                    if (daqPackets.Count == 0) foreach (byte[] p in box.SampleDaq()) daqPackets.Enqueue(p);
+                    if (daqPackets.Count > 0) answer = Frame(PID_XCP_REQUEST, daqPackets.Dequeue());
                 }
             }
-            if (answer == null) return null;
-            byte[] padded = new byte[8];
-            Array.Copy(answer, padded, Math.Min(8, answer.Length));
-            return padded;
+            return answer;
         }
     }
 }

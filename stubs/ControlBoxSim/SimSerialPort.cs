@@ -3,7 +3,7 @@
 // which Mono's SerialPort opens as a relative path). It reads the XCP-on-UART frames the library
 // sends ([length][command packet][checksum: low byte of the sum]), hands each good frame to the
 // simulated box (SimControlBox) and writes its answer framed the same way; while DAQ lists run,
-// it sends the box's data packets every 20 ms. Mono sets the DTR/RTS lines of a port it opens,
+// it sends the box's data packets once per DAQ cycle. Mono sets the DTR/RTS lines of a port it opens,
 // which a pseudo-terminal refuses: libptyserial.so (pty_modem_shim.c, LD_PRELOAD) answers those
 // requests for it.
 using System;
@@ -73,7 +73,6 @@ namespace ControlBoxSim
         private void Serve()
         {
             byte[] buf = new byte[512];
-            DateTime nextDaq = DateTime.Now;
             while (running)
             {
                 var pfd = new PollFd { fd = master, events = POLLIN };
@@ -83,11 +82,8 @@ namespace ControlBoxSim
                     int n = (int)read(master, buf, (IntPtr)buf.Length);
                     if (n > 0) { received.AddRange(buf.Take(n)); Frames(); }
                 }
-                if (Box.DaqRunning && DateTime.Now >= nextDaq)
-                {
-                    nextDaq = DateTime.Now.AddMilliseconds(20);
+                if (Box.DaqRunning)
                     foreach (byte[] dto in Box.SampleDaq()) Send(dto);
-                }
             }
         }
 

@@ -1,0 +1,234 @@
+// Example program of the communication library (002 GarroVik.Communication) against the control
+// box stand-in (stubs/ControlBoxSim): it puts simulated boxes behind the port named (LIN1: two
+// boxes on the BabyLIN bus, node addresses 0 and 1; LIN-LL0: the same bus through the LOGIClink
+// tunnel; COMn: one UART box on a pseudo-terminal linked as COMn) and runs one job through the
+// library's own classes, printing what the library computed.
+// Usage: mono CommExample.exe <port> <action> [argument]
+//   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
+//            faults, daq
+// UART ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using ControlBoxSim;
+using GarroVik.Communication;
+using GarroVik.Communication.Base.CB;
+using GarroVik.Communication.Base.CB.DataTypes;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.Base.DataTypes.Fault;
+using GarroVik.Communication.LIN.Base;
+using GarroVik.Communication.Wrapper.DataTypes;
+
+namespace CommExample
+{
+    public static class Program
+    {
+        public static int Main(string[] args)
+        {
+            if (args.Length < 2)
+            {
+                Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq");
+                return 1;
+            }
+            string port = args[0];
+            string action = args[1].ToLowerInvariant();
+            string argument = args.Length > 2 ? args[2] : null;
+
+            // the simulated boxes behind the port
+            var boxes = new List<SimControlBox> { new SimControlBox(0, 0x11223344), new SimControlBox(1, 0x55667788) };
+            SimSerialPort uart = null;
+            if (port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase))
+            {
+                SimLinBus.Attach(boxes.ToArray());
+            }
+            else if (port.StartsWith("COM", StringComparison.OrdinalIgnoreCase))
+            {
+                boxes.RemoveAt(1);
+                boxes[0].SeedType = 0;
+                uart = new SimSerialPort(boxes[0], port);
+            }
+
+            try
+            {
+                return Run(port, action, argument, boxes) ? 0 : 2;
+            }
+            finally
+            {
+                uart?.Dispose();
+            }
+        }
+
+        private static void Show(string what, SCommunicationError error)
+        {
+            Console.WriteLine(what + ": " + (error.IsError ? "error " + error.ErrorCode : "ok"));
+        }
+
+        private static bool Run(string port, string action, string argument, List<SimControlBox> boxes)
+        {
+            var comm = new Communication();
+            if (action == "ports")
+            {
+                var ports = comm.DetectCommunicationPorts(EPortDetectionMethod.WMI_PnPEntity);
+                Console.WriteLine("ports: " + string.Join(", ", ports.ToPortNameList()));
+                return ports.Contains(port);
+            }
+
+            SCommunicationError error = comm.Open(port);
+            Show("open " + port + " (" + comm.SerialPort.PortType + ")", error);
+            if (error.IsError) return false;
+            try
+            {
+                if (action == "search")
+                {
+                    error = UnknownXCPOnLINControlbox.Search4Slaves(out List<byte[]> slaves, comm.SerialPort, out EMultiDeviceErrors multi, out bool broadcast);
+                    Show("search", error);
+                    foreach (byte[] slave in slaves)
+                        Console.WriteLine("  node " + slave[0] + " hash " + BitConverter.ToUInt32(slave, 1).ToString("X8"));
+                    return !error.IsError && slaves.Count > 0;
+                }
+                if (action == "connect" && argument != null)
+                {
+                    // one node by its address: send PID, receive PID, node address
+                    var box = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, byte.Parse(argument) });
+                    error = box.Connect();
+                    Show("connect node " + argument, error);
+                    if (!error.IsError) Show("disconnect", box.Disconnect());
+                    return !error.IsError;
+                }
+
+                EDevice device = comm.GetConnectedDevice();
+                Console.WriteLine("device: " + device + ", control boxes: " + comm.ControlBoxes.Count);
+                if (device == EDevice.None) return false;
+                ControlBox cb = comm.ControlBox;
+                if (action != "detect")
+                {
+                    error = cb.Connect();
+                    Show("connect", error);
+                    if (error.IsError) return false;
+                }
+                switch (action)
+                {
+                    case "detect":
+                        return true;
+                    case "connect":
+                        Show("disconnect", error = cb.Disconnect());
+                        return !error.IsError;
+                    case "id":
+                        return Id(cb);
+                    case "memory":
+                        return Memory(cb);
+                    case "commit":
+                        return Commit(cb, argument == null ? (byte)42 : byte.Parse(argument));
+                    case "production":
+                        error = cb.ReadProductionData(out string production);
+                        Show("production data", error);
+                        Console.WriteLine("  " + production);
+                        return !error.IsError;
+                    case "s0":
+                        Show("S0 reset", error = cb.SendS0ResetCommand());
+                        Show("restart", cb.RestartDevice());
+                        Console.WriteLine("  box resets: " + boxes.Sum(b => b.Resets) + ", S0: " + boxes.Sum(b => b.S0Resets));
+                        return !error.IsError;
+                    case "faults":
+                        return Faults(cb);
+                    case "daq":
+                        return Daq(cb);
+                    default:
+                        Console.WriteLine("unknown action " + action);
+                        return false;
+                }
+            }
+            finally
+            {
+                comm.Close();
+            }
+        }
+
+        private static bool Id(ControlBox cb)
+        {
+            SCommunicationError error = cb.GetVersion(out StructVersionInfo info);
+            Show("version", error);
+            if (error.IsError) return false;
+            Console.WriteLine("  firmware " + info.FirmwareVersion + ", bootloader " + info.BootloaderVersion + ", config " + info.ConfigVersion
+                + ", diag " + info.DiagVersion + ", user command protocol " + info.UserCMDProtocolVersion);
+            Console.WriteLine("  product type " + info.InternalProductType + ", bus " + info.BusType + ", unique ID hash " + info.UniqueIDHash.ToString("X8"));
+            error = cb.ReadID(out byte[] name, ECBIDData.DISPLAYED_PRODUCT_NAME, 8);
+            Show("product name", error);
+            Console.WriteLine("  " + System.Text.Encoding.ASCII.GetString(name).TrimEnd('\0'));
+            return !error.IsError;
+        }
+
+        private static bool Memory(ControlBox cb)
+        {
+            SCommunicationError error = cb.Read(EDataLocation.RAM, out byte[] ram, SimControlBox.RAM_POSITION, 6);
+            Show("read RAM", error);
+            if (error.IsError) return false;
+            Console.WriteLine("  position " + BitConverter.ToUInt16(ram, 0) + ", current " + BitConverter.ToUInt16(ram, 2) + ", temperature " + BitConverter.ToInt16(ram, 4));
+            error = cb.Read(EDataLocation.FACTORY_PARAMETER, out byte[] parameters, 0x10, 4);
+            Show("read parameters", error);
+            Console.WriteLine("  " + BitConverter.ToString(parameters));
+            return !error.IsError;
+        }
+
+        /// <summary>Writes value into the parameter at image offset 0x10 (limits 0..100 in the box), commits, reads back.</summary>
+        private static bool Commit(ControlBox cb, byte value)
+        {
+            SCommunicationError error = cb.Read(EDataLocation.FACTORY_PARAMETER, out byte[] before, 0x10, 1);
+            Show("read parameter 0x10", error);
+            Console.WriteLine("  before: " + before[0]);
+            Show("begin download", error = cb.BeginParameterDownload(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION));
+            if (error.IsError) return false;
+            Show("write " + value, error = cb.Write(EDataLocation.FACTORY_PARAMETER, new[] { value }, 0x10, 1));
+            if (error.IsError) return false;
+            error = cb.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, true, out ControlBoxXCP.EXCPCommitErrors commit);
+            Show("commit", error);
+            Console.WriteLine("  commit result: " + commit);
+            Show("read back", cb.Read(EDataLocation.FACTORY_PARAMETER, out byte[] after, 0x10, 1));
+            Console.WriteLine("  after: " + after[0]);
+            return !error.IsError;
+        }
+
+        private static bool Faults(ControlBox cb)
+        {
+            SCommunicationError error = cb.ReadFaultEntries(out List<StructFaultEntry> faults);
+            Show("read fault log", error);
+            if (error.IsError) return false;
+            foreach (StructFaultEntry fault in faults)
+                Console.WriteLine("  #" + fault.CurrentFaultEntryNumber + ": fault " + fault.FaultNumber + " (diag " + fault.DiagVersion + "), data " + BitConverter.ToString(fault.Data));
+            Show("clear fault log", error = cb.ClearFaultMemory());
+            cb.ReadNumberOfLoggedFaults(out int left);
+            Console.WriteLine("  faults left: " + left);
+            return !error.IsError;
+        }
+
+        private static bool Daq(ControlBox cb)
+        {
+            if (!(cb is ControlBoxXCP xcp))
+            {
+                Console.WriteLine("not an XCP box");
+                return false;
+            }
+            SCommunicationError error = xcp.XCPGetDAQProcessorInfo(out ControlBoxXCP.StructGetDAQProcessorInfo processor);
+            Show("DAQ processor info", error);
+            if (error.IsError) return false;
+            Console.WriteLine("  max DAQ lists " + processor.Max_DAQLists + ", events " + processor.Max_EventChannels);
+            Show("free DAQ", xcp.XCPFreeDAQ());
+            Show("alloc DAQ", xcp.XCPAllocDAQ(1));
+            Show("alloc ODT", xcp.XCPAllocODT(0, 1));
+            Show("alloc ODT entries", xcp.XCPAllocODTEntries(0, 0, 2));
+            Show("set DAQ pointer", xcp.XCPSetDAQPtr(0, 0, 0));
+            Show("write DAQ position", xcp.XCPWriteDAQ(new ControlBoxXCP.StructReadWriteDAQODTEntry { Address = SimControlBox.RAM_POSITION, DAQElementSize = 2, BitOffset = 0xFF }));
+            Show("write DAQ ticks", xcp.XCPWriteDAQ(new ControlBoxXCP.StructReadWriteDAQODTEntry { Address = SimControlBox.RAM_TICKS, DAQElementSize = 4, BitOffset = 0xFF }));
+            Show("select list", xcp.XCPStartStopDAQList(ControlBoxXCP.EStartStopDAQList.SELECT, 0, out int firstPid));
+            Show("start", error = xcp.XCPStartStopSynch(ControlBoxXCP.EStartStopSynchDAQList.START_SELECTED, true, false));
+            System.Threading.Thread.Sleep(200);
+            xcp.ReadDataAll(out ControlBoxXCP.StructBlockData[] blocks, out int count);
+            Show("stop", xcp.XCPStartStopSynch(ControlBoxXCP.EStartStopSynchDAQList.STOP_ALL, false, true));
+            Console.WriteLine("  first PID " + firstPid + ", packets " + count);
+            foreach (var block in blocks.Take(5))
+                Console.WriteLine("  " + BitConverter.ToString(block.DataBlock));
+            return !error.IsError && count > 0;
+        }
+    }
+}

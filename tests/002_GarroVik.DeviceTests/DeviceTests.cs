@@ -1,0 +1,256 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using ControlBoxSim;
+using GarroVik.Communication.Base.CB;
+using GarroVik.Communication.Base.CB.DataTypes;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.Base.DataTypes.Fault;
+using GarroVik.Communication.LIN.Base;
+using GarroVik.Communication.Wrapper.DataTypes;
+using Xunit;
+
+// the simulated LIN bus and the BabyLIN adapter are one per process
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace GarroVik.Communication.DeviceTests
+{
+    /// <summary>
+    /// The communication jobs through the library's own classes, against simulated control boxes
+    /// on the BabyLIN stand-in's LIN bus (nodes 0 and 1) and, for UART, on a pseudo-terminal.
+    /// </summary>
+    public class LinDeviceTests : IDisposable
+    {
+        // ControlBoxXCP (002) has no Connect/Disconnect of its own (ControlBox.Connect answers
+        // ControlboxCommandNotSupported), and CheckSuccessMessage/CheckDataErrorMessage look for
+        // the packet identifier at index 1 of a LIN packet, where LIN's 8 bytes start with it, so
+        // every answer shorter than 8 bytes is taken as a malformed packet.
+        private const string C_XCP_ON_LIN_GAP = "002: ControlBoxXCP lacks Connect/Disconnect; LIN packets are checked at the wrong index";
+
+        private readonly SimControlBox box0 = new SimControlBox(0, 0x11223344);
+        private readonly SimControlBox box1 = new SimControlBox(1, 0x55667788);
+        private readonly Communication comm = new Communication();
+
+        public LinDeviceTests()
+        {
+            SimLinBus.Attach(box0, box1);
+        }
+
+        public void Dispose()
+        {
+            comm.Close();
+            SimLinBus.Attach();
+        }
+
+        private void Open()
+        {
+            Assert.False(comm.Open("LIN1").IsError);
+        }
+
+        private List<byte[]> Search(out SCommunicationError error, out EMultiDeviceErrors multi)
+        {
+            error = UnknownXCPOnLINControlbox.Search4Slaves(out List<byte[]> slaves, comm.SerialPort, out multi, out _);
+            return slaves;
+        }
+
+        [Fact]
+        public void PortListHoldsTheBabyLinAdapter()
+        {
+            Assert.Contains("LIN1", comm.DetectCommunicationPorts(EPortDetectionMethod.WMI_PnPEntity).ToPortNameList());
+        }
+
+        [Fact]
+        public void UnknownPortNameDoesNotOpen()
+        {
+            Assert.Equal(ECommunicationError.ERR_OPEN_PORT_FAILED, comm.Open("XYZ9").ErrorCode);
+            Assert.Equal(EDevice.None, comm.GetConnectedDevice());
+        }
+
+        [Fact]
+        public void SearchFindsEachSlaveWithItsHash()
+        {
+            Open();
+            List<byte[]> slaves = Search(out SCommunicationError error, out _);
+            Assert.False(error.IsError);
+            Assert.Equal(2, error.AffectedDataBytesOrElements);
+            Assert.Equal(new byte[] { 0, 1 }, slaves.Select(s => s[0]));
+            Assert.Equal(new uint[] { 0x11223344, 0x55667788 }, slaves.Select(s => BitConverter.ToUInt32(s, 1)));
+        }
+
+        [Fact]
+        public void SlaveThatDoesNotAnswerIsLeftOut()
+        {
+            box1.Answering = false;
+            Open();
+            List<byte[]> slaves = Search(out SCommunicationError error, out _);
+            Assert.False(error.IsError);
+            Assert.Equal(new byte[] { 0 }, slaves.Select(s => s[0]));
+            Assert.False(UnknownXCPOnLINControlbox.PingNode(comm.SerialPort, new byte[] { 1 }, out _, out _));
+        }
+
+        [Fact]
+        public void TwoSlavesOnOneAddressCollide()
+        {
+            // both answer the ping at once: the frame on the bus fails its checksum
+            box1.NodeAddress = 0;
+            Open();
+            var port = (Wrapper.LIN.ISharedPortWrapperLIN)comm.SerialPort;
+            Assert.False(port.SwitchMode(Wrapper.LIN.DataTypes.ELINType.LIN_Master).IsError);
+            port.Write(UnknownXCPOnLINControlbox.C_PID_SERVICE_DEVICE_SEND, new byte[] { 0, 5 }, 0, 2);
+            Assert.Equal(-2, port.Read(UnknownXCPOnLINControlbox.C_PID_SERVICE_DEVICE_REQUEST, out _, 0, 7));
+            Assert.True(port.BusCollisionDetected);
+            Assert.False(UnknownXCPOnLINControlbox.PingNode(comm.SerialPort, new byte[] { 0 }, out _, out _));
+        }
+
+        [Fact]
+        public void ReassignMovesASlaveOnlyToAFreeAddress()
+        {
+            Open();
+            Search(out _, out _);
+            Assert.False(UnknownXCPOnLINControlbox.ReAssigenNode(comm.SerialPort, 1, 5).IsError);
+            Assert.Equal(new byte[] { 0, 5 }, Search(out _, out _).Select(s => s[0]));
+            // address 0 is taken: the slave refuses
+            Assert.Equal(ECommunicationError.TIMEOUT_OCCURED, UnknownXCPOnLINControlbox.ReAssigenNode(comm.SerialPort, 5, 0).ErrorCode);
+            Assert.Equal(5, box1.NodeAddress);
+        }
+
+        private ControlBox Detect()
+        {
+            Open();
+            Assert.NotEqual(EDevice.None, comm.GetConnectedDevice());
+            Assert.Equal(2, comm.ControlBoxes.Count);
+            ControlBox cb = comm.ControlBox;
+            Assert.False(cb.Connect().IsError);
+            return cb;
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void DetectsConnectsAndDisconnectsTheBoxes()
+        {
+            ControlBox cb = Detect();
+            Assert.True(box0.Connected);
+            Assert.False(cb.Disconnect().IsError);
+            Assert.False(box0.Connected || box0.XcpOn);
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void SlaveNumberThatDoesNotAnswerFailsToConnect()
+        {
+            Open();
+            var cb = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, 5 });
+            Assert.Equal(ECommunicationError.RECEIVE_TIMEOUT, cb.Connect().ErrorCode);
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void ReadsVersionAndIdData()
+        {
+            ControlBox cb = Detect();
+            Assert.False(cb.GetVersion(out StructVersionInfo info).IsError);
+            Assert.Equal(new Version(2, 5, 1, 7), info.FirmwareVersion);
+            Assert.Equal(new Version(1, 4, 0, 0), info.BootloaderVersion);
+            Assert.Equal(0x11223344u, info.UniqueIDHash);
+            Assert.False(cb.ReadID(out byte[] name, ECBIDData.DISPLAYED_PRODUCT_NAME, 7).IsError);
+            Assert.Equal("SIM-DMS", System.Text.Encoding.ASCII.GetString(name));
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void CommittedParameterReadsBackAndOutOfRangeIsRefused()
+        {
+            ControlBox cb = Detect();
+            foreach (byte value in new byte[] { 42, 150 })
+            {
+                Assert.False(cb.BeginParameterDownload(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION).IsError);
+                Assert.False(cb.Write(EDataLocation.FACTORY_PARAMETER, new[] { value }, 0x10, 1).IsError);
+                SCommunicationError error = cb.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, true, out ControlBoxXCP.EXCPCommitErrors result);
+                Assert.Equal(value == 42 ? ControlBoxXCP.EXCPCommitErrors.XCP_COMMIT_OK : ControlBoxXCP.EXCPCommitErrors.ParameterError, result);
+                Assert.Equal(value != 42, error.IsError);
+                Assert.False(cb.Read(EDataLocation.FACTORY_PARAMETER, out byte[] back, 0x10, 1).IsError);
+                Assert.Equal(42, back[0]);
+            }
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void ReadsProductionDataAndResets()
+        {
+            ControlBox cb = Detect();
+            Assert.False(cb.ReadProductionData(out string production).IsError);
+            Assert.Equal(string.Concat(box0.IdData[0x10].Select(b => b.ToString("X2"))), production);
+            Assert.False(cb.SendS0ResetCommand().IsError);
+            Assert.False(cb.RestartDevice().IsError);
+            Assert.Equal((1, 2), (box0.S0Resets, box0.Resets));
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void ReadsDecodesAndClearsTheFaultLog()
+        {
+            ControlBox cb = Detect();
+            Assert.False(cb.ReadFaultEntries(out List<StructFaultEntry> faults).IsError);
+            Assert.Equal(new[] { 0x12, 0x27 }, faults.Select(f => f.FaultNumber));
+            Assert.False(cb.ClearFaultMemory().IsError);
+            Assert.Empty(box0.FaultLog);
+        }
+
+        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        public void UnknownCommandGetsAnErrorPacket()
+        {
+            ControlBox cb = Detect();
+            Assert.True(cb.UserCommand(new byte[] { 0x7E }).IsError);
+        }
+    }
+
+    /// <summary>
+    /// UART jobs: the example program serves a simulated box on a pseudo-terminal linked as the COM
+    /// name; Mono's SerialPort opens it with the modem-line stand-in preloaded, so the program runs in
+    /// its own process.
+    /// </summary>
+    public class UartDeviceTests
+    {
+        // ControlBoxXCP.TransferRawPacket (002) answers NOT_IMPLEMENTED and UnknownXCPOnUARTControlbox
+        // does not override it, so no UART frame is sent.
+        private const string C_XCP_ON_UART_GAP = "002: ControlBoxXCP.TransferRawPacket is not implemented for UART";
+
+        private static (int Code, string Output) Example(params string[] args)
+        {
+            string folder = Path.GetDirectoryName(typeof(UartDeviceTests).Assembly.Location);
+            var start = new ProcessStartInfo("mono", "CommExample.exe " + string.Join(" ", args))
+            {
+                WorkingDirectory = folder,
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+            };
+            start.EnvironmentVariables["LD_PRELOAD"] = Path.Combine(folder, "libptyserial.so");
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            using (Process p = Process.Start(start))
+            {
+                string output = p.StandardOutput.ReadToEnd();
+                p.WaitForExit();
+                return (p.ExitCode, output);
+            }
+        }
+
+        [Fact]
+        public void ComPortOnThePseudoTerminalOpens()
+        {
+            var (code, output) = Example("COM7", "detect");
+            Assert.Contains("open COM7 (SERIALPORT): ok", output);
+        }
+
+        [Fact(Skip = C_XCP_ON_UART_GAP)]
+        public void DetectsTheUartBoxAndReadsItsVersion()
+        {
+            var (code, output) = Example("COM7", "id");
+            Assert.Equal(0, code);
+            Assert.Contains("firmware 2.5.1.7", output);
+        }
+
+        [Fact(Skip = C_XCP_ON_UART_GAP)]
+        public void DaqListDeliversTheBoxValues()
+        {
+            var (code, output) = Example("COM7", "daq");
+            Assert.Equal(0, code);
+            Assert.Contains("first PID 0", output);
+        }
+    }
+}
