@@ -7,6 +7,8 @@ using GarroVik.Communication.Base_Types.Device;
 using GarroVik.Communication.CAN.DataTypes.Fault;
 using GarroVik.Communication.UART.DataTypes.Parameter;
 using GarroVik.Communication.UART.Parameter;
+using GarroVik.FlashTool.AppHeader;
+using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.Parser;
 using Xunit;
 
@@ -55,6 +57,34 @@ namespace GarroVik.Communication.Tests
         {
             IntelHexFileParser oParser = new IntelHexFileParser();
             Assert.NotEqual(ECommunicationError.OK, oParser.readHexData(":0400000001020304F3\n:00000001FF\n", true));
+        }
+    }
+
+    public class AppHeaderTests
+    {
+        private static byte[] Image(params byte[] aHeader)
+        {
+            byte[] aImage = new byte[0x400];
+            for (int i = 0; i < aImage.Length; i++) aImage[i] = 0xFF;
+            Array.Copy(aHeader, 0, aImage, 0x100, aHeader.Length);
+            return aImage;
+        }
+
+        [Fact]
+        public void MagicNumberGivesEndianAndRevision()
+        {
+            ETargetPlatformType eTarget = ETargetPlatformType.Unknown;
+            // Little endian marker, revision 3: revision 3 comes only with the big endian marker.
+            FlashAppHeaderInfoParser oParser = new FlashAppHeaderInfoParser(Image(0xBE, 0xBA, 0xFE, 0xCA, 0x03), 0);
+            Assert.Equal(ECommunicationError.FLASHIMAGE_PARSING_ERROR, oParser.parseAppHeader(ref eTarget, 0x100));
+            Assert.Equal(EAPPINFO_ID.Rev3, oParser.AppInfoID);
+            // A revision the tool does not know gets the "not supported" header.
+            oParser = new FlashAppHeaderInfoParser(Image(0xFE, 0xED, 0xFA, 0xCE, 0x09), 0);
+            oParser.parseAppHeader(ref eTarget, 0x100);
+            Assert.IsType<AppInfoHeaderNotSupported>(oParser.AppInfoHeader);
+            // No marker at the address.
+            oParser = new FlashAppHeaderInfoParser(Image(0x12, 0x34, 0x56, 0x78, 0x01), 0);
+            Assert.NotEqual(ECommunicationError.OK, oParser.parseAppHeader(ref eTarget, 0x100));
         }
     }
 
