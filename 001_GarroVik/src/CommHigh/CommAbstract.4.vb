@@ -140,7 +140,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     ''' <returns></returns>
     ''' <remarks></remarks>
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function VerifySingleParameter(ByVal lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = False, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.XCP, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
+    Public Function VerifySingleParameter(ByVal lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = False, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
         ' The tuple order here is list, bCommit, bFirstDeviceAccess, oParameterType. This differs
         ' from DownloadSingleParameter, where oParameterType comes second, so keep it matched to
         ' the oCommBase.VerifySingleParameter signature rather than to the sibling calls.

@@ -276,7 +276,7 @@ Namespace CommHigh
             ' In DownloadAdaptiveImage this flag comes from bProtectedView. When it is False,
             ' Write runs without BeginParameterDownload being called here.
             If (parameter.bBeginDownload) Then
-                ePIGError = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.EP_ADAPTIVE) ' 'Enable Adaptive Parameter Block Write Protection
+                ePIGError = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.PARAMETER_ADAPTIVE) ' 'Enable Adaptive Parameter Block Write Protection
             End If
             If ePIGError.IsError = False Then
                 'Download Adaptive Parameter //Byte in Write Function + 1 due to Checksum
@@ -306,7 +306,7 @@ Namespace CommHigh
             Dim functionReturnValue As (enCommunicationErrors, SCommunicationError)
             Dim ePIGError As New SCommunicationError(ECommunicationError.Success)
 
-            ePIGError = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.EP_ADAPTIVE, True)
+            ePIGError = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.PARAMETER_ADAPTIVE, True)
 
             If ePIGError.IsError = True Then
                 functionReturnValue = (CInt(enCommunicationErrors.ERROR_PARAMETER_COMMIT), ePIGError)

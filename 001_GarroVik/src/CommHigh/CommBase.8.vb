@@ -103,7 +103,7 @@ Partial Public Class CommBase
         iWrittenData = 0
 
         If parameter.setParameterProgrammingMode Then
-            officialError = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.FactoryImage)
+            officialError = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION)
         End If
 
         'download image
@@ -133,7 +133,7 @@ Partial Public Class CommBase
         Try
             ' The Finally keeps LastCommitError in step with oCommitError even if ParameterCommit
             ' throws.
-            oBusific = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.FactoryImage, SendS0, oCommitError)
+            oBusific = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, SendS0, oCommitError)
         Finally
             LastCommitError = oCommitError
         End Try

@@ -118,14 +118,14 @@ Namespace CommHigh
         btEPROMImage = bEpromImage
       End If
       Dim oParameterSetCollection As clsParameterSetCollection = Nothing
-      ' CBOXII and CBOXIII parse into a newly created collection. CBOXIV first resets the firmware
+      ' BasicS and LOGICdrive parse into a newly created collection. LOGICdrive 2.0 first resets the firmware
       ' to a clean PSC and parses into its active collection. Any other family returns before
       ' parsing.
-      If oFWPlatform = EFirmwareFamily.CBOXII Then
+      If oFWPlatform = EFirmwareFamily.BasicSFamily Then
         oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.Yes)
-      ElseIf oFWPlatform = EFirmwareFamily.CBOXIII Then
+      ElseIf oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
         oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.Yes)
-      ElseIf oFWPlatform = EFirmwareFamily.CBOXIV Then
+      ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
         If oController.createNewCleanPSC(out_oFirmware, False) Then
           oParameterSetCollection = out_oFirmware.ActiveParameterSetCollection
         Else
@@ -150,7 +150,7 @@ Namespace CommHigh
         End If
         If oRes = enCommunicationErrors.ER_SUCCESS Then
           Dim oCurrDate As String = Now().ToString("yyyy-MM-dd HH: mm : ss")
-          If oFWPlatform = EFirmwareFamily.CBOXII Or oFWPlatform = EFirmwareFamily.CBOXIII Then
+          If oFWPlatform = EFirmwareFamily.BasicSFamily Or oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
             oParameterSetCollection.ToolTip = "PSC uploaded @ " & oCurrDate
             oParameterSetCollection.DisplayedControlboxName = strCustomControlboxName
             ' Values are calculated in the FWtoPC direction before limits are checked and before
@@ -163,14 +163,14 @@ Namespace CommHigh
               oController.registerRuleObserverParseRulesLimitation(out_oFirmware, oParameterSet)
             Next
 
-            If oFWPlatform <> EFirmwareFamily.CBOXIV Then
+            If oFWPlatform <> EFirmwareFamily.LOGICdrive2_0Family Then
               out_oFirmware.replaceParameterSetcollection(oParameterSetCollection)
             End If
             ' The replaced collection is then made current by selecting index 0.
             out_oFirmware.setParameterSetCollection(0)
-          ElseIf oFWPlatform = EFirmwareFamily.CBOXIV Then
+          ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
             oParameterSetCollection.ToolTip = "PSC uploaded @ " & oCurrDate
-            ' Nothing is passed here instead of the parsed collection. For CBOXIV the parsed
+            ' Nothing is passed here instead of the parsed collection. For LOGICdrive 2.0 the parsed
             ' collection already is the firmware's active one.
             oController.calculateAllParameters(out_oFirmware, enNotifyDirection.FWtoPC, Nothing, False, True)
             oController.checkAllLimits(out_oFirmware, Nothing, False, False, Nothing)

@@ -403,7 +403,7 @@ Namespace CommHigh
         Protected Function verifySingleParameterAllConnectedControlboxList(ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), _
                                                                            Optional ByVal bCommit As Boolean = False, _
                                                                            Optional ByVal bFirstDeviceAccess As Boolean = True, _
-                                                                           Optional ByVal oParameterType As Base.CB.DataTypes.EParameterTypes = Base.CB.DataTypes.EParameterTypes.Current, _
+                                                                           Optional ByVal oParameterType As Base.CB.DataTypes.EParameterTypes = Base.CB.DataTypes.EParameterTypes.PARAMETER_GLOBAL, _
                                                                            Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, _
                                                                            Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
@@ -437,7 +437,7 @@ Namespace CommHigh
                                                      ByVal lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), _
                                                      Optional ByVal bCommit As Boolean = False, _
                                                      Optional ByVal bFirstDeviceAccess As Boolean = True, _
-                                                     Optional ByVal oParameterType As Base.CB.DataTypes.EParameterTypes = Base.CB.DataTypes.EParameterTypes.Current _
+                                                     Optional ByVal oParameterType As Base.CB.DataTypes.EParameterTypes = Base.CB.DataTypes.EParameterTypes.PARAMETER_GLOBAL _
                                                      ) As enCommunicationErrors
 
             Dim oResultError As enCommunicationErrors = enCommunicationErrors.None

@@ -411,7 +411,7 @@ Namespace CommHigh
 
             If bBeginParameterDownload Then
                 ' If beginning the download fails, the write is skipped and -1 is returned.
-                oResult = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.DefaultImageAdaptive)
+                oResult = oConnectedControlboxInfo.Controlbox.BeginParameterDownload(EParameterTypes.PARAMETER_ADAPTIVE)
             End If
 
             If Not oResult.IsError Then
@@ -468,7 +468,7 @@ Namespace CommHigh
             Dim oResult As New SCommunicationError(ECommunicationError.NO_ERROR, "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", "commitWrittenAdaptiveDataToCB", 5281)
 
             'Commit Data to the EEPROM
-            oResult = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.DefaultImageAdaptive, True)
+            oResult = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.PARAMETER_ADAPTIVE, True)
 
             ' Only an error reported by the box is mapped, to CommitData; otherwise the value set
             ' at the start is returned.

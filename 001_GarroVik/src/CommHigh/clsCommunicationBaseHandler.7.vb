@@ -236,7 +236,7 @@ Namespace CommHigh
             Dim oError As New SCommunicationError
 
             If bBeginParameterDownload Then
-                oError = oConnectedControlboxInfo.Controlbox.beginParameterDownload(EParameterTypes.FACTORY)
+                oError = oConnectedControlboxInfo.Controlbox.beginParameterDownload(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION)
             End If
 
             ' The write is skipped when beginParameterDownload failed. When it was not requested,
@@ -311,7 +311,7 @@ Namespace CommHigh
             Dim oError As New SCommunicationError
 
             ' oCommitError is passed through to the caller unchanged, whatever the outcome.
-            oError = oConnectedControlboxInfo.Controlbox.parameterCommit(EParameterTypes.FACTORY, SendS0, oCommitError)
+            oError = oConnectedControlboxInfo.Controlbox.parameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, SendS0, oCommitError)
 
             If oError.IsError Then
                 ' Only an XCP box that reports packet error code 71 gets its failure bitmask

@@ -507,12 +507,12 @@ quickEnd:
             End If
 
             Dim oParameterSetCollection As clsParameterSetCollection = Nothing
-            If oFWPlatform = EFirmwareFamily.Firmware_MCB Then
+            If oFWPlatform = EFirmwareFamily.BasicSFamily Then
                 oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , enChangeLog.Upload)
-            ElseIf oFWPlatform = EFirmwareFamily.Firmware_110kW Then
+            ElseIf oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
                 oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , enChangeLog.Upload)
-            ElseIf oFWPlatform = EFirmwareFamily.Firmware_VCB Then
-                ' For VCB no separate collection is built. The firmware's own active collection is
+            ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
+                ' For LOGICdrive 2.0 no separate collection is built. The firmware's own active collection is
                 ' reset and filled in place.
                 If oController.createNewCleanPSC(oFirmware) Then
                     'The firmware object already holds the target PSC, refer to it
@@ -538,9 +538,9 @@ quickEnd:
             If intLastError = enCommunicationErrors.USM_NoError Then
                 Dim strDateTime As String = Now.ToString("yyyy-MM-dd HH: mm : ss")
 
-                ' The new MCB/110kW collection is recalculated, limit checked and given rule
+                ' The new BasicS/LOGICdrive collection is recalculated, limit checked and given rule
                 ' observers for each set before it replaces the firmware's collection.
-                If oFWPlatform = EFirmwareFamily.Firmware_MCB Or oFWPlatform = EFirmwareFamily.Firmware_110kW Then
+                If oFWPlatform = EFirmwareFamily.BasicSFamily Or oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
                     oParameterSetCollection.ToolTip = "PSC uploaded @ " + strDateTime
                     oParameterSetCollection.DisplayedControlboxName = strCustomControlboxName
                     oController.calculateAllParameters(oFirmware, enNotifyDirection.FromGUIToController, oParameterSetCollection)
@@ -549,9 +549,9 @@ quickEnd:
                         oParameterSet.ToolTip = "PS uploaded @ " + strDateTime
                         oController.registerRuleObserverParseRulesLimitation(oFirmware, oParameterSet)
                     Next
-                    If Not oFWPlatform = EFirmwareFamily.Firmware_VCB Then oFirmware.replaceParameterSetcollection(oParameterSetCollection)
+                    If Not oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then oFirmware.replaceParameterSetcollection(oParameterSetCollection)
                     oFirmware.setParameterSetCollection()
-                ElseIf oFWPlatform = EFirmwareFamily.Firmware_VCB Then
+                ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
                     oParameterSetCollection.ToolTip = "PSC uploaded @ " + strDateTime
                     oController.calculateAllParameters(oFirmware, enNotifyDirection.FromGUIToController)
                     oController.checkAllLimits(oFirmware)

@@ -635,10 +635,10 @@ Namespace CommHigh
         ''' <summary>
         ''' Nothing for bCommit means False. bFirstDeviceAccess defaults to True.
         ''' </summary>
-        Public Overloads Function verifySingleParameter(ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = Nothing, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.DRIVE_COMMON_PARAMETER) As enCommunicationErrors
+        Public Overloads Function verifySingleParameter(ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = Nothing, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL) As enCommunicationErrors
             Return verifySingleParameter(FirstConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType)
         End Function
-        Public Overloads Function verifySingleParameterAllConnectedControlboxList(ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = Nothing, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.DRIVE_COMMON_PARAMETER, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+        Public Overloads Function verifySingleParameterAllConnectedControlboxList(ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = Nothing, Optional ByVal bFirstDeviceAccess As Boolean = True, Optional ByVal oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Return MyBase.verifySingleParameterAllConnectedControlboxList(lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType, dictConnectedControlboxInfoWithErrors, lstConnectedControlboxInfo)
         End Function
 

@@ -204,7 +204,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="lstSingleParameterList">Parameter in Plain; beim Upload werden einfach die lenCategory Categorys angefordert</param>
 		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
-		Public Function verifySingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.APP) As enCommunicationErrors
+		Public Function verifySingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL) As enCommunicationErrors
 
 			' oParameterType defaults to APP, and bFirstDeviceAccess defaults to True. Both are
 			' forwarded unchanged.
@@ -226,7 +226,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function verifySingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.APP, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Function verifySingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
 
