@@ -266,7 +266,15 @@ namespace GarroVik.Communication.Base.CB
             switch (eDataLocation)
             {
                 case EDataLocation.ID: return EAddressExtension.ID;
-                case EDataLocation.FACTORY_PARAMETER: return EAddressExtension.EEPROM;
+                case EDataLocation.FAULT_MEMORY: return EAddressExtension.FAULT_MEMORY;
+                case EDataLocation.FLASH: return EAddressExtension.FLASH;
+                case EDataLocation.PARAMETER_GLOBAL:
+                case EDataLocation.PARAMETER_LOCAL:
+                case EDataLocation.EEPROM:
+                case EDataLocation.FACTORY_PARAMETER:
+                case EDataLocation.LOGICDRIVE_ADAPTIVE:
+                case EDataLocation.NVDATA:
+                    return EAddressExtension.EEPROM;
                 default: return EAddressExtension.RAM;
             }
         }
@@ -319,6 +327,85 @@ namespace GarroVik.Communication.Base.CB
                 }
             }
             return new SCommunicationError(ECommunicationError.OK);
+        }
+
+        #endregion
+
+        #region "Fault log"
+
+        protected internal static readonly byte[] CMD_USER_COMMAND_CLEAR_FAULTS = new byte[] { 0x0D };
+
+        private SCommunicationError ReadIDNumber(ECBIDData eID, int iBytes, out int iValue)
+        {
+            iValue = 0;
+            SCommunicationError oError = ReadID(out byte[] a, eID, iBytes);
+            if (!oError.IsError)
+            {
+                for (int i = Math.Min(iBytes, a.Length) - 1; i >= 0; i--)
+                {
+                    iValue = (iValue << 8) | a[i];
+                }
+            }
+            return oError;
+        }
+
+        /// <summary>Number of entries in the fault log (ID CURRENT_NUMBER_OF_FAULTS, 16 bit).</summary>
+        public override SCommunicationError ReadNumberOfLoggedFaults(out int iLoggedFaults)
+        {
+            return ReadIDNumber(ECBIDData.CURRENT_NUMBER_OF_FAULTS, 2, out iLoggedFaults);
+        }
+
+        /// <summary>Length of one fault entry (ID FAULT_ENTRY_LENGTH, 16 bit).</summary>
+        public override SCommunicationError ReadFaultEntryLength(out int iFaultEntryLength)
+        {
+            return ReadIDNumber(ECBIDData.FAULT_ENTRY_LENGTH, 2, out iFaultEntryLength);
+        }
+
+        /// <summary>Version of the diagnosis the entries are coded in (ID DIAG_VERSION).</summary>
+        public override SCommunicationError ReadFaultEntryDiagVersion(out Version DiagVersion)
+        {
+            DiagVersion = ReadVersion(ECBIDData.DIAG_VERSION);
+            return new SCommunicationError(ECommunicationError.OK);
+        }
+
+        /// <summary>Entry iFaultEntryNumber of the fault memory; a length below 1 is read from the box first.</summary>
+        public override SCommunicationError ReadFaultEntry(out byte[] aDataRead, int iFaultEntryNumber, ref int iFaultEntryLength)
+        {
+            aDataRead = new byte[0];
+            if (iFaultEntryLength < 1)
+            {
+                SCommunicationError oLengthError = ReadFaultEntryLength(out iFaultEntryLength);
+                if (oLengthError.IsError) return oLengthError;
+            }
+            return Read(EDataLocation.FAULT_MEMORY, out aDataRead, iFaultEntryNumber, iFaultEntryLength);
+        }
+
+        /// <summary>All entries of the fault log with the diagnosis version they are coded in.</summary>
+        public override SCommunicationError ReadFaultEntries(out List<Base.DataTypes.Fault.StructFaultEntry> SFaultEntries)
+        {
+            SFaultEntries = new List<Base.DataTypes.Fault.StructFaultEntry>();
+            SCommunicationError oError = ReadNumberOfLoggedFaults(out int iNumberOfFaults);
+            if (oError.IsError) return oError;
+            ReadFaultEntryDiagVersion(out Version oDiagVersion);
+            int iLength = 0;
+            for (int i = 0; i < iNumberOfFaults; i++)
+            {
+                oError = ReadFaultEntry(out byte[] aEntry, i, ref iLength);
+                if (oError.IsError) return oError;
+                SFaultEntries.Add(new Base.DataTypes.Fault.StructFaultEntry
+                {
+                    DiagVersion = oDiagVersion,
+                    DeviceClass = this.DeviceClassType,
+                    CurrentFaultEntryNumber = i,
+                    Data = aEntry,
+                });
+            }
+            return new SCommunicationError(ECommunicationError.OK, iNumberOfFaults);
+        }
+
+        public override SCommunicationError ClearFaultMemory()
+        {
+            return XCPUserCommand(CMD_USER_COMMAND_CLEAR_FAULTS);
         }
 
         #endregion

@@ -100,6 +100,7 @@ namespace GarroVik.Communication.Base.CB
             EEPROM = 0x01,
             FLASH = 0x02,
             ID = 0x03,
+            FAULT_MEMORY = 0x04,
         }
 
         public enum EIdentificationFieldType : byte
