@@ -426,7 +426,9 @@ namespace GarroVik.Communication.Base.CB
             byte[] aPacket = new byte[aParameters.Length + 1];
             aPacket[0] = bCommand;
             aParameters.CopyTo(aPacket, 1);
-            SCommunicationError oError = TransferData(aPacket, aPacket.Length, out aResponse, iBytesToReceive, iBurstCount);
+            // On LIN every answer is one full frame of eight bytes.
+            int iReceive = (this.DeviceClassType == EDeviceClasses.XCPOnLINDevices && iBytesToReceive > 0) ? 8 : iBytesToReceive;
+            SCommunicationError oError = TransferData(aPacket, aPacket.Length, out aResponse, iReceive, iBurstCount);
             return CheckResponse(oError, aResponse);
         }
 
