@@ -505,8 +505,20 @@ namespace GarroVik.Communication.Base.CB
             return ParameterCommit(ParameterType, bAvoidS0, out _);
         }
 
+        /// <summary>
+        /// Factory parameters go through the box family's factory commit; adaptive parameters of a box
+        /// without user command protocol (0.0) through its adaptive commit; the rest as typed commit.
+        /// </summary>
         public override SCommunicationError ParameterCommit(EParameterTypes ParameterType, bool bAvoidS0, out EXCPCommitErrors oCommitError)
         {
+            if (ParameterType == EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION)
+            {
+                return ParameterCommitFactory(bAvoidS0, out oCommitError);
+            }
+            if (ParameterType == EParameterTypes.PARAMETER_ADAPTIVE && this.ControlboxVersionInfo.UserCMDProtocolVersion != null && this.ControlboxVersionInfo.UserCMDProtocolVersion.CompareTo(new Version(0, 0)) <= 0)
+            {
+                return ParameterCommitAdaptive(out oCommitError);
+            }
             return ParameterCommitInternal(ParameterType, bAvoidS0, out oCommitError);
         }
 
