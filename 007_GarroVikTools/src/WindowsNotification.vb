@@ -250,8 +250,8 @@ Public Class WindowsNotification
         Dim bSuccess As Boolean = True
         Dim frm As Form = owner
 
-        Dim sTitle As String = IIf(title = "", "", message)
-        Dim sText As String = IIf(title = "", message, title)
+        Dim sTitle As String = title
+        Dim sText As String = message
 
         ' If neither owner nor context, use hidden form (invisible) or context
         If owner Is Nothing AndAlso context Is Nothing Then

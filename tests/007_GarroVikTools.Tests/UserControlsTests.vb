@@ -21,16 +21,27 @@ Public Class UserControlsTests
     End Sub
 
     <Fact>
+    Public Sub TrayNotificationShowsTitleAndMessage()
+        Using oOwner As New Form With {.ShowInTaskbar = False}
+            oOwner.Show()
+            Dim r = WindowsNotification.exectuteWindowsNotification("Backup finished", 0, "ConfigTool", Nothing, oOwner)
+            Assert.True(r.Item1)
+            Assert.Equal("ConfigTool", r.Item2.BalloonTipTitle)
+            Assert.Equal("Backup finished", r.Item2.BalloonTipText)
+            r.Item2.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HandledExceptionReportShowsAnErrorInItsDialog()
         Dim strShown As String = Nothing
         Dim oTimer As New Timer With {.Interval = 200}
         AddHandler oTimer.Tick,
             Sub()
                 For Each oForm As Form In Application.OpenForms
-                    If TypeOf oForm Is GarroVik.Tools.Logging.ExceptionDialog Then
-                        oTimer.Stop()
+                    If TypeOf oForm Is GarroVik.Tools.Logging.ExceptionDialog AndAlso oForm.Visible Then
                         strShown = String.Join("|", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text))
-                        oForm.AcceptButton.PerformClick()
+                        oForm.Close()
                         Exit For
                     End If
                 Next
