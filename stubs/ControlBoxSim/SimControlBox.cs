@@ -39,9 +39,12 @@ namespace ControlBoxSim
         private readonly object sync = new object();
         private readonly Random random;
 
-        public SimControlBox(byte nodeAddress, uint uniqueIdHash)
+        /// <summary>A box of the LIN family (DMS) or, with uart, of the UART family.</summary>
+        public SimControlBox(byte nodeAddress, uint uniqueIdHash, bool uart = false)
         {
             NodeAddress = nodeAddress;
+            Uart = uart;
+            SeedType = (byte)(uart ? 0 : 1);
             UniqueIdHash = uniqueIdHash;
             random = new Random((int)uniqueIdHash);
             SetId(0x00, 2, 5, 1, 7);                 // application version
@@ -61,11 +64,12 @@ namespace ControlBoxSim
             for (int i = 0; i < Eeprom.Length; i++) Eeprom[i] = (byte)(i * 7);
             ParameterLimits[0x10] = (0, 100);
             ParameterLimits[0x11] = (10, 200);
-            LogFault(0x12, 3);
-            LogFault(0x27, 1);
             WriteRam16(RAM_POSITION, 500);
             WriteRam16(RAM_CURRENT, 0);
             WriteRam16(RAM_TEMPERATURE, 25);
+            // LIN: TEMPERATURE, UNDER_VOLTAGE; UART: relay of motor 2 sticks off, MOSFET of motor 3 defect
+            LogFault((ushort)(uart ? 0x0102 : 10), 3);
+            LogFault((ushort)(uart ? 0x0201 : 13), 1);
         }
 
         /// <summary>Service node address on the LIN bus.</summary>
@@ -73,6 +77,8 @@ namespace ControlBoxSim
         public uint UniqueIdHash { get; }
         /// <summary>False makes the box silent (a slave that does not answer).</summary>
         public bool Answering { get; set; } = true;
+        /// <summary>The box's bootloader (SimLDBootloader); XCP PROGRAM_START (0xD2) enters it.</summary>
+        public SimLDBootloader Bootloader { get; set; }
         /// <summary>XCP opened through the LIN service channel (XCP_ON).</summary>
         public bool XcpOn { get; set; }
         public bool Connected { get; private set; }
@@ -85,8 +91,10 @@ namespace ControlBoxSim
         public readonly byte[] Flash = new byte[0x400];
         /// <summary>Limits the firmware checks at commit: image offset of a byte parameter → allowed range.</summary>
         public readonly Dictionary<int, (byte Min, byte Max)> ParameterLimits = new Dictionary<int, (byte, byte)>();
-        /// <summary>Fault log entries (code, count, operation time).</summary>
-        public readonly List<byte[]> FaultLog = new List<byte[]>();
+        /// <summary>Fault log: fault number, occurrences, operating hours, temperature when it was logged.</summary>
+        public readonly List<(ushort Number, byte Count, ushort Hours, byte Temperature)> FaultLog = new List<(ushort, byte, ushort, byte)>();
+        /// <summary>UART family: fault entries begin with the 16-bit fault number (LIN: with their size).</summary>
+        public bool Uart { get; }
         public int TotalFaultsSinceClear { get; private set; }
         /// <summary>Drive direction the handset side commands: -1 down, 0 stop, 1 up.</summary>
         public int Drive { get; set; }
@@ -99,7 +107,7 @@ namespace ControlBoxSim
         private byte[] seed = new byte[0];
         private byte seedResource;
         /// <summary>Key = seed XOR this byte XOR the pattern (the key algorithm of the box family).</summary>
-        public byte SeedType { get; set; } = 1;
+        public byte SeedType { get; set; }
         public byte[] SeedPattern { get; set; } = new byte[8];
         private uint ticks;
 
@@ -111,23 +119,38 @@ namespace ControlBoxSim
 
         private void SetId(int id, params byte[] data) { IdData[id] = data; }
 
-        public void LogFault(byte number, byte count)
+        public void LogFault(ushort number, byte count)
         {
             lock (sync)
             {
-                // entry: size (2 bytes), operating hours (2), fault number, occurrences, temperature, position (2)
-                byte[] entry = new byte[16];
-                entry[0] = 16; entry[1] = 0;
-                int hours = 100 * (FaultLog.Count + 1) + (int)(ticks / 3600);
-                entry[2] = (byte)hours; entry[3] = (byte)(hours >> 8);
-                entry[4] = number;
-                entry[5] = count;
-                entry[6] = ReadRam(RAM_TEMPERATURE);
-                entry[7] = Ram[RAM_POSITION]; entry[8] = Ram[RAM_POSITION + 1];
-                FaultLog.Add(entry);
+                FaultLog.Add((number, count, (ushort)(100 * (FaultLog.Count + 1) + ticks / 3600), ReadRam(RAM_TEMPERATURE)));
                 TotalFaultsSinceClear++;
                 UpdateFaultIds();
             }
+        }
+
+        /// <summary>
+        /// A fault entry as the box stores it (16 bytes). LIN boxes: size (2 bytes), operating hours (2),
+        /// fault number, occurrences, temperature. UART boxes: fault number (2 bytes), occurrences,
+        /// operating hours (2), temperature.
+        /// </summary>
+        private byte[] FaultEntry(int index)
+        {
+            var f = FaultLog[index];
+            byte[] entry = new byte[16];
+            if (!Uart)
+            {
+                entry[0] = 16;
+                entry[2] = (byte)f.Hours; entry[3] = (byte)(f.Hours >> 8);
+                entry[4] = (byte)f.Number; entry[5] = f.Count; entry[6] = f.Temperature;
+            }
+            else
+            {
+                entry[0] = (byte)f.Number; entry[1] = (byte)(f.Number >> 8);
+                entry[2] = f.Count;
+                entry[3] = (byte)f.Hours; entry[4] = (byte)(f.Hours >> 8); entry[5] = f.Temperature;
+            }
+            return entry;
         }
 
         private void UpdateFaultIds()
@@ -163,7 +186,7 @@ namespace ControlBoxSim
             lock (sync)
             {
                 if (Environment.GetEnvironmentVariable("SIMLOG") != null) Console.Error.WriteLine("box " + NodeAddress + " <- " + BitConverter.ToString(cmd));
-                if (!Answering || cmd.Length == 0) return null;
+                if (!Answering || cmd.Length == 0 || Bootloader?.Active == true) return null;
                 if (cmd[0] == CONNECT)
                 {
                     Connected = true;
@@ -224,6 +247,10 @@ namespace ControlBoxSim
                     return WriteMemory(c.Skip(8).Take(c[1]).ToArray());
                 case USER_CMD:
                     return UserCommand(c);
+                case 0xD2 when Bootloader != null:   // PROGRAM_START: the bootloader takes over
+                    Connected = false;
+                    Bootloader.Enter();
+                    return Ok(0, 0, 8, 0, 0, 0);
                 case FREE_DAQ:
                     StopDaq();
                     daqLists = new List<DaqList>();
@@ -377,7 +404,7 @@ namespace ControlBoxSim
                 case SPACE_EEPROM: return forWrite ? downloadBuffer : Eeprom;
                 case SPACE_FLASH: return Flash;
                 case SPACE_ID: return IdData.TryGetValue((int)mtaAddress, out byte[] id) ? id : null;
-                case SPACE_FAULTS: return mtaAddress < FaultLog.Count ? FaultLog[(int)mtaAddress] : null;
+                case SPACE_FAULTS: return mtaAddress < FaultLog.Count ? FaultEntry((int)mtaAddress) : null;
                 default: return null;
             }
         }

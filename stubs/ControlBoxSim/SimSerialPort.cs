@@ -90,6 +90,12 @@ namespace ControlBoxSim
         /// <summary>Takes the complete frames out of what was received; a frame with a bad checksum is dropped.</summary>
         private void Frames()
         {
+            // a box in its bootloader speaks the bootloader's byte protocol (SimLDBootloader)
+            for (int used; Box.Bootloader?.Active == true; received.RemoveRange(0, used))
+            {
+                if ((used = Box.Bootloader.Take(received, out byte[] reply)) == 0) return;
+                if (reply != null) write(master, reply, (IntPtr)reply.Length);
+            }
             while (received.Count > 0 && received.Count >= received[0] + 2)
             {
                 int length = received[0];

@@ -23,11 +23,10 @@ namespace GarroVik.Communication.DeviceTests
     /// </summary>
     public class LinDeviceTests : IDisposable
     {
-        // ControlBoxXCP (002) has no Connect/Disconnect of its own (ControlBox.Connect answers
-        // ControlboxCommandNotSupported), and CheckSuccessMessage/CheckDataErrorMessage look for
-        // the packet identifier at index 1 of a LIN packet, where LIN's 8 bytes start with it, so
-        // every answer shorter than 8 bytes is taken as a malformed packet.
-        private const string C_XCP_ON_LIN_GAP = "002: ControlBoxXCP lacks Connect/Disconnect; LIN packets are checked at the wrong index";
+        // CheckSuccessMessage/CheckDataErrorMessage (ControlBoxXCP, 002) look for the packet
+        // identifier at index 1 of a LIN packet, whose 8 bytes start with it, so every answer
+        // shorter than 8 bytes (SET_MTA, DOWNLOAD, user commands) is taken as a malformed packet.
+        private const string C_XCP_ON_LIN_GAP = "002: LIN packets are checked for 0xFF/0xFE at index 1 instead of 0";
 
         private readonly SimControlBox box0 = new SimControlBox(0, 0x11223344);
         private readonly SimControlBox box1 = new SimControlBox(1, 0x55667788);
@@ -135,10 +134,11 @@ namespace GarroVik.Communication.DeviceTests
             Assert.False(box0.Connected || box0.XcpOn);
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void SlaveNumberThatDoesNotAnswerFailsToConnect()
         {
             Open();
+            Search(out _, out _);
             var cb = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, 5 });
             Assert.Equal(ECommunicationError.RECEIVE_TIMEOUT, cb.Connect().ErrorCode);
         }
@@ -187,7 +187,7 @@ namespace GarroVik.Communication.DeviceTests
         {
             ControlBox cb = Detect();
             Assert.False(cb.ReadFaultEntries(out List<StructFaultEntry> faults).IsError);
-            Assert.Equal(new[] { 0x12, 0x27 }, faults.Select(f => f.FaultNumber));
+            Assert.Equal(new[] { 10, 13 }, faults.Select(f => f.FaultNumber));
             Assert.False(cb.ClearFaultMemory().IsError);
             Assert.Empty(box0.FaultLog);
         }
@@ -207,9 +207,9 @@ namespace GarroVik.Communication.DeviceTests
     /// </summary>
     public class UartDeviceTests
     {
-        // ControlBoxXCP.TransferRawPacket (002) answers NOT_IMPLEMENTED and UnknownXCPOnUARTControlbox
-        // does not override it, so no UART frame is sent.
-        private const string C_XCP_ON_UART_GAP = "002: ControlBoxXCP.TransferRawPacket is not implemented for UART";
+        // ControlBoxXCP.ReadDataAll (002) reads until nothing more comes, which never happens while
+        // the box sends its DAQ packets.
+        private const string C_DAQ_GAP = "002: ControlBoxXCP.ReadDataAll does not end while DAQ lists run";
 
         private static (int Code, string Output) Example(params string[] args)
         {
@@ -237,15 +237,55 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Contains("open COM7 (SERIALPORT): ok", output);
         }
 
-        [Fact(Skip = C_XCP_ON_UART_GAP)]
-        public void DetectsTheUartBoxAndReadsItsVersion()
+        [Fact]
+        public void DetectsTheUartBoxAndReadsItsIdData()
         {
             var (code, output) = Example("COM7", "id");
             Assert.Equal(0, code);
-            Assert.Contains("firmware 2.5.1.7", output);
+            Assert.Contains("device: UnknownXCP", output);
+            Assert.Contains("firmware 2.5.1.7, bootloader 1.4.0.0, config 1.0.0.0, diag 1.2.0.0", output);
+            Assert.Contains("SIM-DMS", output);
         }
 
-        [Fact(Skip = C_XCP_ON_UART_GAP)]
+        [Fact]
+        public void ReadsMemoryOfTheUartBox()
+        {
+            var (code, output) = Example("COM7", "memory");
+            Assert.Equal(0, code);
+            Assert.Contains("position 500, current 0, temperature 25", output);
+            Assert.Contains("70-77-7E-85", output);
+        }
+
+        [Theory]
+        [InlineData("42", "commit: ok", "after: 42")]
+        [InlineData("150", "commit result: ParameterError", "after: 112")]
+        public void CommittedParameterReadsBackAndOutOfRangeIsRefused(string value, string commit, string after)
+        {
+            var (_, output) = Example("COM7", "commit", value);
+            Assert.Contains("before: 112", output);
+            Assert.Contains(commit, output);
+            Assert.Contains(after, output);
+        }
+
+        [Fact]
+        public void ReadsDecodesAndClearsTheFaultLog()
+        {
+            var (code, output) = Example("COM7", "faults");
+            Assert.Equal(0, code);
+            Assert.Contains("#0: fault 258 FLT_RELAY_STICKS_OFF_OR_NO_CONT_ON_M2", output);
+            Assert.Contains("#1: fault 513 FLT_MOSFET_DEFECT_M3", output);
+            Assert.Contains("faults left: 0", output);
+        }
+
+        [Fact]
+        public void RestartReachesTheBox()
+        {
+            var (code, output) = Example("COM7", "s0");
+            Assert.Equal(0, code);
+            Assert.Contains("box resets: 1", output);
+        }
+
+        [Fact(Skip = C_DAQ_GAP)]
         public void DaqListDeliversTheBoxValues()
         {
             var (code, output) = Example("COM7", "daq");

@@ -17,6 +17,8 @@ using GarroVik.Communication.Base.CB.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Fault;
 using GarroVik.Communication.LIN.Base;
+using LIN = GarroVik.Communication.LIN;
+using UART = GarroVik.Communication.UART;
 using GarroVik.Communication.Wrapper.DataTypes;
 
 namespace CommExample
@@ -34,6 +36,7 @@ namespace CommExample
             string port = args[0];
             string action = args[1].ToLowerInvariant();
             string argument = args.Length > 2 ? args[2] : null;
+            if (FlashExample.Handles(action)) return FlashExample.Run(args);
 
             // the simulated boxes behind the port
             var boxes = new List<SimControlBox> { new SimControlBox(0, 0x11223344), new SimControlBox(1, 0x55667788) };
@@ -44,8 +47,7 @@ namespace CommExample
             }
             else if (port.StartsWith("COM", StringComparison.OrdinalIgnoreCase))
             {
-                boxes.RemoveAt(1);
-                boxes[0].SeedType = 0;
+                boxes = new List<SimControlBox> { new SimControlBox(0, 0x5EED0001, uart: true) };
                 uart = new SimSerialPort(boxes[0], port);
             }
 
@@ -89,7 +91,9 @@ namespace CommExample
                 }
                 if (action == "connect" && argument != null)
                 {
-                    // one node by its address: send PID, receive PID, node address
+                    // one node by its address (send PID, receive PID, node address), after the search
+                    // that puts the adapter into LIN master mode
+                    UnknownXCPOnLINControlbox.Search4Slaves(out _, comm.SerialPort, out _, out _);
                     var box = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, byte.Parse(argument) });
                     error = box.Connect();
                     Show("connect node " + argument, error);
@@ -195,7 +199,9 @@ namespace CommExample
             Show("read fault log", error);
             if (error.IsError) return false;
             foreach (StructFaultEntry fault in faults)
-                Console.WriteLine("  #" + fault.CurrentFaultEntryNumber + ": fault " + fault.FaultNumber + " (diag " + fault.DiagVersion + "), data " + BitConverter.ToString(fault.Data));
+                Console.WriteLine("  #" + fault.CurrentFaultEntryNumber + ": fault " + fault.FaultNumber + " "
+                    + (fault.DeviceClass == EDeviceClasses.XCPOnLINDevices ? ((LIN.DataTypes.Fault.EFaultNumberDiagDMS)fault.FaultNumber).ToString() : ((UART.DataTypes.Fault.EFaultNumberDiag)fault.FaultNumber).ToString())
+                    + " (diag " + fault.DiagVersion + "), data " + BitConverter.ToString(fault.Data));
             Show("clear fault log", error = cb.ClearFaultMemory());
             cb.ReadNumberOfLoggedFaults(out int left);
             Console.WriteLine("  faults left: " + left);
