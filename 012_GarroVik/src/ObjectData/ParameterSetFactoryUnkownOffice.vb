@@ -129,7 +129,7 @@ Namespace ObjectData
         ''' none. Every header entry uses EnumUserRights.Read and EnumVerify.No.
         ''' </summary>
         Private Sub newHeader()
-            liParameterSet.Add(New MotherParameterSet.sParameterSet("MagicNumber", "MagicNumber", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7006, MotherParameterSet.C_HEADER_VERSION, -1))
+            liParameterSet.Add(New MotherParameterSet.sParameterSet("MagicNumber", "MagicNumber", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7006, MotherParameterSet.C_HEADER_VERSION))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Pointer to Overall CRC", "Pointer to Overall CRC", "", enInputDataType.enmArray, 0, 0, Integer.MaxValue, EnumUserRights.Read, EnumDataSize.Bit32, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7007, MotherParameterSet.C_HEADER_VERSION, -2))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Password", "Password", "", enInputDataType.enmArray, 0, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.No, 7005, MotherParameterSet.C_HEADER_VERSION, -3))
             liParameterSet.Add(New MotherParameterSet.sParameterSet("Customer ID", "Customer ID", "", enInputDataType.enmArray, 255, 0, 65535, EnumUserRights.Read, EnumDataSize.Bit16, EnumParameterType.Header, EnumVerify.No, EnumWriteProtection.Yes, 7004, MotherParameterSet.C_HEADER_VERSION, -4))

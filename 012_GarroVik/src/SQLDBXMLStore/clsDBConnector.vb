@@ -537,7 +537,7 @@ Public MustInherit Class clsDBConnector
                     fieldType = fdaInfo.FieldType
 
                     ' Strings and integers are put in double quotes. Dates are converted to MySQL
-                    ' format and put in single quotes.
+                    ' format and put in single quotes, booleans go unquoted as 1 or 0.
                     If fieldType Is GetType(String) Then
                         strType = Chr(34)
                     ElseIf fieldType Is GetType(Integer) Then
@@ -545,6 +545,14 @@ Public MustInherit Class clsDBConnector
                     ElseIf fieldType Is GetType(Date) Then
                         strValue = clsConvert.convertDateTimeToMySQLFormat(strValue)
                         strType = "'"
+                    ElseIf fieldType Is GetType(Boolean) Or fieldType Is GetType(Nullable(Of Boolean)) Then
+                        ' Booleans are sent unquoted as 1 or 0, as insert writes them.
+                        strType = ""
+                        If strValue.ToLower = "True".ToLower Then
+                            strValue = "1"
+                        ElseIf strValue.ToLower = "False".ToLower Then
+                            strValue = "0"
+                        End If
                     Else
                         strType = Chr(34)
                     End If
