@@ -156,6 +156,48 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub ByteEnumClassLooksUpItsMembers()
+        Dim oGood = clsByteEnumImplementationExample2.Good
+        Assert.Equal(CByte(4), oGood.Key)
+        Assert.Equal(CByte(3), oGood.GetByName("Medium2").Key)
+        Assert.Equal("Awesome2", oGood.GetByKey(5).Name)
+        Assert.True(oGood.IsKeyDefined(1))
+        Assert.False(oGood.IsNameDefined("Medium"))
+    End Sub
+
+    <Fact>
+    Public Sub ClonerCopiesAnObjectIntoADerivedType()
+        Dim oSource As New clsTestObject("name", 42)
+        Dim oClone = CType(clsCloner.Clone(oSource, GetType(clsTestObjectSub)), clsTestObjectSub)
+        Assert.Equal("name", oClone.testString)
+        Assert.Equal(42, oClone.testInteger)
+        Assert.Throws(Of Exception)(Function() clsCloner.Clone(New clsTestObjectSub, GetType(clsTestObject)))
+    End Sub
+
+    <Fact>
+    Public Sub MethodInvokerCreatesAClassFromAnAssemblyFileAndCallsItByName()
+        Dim oInstance As Object = Nothing
+        Assert.Equal(0, clsMethodInvoker.GetInvokeClassByFileNameOrPath(False, GetType(clsTestObject).Assembly.Location, "GarroVik.Tools.Utilities.clsTestObject", oInstance))
+        Dim oResult As Object = Nothing
+        Assert.Equal(0, clsMethodInvoker.InvokeMethod(oInstance, "set_testInteger", New Object() {7}, oResult))
+        Assert.Equal(7, CType(oInstance, clsTestObject).testInteger)
+        Assert.Equal(-20, clsMethodInvoker.InvokeMethod(oInstance, "noSuchMethod", Nothing, oResult))
+        Assert.Equal(-10, clsMethodInvoker.GetInvokeClassByFileNameOrPath(False, GetType(clsTestObject).Assembly.Location, "GarroVik.Tools.NoSuchClass", oInstance))
+    End Sub
+
+    <Fact>
+    Public Sub RunningStatisticsFollowTheValues()
+        Dim oStats As New clsRunningStatistics
+        For Each d In {2.0, 4.0, 4.0, 4.0, 5.0, 5.0, 7.0, 9.0}
+            oStats.update(d)
+        Next
+        Assert.Equal(8, oStats.Count)
+        Assert.Equal(5.0, oStats.Mean, 10)
+        Assert.Equal(40.0, oStats.Sum, 10)
+        Assert.Equal(32.0 / 7.0, oStats.Variance, 10)
+    End Sub
+
+    <Fact>
     Public Sub SingleInstanceMutexIsHeldUntilReleased()
         Assert.True(clsSingleInstanceMutex.setMutex(clsSingleInstanceMutex.enMutexType.LOCAL))
         Dim bCreated As Boolean
