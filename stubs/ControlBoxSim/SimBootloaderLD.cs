@@ -16,7 +16,7 @@ using System.Collections.Generic;
 
 namespace ControlBoxSim
 {
-    public class SimLDBootloader
+    public class SimLDBootloader : SimBootloader
     {
         public const byte CMD_INFO = 0x60, CMD_PAGE = 0x20, CMD_RESET_VECTOR = 0x30, CMD_APP_HEADER = 0x38, CMD_READY = 0x40, ERROR = 0x00;
 
@@ -24,7 +24,7 @@ namespace ControlBoxSim
         {
             McuModel = mcuModel;
             PageShift = pageShift;
-            Flash = new byte[pages << pageShift];
+            flash = new byte[pages << pageShift];
             Erase();
         }
 
@@ -33,52 +33,21 @@ namespace ControlBoxSim
         public ushort McuModel { get; }
         public int PageShift { get; }
         public int PageSize => 1 << PageShift;
-        public byte[] Flash { get; }
-        /// <summary>True while the box runs its bootloader instead of its application.</summary>
-        public bool Active { get; set; }
-        /// <summary>False makes the bootloader silent.</summary>
-        public bool Answering { get; set; } = true;
-        /// <summary>Line noise: flips one bit of the next page that arrives (its CRC no longer fits).</summary>
-        public bool CorruptNextPage { get; set; }
-        public bool ApplicationValid { get; private set; }
-        public int PagesProgrammed => programmed.Count;
-        public int CrcErrors { get; private set; }
+        private readonly byte[] flash;
+        public override byte[] Flash => flash;
+        public override int PagesProgrammed => programmed.Count;
 
         private readonly HashSet<int> programmed = new HashSet<int>();
         private bool resetVectorWritten, headerWritten, pageFailed;
 
-        /// <summary>Program start from the application: the bootloader takes over and erases the application.</summary>
-        public void Enter()
-        {
-            Erase();
-            Active = true;
-        }
-
-        private void Erase()
+        protected override void Erase()
         {
             for (int i = 0; i < Flash.Length; i++) Flash[i] = 0xFF;
             programmed.Clear();
             resetVectorWritten = headerWritten = pageFailed = ApplicationValid = false;
         }
 
-        /// <summary>CRC-16 CCITT (polynomial 0x1021) of the programmed flash: what the application check reads.</summary>
-        public ushort FlashCrc => Crc16(Flash, 0, Flash.Length, 0xFFFF);
-
-        public static ushort Crc16(IList<byte> data, int start, int count, ushort crc)
-        {
-            for (int i = start; i < start + count; i++)
-            {
-                crc ^= (ushort)(data[i] << 8);
-                for (int b = 0; b < 8; b++) crc = (ushort)((crc & 0x8000) != 0 ? (crc << 1) ^ 0x1021 : crc << 1);
-            }
-            return crc;
-        }
-
-        /// <summary>
-        /// Takes one complete command from the start of the received bytes: returns how many bytes it
-        /// used (0 while the command is incomplete) and the answer (null: none).
-        /// </summary>
-        public int Take(IList<byte> received, out byte[] answer)
+        public override int Take(IList<byte> received, out byte[] answer)
         {
             answer = null;
             if (received.Count == 0) return 0;

@@ -77,8 +77,8 @@ namespace ControlBoxSim
         public uint UniqueIdHash { get; }
         /// <summary>False makes the box silent (a slave that does not answer).</summary>
         public bool Answering { get; set; } = true;
-        /// <summary>The box's bootloader (SimLDBootloader); XCP PROGRAM_START (0xD2) enters it.</summary>
-        public SimLDBootloader Bootloader { get; set; }
+        /// <summary>The box's bootloader (SimBootloader); XCP PROGRAM_START (0xD2) enters it.</summary>
+        public SimBootloader Bootloader { get; set; }
         /// <summary>XCP opened through the LIN service channel (XCP_ON).</summary>
         public bool XcpOn { get; set; }
         public bool Connected { get; private set; }

@@ -90,7 +90,7 @@ namespace ControlBoxSim
         /// <summary>Takes the complete frames out of what was received; a frame with a bad checksum is dropped.</summary>
         private void Frames()
         {
-            // a box in its bootloader speaks the bootloader's byte protocol (SimLDBootloader)
+            // a box in its bootloader speaks the bootloader's byte protocol (SimBootloader)
             for (int used; Box.Bootloader?.Active == true; received.RemoveRange(0, used))
             {
                 if ((used = Box.Bootloader.Take(received, out byte[] reply)) == 0) return;

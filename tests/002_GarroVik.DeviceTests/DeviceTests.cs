@@ -285,6 +285,14 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Contains("box resets: 1", output);
         }
 
+        [Fact(Skip = "LOGIClink stand-in/LOGIClinkAPI: the scanned dongle's connect answers ComNotOperational")]
+        public void HandsetScriptDrivesThroughTheDongle()
+        {
+            var (code, output) = Example("USB-LL0", "handset", "up1,pause1,down1");
+            Assert.Equal(0, code);
+            Assert.Contains("executed: True", output);
+        }
+
         [Fact(Skip = C_DAQ_GAP)]
         public void DaqListDeliversTheBoxValues()
         {

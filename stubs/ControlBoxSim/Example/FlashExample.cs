@@ -1,10 +1,12 @@
-// Flash action of the example program (CommExample): flashes a firmware file into a simulated
-// UART box whose flash holds no application yet, so the box sits in its LD bootloader
-// (SimLDBootloader behind SimSerialPort). The library's own classes do the work: the file parser
-// (Intel hex), Communication (port, bootloader detection), the LD bootloader protocol (LDBootloader)
-// and the flasher (LDFlasher); the program prints what they report and what the box holds afterwards.
+// Flash action of the example program (CommExample): flashes a firmware file into a simulated UART
+// device whose flash holds no application yet, so it sits in its bootloader (SimLDBootloader or
+// SimCypressBootloader behind SimSerialPort). The library's own classes do the work: the file parsers
+// (IntelHexFileParser for .hex, CypressParser for .cyacd, SolleDex for .jos containers),
+// Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
+// CypressBootloaderOnUART) and the flashers (LDFlasher, LDCypressFlasher); the program prints what they
+// report and what the device holds afterwards.
 // Usage: mono CommExample.exe COMn flash <file> [noise|silent]
-//   noise: the line corrupts one page (the page's CRC no longer fits); silent: the bootloader does not answer.
+//   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
 using System.IO;
 using ControlBoxSim;
@@ -12,7 +14,10 @@ using GarroVik.Communication;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.FlashTool.Interfaces;
+using GarroVik.Communication.UART.BL;
 using GarroVik.FlashTool;
+using GarroVik.FlashTool.FlashData;
 using GarroVik.FlashTool.Flasher;
 using GarroVik.FlashTool.Parser;
 
@@ -26,54 +31,100 @@ namespace CommExample
         {
             if (args.Length < 3)
             {
-                Console.WriteLine("usage: CommExample.exe COMn flash <file> [noise|silent]");
+                Console.WriteLine("usage: CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]");
                 return 1;
             }
             string port = args[0], file = args[2], mode = args.Length > 3 ? args[3] : "";
-            var bootloader = new SimLDBootloader { Active = true, CorruptNextPage = mode == "noise", Answering = mode != "silent" };
-            var box = new SimControlBox(0, 0x5EED0002) { Bootloader = bootloader };
+            IHexFileParser parser = Read(file);
+            if (parser == null) return 2;
+            bool cypress = CypressRows(parser) != null;
+            SimBootloader bootloader = cypress ? (SimBootloader)new SimCypressBootloader() : new SimLDBootloader();
+            bootloader.Active = true;
+            bootloader.CorruptNextPage = mode == "noise";
+            bootloader.Answering = mode != "silent";
+            var box = new SimControlBox(0, 0x5EED0002, uart: true) { Bootloader = bootloader };
             using (new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, file, bootloader.Flash.Length);
-                Console.WriteLine("box: " + (bootloader.Active ? "in its bootloader" : "left its bootloader, runs the application")
-                    + ", pages programmed " + bootloader.PagesProgrammed + ", CRC errors " + bootloader.CrcErrors
+                ECommunicationError result = Flash(port, parser, cypress);
+                if (!cypress) Console.WriteLine("image CRC " + SimBootloader.Crc16(parser.FlashData.FlashImageData, 0, bootloader.Flash.Length, 0xFFFF).ToString("X4"));
+                Console.WriteLine("device: " + (bootloader.Active ? "in its bootloader" : "left its bootloader, runs the application")
+                    + ", " + (cypress ? "rows" : "pages") + " programmed " + bootloader.PagesProgrammed + ", checksum errors " + bootloader.CrcErrors
                     + ", flash CRC " + bootloader.FlashCrc.ToString("X4"));
                 return result == ECommunicationError.OK ? 0 : 2;
             }
         }
 
-        private static ECommunicationError Flash(string port, string file, int flashSize)
-        {
-            IHexFileParser parser = Parser(file);
-            // the example images carry no application header
-            ECommunicationError error = parser.readHexFile(file, true);
-            Console.WriteLine("read " + Path.GetFileName(file) + " (" + parser.GetType().Name + "): " + Text(error));
-            if (error != ECommunicationError.OK) return error;
+        private static string Text(ECommunicationError error) => error == ECommunicationError.OK ? "ok" : error.ToString();
 
+        /// <summary>Reads the file with the parser its kind asks for; the example images carry no application header.</summary>
+        private static IHexFileParser Read(string file)
+        {
+            IHexFileParser parser;
+            ECommunicationError error;
+            switch (Path.GetExtension(file).ToLowerInvariant())
+            {
+                case ".cyacd":
+                    parser = new CypressParser { FlashData = new FlashData() };
+                    error = parser.readHexFile(file, true);
+                    break;
+                case ".jos":
+                    // a container file is read as its text (SolleDex.readHexFile only loads the container)
+                    parser = new SolleDex();
+                    error = parser.readHexData(File.ReadAllText(file), true);
+                    break;
+                default:
+                    parser = new IntelHexFileParser();
+                    error = parser.readHexFile(file, true);
+                    break;
+            }
+            Console.WriteLine("read " + Path.GetFileName(file) + " (" + parser.GetType().Name + "): " + Text(error));
+            return error == ECommunicationError.OK ? parser : null;
+        }
+
+        private static System.Collections.Generic.List<CypressBootloader.SCypressDataLine> CypressRows(IHexFileParser parser)
+        {
+            return (parser as CypressParser)?.CypressFlashImage ?? (parser.FlashData as FlashDataJos)?.CypressFlashImage;
+        }
+
+        private static ECommunicationError Flash(string port, IHexFileParser parser, bool cypress)
+        {
             var comm = new Communication();
             SCommunicationError open = comm.Open(port);
             Console.WriteLine("open " + port + ": " + (open.IsError ? "error " + open.ErrorCode : "ok"));
             if (open.IsError) return open.ErrorCode;
             try
             {
-                EBootloaderClasses found = comm.GetConnectedBootloader(EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
-                Console.WriteLine("bootloader detection: " + found);
+                // the Cypress probe is one of the legacy probes
+                Communication.LegacyDeviceDetection = cypress;
+                EBootloaderClasses found = comm.GetConnectedBootloader(cypress ? EBootloaderClasses.LD_CYPRESS : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
+                Console.WriteLine("bootloader detection: " + (found == EBootloaderClasses.None ? "none" : comm.Bootloader.GetType().Name));
                 IBootloader bootloader = comm.Bootloader;
                 if (found == EBootloaderClasses.None)
                 {
-                    // detection stops at UnknownBootloader.IsOnline (002), which never asks the device
-                    bootloader = new LDBootloader(comm.SerialPort);
+                    // LD detection stops at UnknownBootloader.IsOnline (002), which never asks the device;
+                    // the bootloader is opened on the port as the detection would have done
+                    bootloader = cypress ? (IBootloader)new CypressBootloaderOnUART(comm.SerialPort) : new LDBootloader(comm.SerialPort);
                     bootloader.InitSerialInterface();
                 }
                 SCommunicationError info = bootloader.GetBootloaderInfo(out StructBootloaderInfo version);
                 Console.WriteLine("bootloader info: " + (info.IsError ? "error " + info.ErrorCode : "version " + version.SWVersion
-                    + ", " + version.BootloaderType + " (" + version.MCUModel + ")"
-                    + ", page size " + ((UnknownLDBootloader.SLDBootloaderInfo)version.SpecificBootloaderInfo).PageSize));
+                    + ", " + version.BootloaderType + " (" + version.MCUModel + ")" + Geometry(version.SpecificBootloaderInfo)));
                 if (info.IsError) return info.ErrorCode;
                 bootloader.PercentageUpdate = p => { if (p == 100) Console.WriteLine("  100 %"); };
-                error = new LDFlasher(bootloader, parser.FlashData).FlashFirmware();
-                Console.WriteLine("flash: " + Text(error));
-                Console.WriteLine("image CRC " + SimLDBootloader.Crc16(parser.FlashData.FlashImageData, 0, flashSize, 0xFFFF).ToString("X4"));
+                ECommunicationError error;
+                if (parser is CypressParser cypressParser)
+                {
+                    // a plain .cyacd file: the flasher takes Cypress rows only from container flash data, so the rows go to the bootloader
+                    SCommunicationError transfer = ((CypressBootloader)bootloader).TransferImage(cypressParser.CypressFlashImage);
+                    error = transfer.ErrorCode;
+                    Console.WriteLine("flash: " + Text(error) + (transfer.InnerException != null ? " (" + transfer.InnerException.GetType().Name + ")" : ""));
+                }
+                else
+                {
+                    IConcreteFlasher flasher = cypress ? new LDCypressFlasher(bootloader, parser.FlashData) : new LDFlasher(bootloader, parser.FlashData);
+                    error = flasher.FlashFirmware();
+                    Console.WriteLine("flash: " + Text(error));
+                }
                 return error;
             }
             finally
@@ -82,11 +133,11 @@ namespace CommExample
             }
         }
 
-        private static string Text(ECommunicationError error) => error == ECommunicationError.OK ? "ok" : error.ToString();
-
-        private static IHexFileParser Parser(string file)
+        private static string Geometry(object specific)
         {
-            return new IntelHexFileParser();
+            if (specific is UnknownLDBootloader.SLDBootloaderInfo ld) return ", page size " + ld.PageSize;
+            if (specific is CypressBootloader.SCypressBootloaderInfo cy) return ", rows " + cy.PagesStartNum + ".." + cy.PagesEndNum;
+            return "";
         }
     }
 }

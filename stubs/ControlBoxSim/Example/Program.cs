@@ -17,6 +17,7 @@ using GarroVik.Communication.Base.CB.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base.DataTypes.Fault;
 using GarroVik.Communication.LIN.Base;
+using GarroVik.Communication.VirtualHandset;
 using LIN = GarroVik.Communication.LIN;
 using UART = GarroVik.Communication.UART;
 using GarroVik.Communication.Wrapper.DataTypes;
@@ -68,6 +69,24 @@ namespace CommExample
 
         private static bool Run(string port, string action, string argument, List<SimControlBox> boxes)
         {
+            if (action == "handset")
+            {
+                // the script simulator drives through a LOGIClink dongle (USB-LL0): "up1,down2,pause1,reset"
+                var commands = new List<Tuple<HandsetSimulator.EHSSimCmd, int>>();
+                if (!HandsetSimulator.TryParseStringInput(argument ?? "", ref commands))
+                {
+                    Console.WriteLine("script not understood: " + argument);
+                    return false;
+                }
+                Console.WriteLine("script: " + string.Join(", ", commands.Select(c => c.Item1 + " " + c.Item2 + " s")));
+                var handset = new GarroVik.Communication.VirtualHandset.LogicLink.LOGIClinkVirtualHandset();
+                Show("handset connect " + port, handset.Connect(port));
+                handset.Disconnect();
+                bool done = new HandsetSimulator(port).ExecuteList(commands);
+                Console.WriteLine("executed: " + done);
+                return done;
+            }
+
             var comm = new Communication();
             if (action == "ports")
             {
