@@ -55,4 +55,20 @@ Public Class StoreTests
         Assert.True(oStore.delete(Of clsFirmware)(oStore.select(Of clsFirmware)(" WHERE ID = " & intFWID).Single()))
     End Sub
 
+    <Fact>
+    Public Sub XMLStoreReadsTheObjectsOfADocumentAndTheirChildren()
+        Dim oCB As New clsControlbox With {.ID = 4, .Name = "Desk 4"}
+        Dim oFW As New clsFirmware With {.ID = 7, .FK_ControlboxID = 4, .ShortFWRevision = "3.1.0"}
+        Dim oOtherCB As New clsControlbox With {.ID = 5, .Name = "Desk 5"}
+        Dim oOtherFW As New clsFirmware With {.ID = 8, .FK_ControlboxID = 5, .ShortFWRevision = "9.9.9"}
+        ' The configuration nests each control box's firmware in its element.
+        Dim oXml As New XmlDocument
+        oXml.LoadXml("<config>" & clsXmlHelper.getXmlStringFromObject(oCB, New ArrayList From {oFW}) & clsXmlHelper.getXmlStringFromObject(oOtherCB, New ArrayList From {oOtherFW}) & "</config>")
+        Dim oStore As New clsXMLStore(New clsSessionData(), oXml)
+
+        Assert.Equal({"Desk 4", "Desk 5"}, oStore.select(Of clsControlbox)(oXml).Select(Function(o) o.Name).ToArray())
+        Dim lstFW = oStore.select(Of clsFirmware, clsControlbox)(False, oXml, oCB)
+        Assert.Equal("3.1.0", lstFW.Single().ShortFWRevision)
+    End Sub
+
 End Class

@@ -180,9 +180,8 @@ Public Class clsDiagnosisFaultsData
     End Function
 
     ''' <summary>
-    ''' Decodes the stored entry with the fault entry parser. The fault number is the first byte,
-    ''' or the first two bytes on BasicSFamily with diagnosis major version above 0. bDetailed
-    ''' adds the formatted raw data (LD members at LD level 3 or more).
+    ''' The logged-fault count and operation time go onto the entry; bDetailed adds the
+    ''' formatted raw data (LD members at LD level 3 or more).
     ''' </summary>
     Public Function transferDiagnosisFault2FaultEntry(oFWPlatformType As enFirmwarePlatform, oControlboxFaultEntryData As clsFaultEntryAbstract, iLoggedFaultsSinceClear As Integer, uiOperationTime As UInteger, bDetailed As Boolean) As IFaultElement
 
@@ -192,20 +191,12 @@ Public Class clsDiagnosisFaultsData
 
             ' Decoding depends on the platform, the stored diagnosis version, the raw bytes, the
             ' entry number and the length, so all of these must be persisted for a round trip.
-            Dim iFaultNumber As Integer = -1
-            If RawData IsNot Nothing AndAlso RawData.Length > 0 Then
-                If oFWPlatformType = enFirmwarePlatform.BasicSFamily AndAlso DiagVersion.Major > 0 AndAlso RawData.Length > 1 Then
-                    iFaultNumber = Tools.Utilities.clsConvert.convertByteArray2Int32(RawData, 0, 2, False)
-                Else
-                    iFaultNumber = RawData(0)
-                End If
-            End If
-            Dim oElement As New clsFaultEntryDiagElement(CType(CInt(oFWPlatformType), Communication.enFirmwareFamily), DiagVersion, FaultEntryNum, iFaultNumber, FaultEntryLength, RawData, oControlboxFaultEntryData, bDetailed)
+            Dim oElement As IFaultElement = clsFaultEntryAbstract.createFaultDiagElement(CType(oFWPlatformType, Communication.enFirmwareFamily), DiagVersion, RawData, FaultEntryNum, FaultEntryLength, oControlboxFaultEntryData, bDetailed)
             oElement.LoggedFaultsSinceClear = iLoggedFaultsSinceClear
             oElement.OperationTime = uiOperationTime
             Return oElement
         Catch ex As Exception
-            Dim oResult As IFaultElement = New clsFaultEntryDiagElement(CType(CInt(oFWPlatformType), Communication.enFirmwareFamily), New Version(0, 0, 0), -1, -1, 0, Nothing, Nothing)
+            Dim oResult = clsFaultEntryAbstract.createNoFaultDiagElement(CType(oFWPlatformType, Communication.enFirmwareFamily))
 
             clsHandledExceptionReport.logLog(Of clsLog)(ex, enLogType.Error, enLogStatus.Handled)
 

@@ -1,0 +1,35 @@
+Imports GarroVik
+Imports GarroVik.ObjectData
+Imports GarroVik.SQLDBXMLStore
+Imports GarroVik.CBCommunicationDataElement
+
+''' <summary>A diagnosis file (LDD) keeps the box info and fault log, and its fault entries decode.</summary>
+Public Class DiagnosisTests
+
+    <Fact>
+    Public Sub DiagnosisFileRoundTripsAndItsFaultEntriesDecode()
+        Dim oSession As New clsSessionData()
+        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 4, .DeviceTypeEn = Communication.Communication.EnumDevice.LOGIClink, .FirmwarePlatformEn = enFirmwarePlatform.LogicDriveFamily}}
+        Dim oDiag As New clsDiagnosisDataFile(oSession) With {.ID = 1, .FK_ControlboxID = 4, .ControlboxDeviceType = Communication.Communication.EnumDevice.LOGIClink, .FWRevision = "3.1.0"}
+        oDiag.DiagnosisCBInfoDataList = New List(Of clsDiagnosisCBInfoData) From {
+            New clsDiagnosisCBInfoData With {.ID = 1, .FK_DiagnosisDataID = 1, .CBInfoID = CInt(Communication.enCBIDData.Device_LoggedFaultsSinceClear), .RawData = New Byte() {5, 0}}}
+        oDiag.DiagnosisFaultsDataList = New List(Of clsDiagnosisFaultsData) From {
+            New clsDiagnosisFaultsData With {.ID = 1, .FK_DiagnosisDataID = 1, .FaultEntryNum = 2, .FaultEntryLength = 3, .DiagVersionString = "1.0", .RawData = New Byte() {7, 0, 1}}}
+        Dim strPath = Path.Combine(Path.GetTempPath(), "garrovik012_" & Guid.NewGuid().ToString("N") & ".ldd")
+        Dim oHandler As New clsXmlZipFileHandler(oSession)
+        Assert.Equal(enCommunicationErrors.OK, oHandler.saveLDDDiagnosisFile(strPath, oDiag))
+
+        Dim oBack As clsDiagnosisDataFile = Nothing
+        Assert.Equal(enCommunicationErrors.OK, oHandler.loadLDDDiagnosisFile(strPath, oBack))
+        Assert.Equal("3.1.0", oBack.FWRevision)
+        Dim oFault = oBack.DiagnosisFaultsDataList.Single()
+        Assert.Equal(New Byte() {7, 0, 1}, oFault.RawData)
+
+        Dim oEntry = DirectCast(oBack.FaultsList(Nothing).Single(), IFaultElement)
+        Assert.Equal(2, oEntry.FaultEntryNum)
+        Assert.Equal(5, oEntry.LoggedFaultsSinceClear)
+        Assert.Equal(New Byte() {7, 0, 1}, oEntry.RawData)
+        Assert.IsAssignableFrom(Of ICSVExport)(oEntry)
+    End Sub
+
+End Class
