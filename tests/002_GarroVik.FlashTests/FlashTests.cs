@@ -15,7 +15,7 @@ namespace GarroVik.Communication.FlashTests
     /// </summary>
     public class LdBootloaderOnUartTests
     {
-        private static (int Code, string Output) Flash(params string[] args)
+        internal static (int Code, string Output) Flash(params string[] args)
         {
             string folder = Path.GetDirectoryName(typeof(LdBootloaderOnUartTests).Assembly.Location);
             var start = new ProcessStartInfo("mono", "CommExample.exe COM8 flash " + string.Join(" ", args))
@@ -40,7 +40,7 @@ namespace GarroVik.Communication.FlashTests
             var (code, output) = Flash("firmware/app.hex");
             Assert.Contains("bootloader info: version 1.4.0, STM32 (STM32F103RB), page size 256", output);
             Assert.Contains("flash: ok", output);
-            Assert.Contains("box: left its bootloader, runs the application, pages programmed 5, CRC errors 0", output);
+            Assert.Contains("device: left its bootloader, runs the application, pages programmed 5, checksum errors 0", output);
             // what the box holds is the image
             string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
             Assert.Contains("flash CRC " + image, output);
@@ -52,7 +52,7 @@ namespace GarroVik.Communication.FlashTests
         {
             var (code, output) = Flash("firmware/app.hex", "noise");
             Assert.Contains("flash: REPLY_UNEXPECTED", output);
-            Assert.Contains("box: in its bootloader, pages programmed 0, CRC errors 1", output);
+            Assert.Contains("device: in its bootloader, pages programmed 0, checksum errors 1", output);
             Assert.Equal(2, code);
         }
 
@@ -61,6 +61,37 @@ namespace GarroVik.Communication.FlashTests
         {
             var (code, output) = Flash("firmware/app.hex", "silent");
             Assert.Contains("bootloader info: error RD_TIMEOUT", output);
+            Assert.Equal(2, code);
+        }
+    }
+
+    /// <summary>Flashing a .cyacd image through the Cypress bootloader on UART (row by row, each row's checksum read back).</summary>
+    public class CypressBootloaderOnUartTests
+    {
+        [Fact]
+        public void CypressImageIsProgrammedRowByRow()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.cyacd");
+            Assert.Contains("bootloader detection: CypressBootloaderOnUART", output);
+            Assert.Contains("bootloader info: version 1.30.0, Cypress (CY8C4126AZI_455), rows 32..255", output);
+            Assert.Contains("device: left its bootloader, runs the application, rows programmed 4, checksum errors 0", output);
+        }
+
+        [Fact]
+        public void RowWhoseChecksumDiffersFromTheFileIsRefused()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_corrupt.cyacd");
+            Assert.Contains("flash: BL_CRC_CHECK_FAILED", output);
+            Assert.Contains("device: in its bootloader", output);
+            Assert.Equal(2, code);
+        }
+
+        [Fact]
+        public void PacketWithWrongChecksumIsAnsweredWithAnErrorStatus()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.cyacd", "noise");
+            Assert.Contains("flash: BL_COMMAND_FAILED", output);
+            Assert.Contains("rows programmed 0, checksum errors 1", output);
             Assert.Equal(2, code);
         }
     }
