@@ -397,11 +397,27 @@ namespace GarroVik.Communication.Base.CB
                 {
                     break;
                 }
-                lstRead.Add(new StructBlockData(aPacket, lstRead.Count, u64BlockNr));
+                lstRead.Add(new StructBlockData(UnframePacket(aPacket), lstRead.Count, u64BlockNr));
             }
             aBlockData = lstRead.ToArray();
             iReceivedPackets = aBlockData.Length;
             return (iReceivedPackets > 0) ? new SCommunicationError(ECommunicationError.OK) : oError;
+        }
+
+        /// <summary>
+        /// A packet of a UART box comes framed as [length][packet][checksum]; the DAQ layer reads the
+        /// packet itself (PID first). Other buses hand their packets over as they are.
+        /// </summary>
+        protected byte[] UnframePacket(byte[] aPacket)
+        {
+            if (this.DeviceClassType == EDeviceClasses.XCPDevices && aPacket.Length >= 2 && aPacket[0] == aPacket.Length - 2
+                && aPacket[aPacket.Length - 1] == CalculateCheckSum(aPacket, aPacket.Length - 1))
+            {
+                byte[] aData = new byte[aPacket.Length - 2];
+                Array.Copy(aPacket, 1, aData, 0, aData.Length);
+                return aData;
+            }
+            return aPacket;
         }
 
         /// <summary>
