@@ -28,7 +28,7 @@ Public Class Ports
 
 #Region "Properties"
 
-    Public Shared Property PortDetectionMethod As EPortDetectionMethod = EPortDetectionMethod.Library
+    Public Shared Property PortDetectionMethod As EPortDetectionMethod = EPortDetectionMethod.SerialPort_PortNames
     Public Shared Property BTPortDetection As Boolean = False
     Public Shared Property VSCOMPortDetection As Boolean = False
 
@@ -175,7 +175,7 @@ Public Class Ports
 
         Dim tmpComArr As New SortedList(Of String, String)
 
-        COMPorts = New Communication.Communication().DetectCommunicationPorts(EPortDetectionMethod.WMI)
+        COMPorts = New Communication.Communication().DetectCommunicationPorts(EPortDetectionMethod.WMI_PnPEntity)
 
         Dim ilen As Integer = COMPorts.Count
 

@@ -81,7 +81,7 @@ Namespace CommHigh
 
         Public Shared Property PreferredCOMPort As String = C_STANDARD_COM_PORT
 
-        Public Shared Property PortDetectionMethod As EPortDetectionMethod = EPortDetectionMethod.ByDriverType      ' [11090] use FTDI port detection method as default
+        Public Shared Property PortDetectionMethod As EPortDetectionMethod = EPortDetectionMethod.WMI_PnPEntity      ' [11090] use FTDI port detection method as default
 
         ''' <summary>
         ''' [9925]
@@ -459,7 +459,7 @@ Namespace CommHigh
         Public Sub acquireAvailableCOMPortsWMI()
             ' This always uses WMI with no port filter, unlike acquireAvailableCOMPorts, which
             ' uses PortDetectionMethod and GetPortFilter.
-            COMPorts = CommunicationHelper.CBCommunicationObject.DetectCommunicationPorts(EPortDetectionMethod.WMI)
+            COMPorts = CommunicationHelper.CBCommunicationObject.DetectCommunicationPorts(EPortDetectionMethod.WMI_PnPEntity)
         End Sub
 
         <MethodImpl(MethodImplOptions.Synchronized)>
