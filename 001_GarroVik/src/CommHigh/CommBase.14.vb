@@ -250,7 +250,7 @@ Namespace CommHigh
 
             If bCBCommunicationIsAllowedOfBranding Then
                 'Report Warning to UI
-                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.ID_WRONG_BRANDING, "", "", Nothing, Nothing)
+                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
             End If
             ' This always equals CheckIfCBCommunicationIsAllowed's result, and it updates
             ' WrongCBBranding on every call.

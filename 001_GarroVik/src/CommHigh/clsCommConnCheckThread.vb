@@ -277,10 +277,10 @@ Namespace CommHigh
                     bCBThreadStarted = True
                     If IsCBCommunicationPaused Then
                         IsCBCheckThreadCommunicationActive = False
-                        ' While paused the loop wakes every 600 ms and sends an empty Message
+                        ' While paused the loop wakes every 600 ms and sends an empty CLEAR
                         ' update.
                         Thread.Sleep(C_CBCONNECTIONTHREAD_SLEEP)
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.Message, "", "", Nothing, Nothing)
+                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
                     Else
                         If Not IsCBCommunicationDeepSleep Then
                             IsCBCheckThreadCommunicationActive = True
@@ -317,7 +317,7 @@ Namespace CommHigh
                     c.CommHandler.CreateNewConnectedControlboxInfo()
                     updateCommStatusInfo(New SConnectedDeviceInfo(False, EDeviceConnectionType.NONE, "") With {.InvalidBranding = bInvalidBranding})
                     If bInvalidBranding Then
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.InvalidBranding, "", "", Nothing, Nothing)
+                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
                         bInvalidBranding = False
                     End If
                     ' Written directly, so GotoDisconnect always moves on to Disconnected, even

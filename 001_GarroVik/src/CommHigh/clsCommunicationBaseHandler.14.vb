@@ -505,7 +505,7 @@ Namespace CommHigh
             If oConnectedControlboxInfo.WrongCBBranding Then
                 ' BeginInvoke raises the notification asynchronously, so the check does not wait
                 ' for the handler.
-                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.WRONG_BRANDING, "", "", Nothing, Nothing)
+                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
             End If
 
             Return Not oConnectedControlboxInfo.WrongCBBranding

@@ -206,7 +206,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         DontOpenCOMPort = True
         ' Asynchronous notification, skipped when no delegate is set, so this call does not wait
         ' on the GUI.
-        CommInfoUpdateDelegate?.BeginInvoke(GarroVik.Communication.Communication.ECommInfoUpdate.DEVICE_COLLISION, "", "", Nothing, Nothing)
+        CommInfoUpdateDelegate?.BeginInvoke(GarroVik.Communication.Communication.ECommInfoUpdate.BUS_COLLISION, "", "", Nothing, Nothing)
         ' With PAUSE the check thread is left paused after the disconnect; only DoEvents is
         ' switched off again.
         disconnectControlbox(enCCThreadHandling.PAUSE, True)

@@ -397,11 +397,11 @@ Public Class clsConnectionCheckThread
             Me.bCBThreadStarted = True
 
             ' While paused the loop makes no bus access. It clears the active flag so a waiting
-            ' pause call returns, and it posts ECommInfoUpdate.NONE about every 600 ms.
+            ' pause call returns, and it posts ECommInfoUpdate.CLEAR about every 600 ms.
             If Me.IsCBCommunicationPaused Then
                 Me.IsCBCheckThreadCommunicationActive = False
                 System.Threading.Thread.Sleep(C_CBCONNECTIONTHREAD_SLEEP)
-                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.NONE, "", "", Nothing, Nothing)
+                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
                 Continue While
             End If
 
@@ -432,7 +432,7 @@ Public Class clsConnectionCheckThread
                     If bBrandingIsInvalid Then
                         ' The invalid-branding notice is sent once and the flag is cleared, so it
                         ' does not repeat on later disconnects.
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CBInitFailed_InvalidBranding, "", "", Nothing, Nothing)
+                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
                         bBrandingIsInvalid = False
                     End If
                     Me.oCBConnectionState = enConnectionState.Disconnected
