@@ -95,4 +95,30 @@ namespace GarroVik.Communication.FlashTests
             Assert.Equal(2, code);
         }
     }
+
+    /// <summary>Flashing an encrypted (TEA) container image through the MISADEX XModem bootloader on UART.</summary>
+    public class MisadexBootloaderOnUartTests
+    {
+        [Fact]
+        public void EncryptedImageIsSentBlockByBlockAndStarted()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_tea.jos");
+            Assert.Contains("bootloader detection: UnknownMISADEXBootloaderOnUART", output);
+            Assert.Contains("bootloader info: version 2.1.0, MISADEX (GD32L233KB), page size 128, 64 application pages, HANDSET", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, blocks programmed 8, checksum errors 0", output);
+            string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
+            Assert.Contains("flash CRC " + image, output);
+            Assert.Equal(0, code);
+        }
+
+        [Fact]
+        public void BlockWithWrongCrcIsNacked()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_tea.jos", "noise");
+            Assert.Contains("flash: BOOTLOADER_CMDWRITEPAGE_ERROR", output);
+            Assert.Contains("device: in its bootloader, blocks programmed 0, checksum errors 1", output);
+            Assert.Equal(2, code);
+        }
+    }
 }

@@ -1,10 +1,10 @@
 // Flash action of the example program (CommExample): flashes a firmware file into a simulated UART
 // device whose flash holds no application yet, so it sits in its bootloader (SimLDBootloader or
-// SimCypressBootloader behind SimSerialPort). The library's own classes do the work: the file parsers
-// (IntelHexFileParser for .hex, CypressParser for .cyacd, SolleDex for .jos containers),
-// Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
-// CypressBootloaderOnUART) and the flashers (LDFlasher, LDCypressFlasher); the program prints what they
-// report and what the device holds afterwards.
+// SimCypressBootloader or SimMISADEXBootloader behind SimSerialPort). The library's own classes do the
+// work: the file parsers (IntelHexFileParser for .hex, CypressParser for .cyacd, SolleDex for .jos
+// containers), Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
+// CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
+// LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
 // Usage: mono CommExample.exe COMn flash <file> [noise|silent]
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
@@ -37,18 +37,26 @@ namespace CommExample
             string port = args[0], file = args[2], mode = args.Length > 3 ? args[3] : "";
             IHexFileParser parser = Read(file);
             if (parser == null) return 2;
+            // the bootloader the image is for: Cypress rows, an encrypted (TEA) container image for MISADEX, else LD
             bool cypress = CypressRows(parser) != null;
-            SimBootloader bootloader = cypress ? (SimBootloader)new SimCypressBootloader() : new SimLDBootloader();
+            bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
+            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader() : (SimBootloader)new SimLDBootloader();
             bootloader.Active = true;
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
-            var box = new SimControlBox(0, 0x5EED0002, uart: true) { Bootloader = bootloader };
+            var box = new SimControlBox(0, 0x5EED0002) { Bootloader = bootloader };
             using (new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, parser, cypress);
-                if (!cypress) Console.WriteLine("image CRC " + SimBootloader.Crc16(parser.FlashData.FlashImageData, 0, bootloader.Flash.Length, 0xFFFF).ToString("X4"));
+                ECommunicationError result = Flash(port, parser, cypress ? EBootloaderClasses.LD_CYPRESS : misadex ? EBootloaderClasses.MISADEX_UART : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
+                if (!cypress)
+                {
+                    // the image as it lies in the device's flash (erased bytes after its end)
+                    byte[] image = new byte[bootloader.Flash.Length];
+                    for (int i = 0; i < image.Length; i++) image[i] = i < parser.FlashData.FlashImageData.Length ? parser.FlashData.FlashImageData[i] : (byte)0xFF;
+                    Console.WriteLine("image CRC " + SimBootloader.Crc16(image, 0, image.Length, 0xFFFF).ToString("X4"));
+                }
                 Console.WriteLine("device: " + (bootloader.Active ? "in its bootloader" : "left its bootloader, runs the application")
-                    + ", " + (cypress ? "rows" : "pages") + " programmed " + bootloader.PagesProgrammed + ", checksum errors " + bootloader.CrcErrors
+                    + ", " + (cypress ? "rows" : misadex ? "blocks" : "pages") + " programmed " + bootloader.PagesProgrammed + ", checksum errors " + bootloader.CrcErrors
                     + ", flash CRC " + bootloader.FlashCrc.ToString("X4"));
                 return result == ECommunicationError.OK ? 0 : 2;
             }
@@ -86,8 +94,9 @@ namespace CommExample
             return (parser as CypressParser)?.CypressFlashImage ?? (parser.FlashData as FlashDataJos)?.CypressFlashImage;
         }
 
-        private static ECommunicationError Flash(string port, IHexFileParser parser, bool cypress)
+        private static ECommunicationError Flash(string port, IHexFileParser parser, EBootloaderClasses kind)
         {
+            bool cypress = kind == EBootloaderClasses.LD_CYPRESS;
             var comm = new Communication();
             SCommunicationError open = comm.Open(port);
             Console.WriteLine("open " + port + ": " + (open.IsError ? "error " + open.ErrorCode : "ok"));
@@ -96,14 +105,15 @@ namespace CommExample
             {
                 // the Cypress probe is one of the legacy probes
                 Communication.LegacyDeviceDetection = cypress;
-                EBootloaderClasses found = comm.GetConnectedBootloader(cypress ? EBootloaderClasses.LD_CYPRESS : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
+                EBootloaderClasses found = comm.GetConnectedBootloader(kind);
                 Console.WriteLine("bootloader detection: " + (found == EBootloaderClasses.None ? "none" : comm.Bootloader.GetType().Name));
                 IBootloader bootloader = comm.Bootloader;
                 if (found == EBootloaderClasses.None)
                 {
                     // LD detection stops at UnknownBootloader.IsOnline (002), which never asks the device;
                     // the bootloader is opened on the port as the detection would have done
-                    bootloader = cypress ? (IBootloader)new CypressBootloaderOnUART(comm.SerialPort) : new LDBootloader(comm.SerialPort);
+                    bootloader = cypress ? new CypressBootloaderOnUART(comm.SerialPort)
+                        : kind == EBootloaderClasses.MISADEX_UART ? new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0) : (IBootloader)new LDBootloader(comm.SerialPort);
                     bootloader.InitSerialInterface();
                 }
                 SCommunicationError info = bootloader.GetBootloaderInfo(out StructBootloaderInfo version);
@@ -121,7 +131,8 @@ namespace CommExample
                 }
                 else
                 {
-                    IConcreteFlasher flasher = cypress ? new LDCypressFlasher(bootloader, parser.FlashData) : new LDFlasher(bootloader, parser.FlashData);
+                    IConcreteFlasher flasher = cypress ? new LDCypressFlasher(bootloader, parser.FlashData)
+                        : kind == EBootloaderClasses.MISADEX_UART ? new MISADEXFlasher(bootloader, parser.FlashData) : (IConcreteFlasher)new LDFlasher(bootloader, parser.FlashData);
                     error = flasher.FlashFirmware();
                     Console.WriteLine("flash: " + Text(error));
                 }
@@ -137,6 +148,7 @@ namespace CommExample
         {
             if (specific is UnknownLDBootloader.SLDBootloaderInfo ld) return ", page size " + ld.PageSize;
             if (specific is CypressBootloader.SCypressBootloaderInfo cy) return ", rows " + cy.PagesStartNum + ".." + cy.PagesEndNum;
+            if (specific is UnknownMISADEXBootloader.SXModemBootloaderInfo x) return ", page size " + x.PageSize + ", " + x.PagesNum_App + " application pages, " + x.ProductLine;
             return "";
         }
     }
