@@ -142,7 +142,7 @@ Namespace CommHigh
 				ReadGlobalParameterImageSize(oConnectedControlboxInfo, _iLocalParmeterLength)
 				lBlockSize = _iLocalParmeterLength
 			End If
-			Return oConnectedControlboxInfo.Controlbox.GetChecksum(EChecksumType.CRC16_1021, lCalculatedChecksum, lAddress, lBlockSize)
+			Return oConnectedControlboxInfo.Controlbox.GetChecksum(EChecksumType.CRC_16_CCITT, lCalculatedChecksum, lAddress, lBlockSize)
 		End Function
 
 		''' <summary> Reads the LCL image from the ControlBox. </summary>

@@ -34,9 +34,9 @@ Namespace CommHigh
                 If Not CommData.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes = Nothing Then
 
                     'Check entire HEX-file content 
-                    If settings.flashBootloaderImage AndAlso CommData.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(FlashTool.Parser.SolleDex.EFlashImageType.CBBootloader) = False Then
+                    If settings.flashBootloaderImage AndAlso CommData.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(FlashTool.Parser.SolleDex.EFlashImageType.BOOTLOADER) = False Then
                         Return (enCommunicationErrors.EC_COMM_ERR_JOS_INVALID_IMAGE_CONTENT, New SCommunicationError(ECommunicationError.EC_COMM_ERR_JOS_INVALID_IMAGE_CONTENT))
-                    ElseIf Not settings.flashBootloaderImage AndAlso CommData.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(FlashTool.Parser.SolleDex.EFlashImageType.CBFramework) = False Then
+                    ElseIf Not settings.flashBootloaderImage AndAlso CommData.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(FlashTool.Parser.SolleDex.EFlashImageType.APPLICATION) = False Then
                         Return (enCommunicationErrors.EC_COMM_ERR_JOS_INVALID_IMAGE_CONTENT, New SCommunicationError(ECommunicationError.EC_COMM_ERR_JOS_INVALID_IMAGE_CONTENT))
                     End If
 

@@ -206,7 +206,7 @@ Partial Public Class CommBase
     Public Function CheckIsDongleConnected(oConnectedControlboxInfo As clsConnectedControlboxInfo, bFastMode As Boolean) As (enCommunicationErrors As enCommunicationErrors, SCommunicationError As SCommunicationError)
         Dim SCommunicationError As New SCommunicationError
         Dim bResultInterpretation As Boolean = False
-        Dim DongleStatus As EDongleConnectionState = EDongleConnectionState.Bad
+        Dim DongleStatus As EDongleConnectionState = EDongleConnectionState.UNKNOWN
         Dim equalCount As Integer = 3
 
         ' Legacy detection, dongle support and a single-device system are all required. Any one
@@ -239,7 +239,7 @@ Partial Public Class CommBase
         ' Only an error-free read with state Good counts as connected. IsDongleConnected is
         ' overwritten on every path that reaches the loop, but the early returns above leave it
         ' unchanged.
-        bResultInterpretation = (Not SCommunicationError.IsError And DongleStatus = EDongleConnectionState.Good)
+        bResultInterpretation = (Not SCommunicationError.IsError And DongleStatus = EDongleConnectionState.CONNECTED)
         oConnectedControlboxInfo.IsDongleConnected = bResultInterpretation
 
         If bResultInterpretation = True Then

@@ -452,7 +452,7 @@ Namespace CommHigh
                 If System.Enum.IsDefined(GetType(EDongleConnectionState), iVal) Then
                     iDongleConnectionState = CType(iVal, EDongleConnectionState)
                 Else
-                    iDongleConnectionState = EDongleConnectionState.NotConnected
+                    iDongleConnectionState = EDongleConnectionState.DISCONNECTED
                 End If
             Else
                 oCommError = New SCommunicationError(ECommunicationError.CE_CB_ERROR_VALUE_FROM_CB_INVALID, oCommError)

@@ -131,7 +131,7 @@ Namespace CommHigh
 				Me.CommunicationHelper.Flasher(iIndex).CBCommunicationObject = CBCommunicationObject
 
 				'Check if parser supports assigned device
-				If (Me.CommunicationHelper.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes = SolleDex.EFlashImageType.None) Then
+				If (Me.CommunicationHelper.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes = SolleDex.EFlashImageType.Unknown) Then
 					'This is a valid case where the JOS file is cut off by customers manually because it is too big for their codecheck tools
 					'If a parser is a SolleDex and imagetype is none
 				ElseIf (bBootloaderFlashing AndAlso (Me.CommunicationHelper.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(SolleDex.EFlashImageType.Bootloader) = False)) Then
@@ -139,7 +139,7 @@ Namespace CommHigh
 					' flashing needs the App type. A mismatch returns -184 at once, before the
 					' reconnect block at the end, so no reinit happens.
 					Return CType(-184L, enCommunicationErrors)
-				ElseIf Not bBootloaderFlashing AndAlso (Me.CommunicationHelper.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(SolleDex.EFlashImageType.App) = False) Then
+				ElseIf Not bBootloaderFlashing AndAlso (Me.CommunicationHelper.Flasher(iIndex).FlashImageParser?.getAvailableFlashImageTypes.HasFlag(SolleDex.EFlashImageType.APPLICATION) = False) Then
 					Return CType(-184L, enCommunicationErrors)
 				End If
 

@@ -401,7 +401,7 @@ Namespace CommHigh
                 Return enCommunicationErrors.NO_ERR
             End If
 
-            Dim eProductType As EInternalProductType = EInternalProductType.NO_DEFINITION
+            Dim eProductType As EInternalProductType = EInternalProductType.NotDefined
             Dim eProductVariant As EInternalProductVariant = EInternalProductVariant.NO_DEFINITION
             Dim bIsGenericProductType As Boolean = False
 
@@ -423,10 +423,10 @@ Namespace CommHigh
                             Case GetType(Decimal)
                                 eProductType = Int(CDec(oKVP.Value.Value))
                             Case Else
-                                eProductType = EInternalProductType.NO_DEFINITION
+                                eProductType = EInternalProductType.NotDefined
                         End Select
 
-                        If eProductType <> EInternalProductType.NO_DEFINITION AndAlso GetType(EInternalProductType).GetField(eProductType.ToString).IsDefined(GetType(GenericProductTypeAttribute), False) Then
+                        If eProductType <> EInternalProductType.NotDefined AndAlso GetType(EInternalProductType).GetField(eProductType.ToString).IsDefined(GetType(GenericProductTypeAttribute), False) Then
                             'DO Nothing
                         End If
 
@@ -453,7 +453,7 @@ Namespace CommHigh
                 ' variant missing from the context stays NO_DEFINITION, so the box's variant must
                 ' then equal NO_DEFINITION. If Controlbox is Nothing, the ?. comparisons yield
                 ' Nothing, and If treats that as False, so no mismatch is reported.
-                If eProductType <> EInternalProductType.NO_DEFINITION AndAlso eProductType >= EInternalProductType.NO_DEFINITION Then
+                If eProductType <> EInternalProductType.NotDefined AndAlso eProductType >= EInternalProductType.NotDefined Then
                     If oConnectedControlboxInfo.Controlbox?.ControlboxVersionInfo.InternalProductType <> eProductType Then
                         Return enCommunicationErrors.PRODUCT_TYPE_MISSSMATCHING
                     End If

@@ -515,7 +515,7 @@ Namespace CommHigh
                     If bLinOnly Then
                         ' With bLinOnly, an UnknownMISADEX bootloader returns success at once. No
                         ' Connect, no EnterBootloader and no reinitCB happen for it.
-                        If oConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.BootloaderType = GarroVik.Communication.Base.DataTypes.EBootloader.UnknownMISADEX Then
+                        If oConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.BootloaderType = GarroVik.Communication.Base.DataTypes.EBootloader.MISADEX Then
                             Return enCommunicationErrors.NoError
                         Else
                             EErr = enCommunicationErrors.CBFirmwareVersionNotSupportXCP_UART ' !!!
@@ -553,7 +553,7 @@ Namespace CommHigh
             ' Only an UnknownMISADEX bootloader is started. Any other type reports
             ' FirmwareUpdate_NotSupported without contact.
             Select Case oConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.BootloaderType
-                Case EBootloader.UnknownMISADEX
+                Case EBootloader.MISADEX
                     EErr = enCommunicationErrors.NoError
 
                 Case Else

@@ -63,7 +63,7 @@ Namespace CommHigh
                     Me.DongleVersion = -1
                     ' Only exactly 1 counts as valid in IsValid. Any other value is invalid.
                     Me.ValidByte = 0 'invalid
-                    Me.InternalProductType = EInternalProductType.UNINIT
+                    Me.InternalProductType = EInternalProductType.UNKNOWN
                     Me.InternalProductVariant = EInternalProductVariant.PART_1
                     Me.DeviceType = EDevice.UNINIT
                     Me.ConfigVersion = New Version(0, 0, 0, 0)

@@ -198,7 +198,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim bReturn As Boolean = False
         Dim bFlagDongleIsConnected As Boolean = False
 
-        Dim oDongleConn As EDongleConnectionState = EDongleConnectionState.DONGLE_NOT_CONNECTED
+        Dim oDongleConn As EDongleConnectionState = EDongleConnectionState.DISCONNECTED
         Dim iMaxRetries As Integer = 3
 
         ' Detection runs only when dongle support is reported and a single box without
@@ -224,7 +224,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Next
             ' Only a successful read reporting DONGLE_CONNECTED counts. The result is also stored
             ' on the box.
-            bReturn = (bFlagDongleIsConnected And oDongleConn = EDongleConnectionState.DONGLE_CONNECTED)
+            bReturn = (bFlagDongleIsConnected And oDongleConn = EDongleConnectionState.CONNECTED)
             oConnectedControlboxInfo.IsDongleConnected = bReturn
         End If
         Return bReturn

@@ -54,7 +54,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim bytControlboxIDLength As Integer
 
         ' Invalid is set first, so every False return leaves the state as Invalid.
-        iDongleConnectionState = EDongleConnectionState.Invalid
+        iDongleConnectionState = EDongleConnectionState.UNKNOWN
         If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return False
 
         bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.policy_Dongle_Connection_State, _
@@ -76,7 +76,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             If [Enum].IsDefined(GetType(EDongleConnectionState), iReceivedDataLength) Then
                 iDongleConnectionState = CType(iReceivedDataLength, EDongleConnectionState)
             Else
-                iDongleConnectionState = EDongleConnectionState.NotConnected
+                iDongleConnectionState = EDongleConnectionState.DISCONNECTED
             End If
 
             ' True means a reply of the expected length arrived and was decoded.

@@ -482,7 +482,7 @@ quickEnd:
 
             If lBlockSize <= 0 Then lBlockSize = readGlobalParameterImageSize(oConnectedControlboxInfo)
 
-            oReturnValue = oConnectedControlboxInfo.Controlbox.GetChecksum(EChecksumType.Checksum_Type_CRC16_CCITT, lCalculatedChecksum, lAddress, lBlockSize) 'Error Handling is inside
+            oReturnValue = oConnectedControlboxInfo.Controlbox.GetChecksum(EChecksumType.CRC_16_CCITT, lCalculatedChecksum, lAddress, lBlockSize) 'Error Handling is inside
 
             'Get transmitted checksum from CB
             If oReturnValue.IsError Then iLastError = CType(enCommunicationErrors.USM_Port_Get_Checksum_ERROR, enCommunicationErrors)

@@ -1670,7 +1670,7 @@ Public Class clsConnectionCheckThread
         Dim bFoundInBootloader As Boolean
         Dim bFoundInApplication As Boolean
         Dim sComPort As String = ""
-        Dim slastConnectedDeviceInfo As clsConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.BY_DEFAULT, New Version(0, 0, 0), "")
+        Dim slastConnectedDeviceInfo As clsConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Unknown, New Version(0, 0, 0), "")
         ' Read once at thread start. A flash image changed later is not seen until the thread is
         ' restarted.
         Dim verTargetIDFirmwareRevision As System.Version = Me.CommunicationGUIHandler.getFlashImageFWRev()
@@ -1680,7 +1680,7 @@ Public Class clsConnectionCheckThread
                 Case EnumContinuousCBCallbackState.WaitingForConnectionInit
                     ' Default identity: BY_DEFAULT mode, version 0.0.0 and empty production data.
                     ' It stays in use when change detection is off.
-                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.BY_DEFAULT, New Version(0, 0, 0), "")
+                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Unknown, New Version(0, 0, 0), "")
                     etContinuousCBCallbackState = EnumContinuousCBCallbackState.WaitingForConnectionLoop
                 Case EnumContinuousCBCallbackState.WaitingForConnectionLoop
                     Dim verIDFirmwareRevision As New Version
@@ -1727,7 +1727,7 @@ Public Class clsConnectionCheckThread
                                     If clsConnectionCheckThread.CheckControlboxChangedContinuousModeProductionData Then
                                         Me.CommunicationGUIHandler.readProductionData(enCCThreadHandling.NONE, sControlboxProductionData)
                                     End If
-                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.XCP, verIDFirmwareRevision, sControlboxProductionData)
+                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Firmware, verIDFirmwareRevision, sControlboxProductionData)
                                 ElseIf bFoundInBootloader Then
                                     slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Bootloader, verIDFirmwareRevision, "")
                                 End If
@@ -1743,17 +1743,17 @@ Public Class clsConnectionCheckThread
                             Me.CommunicationGUIHandler.initControlbox(enCCThreadHandling.NONE, EDeviceClasses.IDPROBE_USBCAN Or EDeviceClasses.ISO_TP)
                             Select Case Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.getConnectedDeviceType(False)
                                 Case EDevice.IDPROBE
-                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.XCP, verIDFirmwareRevision, "")
+                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Firmware, verIDFirmwareRevision, "")
                                     etContinuousCBCallbackState = EnumContinuousCBCallbackState.InvokeCallbackDelegate
                                     Me.ContinuousCBCallbackWorkingFlag = False
                                     Me.ContinuousCBCallbackWorkingFinishedFlag = False
                                 Case EDevice.ScienceMode
-                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.XCP, verIDFirmwareRevision, "")
+                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Firmware, verIDFirmwareRevision, "")
                                     etContinuousCBCallbackState = EnumContinuousCBCallbackState.InvokeCallbackDelegate
                                     Me.ContinuousCBCallbackWorkingFlag = False
                                     Me.ContinuousCBCallbackWorkingFinishedFlag = False
                                 Case EDevice.Central
-                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.XCP, verIDFirmwareRevision, "")
+                                    slastConnectedDeviceInfo = New clsConnectedDeviceInfo(EDeviceOperatingMode.Firmware, verIDFirmwareRevision, "")
                                     etContinuousCBCallbackState = EnumContinuousCBCallbackState.InvokeCallbackDelegate
                                     Me.ContinuousCBCallbackWorkingFlag = False
                                     Me.ContinuousCBCallbackWorkingFinishedFlag = False
