@@ -16,11 +16,25 @@ namespace GarroVik.FlashTool.Parser
             get { return FlashData.AppHeaderInfoParser.AppInfoHeader; }
         }
 
-        public FlashDataAbstract FlashData { get; set; }
+        public FlashDataAbstract FlashData { get; set; } = new FlashDataJos(EBootloader.Cypress);
         internal FlashDataAbstract[] FlashDataBlocks { get; set; }
         public string FilePath { get; set; }
 
-        public List<SCypressDataLine> CypressFlashImage { get; set; }
+        private List<SCypressDataLine> lstCypressFlashImage;
+
+        /// <summary>The rows of the file; the flash data carries the same list for the Cypress flasher.</summary>
+        public List<SCypressDataLine> CypressFlashImage
+        {
+            get { return this.lstCypressFlashImage; }
+            set
+            {
+                this.lstCypressFlashImage = value;
+                if (this.FlashData is FlashDataJos oFlashData)
+                {
+                    oFlashData.CypressFlashImage = value;
+                }
+            }
+        }
 
         /// <summary>
         /// FlashData must already be set before calling, because its address range is reset here.

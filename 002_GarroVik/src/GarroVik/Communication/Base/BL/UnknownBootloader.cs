@@ -229,9 +229,17 @@ namespace GarroVik.Communication.Base.BL
             return IsOnline();
         }
 
+        /// <summary>The bootloader answers its info request (a bootloader whose protocol is not known answers none).</summary>
         protected virtual bool IsOnline()
         {
-            return false;
+            try
+            {
+                return !GetBootloaderInfo(out StructBootloaderInfo _, this.ReadTimeout).IsError;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
         }
 
         #endregion
