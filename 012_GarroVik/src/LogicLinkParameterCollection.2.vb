@@ -96,7 +96,7 @@ Public Class LogicLinkParameterCollection
     ''' Returns -1 when the JSON version differs, -2 when parsing fails and 0 on success. The
     ''' layer is set before the tree is built.
     ''' </summary>
-    Public Function CreateParameters(sReceivedString As String, enActiveLayer As EnumParameterLayer) As Integer
+    Public Function CreateParameters(sReceivedString As String, enActiveLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers) As Integer
         If Not CheckJSONVersion(sReceivedString) Then
             Return -1
         End If
@@ -111,7 +111,7 @@ Public Class LogicLinkParameterCollection
     ''' <summary>
     ''' Covers ACL entries as well, since liAllParameters holds both kinds.
     ''' </summary>
-    Public Sub ChangeActiveParameterLayer(neNewLayer As EnumParameterLayer)
+    Public Sub ChangeActiveParameterLayer(neNewLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers)
         For Each oItem As LogicLinkParameter In Me.liAllParameters
             oItem.SetNewActiveLayer(neNewLayer)
         Next
@@ -198,7 +198,7 @@ Public Class LogicLinkParameterCollection
         Next
         Return -15
     End Function
-    Public Function GetSaveSet(enParameterLayer As EnumParameterLayer) As LogicLinkLLParameterDefinition
+    Public Function GetSaveSet(enParameterLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers) As LogicLinkLLParameterDefinition
         Return New LogicLinkLLParameterDefinition(Me.liAllParameters, Me.liGroups, Me.vConfigVersion, enParameterLayer)
     End Function
     Public Function SetLoadSet(oLogicLinkParameterDefinition As LogicLinkLLParameterDefinition) As Boolean
@@ -274,13 +274,13 @@ Public Class LogicLinkParameterCollection
             For Each oSubItem As LogicLinkParameter In Me.liAllParameters
                 If oSubItem.ACL_UUID = oItem.UUID Then
                     Dim sTmp As String = IIf(oItem.Value = String.Empty, "0", oItem.Value)
-                    ' Each ACL value packs three 2-bit rights: bits 0-1 for OEM, bits 2-3 for
-                    ' serviceIN, bits 4-5 for customer. For example, 45 (binary 101101) gives
+                    ' Each ACL value packs three 2-bit rights: bits 0-1 for OEM (production layer), bits 2-3 for
+                    ' serviceIN (system layer), bits 4-5 for customer (runtime layer). For example, 45 (binary 101101) gives
                     ' OEM 1, serviceIN 3 and customer 2. An empty value counts as 0, which
                     ' clears all three.
-                    oSubItem.SetACL(EnumParameterLayer.OEM, CInt(sTmp) And 3)
-                    oSubItem.SetACL(EnumParameterLayer.serviceIN, (CInt(sTmp) >> 2) And 3)
-                    oSubItem.SetACL(EnumParameterLayer.customer, (CInt(sTmp) >> 4) And 3)
+                    oSubItem.SetACL(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER, CInt(sTmp) And 3)
+                    oSubItem.SetACL(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER, (CInt(sTmp) >> 2) And 3)
+                    oSubItem.SetACL(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER, (CInt(sTmp) >> 4) And 3)
                 End If
             Next
         Next

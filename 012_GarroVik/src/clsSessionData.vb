@@ -146,7 +146,7 @@ Public Class clsSessionData
     ''' <param name="strFirmwareRev">Firmware revision that's used for limiting the selection of devices </param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function isControlboxAndFWRevAvailable(ByVal oDeviceTypeEn As Communication.Communication.EnumDevice, strFirmwareRev As String) As enCommunicationErrors
+    Public Function isControlboxAndFWRevAvailable(ByVal oDeviceTypeEn As Global.GarroVik.Communication.Base.DataTypes.EDevice, strFirmwareRev As String) As enCommunicationErrors
 
         isControlboxAndFWRevAvailable = enCommunicationErrors.CONTROLBOX_NOT_SUPPORTED
 
@@ -207,7 +207,7 @@ Public Class clsSessionData
     ''' <param name="oCBType"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function isControlboxTypeAvailableInCBList(oCBType As Communication.Communication.EnumDevice, Optional ByRef intControlboxID As Integer = -1) As Boolean Implements ISessionData.isControlboxTypeAvailableInCBList
+    Public Function isControlboxTypeAvailableInCBList(oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByRef intControlboxID As Integer = -1) As Boolean Implements ISessionData.isControlboxTypeAvailableInCBList
         isControlboxTypeAvailableInCBList = False
         For Each controlbox As clsControlbox In Me.ControlboxList
             If controlbox.DeviceTypeEn = oCBType Then
@@ -647,7 +647,7 @@ Public Class clsSessionData
     ''' </summary>
     ''' <param name="oCBType"></param>
     ''' <remarks></remarks>
-    Public Function setControlbox(oCBType As Communication.Communication.EnumDevice, Optional ByVal bIncludeUnsupportedCBType As Boolean = False) As Boolean Implements ISessionData.setControlbox
+    Public Function setControlbox(oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByVal bIncludeUnsupportedCBType As Boolean = False) As Boolean Implements ISessionData.setControlbox
         setControlbox = False
         'filter available controlbox
         Dim lstCB As List(Of clsControlbox) = ControlboxList
@@ -721,7 +721,7 @@ Public Class clsSessionData
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function getControlbox(oControlboxType As Communication.Communication.EnumDevice, Optional ByVal bIncludeUnsupportedCBType As Boolean = False) As clsControlbox Implements ISessionData.getControlbox
+    Public Function getControlbox(oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByVal bIncludeUnsupportedCBType As Boolean = False) As clsControlbox Implements ISessionData.getControlbox
 
         'filter available controlbox
         Dim lstCB As List(Of clsControlbox) = ControlboxList
@@ -756,7 +756,7 @@ Public Class clsSessionData
     ''' <param name="oCBType"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function isControlboxAvailable(ByVal oCBType As Communication.Communication.EnumDevice) As enCommunicationErrors Implements ISessionData.isControlboxAvailable
+    Public Function isControlboxAvailable(ByVal oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As enCommunicationErrors Implements ISessionData.isControlboxAvailable
         isControlboxAvailable = enCommunicationErrors.OK
         If Not isControlboxTypeAvailableInCBList(oCBType) Then
             'wrong controlbox
@@ -950,7 +950,7 @@ Public Class clsSessionData
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function isFirmwareAvailable(oCBType As Communication.Communication.EnumDevice, ByVal strFWRevision As String, ByVal bFWInterlockSubFWRevs As Boolean) As Boolean Implements ISessionData.isFirmwareAvailable
+    Public Function isFirmwareAvailable(oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice, ByVal strFWRevision As String, ByVal bFWInterlockSubFWRevs As Boolean) As Boolean Implements ISessionData.isFirmwareAvailable
         Dim oCB As clsControlbox = getControlbox(oCBType)
         Return isFirmwareAvailable(oCB, strFWRevision, bFWInterlockSubFWRevs)
     End Function

@@ -142,10 +142,10 @@ Namespace CBCommunicationDataElement
                 ' detail or CSV elements.
                 If _oDiagVersion.CompareTo(New System.Version(0, 0, 0)) = 0 Then
                     ' old diag readout (only Fault Entry Header Data)
-                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.HeaderData, _oDiagVersion, _iFaultEntryLength)
+                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.NonDiagElement, _oDiagVersion, _iFaultEntryLength)
                     ' Inside the constructor _sFaultEntryDisplayed is still "" at this point;
                     ' getDisplayText sets it only after the pattern lookup.
-                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.HeaderData,
+                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.NonDiagElement,
                                                                              _oDiagVersion,
                                                                              _iFaultNumber,
                                                                              _iFaultEntryLength,
@@ -176,8 +176,8 @@ Namespace CBCommunicationDataElement
                     Dim bHasDetailData As Boolean = False
 
                     ' get the header length of the faulteentry
-                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.BaseData, _oDiagVersion, _iFaultEntryLength)
-                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.BaseData,
+                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagBaseElement, _oDiagVersion, _iFaultEntryLength)
+                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagBaseElement,
                                                                              _oDiagVersion,
                                                                              _iFaultNumber,
                                                                              _iFaultEntryLength,
@@ -198,7 +198,7 @@ Namespace CBCommunicationDataElement
                     Dim btarBase As Byte()
                     ' The CSV pattern lookup may change the two CSV flags, which then decide
                     ' whether CSV elements are created.
-                    Dim dataTemp = _oFaultEntryData.getCSVDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.BaseData, _oDiagVersion, _iFaultEntryNum, bCSVHasInnerRepeatedData, bCSVHasDetailData)
+                    Dim dataTemp = _oFaultEntryData.getCSVDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagBaseElement, _oDiagVersion, _iFaultEntryNum, bCSVHasInnerRepeatedData, bCSVHasDetailData)
 
                     ' The base element gets only the first Length bytes, and the detail copy below
                     ' uses the size of that array as its start offset.
@@ -230,15 +230,15 @@ Namespace CBCommunicationDataElement
 
                     ' Fault Detail CSV
                     ' get the error detail length
-                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.DetailData, _oDiagVersion, _iFaultEntryLength)
+                    Length = _oFaultEntryData.getDataElementLength(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagDetailElement, _oDiagVersion, _iFaultEntryLength)
 
                     Dim oReplaceDelegateForDetails As Func(Of Byte(), String) = Nothing
-                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DetailData, _oDiagVersion, _iFaultNumber, _iFaultEntryLength, bHasDetailData, _sFaultEntryDisplayed, PatternId, oReplaceDelegateForDetails)
+                    sFormatPattern = _oFaultEntryData.getDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagDetailElement, _oDiagVersion, _iFaultNumber, _iFaultEntryLength, bHasDetailData, _sFaultEntryDisplayed, PatternId, oReplaceDelegateForDetails)
 
                     oDetailElement = New clsFaultEntryDataElement(_oFWPlatform, _iFaultEntryNum, _iFaultNumber, _oDiagVersion, Length, _sFaultEntryDisplayed, True, Nothing, oReplaceDelegateForDetails, sFormatPattern, "", "", True) With {.IncludeDebugInfo = Me.IncludeDebugInfo}
 
                     ' get the data for the fault detail readout
-                    Dim dataTemp2 = _oFaultEntryData.getCSVDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DetailData, _oDiagVersion, _iFaultNumber, bCSVHasInnerRepeatedData, bCSVHasDetailData)
+                    Dim dataTemp2 = _oFaultEntryData.getCSVDataElementPattern(clsFaultEntryAbstractBase.enFaultEntryElementType.DiagDetailElement, _oDiagVersion, _iFaultNumber, bCSVHasInnerRepeatedData, bCSVHasDetailData)
 
                     Dim btarDetail As Byte()
                     If Length > 0 Then
@@ -336,7 +336,7 @@ Namespace CBCommunicationDataElement
             Get
                 ' Casting to an enum does not check the value, so an unknown fault number still
                 ' converts, and ToString then gives the number itself.
-                Return CType(_iFaultNumber, enFaultNumber)
+                Return CType(_iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
             End Get
         End Property
 
@@ -784,22 +784,22 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the length of the CBID Data Element.</returns>
-        Public Function getLength(ByVal oCBID As enCBIDData, ByVal oDeviceType As Communication.Communication.EnumDevice, Optional ByRef bDynamicLength As Boolean = False) As Integer
+        Public Function getLength(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByRef bDynamicLength As Boolean = False) As Integer
             Dim Length As Integer = 0
             Dim DynamicLengthFieldAttributeArray As Object()
 
             ' GetField returns Nothing for a value that is not a named member of enCBIDData, so
             ' oCBID must be a defined member. bDynamicLength is set through ByRef before any
             ' return, so callers can always read it.
-            DynamicLengthFieldAttributeArray = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(GarroVik.Communication.ControlBox.DynamicLengthFieldAttribute), False)
+            DynamicLengthFieldAttributeArray = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False)
             Length = DynamicLengthFieldAttributeArray.Length
             bDynamicLength = (Length > 0)
 
             If bDynamicLength Then
                 Return Length
-            ElseIf ((oDeviceType = Communication.Communication.EnumDevice.lngTCControlBoxA5200_35_LP) Or _
-                    (oDeviceType = Communication.Communication.EnumDevice.lngTCControlBoxA5200_35_BD) Or _
-                    (oDeviceType = Communication.Communication.EnumDevice.lngTCControlBoxA5200_39_BD)) _
+            ElseIf ((oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_LP) Or _
+                    (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_BD) Or _
+                    (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_39_BD)) _
                    AndAlso (oCBID = enCBIDData.HWIdentNr) Then
                 Return 32
             Else
@@ -814,7 +814,7 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the result length of the CBID Data Element.</returns>
-        Public Function getResultCodeLengthOfControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Communication.Communication.EnumDevice) As Integer
+        Public Function getResultCodeLengthOfControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Integer
             Return getLength(oCBID, oDeviceType)
         End Function
 
@@ -824,7 +824,7 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the raw byte array of the CBID Data Element.</returns>
-        Public Function createByteArrayForControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Communication.Communication.EnumDevice) As Byte()
+        Public Function createByteArrayForControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Byte()
             ' The array size follows getLength, including the fixed 32-byte HWIdentNr case.
             Return New Byte(Me.getLength(oCBID, oDeviceType) - 1) {}
         End Function
@@ -965,7 +965,7 @@ Namespace CBCommunicationDataElement
             Me.oCBIDEnum = oCBID
             Me.iLength = iCBIDLength
             ' The check matches getLength and needs oCBID to be a named enum member.
-            bIsDynamicLength = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(GarroVik.Communication.ControlBox.DynamicLengthFieldAttribute), False).Length > 0
+            bIsDynamicLength = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False).Length > 0
             Me.bSignedDataValue = bSigned
             Me.bReadOnly = isReadOnly
             Me.dFullReplaceDelegate = dFullReplacementDelegate

@@ -139,7 +139,7 @@ Namespace CBCommunicationDataElement
         ''' <summary>
         ''' Every branch of the constructor's Select overwrites this value.
         ''' </summary>
-        Private _oFaultNumber As [Enum] = CType(-2, enFaultNumber) ''which must be => UInt32
+        Private _oFaultNumber As [Enum] = CType(-2, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber) ''which must be => UInt32
         Private _sFaultEntryDisplayed As String = ""
 
         Private _oFWPlatform As Communication.enFirmwareFamily = CType(0, enFirmwareFamily)
@@ -180,28 +180,28 @@ Namespace CBCommunicationDataElement
 
                 Case enFirmwareFamily.DiagLogicDrive1_6
                     If isFaultDefined() Then
-                        _oFaultNumber = CType(iFaultNumber, enFaultNumberDiagLOGICDrive)
+                        _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     Else
-                        _oFaultNumber = CType(-1, enFaultNumberDiagLOGICDrive)
+                        _oFaultNumber = CType(-1, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     End If
 
                 Case enFirmwareFamily.DiagLogicDrive
                     If _oDiagVersion.Major > 0 Then
                         If isFaultDefined() Then
-                            _oFaultNumber = CType(iFaultNumber, enFaultNumberDiag)
+                            _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                         Else
-                            _oFaultNumber = CType(-1, enFaultNumberDiag)
+                            _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                         End If
                     Else
                         If isFaultDefined() Then
-                            _oFaultNumber = CType(iFaultNumber, enFaultNumber)
+                            _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
                         Else
-                            _oFaultNumber = CType(-1, enFaultNumber)
+                            _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
                         End If
                     End If
-                ' Any other family uses enFaultNumberDiag -1.
+                ' Any other family uses Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag -1.
                 Case Else
-                    _oFaultNumber = CType(-1, enFaultNumberDiag)
+                    _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
             End Select
 
             bReadOnly = isReadOnly
@@ -293,11 +293,11 @@ Namespace CBCommunicationDataElement
                         sPropName = sPropName & vbCr & vbCr & _oFaultNumber.ToString & " (No.: " & _iFaultNumber.ToString & ")"
                     End If
                 Else
-                    ' Undefined numbers are named by enFaultNumber -1 whatever the family.
+                    ' Undefined numbers are named by Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber -1 whatever the family.
                     If _iFaultNumber >= 0 Then
-                        sPropName = sPropName & vbCr & vbCr & CType(-1, enFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & " / " & Hex(_iFaultNumber).ToString & "h)"
+                        sPropName = sPropName & vbCr & vbCr & CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & " / " & Hex(_iFaultNumber).ToString & "h)"
                     Else
-                        sPropName = sPropName & vbCr & vbCr & CType(-1, enFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & ")"
+                        sPropName = sPropName & vbCr & vbCr & CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & ")"
                     End If
                 End If
 
@@ -327,14 +327,14 @@ Namespace CBCommunicationDataElement
                 Select Case FWPlatform
                     Case enFirmwareFamily.DiagLogicDrive
                         If _oDiagVersion.Major > 0 Then
-                            Return GetType(enFaultNumberDiag)
+                            Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                         Else
-                            Return GetType(enFaultNumber)
+                            Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
                         End If
                     Case enFirmwareFamily.DiagLogicDrive1_6
-                        Return GetType(enFaultNumberDiagLOGICDrive)
+                        Return GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     Case Else
-                        Return GetType(enFaultNumberDiag)
+                        Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                 End Select
             End Get
         End Property
@@ -346,15 +346,15 @@ Namespace CBCommunicationDataElement
                 Case enFirmwareFamily.DiagLogicDrive2_0
                     Return [Enum].IsDefined(GetType(enFaultNumberDiagLOGICDrive2_0), CInt(_iFaultNumber))
                 Case enFirmwareFamily.DiagLogicDrive1_6
-                    Return [Enum].IsDefined(GetType(enFaultNumberDiagLOGICDrive), CInt(_iFaultNumber))
+                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive), CInt(_iFaultNumber))
                 Case enFirmwareFamily.DiagLogicDrive
                     If _oDiagVersion.Major > 0 Then
-                        Return [Enum].IsDefined(GetType(enFaultNumberDiag), CInt(_iFaultNumber))
+                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), CInt(_iFaultNumber))
                     Else
-                        Return [Enum].IsDefined(GetType(enFaultNumber), CInt(_iFaultNumber))
+                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber), CInt(_iFaultNumber))
                     End If
                 Case Else
-                    Return [Enum].IsDefined(GetType(enFaultNumberDiag), CInt(_iFaultNumber))
+                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), CInt(_iFaultNumber))
             End Select
         End Function
 

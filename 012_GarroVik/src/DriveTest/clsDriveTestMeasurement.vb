@@ -6,7 +6,7 @@ Namespace DriveTest
 
     Public Class clsDriveTestMeasurement
         Inherits clsDriveTestMeasurementBaseV2
-        Implements IXCPDAQMeasurement
+        Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement
 
         Private oDriveTestParameter As ObjectData.clsDriveTestParameter
 
@@ -196,7 +196,7 @@ Namespace DriveTest
         ' Drive test parameter
         ' ---------------------
 
-        Public ReadOnly Property IXCPDAQParameter() As Communication.IXCPDAQParameter Implements IXCPDAQMeasurement.IXCPDAQParameter
+        Public ReadOnly Property IXCPDAQParameter() As Global.GarroVik.Communication.DAQ.XCP.IXCPDAQParameter Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.IXCPDAQParameter
             Get
                 Return oDriveTestParameter
             End Get
@@ -355,7 +355,7 @@ Namespace DriveTest
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Property DAQListIndex() As Integer Implements IXCPDAQMeasurement.DAQListIndex
+        Public Property DAQListIndex() As Integer Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.DAQListIndex
             Get
                 Return iDAQListIndex
             End Get
@@ -370,7 +370,7 @@ Namespace DriveTest
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Property ODTListNumber() As Integer Implements IXCPDAQMeasurement.ODTListNumber
+        Public Property ODTListNumber() As Integer Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.ODTListNumber
             Get
                 Return iODTListNumber
             End Get
@@ -385,7 +385,7 @@ Namespace DriveTest
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Property ODTEntryNumber() As Integer Implements IXCPDAQMeasurement.ODTEntryNumber
+        Public Property ODTEntryNumber() As Integer Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.ODTEntryNumber
             Get
                 Return iODTEntryNumber
             End Get
@@ -400,7 +400,7 @@ Namespace DriveTest
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Property ODTEntryByteIndex() As Integer Implements IXCPDAQMeasurement.ODTEntryByteIndex
+        Public Property ODTEntryByteIndex() As Integer Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.ODTEntryByteIndex
             Get
                 Return iODTEntryByteIndex
             End Get
@@ -410,7 +410,7 @@ Namespace DriveTest
         End Property
 
         ' V1.0.107J
-        ReadOnly Property ODTEntryByteCount(ByVal iGranularityODTEntrySize_DAQ As Integer) As Integer Implements IXCPDAQMeasurement.ODTEntryByteCount
+        ReadOnly Property ODTEntryByteCount(ByVal iGranularityODTEntrySize_DAQ As Integer) As Integer
             Get
                 ' The byte count is the larger of used bytes and granularity, e.g. 2 used bytes at
                 ' granularity 4 gives 4, and 6 used bytes gives 6.
@@ -418,7 +418,11 @@ Namespace DriveTest
             End Get
         End Property
 
-        Public Overrides Function ToString() As String Implements IXCPDAQMeasurement.ToString
+        Public Function GetODTEntryByteCount(ByVal iGranularityODTEntrySize_DAQ As Integer) As Integer Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.GetODTEntryByteCount
+            Return ODTEntryByteCount(iGranularityODTEntrySize_DAQ)
+        End Function
+
+        Public Overrides Function ToString() As String Implements Global.GarroVik.Communication.DAQ.XCP.IXCPDAQMeasurement.ToString
             ' A name that is Nothing also compares equal to "" here. With a name, the base text is
             ' used, which appends "*" when any range is defined.
             If DriveTestParameterName <> "" Then

@@ -112,7 +112,7 @@ Namespace ObjectData
         ''' <param name="oCBType">Optional: default = default setting of type from DB table Controlbox</param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Function setControlbox(ByVal oCBType As GarroVik.Communication.Communication.EnumDevice, Optional bIncludeUnsupportedCBType As Boolean = False) As Boolean
+        Function setControlbox(ByVal oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional bIncludeUnsupportedCBType As Boolean = False) As Boolean
 
         ''' <summary>
         ''' Setzt anhand der Idenfizier-CAN-Info (aus FW struct) die entsprechende Controlbos (eine gewisse Typenvariante)
@@ -133,7 +133,7 @@ Namespace ObjectData
         ''' <param name="oControlboxType">Der als key verwendete ControlboxType</param>
         ''' <returns>Die passende Controlbox oder Nothing.</returns>
         ''' <remarks></remarks>
-        Function getControlbox(oControlboxType As Communication.Communication.EnumDevice, Optional bIncludeUnsupportedCBType As Boolean = False) As clsControlbox
+        Function getControlbox(oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional bIncludeUnsupportedCBType As Boolean = False) As clsControlbox
 
         ''' <summary>
         ''' Gibt die Controlbox zu einem gegebenen key (ControlboxID) wieder.
@@ -149,7 +149,7 @@ Namespace ObjectData
         ''' <param name="oCBType">die auf Vorhandensein zu prüfende Kontrollbox.</param>
         ''' <returns>Bool OK oder nicht OK.</returns>
         ''' <remarks></remarks>
-        Function isControlboxAvailable(oCBType As Communication.Communication.EnumDevice) As enCommunicationErrors
+        Function isControlboxAvailable(oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As enCommunicationErrors
 
         ''' <summary>
         ''' Prüft anhand von ControlBoxType, ob die entsprechende Controlbox in der DB existiert
@@ -158,7 +158,7 @@ Namespace ObjectData
         ''' <param name="intControlBoxID">Out: Integer - ControlboxID von gefundener Controlbox-Typ in der DB</param>
         ''' <returns>true = gefunden, false = nicht gefunden</returns>
         ''' <remarks></remarks>
-        Function isControlboxTypeAvailableInCBList(ByVal oCBType As GarroVik.Communication.Communication.EnumDevice,
+        Function isControlboxTypeAvailableInCBList(ByVal oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice,
                                    Optional ByRef intControlboxID As Integer = -1) As Boolean
 
         ''' <summary>
@@ -251,7 +251,7 @@ Namespace ObjectData
         ''' <summary>
         ''' Same check, but the controlbox is selected by its device type.
         ''' </summary>
-        Function isFirmwareAvailable(ByVal oCBType As Communication.Communication.EnumDevice, ByVal strFWRevision As String, ByVal bFWInterlockSubFWRevs As Boolean) As Boolean
+        Function isFirmwareAvailable(ByVal oCBType As Global.GarroVik.Communication.Base.DataTypes.EDevice, ByVal strFWRevision As String, ByVal bFWInterlockSubFWRevs As Boolean) As Boolean
 
         ''' <summary>
         ''' Same check against a controlbox instance.

@@ -15,10 +15,10 @@ Namespace ObjectData
         Public Property Groups As List(Of LogicLinkGroups) = New List(Of LogicLinkGroups)
 
         <clsFieldDescriptor("ParameterLayer", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
-        Public Property Parameter_Layer As Communication.LOGIClink.EnumParameterLayer = Communication.LOGIClink.EnumParameterLayer.UNKNOWN
+        Public Property Parameter_Layer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers = Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.UNKNOWN
 
         <clsFieldDescriptor("DeviceType", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
-        Public Property DeviceTypeEn As Communication.Communication.EnumDevice = Communication.Communication.EnumDevice.LOGIClink
+        Public Property DeviceTypeEn As Global.GarroVik.Communication.Base.DataTypes.EDevice = Global.GarroVik.Communication.Base.DataTypes.EDevice.LOGIClink
 
         <clsFieldDescriptor("InternalProductVariant", GetType(Integer), 0, False, enTableNames.LogicLinkLLParameterDefinition, False)>
         Public Property InternalProductVariant As Communication.enInternalProductVariant
@@ -45,7 +45,7 @@ Namespace ObjectData
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal lstParameters As List(Of LOGIClinkParameter), ByVal lstGroups As List(Of LogicLinkGroups), ByVal oConfigVersion As Version, ByVal enParameterLayer As Communication.LOGIClink.EnumParameterLayer, Optional ByVal oInternalProductVariant As Communication.enInternalProductVariant = Nothing)
+        Public Sub New(ByVal lstParameters As List(Of LOGIClinkParameter), ByVal lstGroups As List(Of LogicLinkGroups), ByVal oConfigVersion As Version, ByVal enParameterLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, Optional ByVal oInternalProductVariant As Communication.enInternalProductVariant = Nothing)
             Parameters = lstParameters
             Groups = lstGroups
             ConfigVersion = oConfigVersion

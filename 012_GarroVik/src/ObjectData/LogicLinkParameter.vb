@@ -58,7 +58,7 @@ Public Class LogicLinkParameter
     ''' <summary>
     ''' Selects which entry of dicAccess governs icons, visibility and editing.
     ''' </summary>
-    Private enActiveLayer As LogicLink.EnumParameterLayer
+    Private enActiveLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers
 
     Private iUUID As Int32
     Private iACLUUID As Int32
@@ -84,7 +84,7 @@ Public Class LogicLinkParameter
     Private iMinLength As Int32
     Private iMaxLength As Int32
     Private oTag As Object
-    Private dicAccess As Dictionary(Of LogicLink.EnumParameterLayer, enACL_Layout)
+    Private dicAccess As Dictionary(Of Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, enACL_Layout)
     Private enValueType As EnhancedTextbox.enInputDataType = EnhancedTextbox.enInputDataType.Undefined
     Private bSelected As Boolean
     Private bParameterActualVisible As Boolean = False
@@ -552,16 +552,16 @@ Public Class LogicLinkParameter
         Get
             ' The layer value is stored as enACL_Layout and exposed as Int32 for the database
             ' field.
-            Return IIf(dicAccess.ContainsKey(LogicLink.EnumParameterLayer.Runtime), dicAccess(LogicLink.EnumParameterLayer.Runtime), 0)
+            Return IIf(dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER), dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER), 0)
         End Get
         Set(value As Int32)
-            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(LogicLink.EnumParameterLayer.Runtime)) Then
-                dicAccess(LogicLink.EnumParameterLayer.Runtime) = value
+            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER)) Then
+                dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER) = value
             Else
                 If (dicAccess Is Nothing) Then
-                    dicAccess = New Dictionary(Of LogicLink.EnumParameterLayer, enACL_Layout)
+                    dicAccess = New Dictionary(Of Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, enACL_Layout)
                 End If
-                dicAccess.Add(LogicLink.EnumParameterLayer.Runtime, value)
+                dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER, value)
             End If
         End Set
     End Property
@@ -569,16 +569,16 @@ Public Class LogicLinkParameter
     <clsFieldDescriptor("ACL_System", GetType(Int32), 0, , enTableNames.LogicLinkParameter)>
     Public Property ACL_System() As Int32
         Get
-            Return IIf(dicAccess.ContainsKey(LogicLink.EnumParameterLayer.System), dicAccess(LogicLink.EnumParameterLayer.System), 0)
+            Return IIf(dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER), dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER), 0)
         End Get
         Set(value As Int32)
-            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(LogicLink.EnumParameterLayer.System)) Then
-                dicAccess(LogicLink.EnumParameterLayer.System) = value
+            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER)) Then
+                dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER) = value
             Else
                 If (dicAccess Is Nothing) Then
-                    dicAccess = New Dictionary(Of LogicLink.EnumParameterLayer, enACL_Layout)
+                    dicAccess = New Dictionary(Of Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, enACL_Layout)
                 End If
-                dicAccess.Add(LogicLink.EnumParameterLayer.System, value)
+                dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER, value)
             End If
         End Set
     End Property
@@ -586,16 +586,16 @@ Public Class LogicLinkParameter
     <clsFieldDescriptor("ACL_Production", GetType(Int32), 0, , enTableNames.LogicLinkParameter)>
     Public Property ACL_Production() As Int32
         Get
-            Return IIf(dicAccess.ContainsKey(LogicLink.EnumParameterLayer.Production), dicAccess(LogicLink.EnumParameterLayer.Production), 0)
+            Return IIf(dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER), dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER), 0)
         End Get
         Set(value As Int32)
-            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(LogicLink.EnumParameterLayer.Production)) Then
-                dicAccess(LogicLink.EnumParameterLayer.Production) = value
+            If (dicAccess IsNot Nothing AndAlso dicAccess.ContainsKey(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER)) Then
+                dicAccess(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER) = value
             Else
                 If (dicAccess Is Nothing) Then
-                    dicAccess = New Dictionary(Of LogicLink.EnumParameterLayer, enACL_Layout)
+                    dicAccess = New Dictionary(Of Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, enACL_Layout)
                 End If
-                dicAccess.Add(LogicLink.EnumParameterLayer.Production, value)
+                dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER, value)
             End If
         End Set
     End Property
@@ -609,16 +609,16 @@ Public Class LogicLinkParameter
     ''' hidden until ACLs are set.
     ''' </summary>
     Public Sub New()
-        dicAccess = New Dictionary(Of LogicLink.EnumParameterLayer, enACL_Layout)
-        dicAccess.Add(LogicLink.EnumParameterLayer.Runtime, enACL_Layout.None)
-        dicAccess.Add(LogicLink.EnumParameterLayer.System, enACL_Layout.None)
-        dicAccess.Add(LogicLink.EnumParameterLayer.Production, enACL_Layout.None)
+        dicAccess = New Dictionary(Of Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, enACL_Layout)
+        dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER, enACL_Layout.None)
+        dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.SYSTEM_PARAMETER, enACL_Layout.None)
+        dicAccess.Add(Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.PRODUCTION_PARAMETER, enACL_Layout.None)
     End Sub
 
     ''' <summary>
     ''' Recomputes the icon, visibility and enable state for the new layer.
     ''' </summary>
-    Public Sub SetNewActiveLayer(enNewLayer As LogicLink.EnumParameterLayer)
+    Public Sub SetNewActiveLayer(enNewLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers)
         enActiveLayer = enNewLayer
         UpdateAccess()
     End Sub
@@ -917,7 +917,7 @@ Public Class LogicLinkParameter
     ''' Adds or replaces the layer entry but does not refresh the icon or visibility. That happens
     ''' at the next SetNewActiveLayer.
     ''' </summary>
-    Public Sub SetACL(enLayer As LogicLink.EnumParameterLayer, iValue As Integer)
+    Public Sub SetACL(enLayer As Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, iValue As Integer)
         dicAccess(enLayer) = iValue
     End Sub
 
@@ -935,7 +935,7 @@ Public Class LogicLinkParameter
 
     Private Sub UpdateAccess()
         ' With no active layer, access state and controls are left unchanged.
-        If (enActiveLayer <> LogicLink.EnumParameterLayer.None) Then
+        If (enActiveLayer <> Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.UNKNOWN) Then
             ' Super-user mode ignores the ACL and always gives a visible, editable parameter.
             If (bSuperUser) Then
                 imAccessImage = My.Resources.plain_ReadWrite
@@ -1462,7 +1462,7 @@ Public Class LogicLinkParameter
         If (bError) Then
             ' Error marking is applied only when the active layer grants write access. Read-only
             ' and hidden parameters keep their normal look even when the value is out of range.
-            If (enActiveLayer <> LogicLink.EnumParameterLayer.None AndAlso (dicAccess(enActiveLayer) And enACL_Layout.Write)) Then
+            If (enActiveLayer <> Global.GarroVik.Communication.Accessory.LOGIClink.EParameterLayers.UNKNOWN AndAlso (dicAccess(enActiveLayer) And enACL_Layout.Write)) Then
                 If (tbTextBoxControl IsNot Nothing) Then
                     tbTextBoxControl.BackColor = colBackError
                 ElseIf (tfEnhancedTextFieldControl IsNot Nothing) Then

@@ -48,10 +48,10 @@ Public Class MCDParameter
                    ByVal eLanguage As clsCultureSettings.enLanguage,
                    vVersionAdaptive As Version,
                    vVersionFactory As Version,
-                   ParameterListAdaptive As Dictionary(Of Communication.Communication.EnumDevice, ObjectData.MotherParameterSet),
-                   ParameterListFactory As Dictionary(Of Communication.Communication.EnumFWPlatformType, ObjectData.MotherParameterSet),
-                   ByVal sSystemTypeAdaptive As Communication.Communication.EnumDevice,
-                   ByVal sSystemTypeFactory As Communication.Communication.EnumFWPlatformType,
+                   ParameterListAdaptive As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, ObjectData.MotherParameterSet),
+                   ParameterListFactory As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, ObjectData.MotherParameterSet),
+                   ByVal sSystemTypeAdaptive As Global.GarroVik.Communication.Base.DataTypes.EDevice,
+                   ByVal sSystemTypeFactory As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType,
                    enParameterMode As EnumParameterMode,
                    oUploadImage As Image,
                    oDownloadImage As Image,
@@ -145,8 +145,8 @@ Public Class MCDParameter
     ''' wechselt die Version des Parameters
     ''' </summary>
     Public Sub changeVersionAdaptive(vVersion As Version,
-                                     ParameterListAdaptive As Dictionary(Of Communication.Communication.EnumDevice, MotherParameterSet),
-                                     ByVal sSystemTypeAdaptive As Communication.Communication.EnumDevice,
+                                     ParameterListAdaptive As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet),
+                                     ByVal sSystemTypeAdaptive As Global.GarroVik.Communication.Base.DataTypes.EDevice,
                                      enParameterMode As EnumParameterMode, Optional bDiscardParmeter As Boolean = False)
         'Implementiederen der neuen Version
         Adaptive.ParameterListAdaptive = ParameterListAdaptive
@@ -167,8 +167,8 @@ Public Class MCDParameter
     ''' wechselt die Version des Parameters
     ''' </summary>
     Public Sub changeVersionFactory(vVersion As Version,
-                                    ParameterListFactory As Dictionary(Of Communication.Communication.EnumFWPlatformType, MotherParameterSet),
-                                    ByVal sSystemTypeFactory As Communication.Communication.EnumFWPlatformType,
+                                    ParameterListFactory As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, MotherParameterSet),
+                                    ByVal sSystemTypeFactory As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType,
                                     enParameterMode As EnumParameterMode, Optional bDiscardParmeter As Boolean = False)
         'Implementiederen der neuen Version
         Factory.ParameterListFactory = ParameterListFactory

@@ -240,15 +240,15 @@ Namespace ObjectData
             ' Enum.GetNames and Enum.GetValues both return members sorted by value. Name i and
             ' value i therefore belong to the same member, which generateForAllEnumLists relies
             ' on.
-            Dim sNames() As String = [Enum].GetNames(GetType(EnumFWPlatformType))
-            Dim iValues = [Enum].GetValues(GetType(EnumFWPlatformType))
+            Dim sNames() As String = [Enum].GetNames(GetType(Global.GarroVik.FlashTool.DataTypes.EFWPlatformType))
+            Dim iValues = [Enum].GetValues(GetType(Global.GarroVik.FlashTool.DataTypes.EFWPlatformType))
 
             Return generateForAllEnumLists(sNames, iValues)
         End Function
 
         Shared Function generateEnumProductLineList() As LOGICdriveParameter.sComboBoxElement()
-            Dim sNames() As String = [Enum].GetNames(GetType(EnumProductLine))
-            Dim iValues = [Enum].GetValues(GetType(EnumProductLine))
+            Dim sNames() As String = [Enum].GetNames(GetType(Global.GarroVik.FlashTool.DataTypes.EProductLine))
+            Dim iValues = [Enum].GetValues(GetType(Global.GarroVik.FlashTool.DataTypes.EProductLine))
 
             Return generateForAllEnumLists(sNames, iValues)
         End Function

@@ -16,8 +16,8 @@ Namespace ObjectData
         Private elLabel As UserControls.EnhancedLabel
         Private oListmember As LOGICdriveParameter
         Private vVersion As Version
-        Private dParameterList As Dictionary(Of GarroVik.Communication.Communication.EnumDevice, MotherParameterSet)
-        Private sSystemType As EnumDevice
+        Private dParameterList As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet)
+        Private sSystemType As Global.GarroVik.Communication.Base.DataTypes.EDevice
         Private eLanguage As SRG.clsCultureSettings.enLanguage = SRG.clsCultureSettings.enLanguage.english
         Private iErrorOffset As Integer = -1
         Private iSafe As Integer
@@ -33,8 +33,8 @@ Namespace ObjectData
         Private sWriteProtectedToolTipText As String = ""
 
 
-        Public Sub New(ByVal iSafe As Integer, ByVal eLanguage As SRG.clsCultureSettings.enLanguage, vVersion As Version, ParameterList As Dictionary(Of GarroVik.Communication.Communication.EnumDevice, MotherParameterSet),
-                       ByVal sSystemType As EnumDevice, sWriteProtectedToolTipText As String)
+        Public Sub New(ByVal iSafe As Integer, ByVal eLanguage As SRG.clsCultureSettings.enLanguage, vVersion As Version, ParameterList As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet),
+                       ByVal sSystemType As Global.GarroVik.Communication.Base.DataTypes.EDevice, sWriteProtectedToolTipText As String)
 
             Me.iSafe = iSafe
             Me.eLanguage = eLanguage
@@ -45,12 +45,12 @@ Namespace ObjectData
 
             ' Any system type other than ONEPCD_1 falls back to the ONEPCD_1 definition.
             ' sSystemType is overwritten too, so GenerateParameter and later calls use that entry.
-            If sSystemType = EnumDevice.ONEPCD_1 Then
+            If sSystemType = Global.GarroVik.Communication.Base.DataTypes.EDevice.ONEPCD_1 Then
                 iDataSize = ParameterList(sSystemType).generateParameterSize(vVersion)
                 Call GenerateParameter(False)
             Else
-                iDataSize = ParameterList(EnumDevice.ONEPCD_1).generateParameterSize(vVersion)
-                Me.sSystemType = EnumDevice.ONEPCD_1
+                iDataSize = ParameterList(Global.GarroVik.Communication.Base.DataTypes.EDevice.ONEPCD_1).generateParameterSize(vVersion)
+                Me.sSystemType = Global.GarroVik.Communication.Base.DataTypes.EDevice.ONEPCD_1
                 Call GenerateParameter(False)
             End If
         End Sub
@@ -69,8 +69,8 @@ Namespace ObjectData
         End Sub
 
 
-        Public Sub changeVersion(ByVal vVersion As Version, ParameterList As Dictionary(Of GarroVik.Communication.Communication.EnumDevice, MotherParameterSet),
-                                  sSystemType As EnumDevice, Optional bDiscardParmeter As Boolean = False)
+        Public Sub changeVersion(ByVal vVersion As Version, ParameterList As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet),
+                                  sSystemType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional bDiscardParmeter As Boolean = False)
             Me.ParameterList = ParameterList
             Me.SystemType = sSystemType
             Me.sVersion = vVersion
@@ -116,20 +116,20 @@ Namespace ObjectData
 
 
 #Region "Properties"
-        Public Property ParameterList() As Dictionary(Of GarroVik.Communication.Communication.EnumDevice, MotherParameterSet)
+        Public Property ParameterList() As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet)
             Get
                 Return dParameterList
             End Get
-            Set(value As Dictionary(Of GarroVik.Communication.Communication.EnumDevice, MotherParameterSet))
+            Set(value As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet))
                 dParameterList = value
             End Set
         End Property
 
-        Public Property SystemType() As EnumDevice
+        Public Property SystemType() As Global.GarroVik.Communication.Base.DataTypes.EDevice
             Get
                 Return sSystemType
             End Get
-            Set(value As EnumDevice)
+            Set(value As Global.GarroVik.Communication.Base.DataTypes.EDevice)
                 sSystemType = value
             End Set
         End Property

@@ -5,7 +5,7 @@ Namespace ObjectData
     Public Class ParameterSetAdaptivLOGICDrive
         Inherits MotherParameterSet
 
-        Public Sub New(enDevice As EnumDevice)
+        Public Sub New(enDevice As Global.GarroVik.Communication.Base.DataTypes.EDevice)
             MyBase.New(enDevice)
             ' The header goes in first so the list keeps ascending addresses from 6000 to 6016.
             newHeader()

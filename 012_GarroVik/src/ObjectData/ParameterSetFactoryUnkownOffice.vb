@@ -68,7 +68,7 @@ Namespace ObjectData
         Public ReadOnly C_BITREGISTER_CHILDS As List(Of MotherParameterSet.sParameterSet)
         Private ReadOnly C_COMBOGROUP_CHILDS As List(Of MotherParameterSet.sParameterSet)
 
-        Public Sub New(ByVal enFWPlatFormTpe As Communication.Communication.EnumFWPlatformType)
+        Public Sub New(ByVal enFWPlatFormTpe As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType)
             MyBase.New(enFWPlatFormTpe)
 
             ' Twenty-one one-bit switches, all limited to 0 to 1. The last argument counts 0 to 20

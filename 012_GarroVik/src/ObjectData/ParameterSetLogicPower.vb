@@ -16,7 +16,7 @@ Namespace ObjectData
         ''' but no parameter in this class refers to it.
         ''' </summary>
         Public Sub New()
-            MyBase.New(GarroVik.Communication.Communication.EnumDevice.LOGICpower)
+            MyBase.New(Global.GarroVik.Communication.Base.DataTypes.EDevice.LOGICpower)
             Call new100()
 
 

@@ -20,7 +20,7 @@ Public Class clsControlbox
     Private strDescription As String
     Private strInfo As String
     Private strName As String
-    Private oCBDeviceType As Communication.Communication.EnumDevice
+    Private oCBDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice
     Private intFK_CBDeviceType As Integer
     Private oFirmwarePlatform As enFirmwarePlatform = enFirmwarePlatform.Unknown
     Private intFK_FirmwarePlatformType As Integer
@@ -82,16 +82,16 @@ Public Class clsControlbox
             ' The two setters call each other; the equality checks end the mutual calls after one
             ' round trip.
             If Not (CType(DeviceTypeEn, Integer) = value) Then
-                DeviceTypeEn = CType(value, Communication.Communication.EnumDevice)
+                DeviceTypeEn = CType(value, Global.GarroVik.Communication.Base.DataTypes.EDevice)
             End If
         End Set
     End Property
 
-    Public Property DeviceTypeEn As Communication.Communication.EnumDevice
+    Public Property DeviceTypeEn As Global.GarroVik.Communication.Base.DataTypes.EDevice
         Get
             Return oCBDeviceType
         End Get
-        Set(value As Communication.Communication.EnumDevice)
+        Set(value As Global.GarroVik.Communication.Base.DataTypes.EDevice)
             oCBDeviceType = value
             If Not (DeviceType = CType(value, Integer)) Then
                 DeviceType = CType(value, Integer)

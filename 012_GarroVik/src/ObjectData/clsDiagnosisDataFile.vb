@@ -374,23 +374,23 @@ Public Class clsDiagnosisDataFile
     End Property
 
     ''' <summary>
-    ''' Any value not defined in EnumDevice maps to CB, including the initial -1. So CB is shown
+    ''' Any value not defined in Global.GarroVik.Communication.Base.DataTypes.EDevice maps to CB, including the initial -1. So CB is shown
     ''' both for real CB boxes and for unknown types.
     ''' </summary>
-    Public ReadOnly Property ControlboxDeviceTypeEnum As GarroVik.Communication.Communication.EnumDevice
+    Public ReadOnly Property ControlboxDeviceTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDevice
         Get
-            If [Enum].IsDefined(GetType(GarroVik.Communication.Communication.EnumDevice), intCBDeviceType) Then
-                Return CType(intCBDeviceType, GarroVik.Communication.Communication.EnumDevice)
+            If [Enum].IsDefined(GetType(Global.GarroVik.Communication.Base.DataTypes.EDevice), intCBDeviceType) Then
+                Return CType(intCBDeviceType, Global.GarroVik.Communication.Base.DataTypes.EDevice)
             Else
-                Return GarroVik.Communication.Communication.EnumDevice.CB
+                Return Global.GarroVik.Communication.Base.DataTypes.EDevice.CB
             End If
         End Get
     End Property
 
 
-    Public ReadOnly Property ControlboxDeviceClassTypeEnum As GarroVik.Communication.Communication.EnumDeviceClass
+    Public ReadOnly Property ControlboxDeviceClassTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceClasses
         Get
-            Return GarroVik.Communication.ControlBox.GetDeviceTypeClassEnum(Me.ControlboxDeviceTypeEnum)
+            Return Global.GarroVik.Communication.Base.CB.ControlBox.GetDeviceTypeClassEnum(Me.ControlboxDeviceTypeEnum)
         End Get
     End Property
 
@@ -668,7 +668,7 @@ Public Class clsDiagnosisDataFile
 
         ' Only LD reports for CB boxes show the raw type number and the control box key. Because
         ' undefined types map to CB, this also covers unknown types.
-        If (bLD = True) And (Me.ControlboxDeviceTypeEnum = GarroVik.Communication.Communication.EnumDevice.CB) Then
+        If (bLD = True) And (Me.ControlboxDeviceTypeEnum = Global.GarroVik.Communication.Base.DataTypes.EDevice.CB) Then
             strReturn += "Control box type: " & vbTab & vbTab & Me.ControlboxDeviceTypeEnum.ToString & " (Type = " & Me.ControlboxDeviceType & "/FK = " & Me.FK_ControlboxID & ")" & vbNewLine
         Else
 

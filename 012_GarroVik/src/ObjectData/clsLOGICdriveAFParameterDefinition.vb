@@ -23,7 +23,7 @@ Namespace ObjectData
         ''' Until either setter runs, the integer starts at -1 while the enum holds its zero value,
         ''' so the two views differ on a fresh object.
         ''' </summary>
-        Private oFirmwareplatform_Type As EnumFWPlatformType
+        Private oFirmwareplatform_Type As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType
         Private _FullParameterSet As Boolean = True
         Private _FilePath As String = ""
         Private dictParameterDictionary As Dictionary(Of Integer, IAFParameter) = New Dictionary(Of Integer, IAFParameter)()
@@ -166,18 +166,18 @@ Namespace ObjectData
                 iFirmwareplatform_Type = value
                 ' Each setter calls the other only when the values differ, so syncing the integer
                 ' and the enum stops after one round. Any integer is accepted, even one that names
-                ' no member of EnumFWPlatformType.
+                ' no member of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType.
                 If Not CInt(Firmwareplatform_TypEn) = value Then
-                    Firmwareplatform_TypEn = CType(value, EnumFWPlatformType)
+                    Firmwareplatform_TypEn = CType(value, Global.GarroVik.FlashTool.DataTypes.EFWPlatformType)
                 End If
             End Set
         End Property
 
-        Public Property Firmwareplatform_TypEn As EnumFWPlatformType
+        Public Property Firmwareplatform_TypEn As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType
             Get
                 Return oFirmwareplatform_Type
             End Get
-            Set(ByVal value As EnumFWPlatformType)
+            Set(ByVal value As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType)
                 oFirmwareplatform_Type = value
                 If Me.Firmwareplatform_Type <> CInt(value) Then
                     Me.Firmwareplatform_Type = CInt(value)

@@ -69,22 +69,22 @@ Namespace ObjectData
         ''' Dictionary of different LOGICdrive system Types for adaptive definition sets
         ''' </summary>
         ''' <remarks></remarks>
-        Private dParameterListAdaptive As Dictionary(Of EnumDevice, MotherParameterSet)
+        Private dParameterListAdaptive As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet)
         ''' <summary>
         ''' Dictionary of different LOGICdrive system Types for factory definition sets
         ''' </summary>
         ''' <remarks></remarks>
-        Private dParameterListFactory As Dictionary(Of EnumFWPlatformType, MotherParameterSet)
+        Private dParameterListFactory As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, MotherParameterSet)
         ''' <summary>
         ''' LogicDrive System Type
         ''' </summary>
         ''' <remarks></remarks>
-        Private sSystemTypeAdaptive As EnumDevice
+        Private sSystemTypeAdaptive As Global.GarroVik.Communication.Base.DataTypes.EDevice
         ''' <summary>
         ''' LogicDrive System Type
         ''' </summary>
         ''' <remarks></remarks>
-        Private sSystemTypeFactory As EnumFWPlatformType
+        Private sSystemTypeFactory As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType
         ''' <summary>
         ''' Access mode (single or multi slave)
         ''' </summary>
@@ -173,10 +173,10 @@ Namespace ObjectData
                 ByVal upload As MotherParameterSet.sUpload, _
                 ByVal download As MotherParameterSet.sDownload, _
                 ByVal vVersion As Version, _
-                ByVal ParameterListAdaptive As Dictionary(Of EnumDevice, MotherParameterSet), _
-                ByVal ParameterListFactory As Dictionary(Of EnumFWPlatformType, MotherParameterSet), _
-                ByVal sSystemTypeAdaptive As EnumDevice, _
-                ByVal sSystemTypeFactory As EnumFWPlatformType, _
+                ByVal ParameterListAdaptive As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet), _
+                ByVal ParameterListFactory As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, MotherParameterSet), _
+                ByVal sSystemTypeAdaptive As Global.GarroVik.Communication.Base.DataTypes.EDevice, _
+                ByVal sSystemTypeFactory As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, _
                 ByVal enParameterMode As EnumParameterMode, _
                 ByVal oUploadImage As Image, _
                 ByVal oDownloadImage As Image, _
@@ -362,11 +362,11 @@ Namespace ObjectData
         ''' <value>LogicDrive system type definitions for adaptive parameters (dictionary of enumeration with definition)</value>
         ''' <returns>List of LogicDrive system type definitions for adaptive parameters (dictionary of enumeration with definition)</returns>
         ''' <remarks></remarks>
-        Property ParameterListAdaptive As Dictionary(Of EnumDevice, MotherParameterSet)
+        Property ParameterListAdaptive As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet)
             Get
                 Return Me.dParameterListAdaptive
             End Get
-            Set(ByVal value As Dictionary(Of EnumDevice, MotherParameterSet))
+            Set(ByVal value As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet))
                 Me.dParameterListAdaptive = value
             End Set
         End Property
@@ -376,11 +376,11 @@ Namespace ObjectData
         ''' <value>LogicDrive system type definitions for factory parameters (dictionary of enumeration with definition)</value>
         ''' <returns>List of LogicDrive system type definitions for factory parameters (dictionary of enumeration with definition)</returns>
         ''' <remarks></remarks>
-        Property ParameterListFactory As Dictionary(Of EnumFWPlatformType, MotherParameterSet)
+        Property ParameterListFactory As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, MotherParameterSet)
             Get
                 Return Me.dParameterListFactory
             End Get
-            Set(ByVal value As Dictionary(Of EnumFWPlatformType, MotherParameterSet))
+            Set(ByVal value As Dictionary(Of Global.GarroVik.FlashTool.DataTypes.EFWPlatformType, MotherParameterSet))
                 Me.dParameterListFactory = value
             End Set
         End Property
@@ -390,11 +390,11 @@ Namespace ObjectData
         ''' <value>LogicDrive system type</value>
         ''' <returns>The LogicDrive system type</returns>
         ''' <remarks></remarks>
-        Property SystemTypeAdaptive As EnumDevice
+        Property SystemTypeAdaptive As Global.GarroVik.Communication.Base.DataTypes.EDevice
             Get
                 Return Me.sSystemTypeAdaptive
             End Get
-            Set(ByVal value As EnumDevice)
+            Set(ByVal value As Global.GarroVik.Communication.Base.DataTypes.EDevice)
                 Me.sSystemTypeAdaptive = value
             End Set
         End Property
@@ -404,11 +404,11 @@ Namespace ObjectData
         ''' <value>LogicDrive system type</value>
         ''' <returns>The LogicDrive system type</returns>
         ''' <remarks></remarks>
-        Property SystemTypeFactory As EnumFWPlatformType
+        Property SystemTypeFactory As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType
             Get
                 Return Me.sSystemTypeFactory
             End Get
-            Set(ByVal value As EnumFWPlatformType)
+            Set(ByVal value As Global.GarroVik.FlashTool.DataTypes.EFWPlatformType)
                 Me.sSystemTypeFactory = value
             End Set
         End Property

@@ -335,7 +335,7 @@ Public Class clsPCParamCommon
         Return isVisible4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
     End Function
 
-    Private Function isVisible4ControlboxType(ByVal oControlboxType As Communication.Communication.EnumDevice,
+    Private Function isVisible4ControlboxType(ByVal oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice,
                                               ByVal oSecurityRole As clsSecurityrole) As Boolean
         ' In Visual Basic, a Nothing string compares equal to "", so an unset or empty
         ' CBType_Visible means no device-type restriction.
@@ -373,7 +373,7 @@ Public Class clsPCParamCommon
         Return isEditable4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
     End Function
 
-    Private Function isEditable4ControlboxType(ByVal oControlboxType As Communication.Communication.EnumDevice,
+    Private Function isEditable4ControlboxType(ByVal oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice,
                                                ByVal oSecurityRole As clsSecurityrole) As Boolean
         If SessionData.IsDiagnosticsModeActive Then Return False
 

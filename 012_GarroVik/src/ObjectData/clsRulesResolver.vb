@@ -619,7 +619,7 @@ Namespace ObjectData
         ''' known. Roles listed in CBType_SecRolesExclude skip it and pass. For all other roles the
         ''' device type's integer value must be listed, so "3,5" admits types 3 and 5.
         ''' </summary>
-        Private Function isRuleExecutable4ControlboxType(oControlboxType As Communication.Communication.EnumDevice, oSecurityRole As clsSecurityrole) As Boolean
+        Private Function isRuleExecutable4ControlboxType(oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice, oSecurityRole As clsSecurityrole) As Boolean
 
             If o.strCBType_Execute <> "" AndAlso oSecurityRole IsNot Nothing Then
                 '''Kein ControlboxTyp definiert -> Kein Kunde ausgeschlossen ... Alle Kunden Arbeiten"

@@ -110,7 +110,7 @@ Public Class clsXmlZipFileHandler
         Private iControlboxID As Integer = -1
         Private iFirmwareID As Integer = -1
         Private strDisplayedControlboxIDOfImageFile As String = ""
-        Private oControlboxTypeEn As GarroVik.Communication.Communication.EnumDevice = GarroVik.Communication.Communication.EnumDevice.COMMON
+        Private oControlboxTypeEn As Global.GarroVik.Communication.Base.DataTypes.EDevice = Global.GarroVik.Communication.Base.DataTypes.EDevice.None
         Private strFWRevOfImageFile As String
         Private strConfigFWRevOfImageFile As String
         Private iBrandingID As Integer = -1
@@ -265,11 +265,11 @@ Public Class clsXmlZipFileHandler
             End Set
         End Property
 
-        Public Property ControlboxTypeEn As GarroVik.Communication.Communication.EnumDevice
+        Public Property ControlboxTypeEn As Global.GarroVik.Communication.Base.DataTypes.EDevice
             Get
                 Return Me.oControlboxTypeEn
             End Get
-            Set(value As GarroVik.Communication.Communication.EnumDevice)
+            Set(value As Global.GarroVik.Communication.Base.DataTypes.EDevice)
                 Me.oControlboxTypeEn = value
             End Set
         End Property
@@ -825,7 +825,7 @@ Public Class clsXmlZipFileHandler
 
     Public Function readImageFileInfos(ByVal strPath As String,
                                    Optional ByRef oParameterStructureType As GarroVik.ObjectData.enParameterStructureType = GarroVik.ObjectData.enParameterStructureType.Unknown,
-                                   Optional ByRef oCBTypeOfFile As GarroVik.Communication.Communication.EnumDevice = GarroVik.Communication.Communication.EnumDevice.COMMON,
+                                   Optional ByRef oCBTypeOfFile As Global.GarroVik.Communication.Base.DataTypes.EDevice = Global.GarroVik.Communication.Base.DataTypes.EDevice.None,
                                    Optional ByRef strFWRevisionOfFile As String = "",
                                    Optional ByRef intControlboxID As Integer = -1,
                                    Optional ByRef intFWID As Integer = -1) As GarroVik.enCommunicationErrors
@@ -885,7 +885,7 @@ Public Class clsXmlZipFileHandler
 
         Return iError
     End Function
-    Public Function isImageFileLoadPermittedForControlboxType(oDeviceType As GarroVik.Communication.Communication.EnumDevice) As Boolean
+    Public Function isImageFileLoadPermittedForControlboxType(oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Boolean
         If SessionData.IsLDMember Then Return True
         Dim oControlbox As GarroVik.ObjectData.clsControlbox = SessionData.getControlbox(oDeviceType, False)
         If oControlbox IsNot Nothing AndAlso SessionData.IsSecurityRoleLoaded AndAlso oControlbox.IsVisible Then
@@ -1478,7 +1478,7 @@ Public Class clsXmlZipFileHandler
                 Try
                     Dim oCB As GarroVik.ObjectData.clsControlbox = Nothing
                     If hdt_DifferentialParameterHeader.ContainsKey("ControlboxType") AndAlso hdt_DifferentialParameterHeader("ControlboxType") IsNot Nothing Then
-                        Dim iDeviceType As GarroVik.Communication.Communication.EnumDevice = hdt_DifferentialParameterHeader("ControlboxType")
+                        Dim iDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice = hdt_DifferentialParameterHeader("ControlboxType")
                         oCB = SessionData.getControlbox(iDeviceType, False)
                     ElseIf hdt_DifferentialParameterHeader.ContainsKey("FK_ControlboxID") AndAlso hdt_DifferentialParameterHeader("FK_ControlboxID") IsNot Nothing Then
                         Dim iCBID As Integer = hdt_DifferentialParameterHeader("FK_ControlboxID")
@@ -1486,7 +1486,7 @@ Public Class clsXmlZipFileHandler
                     End If
                     If oCB Is Nothing Then
                         If hdt_DifferentialParameterHeader.ContainsKey("ControlboxType") AndAlso hdt_DifferentialParameterHeader("ControlboxType") IsNot Nothing Then
-                            Dim iDeviceType As GarroVik.Communication.Communication.EnumDevice = hdt_DifferentialParameterHeader("ControlboxType")
+                            Dim iDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice = hdt_DifferentialParameterHeader("ControlboxType")
                             Dim iCBID As Integer = hdt_DifferentialParameterHeader("FK_ControlboxID")
                             oCB = New clsControlbox
                             oCB.ID = iCBID
