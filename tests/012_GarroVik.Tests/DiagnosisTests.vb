@@ -9,8 +9,8 @@ Public Class DiagnosisTests
     <Fact>
     Public Sub DiagnosisFileRoundTripsAndItsFaultEntriesDecode()
         Dim oSession As New clsSessionData()
-        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 4, .DeviceTypeEn = Communication.Communication.EnumDevice.LOGIClink, .FirmwarePlatformEn = enFirmwarePlatform.LogicDriveFamily}}
-        Dim oDiag As New clsDiagnosisDataFile(oSession) With {.ID = 1, .FK_ControlboxID = 4, .ControlboxDeviceType = Communication.Communication.EnumDevice.LOGIClink, .FWRevision = "3.1.0"}
+        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 4, .DeviceTypeEn = Communication.Base.DataTypes.EDevice.LOGIClink, .FirmwarePlatformEn = enFirmwarePlatform.LogicDriveFamily}}
+        Dim oDiag As New clsDiagnosisDataFile(oSession) With {.ID = 1, .FK_ControlboxID = 4, .ControlboxDeviceType = Communication.Base.DataTypes.EDevice.LOGIClink, .FWRevision = "3.1.0"}
         oDiag.DiagnosisCBInfoDataList = New List(Of clsDiagnosisCBInfoData) From {
             New clsDiagnosisCBInfoData With {.ID = 1, .FK_DiagnosisDataID = 1, .CBInfoID = CInt(Communication.enCBIDData.Device_LoggedFaultsSinceClear), .RawData = New Byte() {5, 0}}}
         oDiag.DiagnosisFaultsDataList = New List(Of clsDiagnosisFaultsData) From {
