@@ -22,7 +22,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_5._BackColorNoError = Color.White;
             this.etbCorr1_2_5._BinaryDigits = -1;
             this.etbCorr1_2_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_5._MaxValue = 65535.0;
             this.etbCorr1_2_5._MinValue = 0.0;
@@ -45,7 +45,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_7._BackColorNoError = Color.White;
             this.etbCorr1_2_7._BinaryDigits = -1;
             this.etbCorr1_2_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_7._MaxValue = 65535.0;
             this.etbCorr1_2_7._MinValue = 0.0;
@@ -68,7 +68,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_6._BackColorNoError = Color.White;
             this.etbCorr1_2_6._BinaryDigits = -1;
             this.etbCorr1_2_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_6._MaxValue = 65535.0;
             this.etbCorr1_2_6._MinValue = 0.0;
@@ -91,7 +91,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_5._BackColorNoError = Color.White;
             this.etbCorr1_1_5._BinaryDigits = -1;
             this.etbCorr1_1_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_5._MaxValue = 65535.0;
             this.etbCorr1_1_5._MinValue = 0.0;
@@ -114,7 +114,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_7._BackColorNoError = Color.White;
             this.etbCorr1_1_7._BinaryDigits = -1;
             this.etbCorr1_1_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_7._MaxValue = 65535.0;
             this.etbCorr1_1_7._MinValue = 0.0;
@@ -137,7 +137,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_6._BackColorNoError = Color.White;
             this.etbCorr1_1_6._BinaryDigits = -1;
             this.etbCorr1_1_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_6._MaxValue = 65535.0;
             this.etbCorr1_1_6._MinValue = 0.0;
@@ -160,7 +160,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_5._BackColorNoError = Color.White;
             this.etbCorr1_0_5._BinaryDigits = -1;
             this.etbCorr1_0_5._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_5._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_5._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_5._MaxValue = 65535.0;
             this.etbCorr1_0_5._MinValue = 0.0;
@@ -183,7 +183,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_7._BackColorNoError = Color.White;
             this.etbCorr1_0_7._BinaryDigits = -1;
             this.etbCorr1_0_7._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_7._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_7._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_7._MaxValue = 65535.0;
             this.etbCorr1_0_7._MinValue = 0.0;
@@ -206,7 +206,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_6._BackColorNoError = Color.White;
             this.etbCorr1_0_6._BinaryDigits = -1;
             this.etbCorr1_0_6._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_6._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_6._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_6._MaxValue = 65535.0;
             this.etbCorr1_0_6._MinValue = 0.0;
@@ -229,7 +229,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_4._BackColorNoError = Color.White;
             this.etbCorr1_4_4._BinaryDigits = -1;
             this.etbCorr1_4_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_4_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_4_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_4._MaxValue = 65535.0;
             this.etbCorr1_4_4._MinValue = 0.0;
@@ -252,7 +252,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_3._BackColorNoError = Color.White;
             this.etbCorr1_4_3._BinaryDigits = -1;
             this.etbCorr1_4_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_4_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_4_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_3._MaxValue = 65535.0;
             this.etbCorr1_4_3._MinValue = 0.0;
@@ -275,7 +275,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_4._BackColorNoError = Color.White;
             this.etbCorr1_3_4._BinaryDigits = -1;
             this.etbCorr1_3_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_3_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_3_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_4._MaxValue = 65535.0;
             this.etbCorr1_3_4._MinValue = 0.0;
@@ -298,7 +298,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_3._BackColorNoError = Color.White;
             this.etbCorr1_3_3._BinaryDigits = -1;
             this.etbCorr1_3_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_3_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_3_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_3._MaxValue = 65535.0;
             this.etbCorr1_3_3._MinValue = 0.0;
@@ -321,7 +321,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_4._BackColorNoError = Color.White;
             this.etbCorr1_2_4._BinaryDigits = -1;
             this.etbCorr1_2_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_4._MaxValue = 65535.0;
             this.etbCorr1_2_4._MinValue = 0.0;
@@ -344,7 +344,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_3._BackColorNoError = Color.White;
             this.etbCorr1_2_3._BinaryDigits = -1;
             this.etbCorr1_2_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_3._MaxValue = 65535.0;
             this.etbCorr1_2_3._MinValue = 0.0;
@@ -367,7 +367,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_4._BackColorNoError = Color.White;
             this.etbCorr1_1_4._BinaryDigits = -1;
             this.etbCorr1_1_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_4._MaxValue = 65535.0;
             this.etbCorr1_1_4._MinValue = 0.0;
@@ -390,7 +390,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_3._BackColorNoError = Color.White;
             this.etbCorr1_1_3._BinaryDigits = -1;
             this.etbCorr1_1_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_3._MaxValue = 65535.0;
             this.etbCorr1_1_3._MinValue = 0.0;
@@ -413,7 +413,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_4._BackColorNoError = Color.White;
             this.etbCorr1_0_4._BinaryDigits = -1;
             this.etbCorr1_0_4._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_4._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_4._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_4._MaxValue = 65535.0;
             this.etbCorr1_0_4._MinValue = 0.0;
@@ -436,7 +436,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_3._BackColorNoError = Color.White;
             this.etbCorr1_0_3._BinaryDigits = -1;
             this.etbCorr1_0_3._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_3._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_3._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_3._MaxValue = 65535.0;
             this.etbCorr1_0_3._MinValue = 0.0;
@@ -459,7 +459,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_0._BackColorNoError = Color.White;
             this.etbCorr1_4_0._BinaryDigits = -1;
             this.etbCorr1_4_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_4_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_4_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_0._MaxValue = 65535.0;
             this.etbCorr1_4_0._MinValue = 0.0;
@@ -482,7 +482,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_2._BackColorNoError = Color.White;
             this.etbCorr1_4_2._BinaryDigits = -1;
             this.etbCorr1_4_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_4_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_4_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_2._MaxValue = 65535.0;
             this.etbCorr1_4_2._MinValue = 0.0;
@@ -505,7 +505,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_4_1._BackColorNoError = Color.White;
             this.etbCorr1_4_1._BinaryDigits = -1;
             this.etbCorr1_4_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_4_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_4_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_4_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_4_1._MaxValue = 65535.0;
             this.etbCorr1_4_1._MinValue = 0.0;
@@ -528,7 +528,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_0._BackColorNoError = Color.White;
             this.etbCorr1_3_0._BinaryDigits = -1;
             this.etbCorr1_3_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_3_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_3_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_0._MaxValue = 65535.0;
             this.etbCorr1_3_0._MinValue = 0.0;
@@ -551,7 +551,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_2._BackColorNoError = Color.White;
             this.etbCorr1_3_2._BinaryDigits = -1;
             this.etbCorr1_3_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_3_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_3_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_2._MaxValue = 65535.0;
             this.etbCorr1_3_2._MinValue = 0.0;
@@ -574,7 +574,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_3_1._BackColorNoError = Color.White;
             this.etbCorr1_3_1._BinaryDigits = -1;
             this.etbCorr1_3_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_3_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_3_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_3_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_3_1._MaxValue = 65535.0;
             this.etbCorr1_3_1._MinValue = 0.0;
@@ -597,7 +597,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_0._BackColorNoError = Color.White;
             this.etbCorr1_2_0._BinaryDigits = -1;
             this.etbCorr1_2_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_0._MaxValue = 65535.0;
             this.etbCorr1_2_0._MinValue = 0.0;
@@ -620,7 +620,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_2._BackColorNoError = Color.White;
             this.etbCorr1_2_2._BinaryDigits = -1;
             this.etbCorr1_2_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_2._MaxValue = 65535.0;
             this.etbCorr1_2_2._MinValue = 0.0;
@@ -643,7 +643,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_2_1._BackColorNoError = Color.White;
             this.etbCorr1_2_1._BinaryDigits = -1;
             this.etbCorr1_2_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_2_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_2_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_2_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_2_1._MaxValue = 65535.0;
             this.etbCorr1_2_1._MinValue = 0.0;
@@ -666,7 +666,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_0._BackColorNoError = Color.White;
             this.etbCorr1_1_0._BinaryDigits = -1;
             this.etbCorr1_1_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_0._MaxValue = 65535.0;
             this.etbCorr1_1_0._MinValue = 0.0;
@@ -689,7 +689,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_2._BackColorNoError = Color.White;
             this.etbCorr1_1_2._BinaryDigits = -1;
             this.etbCorr1_1_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_2._MaxValue = 65535.0;
             this.etbCorr1_1_2._MinValue = 0.0;
@@ -712,7 +712,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_1_1._BackColorNoError = Color.White;
             this.etbCorr1_1_1._BinaryDigits = -1;
             this.etbCorr1_1_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_1_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_1_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_1_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_1_1._MaxValue = 65535.0;
             this.etbCorr1_1_1._MinValue = 0.0;
@@ -735,7 +735,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_0._BackColorNoError = Color.White;
             this.etbCorr1_0_0._BinaryDigits = -1;
             this.etbCorr1_0_0._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_0._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_0._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_0._MaxValue = 65535.0;
             this.etbCorr1_0_0._MinValue = 0.0;
@@ -758,7 +758,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_2._BackColorNoError = Color.White;
             this.etbCorr1_0_2._BinaryDigits = -1;
             this.etbCorr1_0_2._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_2._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_2._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_2._MaxValue = 65535.0;
             this.etbCorr1_0_2._MinValue = 0.0;
@@ -781,7 +781,7 @@ namespace GarroVik.HSTouchTool
             this.etbCorr1_0_1._BackColorNoError = Color.White;
             this.etbCorr1_0_1._BinaryDigits = -1;
             this.etbCorr1_0_1._BinarySpaceCharDividerPosition = 8;
-            this.etbCorr1_0_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.HEXADECIMAL;
+            this.etbCorr1_0_1._DisplayNumberType = GarroVik.UserControls.EnhancedTextbox.enNumberType.DECIMAL;
             this.etbCorr1_0_1._InputDataType = GarroVik.UserControls.EnhancedTextbox.enInputDataType.USHORT;
             this.etbCorr1_0_1._MaxValue = 65535.0;
             this.etbCorr1_0_1._MinValue = 0.0;
