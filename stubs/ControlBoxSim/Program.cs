@@ -17,7 +17,7 @@ namespace ControlBoxSim
                 Console.WriteLine("usage: ControlBoxSim.exe COMn");
                 return 1;
             }
-            using (var port = new SimSerialPort(new SimControlBox(0, 0x5EED0001, uart: true), args[0]))
+            using (var port = new SimSerialPort(new SimControlBox(0, 0x5EED0001, SimControlBox.EFamily.Uart), args[0]))
             {
                 Console.WriteLine(port.PortName + " -> " + port.Device);
                 if (Console.IsInputRedirected) Thread.Sleep(Timeout.Infinite);

@@ -39,12 +39,20 @@ namespace ControlBoxSim
         private readonly object sync = new object();
         private readonly Random random;
 
-        /// <summary>A box of the LIN family (DMS) or, with uart, of the UART family.</summary>
-        public SimControlBox(byte nodeAddress, uint uniqueIdHash, bool uart = false)
+        /// <summary>The box families: their fault entry layout and key algorithm differ.</summary>
+        public enum EFamily { Lin, Uart, Can }
+
+        /// <summary>A box of the LIN family or, with uart, of the UART family.</summary>
+        public SimControlBox(byte nodeAddress, uint uniqueIdHash, bool uart)
+            : this(nodeAddress, uniqueIdHash, uart ? EFamily.Uart : EFamily.Lin)
+        {
+        }
+
+        public SimControlBox(byte nodeAddress, uint uniqueIdHash, EFamily family = EFamily.Lin)
         {
             NodeAddress = nodeAddress;
-            Uart = uart;
-            SeedType = (byte)(uart ? 0 : 1);
+            Family = family;
+            SeedType = (byte)(family == EFamily.Lin ? 1 : family == EFamily.Can ? 2 : 0);
             UniqueIdHash = uniqueIdHash;
             random = new Random((int)uniqueIdHash);
             SetId(0x00, 2, 5, 1, 7);                 // application version
@@ -67,9 +75,10 @@ namespace ControlBoxSim
             WriteRam16(RAM_POSITION, 500);
             WriteRam16(RAM_CURRENT, 0);
             WriteRam16(RAM_TEMPERATURE, 25);
-            // LIN: TEMPERATURE, UNDER_VOLTAGE; UART: relay of motor 2 sticks off, MOSFET of motor 3 defect
-            LogFault((ushort)(uart ? 0x0102 : 10), 3);
-            LogFault((ushort)(uart ? 0x0201 : 13), 1);
+            // LIN: TEMPERATURE, UNDER_VOLTAGE; UART: relay of motor 2 sticks off, MOSFET of motor 3 defect;
+            // CAN: overspeed, slave lost
+            LogFault((ushort)(family == EFamily.Uart ? 0x0102 : family == EFamily.Can ? 0x01 : 10), 3);
+            LogFault((ushort)(family == EFamily.Uart ? 0x0201 : family == EFamily.Can ? 0x04 : 13), 1);
         }
 
         /// <summary>Service node address on the LIN bus.</summary>
@@ -93,8 +102,7 @@ namespace ControlBoxSim
         public readonly Dictionary<int, (byte Min, byte Max)> ParameterLimits = new Dictionary<int, (byte, byte)>();
         /// <summary>Fault log: fault number, occurrences, operating hours, temperature when it was logged.</summary>
         public readonly List<(ushort Number, byte Count, ushort Hours, byte Temperature)> FaultLog = new List<(ushort, byte, ushort, byte)>();
-        /// <summary>UART family: fault entries begin with the 16-bit fault number (LIN: with their size).</summary>
-        public bool Uart { get; }
+        public EFamily Family { get; }
         public int TotalFaultsSinceClear { get; private set; }
         /// <summary>Drive direction the handset side commands: -1 down, 0 stop, 1 up.</summary>
         public int Drive { get; set; }
@@ -106,7 +114,7 @@ namespace ControlBoxSim
         private byte protection = RESOURCE_CAL | RESOURCE_PGM;
         private byte[] seed = new byte[0];
         private byte seedResource;
-        /// <summary>Key = seed XOR this byte XOR the pattern (the key algorithm of the box family).</summary>
+        /// <summary>Key = seed XOR this byte XOR the pattern (the key algorithm of the box family: UART 0, LIN 1, CAN 2).</summary>
         public byte SeedType { get; set; }
         public byte[] SeedPattern { get; set; } = new byte[8];
         private uint ticks;
@@ -131,14 +139,14 @@ namespace ControlBoxSim
 
         /// <summary>
         /// A fault entry as the box stores it (16 bytes). LIN boxes: size (2 bytes), operating hours (2),
-        /// fault number, occurrences, temperature. UART boxes: fault number (2 bytes), occurrences,
-        /// operating hours (2), temperature.
+        /// fault number, occurrences, temperature. UART and CAN boxes: fault number (2 bytes; CAN
+        /// numbers fit the first), occurrences, operating hours (2), temperature.
         /// </summary>
         private byte[] FaultEntry(int index)
         {
             var f = FaultLog[index];
             byte[] entry = new byte[16];
-            if (!Uart)
+            if (Family == EFamily.Lin)
             {
                 entry[0] = 16;
                 entry[2] = (byte)f.Hours; entry[3] = (byte)(f.Hours >> 8);

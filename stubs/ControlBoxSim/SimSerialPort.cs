@@ -36,9 +36,10 @@ namespace ControlBoxSim
 
         private const int O_RDWR = 2, O_NOCTTY = 0x100, POLLIN = 1;
         private readonly int master, slave;
-        private readonly Thread thread;
+        protected readonly Thread thread;
         private volatile bool running = true;
-        private readonly List<byte> received = new List<byte>();
+        /// <summary>Bytes received and not yet taken as a frame.</summary>
+        protected readonly List<byte> received = new List<byte>();
         private DateTime lastConnect;
 
         public SimControlBox Box { get; }
@@ -46,9 +47,15 @@ namespace ControlBoxSim
         public string Device { get; }
 
         /// <summary>Serves the box on a new pseudo-terminal linked as portName (e.g. "COM7") in the working folder.</summary>
-        public SimSerialPort(SimControlBox box, string portName)
+        public SimSerialPort(SimControlBox box, string portName) : this(portName)
         {
             Box = box;
+            thread.Start();
+        }
+
+        /// <summary>The pseudo-terminal and its link; serving begins with thread.Start().</summary>
+        protected SimSerialPort(string portName)
+        {
             PortName = portName;
             master = posix_openpt(O_RDWR | O_NOCTTY);
             if (master < 0 || grantpt(master) != 0 || unlockpt(master) != 0) throw new IOException("no pseudo-terminal");
@@ -62,7 +69,6 @@ namespace ControlBoxSim
             if (File.Exists(portName) || Directory.Exists(portName) || IsLink(portName)) File.Delete(portName);
             if (symlink(Device, portName) != 0) throw new IOException("cannot link " + portName);
             thread = new Thread(Serve) { IsBackground = true, Name = "SimSerialPort " + portName };
-            thread.Start();
         }
 
         private static bool IsLink(string path)
@@ -82,13 +88,19 @@ namespace ControlBoxSim
                     int n = (int)read(master, buf, (IntPtr)buf.Length);
                     if (n > 0) { received.AddRange(buf.Take(n)); Frames(); }
                 }
-                if (Box.DaqRunning)
-                    foreach (byte[] dto in Box.SampleDaq()) Send(dto);
+                Cycle();
             }
         }
 
+        /// <summary>Once per cycle of the serving thread: the DAQ packets that are due.</summary>
+        protected virtual void Cycle()
+        {
+            if (Box.DaqRunning)
+                foreach (byte[] dto in Box.SampleDaq()) Send(dto);
+        }
+
         /// <summary>Takes the complete frames out of what was received; a frame with a bad checksum is dropped.</summary>
-        private void Frames()
+        protected virtual void Frames()
         {
             // a box in its bootloader speaks the bootloader's byte protocol (SimBootloader)
             for (int used; Box.Bootloader?.Active == true; received.RemoveRange(0, used))
@@ -118,13 +130,18 @@ namespace ControlBoxSim
             return (byte)sum;
         }
 
+        protected void Write(byte[] bytes)
+        {
+            write(master, bytes, (IntPtr)bytes.Length);
+        }
+
         private void Send(byte[] packet)
         {
             byte[] frame = new byte[packet.Length + 2];
             frame[0] = (byte)packet.Length;
             packet.CopyTo(frame, 1);
             frame[frame.Length - 1] = Checksum(frame, frame.Length - 1);
-            write(master, frame, (IntPtr)frame.Length);
+            Write(frame);
         }
 
         public void Dispose()

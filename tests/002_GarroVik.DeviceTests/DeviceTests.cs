@@ -201,9 +201,9 @@ namespace GarroVik.Communication.DeviceTests
     }
 
     /// <summary>
-    /// UART jobs: the example program serves a simulated box on a pseudo-terminal linked as the COM
-    /// name; Mono's SerialPort opens it with the modem-line stand-in preloaded, so the program runs in
-    /// its own process.
+    /// UART and CAN jobs: the example program serves a simulated UART box, or a USB2LOGICdrive adapter
+    /// with CAN boxes, on a pseudo-terminal linked as the COM name; Mono's SerialPort opens it with the
+    /// modem-line stand-in preloaded, so the program runs in its own process.
     /// </summary>
     public class UartDeviceTests
     {
@@ -283,6 +283,26 @@ namespace GarroVik.Communication.DeviceTests
             var (code, output) = Example("COM7", "s0");
             Assert.Equal(0, code);
             Assert.Contains("box resets: 1", output);
+        }
+
+        [Fact]
+        public void FindsTheCanBoxesBehindTheAdapterAndReadsTheirIdData()
+        {
+            var (code, output) = Example("CAN-COM8", "id");
+            Assert.Equal(0, code);
+            Assert.Contains("USB2LOGICdrive: True (USB2LOGICDRIVE)", output);
+            Assert.Contains("device: UnknownXCPOnCAN, control boxes: 2", output);
+            Assert.Contains("firmware 2.5.1.7", output);
+            Assert.Contains("bus CAN", output);
+        }
+
+        [Fact]
+        public void ReadsTheFaultLogOfACanBox()
+        {
+            var (code, output) = Example("CAN-COM8", "faults");
+            Assert.Equal(0, code);
+            Assert.Contains("#0: fault 1 FLT_OVERSPEED", output);
+            Assert.Contains("#1: fault 4 FLT_SLAVE_LOST", output);
         }
 
         [Fact(Skip = "LOGIClink stand-in/LOGIClinkAPI: the scanned dongle's connect answers ComNotOperational")]

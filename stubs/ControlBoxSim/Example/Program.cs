@@ -4,9 +4,11 @@
 // tunnel; COMn: one UART box on a pseudo-terminal linked as COMn) and runs one job through the
 // library's own classes, printing what the library computed.
 // Usage: mono CommExample.exe <port> <action> [argument]
+//   ports: LIN1, LIN-LL0, COMn (UART box), CAN-COMn (USB2LOGICdrive adapter on COMn, two CAN boxes),
+//          USB-LL0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
-//            faults, daq
-// UART ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
+//            faults, daq, handset <script>
+// COM ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -31,7 +33,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>");
                 return 1;
             }
             string port = args[0];
@@ -42,19 +44,27 @@ namespace CommExample
             // the simulated boxes behind the port
             var boxes = new List<SimControlBox> { new SimControlBox(0, 0x11223344), new SimControlBox(1, 0x55667788) };
             SimSerialPort uart = null;
-            if (port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase))
+            bool can = port.StartsWith("CAN-", StringComparison.OrdinalIgnoreCase);
+            if (can)
+            {
+                // a USB2LOGICdrive adapter with two XCP-on-CAN boxes
+                port = port.Substring(4);
+                boxes = new List<SimControlBox> { new SimControlBox(0, 0x11223344, SimControlBox.EFamily.Can), new SimControlBox(1, 0x55667788, SimControlBox.EFamily.Can) };
+                uart = new SimUsb2LogicDrive(boxes, port);
+            }
+            else if (port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase))
             {
                 SimLinBus.Attach(boxes.ToArray());
             }
             else if (port.StartsWith("COM", StringComparison.OrdinalIgnoreCase))
             {
-                boxes = new List<SimControlBox> { new SimControlBox(0, 0x5EED0001, uart: true) };
+                boxes = new List<SimControlBox> { new SimControlBox(0, 0x5EED0001, SimControlBox.EFamily.Uart) };
                 uart = new SimSerialPort(boxes[0], port);
             }
 
             try
             {
-                return Run(port, action, argument, boxes) ? 0 : 2;
+                return Run(port, action, argument, boxes, can) ? 0 : 2;
             }
             finally
             {
@@ -67,7 +77,7 @@ namespace CommExample
             Console.WriteLine(what + ": " + (error.IsError ? "error " + error.ErrorCode : "ok"));
         }
 
-        private static bool Run(string port, string action, string argument, List<SimControlBox> boxes)
+        private static bool Run(string port, string action, string argument, List<SimControlBox> boxes, bool can)
         {
             if (action == "handset")
             {
@@ -120,7 +130,17 @@ namespace CommExample
                     return !error.IsError;
                 }
 
-                EDevice device = comm.GetConnectedDevice();
+                EDevice device;
+                if (can)
+                {
+                    // the adapter is recognised first, then the CAN boxes behind it are searched
+                    Console.WriteLine("USB2LOGICdrive: " + GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.Connect(comm.SerialPort) + " (" + comm.SerialPort.PortType + ")");
+                    device = comm.GetConnectedDevice(EDeviceClasses.XCPOnCANDevices, false, out _);
+                }
+                else
+                {
+                    device = comm.GetConnectedDevice();
+                }
                 Console.WriteLine("device: " + device + ", control boxes: " + comm.ControlBoxes.Count);
                 if (device == EDevice.None) return false;
                 ControlBox cb = comm.ControlBox;
@@ -219,7 +239,9 @@ namespace CommExample
             if (error.IsError) return false;
             foreach (StructFaultEntry fault in faults)
                 Console.WriteLine("  #" + fault.CurrentFaultEntryNumber + ": fault " + fault.FaultNumber + " "
-                    + (fault.DeviceClass == EDeviceClasses.XCPOnLINDevices ? ((LIN.DataTypes.Fault.EFaultNumberDiagDMS)fault.FaultNumber).ToString() : ((UART.DataTypes.Fault.EFaultNumberDiag)fault.FaultNumber).ToString())
+                    + (fault.DeviceClass == EDeviceClasses.XCPOnLINDevices ? ((LIN.DataTypes.Fault.EFaultNumberDiagDMS)fault.FaultNumber).ToString()
+                        : fault.DeviceClass == EDeviceClasses.XCPOnCANDevices ? ((GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)fault.FaultNumber).ToString()
+                        : ((UART.DataTypes.Fault.EFaultNumberDiag)fault.FaultNumber).ToString())
                     + " (diag " + fault.DiagVersion + "), data " + BitConverter.ToString(fault.Data));
             Show("clear fault log", error = cb.ClearFaultMemory());
             cb.ReadNumberOfLoggedFaults(out int left);
