@@ -87,4 +87,22 @@ Public Class ModelTests
         Assert.Equal(9, oSession.SecurityRole.ID)
     End Sub
 
+    <Fact>
+    Public Sub RuleResolvesItsFirmwareArgumentPerArrayIndexAndEvaluates()
+        Dim oFW As New clsFirmware
+        oFW.addFWParameterCommonHT(New clsFWParamCommon With {.ID = 12, .Description = "Speed"})
+        Dim oGeneric As New clsFirmwareParameterGeneric(2, 1, 1) With {.FWParameterCommonID = 12}
+        oGeneric.addParameterSetDetail3D(New clsParameterSetDetail With {.ArrayIndex = 1, .FirmwareValue = 6})
+        oGeneric.addParameterSetDetail3D(New clsParameterSetDetail With {.ArrayIndex = 2, .FirmwareValue = 4})
+        Dim oPS As New clsParameterSet
+        oPS.add_FW_FWParameterGenericHT(oGeneric)
+        Dim oRule As New clsRulesResolverFormulaEngine With {.SessionData = New clsSessionData(), .Firmware = oFW, .MappingTypeEnum = enRulesDirection.FW_FW,
+                                                             .Formula = "IF(?*2>10;""fast"";""slow"")"}
+        oRule.ArgumentList = New List(Of clsPCFWMappingArguments) From {New clsPCFWMappingArguments With {.ArgumentID = 12}}
+        Assert.Equal("fast", oRule.solveString(1, 1, 1, oPS))
+        Assert.Equal("slow", oRule.solveString(2, 1, 1, oPS))
+        ' An index past the array reads the last element.
+        Assert.Equal("slow", oRule.solveString(5, 1, 1, oPS))
+    End Sub
+
 End Class
