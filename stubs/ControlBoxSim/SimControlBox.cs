@@ -106,6 +106,8 @@ namespace ControlBoxSim
         public int TotalFaultsSinceClear { get; private set; }
         /// <summary>Drive direction the handset side commands: -1 down, 0 stop, 1 up.</summary>
         public int Drive { get; set; }
+        /// <summary>Drive position (RAM), which moves while the box drives.</summary>
+        public int Position { get { lock (sync) return ReadRam16(RAM_POSITION); } }
 
         private byte[] downloadBuffer;
         private byte mtaSpace;

@@ -12,6 +12,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.InteropServices;
+using System.Threading;
 
 namespace ControlBoxSim
 {
@@ -25,6 +26,15 @@ namespace ControlBoxSim
         private delegate int SlaveFn(int isBreak, IntPtr data, int len, IntPtr reply, int replyMax);
 
         [DllImport("BabyLIN")] private static extern void SimLinBus_setSlave(SlaveFn fn);
+        [DllImport("BabyLIN")] private static extern void SimLinBus_attach(int listener, int on);
+        [DllImport("BabyLIN")] private static extern void SimLinBus_break();
+        [DllImport("BabyLIN")] private static extern void SimLinBus_write(byte[] data, int len);
+        [DllImport("BabyLIN")] private static extern int SimLinBus_read(int listener, byte[] buf, int size, int timeoutMs);
+
+        private const int MASTER_LISTENER = 2;
+        private const byte PDP_UP = 0x00, PDP_DOWN = 0x01, PDP_RELEASE = 0x0B, PDP_DISPLAY_HEIGHT = 0x60;
+        private static Thread master;
+        private static volatile bool mastering;
 
         private static readonly List<SimControlBox> boxes = new List<SimControlBox>();
         private static readonly SlaveFn slave = OnBus;   // kept alive while registered
@@ -46,6 +56,51 @@ namespace ControlBoxSim
                 state = 0;
             }
             SimLinBus_setSlave(onBus.Length > 0 ? slave : null);
+        }
+
+        /// <summary>
+        /// The box as LIN master of a PDP handset: every 20 ms it sends the header commandId, which the
+        /// handset answers with its key ([any, 0, command, 0, 0, speed, state, motor groups]); while Up
+        /// or Down is held (not released, still answered) the box drives, and after each cycle it sends
+        /// its height as a DisplayHeight frame ([0, 0, 0x60, height high, low, percent, format, 0]) on statusId.
+        /// </summary>
+        public static void StartHandsetMaster(SimControlBox box, byte commandId, byte statusId)
+        {
+            StopHandsetMaster();
+            SimLinBus_attach(MASTER_LISTENER, 1);
+            mastering = true;
+            master = new Thread(() =>
+            {
+                byte command = ProtectedId(commandId), status = ProtectedId(statusId);
+                byte[] buf = new byte[64];
+                while (mastering)
+                {
+                    SimLinBus_break();
+                    SimLinBus_write(new byte[] { 0x55 }, 1);
+                    SimLinBus_write(new[] { command }, 1);
+                    // the bus carries sync, identifier, then the handset's 8 bytes and checksum
+                    int n = SimLinBus_read(MASTER_LISTENER, buf, 11, 15);
+                    byte[] key = buf.Skip(2).Take(8).ToArray();
+                    bool answered = n == 11 && buf[1] == command && buf[10] == Checksum(command, key);
+                    box.Drive = !answered || key[6] == PDP_RELEASE ? 0 : key[2] == PDP_UP ? 1 : key[2] == PDP_DOWN ? -1 : box.Drive;
+                    box.Tick();
+                    int height = box.Position;
+                    byte[] frame = { 0, 0, PDP_DISPLAY_HEIGHT, (byte)(height >> 8), (byte)height, (byte)(height / 10), 0, 0 };
+                    SimLinBus_break();
+                    SimLinBus_write(new byte[] { 0x55 }, 1);
+                    SimLinBus_write(new[] { status }.Concat(frame).Concat(new[] { Checksum(status, frame) }).ToArray(), 10);
+                    SimLinBus_read(MASTER_LISTENER, buf, buf.Length, 5);
+                    Thread.Sleep(20);
+                }
+            }) { IsBackground = true, Name = "SimLinBus handset master" };
+            master.Start();
+        }
+
+        public static void StopHandsetMaster()
+        {
+            mastering = false;
+            master?.Join(1000);
+            master = null;
         }
 
         public static byte ProtectedId(byte id)
@@ -83,14 +138,19 @@ namespace ControlBoxSim
                                 frame.Clear();
                                 state = 0;
                                 if ((b & 0x3F) == PID_SERVICE_SEND || (b & 0x3F) == PID_XCP_SEND) state = 3;
+                                else if ((b & 0x3F) == SimBootloaderOnLin.PID_SEND) state = 4;   // a bootloader frame: the rest of this block
                                 else answer = Header((byte)(b & 0x3F));
                                 break;
                             case 3:
                                 frame.Add(b);
                                 if (frame.Count == 9) { state = 0; Received(); }
                                 break;
+                            case 4:
+                                frame.Add(b);
+                                break;
                         }
                     }
+                    if (state == 4) { state = 0; SimBootloaderOnLin.Received(boxes, pid, frame); }
                     if (answer == null || answer.Length > replyMax) return 0;
                     Marshal.Copy(answer, 0, reply, answer.Length);
                     return answer.Length;
@@ -184,6 +244,7 @@ namespace ControlBoxSim
         {
             byte[] answer = null;
             if (id == PID_SERVICE_REQUEST) { answer = serviceAnswer; serviceAnswer = null; }
+            if (id == SimBootloaderOnLin.PID_REQUEST) answer = SimBootloaderOnLin.Answer();
             if (id == PID_XCP_REQUEST)
             {
                 answer = xcpAnswer;

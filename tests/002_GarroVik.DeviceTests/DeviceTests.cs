@@ -115,6 +115,47 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Equal(5, box1.NodeAddress);
         }
 
+        [Fact]
+        public void PdpHandsetDrivesTheBoxAndShowsItsHeight()
+        {
+            comm.PortName = "LIN1";
+            var handset = new VirtualHandset.PDP.PDPVirtualHandsetLIN((Wrapper.LIN.ISharedPortWrapperLIN)comm.SerialPort)
+            {
+                SendPID = new byte[] { 34 },
+                ReceivePID = new byte[] { 35 },
+            };
+            short shown = -1;
+            handset.ReceivedPackage += (sender, e) =>
+            {
+                if (handset.Parse(e.Data) is VirtualHandset.PDP.DataTypes.DisplayHeight height) shown = height.Height;
+            };
+            Assert.False(handset.Connect("LIN1").IsError);
+            SimLinBus.StartHandsetMaster(box0, 34, 35);
+            try
+            {
+                var group = VirtualHandset.DataTypes.EMotorGroups.MotorGroup1;
+                Assert.False(handset.SendUp(100, group, false, false).IsError);
+                System.Threading.Thread.Sleep(600);
+                Assert.False(handset.SendUp(100, group, true, false).IsError);
+                System.Threading.Thread.Sleep(200);
+                int top = box0.Position;
+                Assert.True(top > 500);
+                System.Threading.Thread.Sleep(200);
+                Assert.Equal(top, box0.Position);          // released: the box stands
+                Assert.Equal(top, shown);
+                Assert.False(handset.SendDown(100, group, false, false).IsError);
+                System.Threading.Thread.Sleep(300);
+                Assert.False(handset.StopCommandExecution().IsError);
+                System.Threading.Thread.Sleep(200);
+                Assert.True(box0.Position < top);
+            }
+            finally
+            {
+                SimLinBus.StopHandsetMaster();
+                handset.Disconnect();
+            }
+        }
+
         private ControlBox Detect()
         {
             Open();

@@ -6,6 +6,7 @@
 // CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
 // Usage: mono CommExample.exe COMn flash <file> [noise|silent]
+//        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]   (MISADEX on the BabyLIN bus)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
 using System.IO;
@@ -15,7 +16,9 @@ using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.BL.DataTypes;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.FlashTool.Interfaces;
+using GarroVik.Communication.LIN.BL;
 using GarroVik.Communication.UART.BL;
+using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.FlashTool;
 using GarroVik.FlashTool.FlashData;
 using GarroVik.FlashTool.Flasher;
@@ -31,7 +34,7 @@ namespace CommExample
         {
             if (args.Length < 3)
             {
-                Console.WriteLine("usage: CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]");
+                Console.WriteLine("usage: CommExample.exe COMn|LIN1 flash <file.hex|file.cyacd|file.jos> [noise|silent]");
                 return 1;
             }
             string port = args[0], file = args[2], mode = args.Length > 3 ? args[3] : "";
@@ -40,14 +43,17 @@ namespace CommExample
             // the bootloader the image is for: Cypress rows, an encrypted (TEA) container image for MISADEX, else LD
             bool cypress = CypressRows(parser) != null;
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
-            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader() : (SimBootloader)new SimLDBootloader();
+            bool lin = port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase);
+            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin) : (SimBootloader)new SimLDBootloader();
             bootloader.Active = true;
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
             var box = new SimControlBox(0, 0x5EED0002) { Bootloader = bootloader };
-            using (new SimSerialPort(box, port))
+            if (lin) SimLinBus.Attach(box);
+            using (lin ? null : new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, parser, cypress ? EBootloaderClasses.LD_CYPRESS : misadex ? EBootloaderClasses.MISADEX_UART : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
+                ECommunicationError result = Flash(port, parser, cypress ? EBootloaderClasses.LD_CYPRESS
+                    : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
                     // the image as it lies in the device's flash (erased bytes after its end)
@@ -106,6 +112,7 @@ namespace CommExample
                 // the Cypress probe is one of the legacy probes
                 Communication.LegacyDeviceDetection = cypress;
                 EBootloaderClasses found = comm.GetConnectedBootloader(kind);
+                bool misadex = kind == EBootloaderClasses.MISADEX_UART || kind == EBootloaderClasses.MISADEX_LIN;
                 Console.WriteLine("bootloader detection: " + (found == EBootloaderClasses.None ? "none" : comm.Bootloader.GetType().Name));
                 IBootloader bootloader = comm.Bootloader;
                 if (found == EBootloaderClasses.None)
@@ -113,7 +120,8 @@ namespace CommExample
                     // LD detection stops at UnknownBootloader.IsOnline (002), which never asks the device;
                     // the bootloader is opened on the port as the detection would have done
                     bootloader = cypress ? new CypressBootloaderOnUART(comm.SerialPort)
-                        : kind == EBootloaderClasses.MISADEX_UART ? new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0) : (IBootloader)new LDBootloader(comm.SerialPort);
+                        : kind == EBootloaderClasses.MISADEX_LIN ? new UnknownMISADEXBootloaderOnLIN((ISharedPortWrapperLIN)comm.SerialPort, 0)
+                        : misadex ? new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0) : (IBootloader)new LDBootloader(comm.SerialPort);
                     bootloader.InitSerialInterface();
                 }
                 SCommunicationError info = bootloader.GetBootloaderInfo(out StructBootloaderInfo version);
@@ -132,7 +140,7 @@ namespace CommExample
                 else
                 {
                     IConcreteFlasher flasher = cypress ? new LDCypressFlasher(bootloader, parser.FlashData)
-                        : kind == EBootloaderClasses.MISADEX_UART ? new MISADEXFlasher(bootloader, parser.FlashData) : (IConcreteFlasher)new LDFlasher(bootloader, parser.FlashData);
+                        : misadex ? new MISADEXFlasher(bootloader, parser.FlashData) : (IConcreteFlasher)new LDFlasher(bootloader, parser.FlashData);
                     error = flasher.FlashFirmware();
                     Console.WriteLine("flash: " + Text(error));
                 }

@@ -7,7 +7,7 @@
 //   ports: LIN1, LIN-LL0, COMn (UART box), CAN-COMn (USB2LOGICdrive adapter on COMn, two CAN boxes),
 //          USB-LL0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
-//            faults, daq, handset <script>
+//            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box)
 // COM ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
 using System;
 using System.Collections.Generic;
@@ -33,7 +33,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp");
                 return 1;
             }
             string port = args[0];
@@ -103,6 +103,11 @@ namespace CommExample
                 var ports = comm.DetectCommunicationPorts(EPortDetectionMethod.WMI_PnPEntity);
                 Console.WriteLine("ports: " + string.Join(", ", ports.ToPortNameList()));
                 return ports.Contains(port);
+            }
+
+            if (action == "pdp")
+            {
+                return Pdp(comm, port, boxes[0]);
             }
 
             SCommunicationError error = comm.Open(port);
@@ -247,6 +252,53 @@ namespace CommExample
             cb.ReadNumberOfLoggedFaults(out int left);
             Console.WriteLine("  faults left: " + left);
             return !error.IsError;
+        }
+
+        /// <summary>
+        /// PDP virtual handset on LIN: the adapter answers the box's key header (PID 34) with the
+        /// handset's command and reports the box's DisplayHeight frames (PID 35); up for a second,
+        /// release, down for half a second, release.
+        /// </summary>
+        private static bool Pdp(Communication comm, string port, SimControlBox box)
+        {
+            comm.PortName = port;
+            var handset = new GarroVik.Communication.VirtualHandset.PDP.PDPVirtualHandsetLIN((GarroVik.Communication.Wrapper.LIN.ISharedPortWrapperLIN)comm.SerialPort)
+            {
+                SendPID = new byte[] { 34 },
+                ReceivePID = new byte[] { 35 },
+            };
+            short height = -1;
+            handset.ReceivedPackage += (sender, e) =>
+            {
+                if (handset.Parse(e.Data) is GarroVik.Communication.VirtualHandset.PDP.DataTypes.DisplayHeight shown) height = shown.Height;
+            };
+            SCommunicationError error = handset.Connect(port);
+            Show("handset connect " + port, error);
+            if (error.IsError) return false;
+            SimLinBus.StartHandsetMaster(box, 34, 35);
+            try
+            {
+                var group = GarroVik.Communication.VirtualHandset.DataTypes.EMotorGroups.MotorGroup1;
+                System.Threading.Thread.Sleep(300);
+                Console.WriteLine("  display height: " + height);
+                Show("up", handset.SendUp(100, group, false, false));
+                System.Threading.Thread.Sleep(1000);
+                Show("release", handset.SendUp(100, group, true, false));
+                System.Threading.Thread.Sleep(300);
+                Console.WriteLine("  display height: " + height + ", box position " + box.Position);
+                int top = box.Position;
+                Show("down", handset.SendDown(100, group, false, false));
+                System.Threading.Thread.Sleep(500);
+                Show("stop", handset.StopCommandExecution());
+                System.Threading.Thread.Sleep(300);
+                Console.WriteLine("  display height: " + height + ", box position " + box.Position);
+                return top > 500 && box.Position < top && height == box.Position;
+            }
+            finally
+            {
+                SimLinBus.StopHandsetMaster();
+                handset.Disconnect();
+            }
         }
 
         private static bool Daq(ControlBox cb)
