@@ -15,10 +15,12 @@ namespace GarroVik.Communication.FlashTests
     /// </summary>
     public class LdBootloaderOnUartTests
     {
-        internal static (int Code, string Output) Flash(params string[] args)
+        internal static (int Code, string Output) Flash(params string[] args) => FlashOn("COM8", args);
+
+        internal static (int Code, string Output) FlashOn(string port, params string[] args)
         {
             string folder = Path.GetDirectoryName(typeof(LdBootloaderOnUartTests).Assembly.Location);
-            var start = new ProcessStartInfo("mono", "CommExample.exe COM8 flash " + string.Join(" ", args))
+            var start = new ProcessStartInfo("mono", "CommExample.exe " + port + " flash " + string.Join(" ", args))
             {
                 WorkingDirectory = folder,
                 UseShellExecute = false,
@@ -118,6 +120,30 @@ namespace GarroVik.Communication.FlashTests
             var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_tea.jos", "noise");
             Assert.Contains("flash: BOOTLOADER_CMDWRITEPAGE_ERROR", output);
             Assert.Contains("device: in its bootloader, blocks programmed 0, checksum errors 1", output);
+            Assert.Equal(2, code);
+        }
+    }
+
+    /// <summary>The same encrypted image through the MISADEX bootloader on the BabyLIN bus (PID 0x0A/0x0B, blocks as long frames).</summary>
+    public class MisadexBootloaderOnLinTests
+    {
+        [Fact]
+        public void NodeIsFoundAndFlashedOverLin()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_tea.jos");
+            Assert.Contains("bootloader detection: MISADEXBootloaderXModemHS", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, blocks programmed 8, checksum errors 0", output);
+            Assert.Equal(0, code);
+        }
+
+        [Fact]
+        public void SilentNodeTimesOut()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_tea.jos", "silent");
+            Assert.Contains("bootloader detection: none", output);
+            // no answer frame after the header: the read finds no response
+            Assert.Contains("bootloader info: error UNEXPECTED_RESPONSE", output);
             Assert.Equal(2, code);
         }
     }
