@@ -377,7 +377,11 @@ namespace GarroVik.Communication.Base.CB
             }
         }
 
-        /// <summary>Reads every packet the box has sent so far (DAQ packets and late responses).</summary>
+        /// <summary>
+        /// Reads the packets the box has sent (DAQ packets and late responses): waits for the first within the
+        /// read timeout, then takes those already received, so a running DAQ list does not keep the call
+        /// going. Nothing read ends as COMLIB_CB_TIMEOUT.
+        /// </summary>
         public SCommunicationError ReadDataAll(out StructBlockData[] aBlockData, out int iReceivedPackets)
         {
             SCommunicationError oError = new SCommunicationError(ECommunicationError.OK);
@@ -390,7 +394,7 @@ namespace GarroVik.Communication.Base.CB
                     lstRead.Add(this.oReadDataQueue.Dequeue());
                 }
             }
-            while (true)
+            do
             {
                 oError = ReadRawXCPPacket(out byte[] aPacket);
                 if (oError.IsError || aPacket == null || aPacket.Length == 0)
@@ -399,10 +403,13 @@ namespace GarroVik.Communication.Base.CB
                 }
                 lstRead.Add(new StructBlockData(UnframePacket(aPacket), lstRead.Count, u64BlockNr));
             }
+            while (lstRead.Count < C_MAX_PACKETS_PER_READ && Serial.BytesToRead > 0);
             aBlockData = lstRead.ToArray();
             iReceivedPackets = aBlockData.Length;
-            return (iReceivedPackets > 0) ? new SCommunicationError(ECommunicationError.OK) : oError;
+            return (iReceivedPackets > 0) ? new SCommunicationError(ECommunicationError.OK, iReceivedPackets) : new SCommunicationError(ECommunicationError.COMLIB_CB_TIMEOUT);
         }
+
+        private const int C_MAX_PACKETS_PER_READ = 256;
 
         /// <summary>
         /// A packet of a UART box comes framed as [length][packet][checksum]; the DAQ layer reads the
