@@ -949,7 +949,7 @@ namespace GarroVik.HSTouchTool
                 if (isContainer)//jos parsen
                 {
                     string sContents = string.Empty;
-                    eResult = GarroVik.ObjectData.clsFileTypes.loadZipFileToString(GarroVik.ObjectData.clsFileTypes.EnumEncr.encrypted, ref sContents, sFilePath, "Images.xml");
+                    eResult = GarroVik.ObjectData.clsFileTypes.loadZipFileToString(GarroVik.ObjectData.clsFileTypes.EnumEncr.Encr, ref sContents, sFilePath, "Images.xml");
                     if (eResult == enCommunicationErrors.OK)
                     {
                         eResult = (enCommunicationErrors)oFlasher.ReadFlashImageString(sContents);
