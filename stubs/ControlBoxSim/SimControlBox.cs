@@ -19,6 +19,8 @@ namespace ControlBoxSim
             START_STOP_DAQ_LIST = 0xDE, START_STOP_SYNCH = 0xDD, GET_DAQ_CLOCK = 0xDC, GET_DAQ_PROCESSOR_INFO = 0xDA,
             GET_DAQ_RESOLUTION_INFO = 0xD9, FREE_DAQ = 0xD6, ALLOC_DAQ = 0xD5, ALLOC_ODT = 0xD4, ALLOC_ODT_ENTRY = 0xD3;
         public const byte RES = 0xFF, ERR = 0xFE;
+        // a DORTERIO handset key passed through XCP: 0xC7, then [0x94, key, motor group, 0, XOR of the four]
+        private const byte HANDSET_KEY = 0xC7, KEY_UP = 0x51, KEY_DOWN = 0x52, KEY_STOP = 0x43;
         public const byte ERR_CMD_SYNCH = 0x00, ERR_CMD_UNKNOWN = 0x20, ERR_CMD_SYNTAX = 0x21, ERR_OUT_OF_RANGE = 0x22,
             ERR_ACCESS_DENIED = 0x24, ERR_ACCESS_LOCKED = 0x25, ERR_SEQUENCE = 0x29, ERR_DAQ_CONFIG = 0x2A, ERR_MEMORY_OVERFLOW = 0x30;
 
@@ -105,7 +107,14 @@ namespace ControlBoxSim
         public EFamily Family { get; }
         public int TotalFaultsSinceClear { get; private set; }
         /// <summary>Drive direction the handset side commands: -1 down, 0 stop, 1 up.</summary>
-        public int Drive { get; set; }
+        public int Drive
+        {
+            get { lock (sync) return drive; }
+            set { lock (sync) { drive = value; driveUntil = DateTime.MaxValue; } }
+        }
+        private int drive;
+        private DateTime driveUntil = DateTime.MaxValue;
+        private DateTime lastMove = DateTime.Now;
         /// <summary>Drive position (RAM), which moves while the box drives.</summary>
         public int Position { get { lock (sync) return ReadRam16(RAM_POSITION); } }
 
@@ -180,9 +189,14 @@ namespace ControlBoxSim
             {
                 ticks++;
                 BitConverter.GetBytes(ticks).CopyTo(Ram, RAM_TICKS);
-                int position = ReadRam16(RAM_POSITION) + Drive * 3;
+                // the drive moves 3 per 20 ms while it runs; a handset key holds it for a while only
+                DateTime now = DateTime.Now;
+                if (now > driveUntil) drive = 0;
+                int steps = (int)((now - lastMove).TotalMilliseconds / 20);
+                if (steps > 0) lastMove = lastMove.AddMilliseconds(20 * steps);
+                int position = ReadRam16(RAM_POSITION) + drive * 3 * steps;
                 WriteRam16(RAM_POSITION, Math.Max(0, Math.Min(1000, position)));
-                WriteRam16(RAM_CURRENT, Drive == 0 ? 0 : 1800 + random.Next(0, 200));
+                WriteRam16(RAM_CURRENT, drive == 0 ? 0 : 1800 + random.Next(0, 200));
                 SetId(0x37, BitConverter.GetBytes(ticks));
             }
         }
@@ -257,6 +271,9 @@ namespace ControlBoxSim
                     return WriteMemory(c.Skip(8).Take(c[1]).ToArray());
                 case USER_CMD:
                     return UserCommand(c);
+                case HANDSET_KEY:
+                    HandsetKey(c.Skip(1).ToArray());
+                    return null;                 // a key is not answered
                 case 0xD2 when Bootloader != null:   // PROGRAM_START: the bootloader takes over
                     Connected = false;
                     Bootloader.Enter();
@@ -336,6 +353,15 @@ namespace ControlBoxSim
                 default:
                     return Error(ERR_CMD_UNKNOWN);
             }
+        }
+
+        /// <summary>A DORTERIO key: up or down drives for 300 ms (the handset repeats a held key), stop stops.</summary>
+        private void HandsetKey(byte[] key)
+        {
+            if (key.Length < 5 || key[0] != 0x94 || (key[0] ^ key[1] ^ key[2] ^ key[3]) != key[4]) return;
+            Tick();
+            drive = key[1] == KEY_UP ? 1 : key[1] == KEY_DOWN ? -1 : key[1] == KEY_STOP ? 0 : drive;
+            driveUntil = DateTime.Now.AddMilliseconds(300);
         }
 
         private DaqList List(byte[] c, int at)

@@ -92,9 +92,10 @@ namespace ControlBoxSim
             }
         }
 
-        /// <summary>Once per cycle of the serving thread: the DAQ packets that are due.</summary>
+        /// <summary>Once per cycle of the serving thread: the box runs on, the DAQ packets that are due go out.</summary>
         protected virtual void Cycle()
         {
+            Box.Tick();
             if (Box.DaqRunning)
                 foreach (byte[] dto in Box.SampleDaq()) Send(dto);
         }

@@ -37,6 +37,7 @@ namespace ControlBoxSim
 
         protected override void Cycle()
         {
+            foreach (SimControlBox box in Boxes) box.Tick();
             foreach (SimControlBox box in Boxes.Where(b => b.DaqRunning))
                 foreach (byte[] dto in box.SampleDaq()) Reply(box, dto);
         }

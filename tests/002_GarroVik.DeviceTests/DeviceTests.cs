@@ -327,6 +327,15 @@ namespace GarroVik.Communication.DeviceTests
         }
 
         [Fact]
+        public void DorterioHandsetKeysDriveTheUartBox()
+        {
+            var (code, output) = Example("COM7", "dorterio");
+            Assert.Equal(0, code);
+            Assert.Contains("up (held 1 s): ok", output);
+            Assert.Contains("position 500 -> ", output);
+        }
+
+        [Fact]
         public void FindsTheCanBoxesBehindTheAdapterAndReadsTheirIdData()
         {
             var (code, output) = Example("CAN-COM8", "id");

@@ -6,7 +6,7 @@
 // CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
 // Usage: mono CommExample.exe COMn flash <file> [noise|silent]
-//        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]   (MISADEX on the BabyLIN bus)
+//        mono CommExample.exe LIN1 flash <file.jos|file.cyacd> [noise|silent]   (MISADEX, Cypress on the BabyLIN bus)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
 using System.IO;
@@ -119,7 +119,7 @@ namespace CommExample
                 {
                     // LD detection stops at UnknownBootloader.IsOnline (002), which never asks the device;
                     // the bootloader is opened on the port as the detection would have done
-                    bootloader = cypress ? new CypressBootloaderOnUART(comm.SerialPort)
+                    bootloader = cypress ? (comm.SerialPort is ISharedPortWrapperLIN ? new CypressBootloaderOnLIN(comm.SerialPort) : (IBootloader)new CypressBootloaderOnUART(comm.SerialPort))
                         : kind == EBootloaderClasses.MISADEX_LIN ? new UnknownMISADEXBootloaderOnLIN((ISharedPortWrapperLIN)comm.SerialPort, 0)
                         : misadex ? new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0) : (IBootloader)new LDBootloader(comm.SerialPort);
                     bootloader.InitSerialInterface();

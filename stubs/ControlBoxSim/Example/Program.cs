@@ -7,7 +7,8 @@
 //   ports: LIN1, LIN-LL0, COMn (UART box), CAN-COMn (USB2LOGICdrive adapter on COMn, two CAN boxes),
 //          USB-LL0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
-//            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box)
+//            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box),
+//            dorterio (UART: DORTERIO virtual handset keys through XCP)
 // COM ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
 using System;
 using System.Collections.Generic;
@@ -33,7 +34,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio");
                 return 1;
             }
             string port = args[0];
@@ -182,6 +183,8 @@ namespace CommExample
                         return Faults(cb);
                     case "daq":
                         return Daq(cb);
+                    case "dorterio":
+                        return Dorterio(cb, port, boxes[0]);
                     default:
                         Console.WriteLine("unknown action " + action);
                         return false;
@@ -299,6 +302,30 @@ namespace CommExample
                 SimLinBus.StopHandsetMaster();
                 handset.Disconnect();
             }
+        }
+
+        /// <summary>DORTERIO virtual handset through XCP (UART box): up held for a second, then stop.</summary>
+        private static bool Dorterio(ControlBox cb, string port, SimControlBox box)
+        {
+            if (!(cb is GarroVik.Communication.UART.Base.UnknownXCPOnUARTControlbox xcp))
+            {
+                Console.WriteLine("not a UART XCP box");
+                return false;
+            }
+            var handset = new GarroVik.Communication.VirtualHandset.DORTERIO.DORTERIOVirtualHandsetXCP(xcp, false);
+            SCommunicationError error = handset.Connect(port);
+            Show("handset connect", error);
+            if (error.IsError) return false;
+            int start = box.Position;
+            DateTime end = DateTime.Now.AddSeconds(1);
+            while (DateTime.Now < end && !(error = handset.SendMoveUpCmd(0)).IsError) System.Threading.Thread.Sleep(50);
+            Show("up (held 1 s)", error);
+            Show("stop", handset.SendStopMovement());
+            System.Threading.Thread.Sleep(100);
+            Show("read position", cb.Read(EDataLocation.RAM, out byte[] position, SimControlBox.RAM_POSITION, 2));
+            Console.WriteLine("  position " + start + " -> " + BitConverter.ToUInt16(position, 0));
+            Show("handset disconnect", handset.Disconnect());
+            return BitConverter.ToUInt16(position, 0) > start;
         }
 
         private static bool Daq(ControlBox cb)
