@@ -248,10 +248,6 @@ namespace GarroVik.Communication.DeviceTests
     /// </summary>
     public class UartDeviceTests
     {
-        // ControlBoxXCP.ReadDataAll (002) reads until nothing more comes, which never happens while
-        // the box sends its DAQ packets.
-        private const string C_DAQ_GAP = "002: ControlBoxXCP.ReadDataAll does not end while DAQ lists run";
-
         private static (int Code, string Output) Example(params string[] args)
         {
             string folder = Path.GetDirectoryName(typeof(UartDeviceTests).Assembly.Location);
@@ -363,12 +359,14 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Contains("executed: True", output);
         }
 
-        [Fact(Skip = C_DAQ_GAP)]
+        [Fact]
         public void DaqListDeliversTheBoxValues()
         {
+            // one ODT: position (2 bytes) and time (4 bytes) of the box, sampled every DAQ cycle
             var (code, output) = Example("COM7", "daq");
             Assert.Equal(0, code);
             Assert.Contains("first PID 0", output);
+            Assert.Contains("  00-F4-01-", output);
         }
     }
 }

@@ -38,8 +38,9 @@ namespace CommExample
                 return 1;
             }
             string port = args[0], file = args[2], mode = args.Length > 3 ? args[3] : "";
-            IHexFileParser parser = Read(file);
-            if (parser == null) return 2;
+            clsFlasher flasher = Read(file);
+            if (flasher == null) return 2;
+            IHexFileParser parser = flasher.FlashImageParser;
             // the bootloader the image is for: Cypress rows, an encrypted (TEA) container image for MISADEX, else LD
             bool cypress = CypressRows(parser) != null;
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
@@ -52,7 +53,7 @@ namespace CommExample
             if (lin) SimLinBus.Attach(box);
             using (lin ? null : new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, parser, cypress ? EBootloaderClasses.LD_CYPRESS
+                ECommunicationError result = Flash(port, flasher, cypress ? EBootloaderClasses.LD_CYPRESS
                     : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
@@ -70,29 +71,29 @@ namespace CommExample
 
         private static string Text(ECommunicationError error) => error == ECommunicationError.OK ? "ok" : error.ToString();
 
-        /// <summary>Reads the file with the parser its kind asks for; the example images carry no application header.</summary>
-        private static IHexFileParser Read(string file)
+        /// <summary>Reads the file through clsFlasher with the parser its kind asks for; the example images carry no application header.</summary>
+        private static clsFlasher Read(string file)
         {
-            IHexFileParser parser;
+            clsFlasher flasher;
             ECommunicationError error;
             switch (Path.GetExtension(file).ToLowerInvariant())
             {
                 case ".cyacd":
-                    parser = new CypressParser { FlashData = new FlashData() };
-                    error = parser.readHexFile(file, true);
+                    flasher = new clsFlasher(new CypressParser());
+                    error = flasher.ReadFlashImageFile(file, true);
                     break;
                 case ".jos":
                     // a container file is read as its text (SolleDex.readHexFile only loads the container)
-                    parser = new SolleDex();
-                    error = parser.readHexData(File.ReadAllText(file), true);
+                    flasher = new clsFlasher(new SolleDex());
+                    error = flasher.ReadFlashImageString(File.ReadAllText(file), true);
                     break;
                 default:
-                    parser = new IntelHexFileParser();
-                    error = parser.readHexFile(file, true);
+                    flasher = new clsFlasher(new IntelHexFileParser());
+                    error = flasher.ReadFlashImageFile(file, true);
                     break;
             }
-            Console.WriteLine("read " + Path.GetFileName(file) + " (" + parser.GetType().Name + "): " + Text(error));
-            return error == ECommunicationError.OK ? parser : null;
+            Console.WriteLine("read " + Path.GetFileName(file) + " (" + flasher.FlashImageParser.GetType().Name + "): " + Text(error));
+            return error == ECommunicationError.OK ? flasher : null;
         }
 
         private static System.Collections.Generic.List<CypressBootloader.SCypressDataLine> CypressRows(IHexFileParser parser)
@@ -100,9 +101,12 @@ namespace CommExample
             return (parser as CypressParser)?.CypressFlashImage ?? (parser.FlashData as FlashDataJos)?.CypressFlashImage;
         }
 
-        private static ECommunicationError Flash(string port, IHexFileParser parser, EBootloaderClasses kind)
+        /// <summary>
+        /// The flash job as the programs run it: clsFlasher with the open port finds the device (or its
+        /// bootloader), has it enter its bootloader, and flashes through the flasher of the port type.
+        /// </summary>
+        private static ECommunicationError Flash(string port, clsFlasher flasher, EBootloaderClasses kind)
         {
-            bool cypress = kind == EBootloaderClasses.LD_CYPRESS;
             var comm = new Communication();
             SCommunicationError open = comm.Open(port);
             Console.WriteLine("open " + port + ": " + (open.IsError ? "error " + open.ErrorCode : "ok"));
@@ -110,40 +114,15 @@ namespace CommExample
             try
             {
                 // the Cypress probe is one of the legacy probes
-                Communication.LegacyDeviceDetection = cypress;
-                EBootloaderClasses found = comm.GetConnectedBootloader(kind);
-                bool misadex = kind == EBootloaderClasses.MISADEX_UART || kind == EBootloaderClasses.MISADEX_LIN;
-                Console.WriteLine("bootloader detection: " + (found == EBootloaderClasses.None ? "none" : comm.Bootloader.GetType().Name));
+                Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS;
+                flasher.CBCommunicationObject = comm;
+                flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
+                ECommunicationError error = flasher.FlashFirmware();
                 IBootloader bootloader = comm.Bootloader;
-                if (found == EBootloaderClasses.None)
-                {
-                    // LD detection stops at UnknownBootloader.IsOnline (002), which never asks the device;
-                    // the bootloader is opened on the port as the detection would have done
-                    bootloader = cypress ? (comm.SerialPort is ISharedPortWrapperLIN ? new CypressBootloaderOnLIN(comm.SerialPort) : (IBootloader)new CypressBootloaderOnUART(comm.SerialPort))
-                        : kind == EBootloaderClasses.MISADEX_LIN ? new UnknownMISADEXBootloaderOnLIN((ISharedPortWrapperLIN)comm.SerialPort, 0)
-                        : misadex ? new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0) : (IBootloader)new LDBootloader(comm.SerialPort);
-                    bootloader.InitSerialInterface();
-                }
-                SCommunicationError info = bootloader.GetBootloaderInfo(out StructBootloaderInfo version);
-                Console.WriteLine("bootloader info: " + (info.IsError ? "error " + info.ErrorCode : "version " + version.SWVersion
-                    + ", " + version.BootloaderType + " (" + version.MCUModel + ")" + Geometry(version.SpecificBootloaderInfo)));
-                if (info.IsError) return info.ErrorCode;
-                bootloader.PercentageUpdate = p => { if (p == 100) Console.WriteLine("  100 %"); };
-                ECommunicationError error;
-                if (parser is CypressParser cypressParser)
-                {
-                    // a plain .cyacd file: the flasher takes Cypress rows only from container flash data, so the rows go to the bootloader
-                    SCommunicationError transfer = ((CypressBootloader)bootloader).TransferImage(cypressParser.CypressFlashImage);
-                    error = transfer.ErrorCode;
-                    Console.WriteLine("flash: " + Text(error) + (transfer.InnerException != null ? " (" + transfer.InnerException.GetType().Name + ")" : ""));
-                }
-                else
-                {
-                    IConcreteFlasher flasher = cypress ? new LDCypressFlasher(bootloader, parser.FlashData)
-                        : misadex ? new MISADEXFlasher(bootloader, parser.FlashData) : (IConcreteFlasher)new LDFlasher(bootloader, parser.FlashData);
-                    error = flasher.FlashFirmware();
-                    Console.WriteLine("flash: " + Text(error));
-                }
+                StructBootloaderInfo version = bootloader?.BootloaderVersionInfo ?? new StructBootloaderInfo(true);
+                Console.WriteLine("bootloader: " + (bootloader == null || bootloader.GetType() == typeof(UnknownBootloader) ? "none found"
+                    : bootloader.GetType().Name + ", version " + version.SWVersion + ", " + version.BootloaderType + " (" + version.MCUModel + ")" + Geometry(version.SpecificBootloaderInfo)));
+                Console.WriteLine("flash: " + Text(error));
                 return error;
             }
             finally
