@@ -171,5 +171,11 @@ Public Enum enCBIDData
     DRIVETEST_ISP_CH2_SIGNAL                                '1.0.6.9
     DRIVETEST_ISP_CH2_BORDERMAX                             '1.0.6.9
     DRIVETEST_ISP_CH2_BORDERMIN                             '1.0.6.9
+    ''' <summary>Names 012 (GarroVik.Core) reads; not in any 002 source, so the values are chosen above the
+    ''' ID range and carry no device meaning; IDDefaultIgnore keeps them out of the ID reads.</summary>
+    <Base.DataTypes.IDDefaultIgnore()> Undefined = 9130
+    <Base.DataTypes.IDDefaultIgnore()> HWIdentNr = 9115
+    <Base.DataTypes.IDDefaultIgnore()> Device_OperationTimeInSeconds = 9108
+    <Base.DataTypes.IDDefaultIgnore()> Device_LoggedFaultsSinceClear = 9107
 End Enum
 End Namespace

@@ -88,5 +88,9 @@ Public Enum enInternalProductType As Integer
   ''' <summary>Names clsProductVariant uses for the second generation.</summary>
   SMART_NEO_V2 = SMART_NEO_2G
   SMART_NEO_PRO_V2 = SMART_NEO_PRO_2G
+  ''' <summary>Product types 012 (GarroVik.Core) names; not in any 002 source, values chosen.</summary>
+  LOGIC = 9120
+  BL = 9102
+  AF = 9101
 End Enum
 End Namespace

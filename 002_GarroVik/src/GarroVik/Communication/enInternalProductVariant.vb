@@ -102,5 +102,7 @@ SMART_NEO_SGA= 3
 ''' 3 is the highest variant here. Of the per-product enums, only the COMPACT one goes up to 3.
 ''' </summary>
 COMPACT_SINGLE_HALL__SMART_KB_PLUS__SMART_NEO_SGA=3
+''' <summary>No variant; 012 (GarroVik.Core) names it; not in any 002 source, value chosen.</summary>
+NONE = 9122
 End Enum
 End Namespace

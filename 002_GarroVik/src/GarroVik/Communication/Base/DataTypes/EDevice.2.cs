@@ -81,6 +81,12 @@ public enum EDevice
     UnknownLogicB = 0x12E,
     UnknownLogicK = 0x12F,
     UnknownLogicS = 0x130,
+    // Devices 012 (GarroVik.Core) names; not in any 002 source, values chosen above the ranges here.
+    CB = 9103,
+    ONEPCD_1 = 9124,
+    lngTCControlBoxA5200_35_BD = 9136,
+    lngTCControlBoxA5200_35_LP = 9137,
+    lngTCControlBoxA5200_39_BD = 9138,
 }
 
 [EditorBrowsable(EditorBrowsableState.Always)]
