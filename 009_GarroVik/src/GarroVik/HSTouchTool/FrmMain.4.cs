@@ -943,7 +943,7 @@ namespace GarroVik.HSTouchTool
                 {
                     this.oHexParser = new GarroVik.FlashTool.Parser.IntelHexFileParser();
                 }
-                this.oFlasher = new GarroVik.FlashTool.clsFlasher(this.CBCommunicationObject, this.oHexParser);
+                this.oFlasher = new GarroVik.FlashTool.clsFlasher(this.oHexParser) { CBCommunicationObject = this.CBCommunicationObject };
                 this.oFlasher.InfoUpdateDelegate = FlashInfoUpdate;
 
                 if (isContainer)//jos parsen
