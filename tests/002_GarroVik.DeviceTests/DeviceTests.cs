@@ -351,12 +351,14 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Contains("#1: fault 4 FLT_SLAVE_LOST", output);
         }
 
-        [Fact(Skip = "LOGIClink stand-in/LOGIClinkAPI: the scanned dongle's connect answers ComNotOperational")]
+        [Fact]
         public void HandsetScriptDrivesThroughTheDongle()
         {
-            var (code, output) = Example("USB-LL0", "handset", "up1,pause1,down1");
+            var (code, output) = Example("LOGICLINKHS0", "handset", "up1,pause1");
             Assert.Equal(0, code);
-            Assert.Contains("executed: True", output);
+            string heights = output.Substring(output.IndexOf("height ") + 7).Trim();
+            int[] h = heights.Split(new[] { " -> " }, StringSplitOptions.None).Select(int.Parse).ToArray();
+            Assert.True(h[1] > h[0]);
         }
 
         [Fact]

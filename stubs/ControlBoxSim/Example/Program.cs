@@ -5,7 +5,7 @@
 // library's own classes, printing what the library computed.
 // Usage: mono CommExample.exe <port> <action> [argument]
 //   ports: LIN1, LIN-LL0, COMn (UART box), CAN-COMn (USB2LOGICdrive adapter on COMn, two CAN boxes),
-//          USB-LL0 (handset action)
+//          LOGICLINKHS0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
 //            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box),
 //            dorterio (UART: DORTERIO virtual handset keys through XCP)
@@ -34,7 +34,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | USB-LL0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | LOGICLINKHS0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio");
                 return 1;
             }
             string port = args[0];
@@ -82,7 +82,8 @@ namespace CommExample
         {
             if (action == "handset")
             {
-                // the script simulator drives through a LOGIClink dongle (USB-LL0): "up1,down2,pause1,reset"
+                // the script simulator drives through a LOGIClink dongle (port LOGICLINKHS0, the name its scan
+                // gives, or USB-LL + the dongle's address): "up1,down2,pause1,reset"
                 var commands = new List<Tuple<HandsetSimulator.EHSSimCmd, int>>();
                 if (!HandsetSimulator.TryParseStringInput(argument ?? "", ref commands))
                 {
@@ -90,11 +91,16 @@ namespace CommExample
                     return false;
                 }
                 Console.WriteLine("script: " + string.Join(", ", commands.Select(c => c.Item1 + " " + c.Item2 + " s")));
+                // the dongle's desk height before and after the script
                 var handset = new GarroVik.Communication.VirtualHandset.LogicLink.LOGIClinkVirtualHandset();
                 Show("handset connect " + port, handset.Connect(port));
+                handset.GetHeight(out ushort before, out _);
                 handset.Disconnect();
                 bool done = new HandsetSimulator(port).ExecuteList(commands);
-                Console.WriteLine("executed: " + done);
+                handset.Connect(port);
+                handset.GetHeight(out ushort after, out _);
+                handset.Disconnect();
+                Console.WriteLine("executed: " + done + ", height " + before + " -> " + after);
                 return done;
             }
 
