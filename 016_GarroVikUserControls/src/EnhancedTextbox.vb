@@ -102,6 +102,23 @@ Imports System.ComponentModel
         [UINTEGER]
         [LONG]
         [BYTE]
+        ''' <summary>
+        ''' Kinds of value the parameter sets and LOGIClink parameters of the core give the box. Each
+        ''' is checked like the plain type it holds: FloatingPoint like DOUBLE; FixPoint (a scaled
+        ''' value), Natural and enmStromInt (shown with decimals through a conversion) like DECIMAL;
+        ''' enmArray, Hexadecimal and DezimalZahl (whole unsigned fields) like UINTEGER. Undefined,
+        ''' ParameterPackage (a group entry) and eRegularExpression fall to the INTEGER check.
+        ''' </summary>
+        Undefined
+        FloatingPoint
+        FixPoint
+        Natural
+        enmStromInt
+        enmArray
+        Hexadecimal
+        DezimalZahl
+        eRegularExpression
+        ParameterPackage
     End Enum
 
     Public Enum enNumberType
@@ -184,7 +201,7 @@ Imports System.ComponentModel
             Select Case Value
                 Case enNumberType.BINARY, enNumberType.HEXADECIMAL, enNumberType.OCTAL
                     Select Case Me._InputDataType
-                        Case enInputDataType.BYTE, enInputDataType.UINTEGER, enInputDataType.INTEGER, enInputDataType.SHORT, enInputDataType.USHORT, enInputDataType.LONG
+                        Case enInputDataType.BYTE, enInputDataType.UINTEGER, enInputDataType.INTEGER, enInputDataType.SHORT, enInputDataType.USHORT, enInputDataType.LONG, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                             Me.oDisplayNumberType = Value
                         Case Else
                             ' Bases other than decimal need an integral type, so SINGLE, DOUBLE
@@ -613,9 +630,9 @@ Imports System.ComponentModel
             Select Case oInputDataType
                 Case enInputDataType.SINGLE
                     Dim fDummy As Single = Single.Parse(strValue.Replace(Me.GroupSeperator, ""))
-                Case enInputDataType.DOUBLE
+                Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint
                     Dim dblDummy As Double = Double.Parse(strValue.Replace(Me.GroupSeperator, ""))
-                Case enInputDataType.DECIMAL
+                Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt
                     ' Decimal.Parse accepts group separators itself. With _NumericPrecision 2,
                     ' "1.234" is rejected below because ".234" is 4 characters, more than
                     ' precision + 1.
@@ -638,7 +655,7 @@ Imports System.ComponentModel
                     Dim usDummy As UShort = UShort.Parse(strValue.Replace(Me.GroupSeperator, ""))
                 Case enInputDataType.INTEGER
                     Dim intDummy As Integer = Integer.Parse(strValue.Replace(Me.GroupSeperator, ""))
-                Case enInputDataType.UINTEGER
+                Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                     Dim uintDummy As UInteger = UInteger.Parse(strValue.Replace(Me.GroupSeperator, ""))
                 Case enInputDataType.LONG
                     Dim lngDummy As Long = Long.Parse(strValue.Replace(Me.GroupSeperator, ""))
@@ -731,9 +748,9 @@ Imports System.ComponentModel
         Select Case Me.oInputDataType
             Case enInputDataType.SINGLE            ' 4 bytes
                 intNumBytes = 4
-            Case enInputDataType.DOUBLE         ' 8 bytes
+            Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint         ' 8 bytes
                 intNumBytes = 8
-            Case enInputDataType.DECIMAL        ' 12 bytes
+            Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt        ' 12 bytes
                 intNumBytes = 12
             Case enInputDataType.SHORT          ' 2 bytes
                 intNumBytes = 2
@@ -741,7 +758,7 @@ Imports System.ComponentModel
                 intNumBytes = 2
             Case enInputDataType.INTEGER        ' 4 bytes
                 intNumBytes = 4
-            Case enInputDataType.UINTEGER       ' 4 bytes
+            Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl       ' 4 bytes
                 intNumBytes = 4
             Case enInputDataType.LONG           ' 8 bytes
                 intNumBytes = 8
@@ -798,9 +815,9 @@ Imports System.ComponentModel
         Select Case Me.oInputDataType
             Case enInputDataType.SINGLE
                 dblVal = getMinVal(dblMin, Single.MinValue, Single.MaxValue)
-            Case enInputDataType.DOUBLE
+            Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint
                 dblVal = getMinVal(dblMin, Double.MinValue, Double.MaxValue)
-            Case enInputDataType.DECIMAL
+            Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt
                 dblVal = getMinVal(dblMin, Decimal.MinValue, Decimal.MaxValue)
             Case enInputDataType.SHORT
                 dblVal = getMinVal(dblMin, -32768, 32767)
@@ -808,7 +825,7 @@ Imports System.ComponentModel
                 dblVal = getMinVal(dblMin, System.UInt16.MinValue, System.UInt16.MaxValue)
             Case enInputDataType.INTEGER
                 dblVal = getMinVal(dblMin, Integer.MinValue, Integer.MaxValue)
-            Case enInputDataType.UINTEGER
+            Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                 dblVal = getMinVal(dblMin, UInt32.MinValue, UInt32.MaxValue)
             Case enInputDataType.LONG
                 dblVal = getMinVal(dblMin, Long.MinValue, Long.MaxValue)
@@ -825,9 +842,9 @@ Imports System.ComponentModel
         Select Case Me.oInputDataType
             Case enInputDataType.SINGLE
                 dblVal = Single.MinValue
-            Case enInputDataType.DOUBLE
+            Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint
                 dblVal = Double.MinValue
-            Case enInputDataType.DECIMAL
+            Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt
                 dblVal = Decimal.MinValue
             Case enInputDataType.SHORT
                 dblVal = -32768
@@ -835,7 +852,7 @@ Imports System.ComponentModel
                 dblVal = UShort.MinValue
             Case enInputDataType.INTEGER
                 dblVal = System.Int32.MinValue
-            Case enInputDataType.UINTEGER
+            Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                 dblVal = UInteger.MinValue
             Case enInputDataType.LONG
                 dblVal = Long.MinValue
@@ -855,9 +872,9 @@ Imports System.ComponentModel
         Select Case Me.oInputDataType
             Case enInputDataType.SINGLE
                 Return getMaxVal(dblMax, Single.MinValue, Single.MaxValue)
-            Case enInputDataType.DOUBLE
+            Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint
                 Return getMaxVal(dblMax, Double.MinValue, Double.MaxValue)
-            Case enInputDataType.DECIMAL
+            Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt
                 Return getMaxVal(dblMax, Decimal.MinValue, Decimal.MaxValue)
             Case enInputDataType.SHORT
                 Return getMaxVal(dblMax, -32768, 32767)
@@ -865,7 +882,7 @@ Imports System.ComponentModel
                 Return getMaxVal(dblMax, System.UInt16.MinValue, System.UInt16.MaxValue)
             Case enInputDataType.INTEGER
                 Return getMaxVal(dblMax, System.Int32.MinValue, System.Int32.MaxValue)
-            Case enInputDataType.UINTEGER
+            Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                 Return getMaxVal(dblMax, System.UInt32.MinValue, System.UInt32.MaxValue)
             Case enInputDataType.LONG
                 Return getMaxVal(dblMax, Long.MinValue, Long.MaxValue)
@@ -880,9 +897,9 @@ Imports System.ComponentModel
         Select Case Me.oInputDataType
             Case enInputDataType.SINGLE
                 Return Single.MaxValue
-            Case enInputDataType.DOUBLE
+            Case enInputDataType.DOUBLE, enInputDataType.FloatingPoint
                 Return Double.MaxValue
-            Case enInputDataType.DECIMAL
+            Case enInputDataType.DECIMAL, enInputDataType.FixPoint, enInputDataType.Natural, enInputDataType.enmStromInt
                 Return Decimal.MaxValue
             Case enInputDataType.SHORT
                 Return 32767
@@ -890,7 +907,7 @@ Imports System.ComponentModel
                 Return System.UInt16.MaxValue
             Case enInputDataType.INTEGER
                 Return System.Int32.MaxValue
-            Case enInputDataType.UINTEGER
+            Case enInputDataType.UINTEGER, enInputDataType.enmArray, enInputDataType.Hexadecimal, enInputDataType.DezimalZahl
                 Return System.UInt32.MaxValue ' 4294967295
             Case enInputDataType.LONG
                 Return Long.MaxValue

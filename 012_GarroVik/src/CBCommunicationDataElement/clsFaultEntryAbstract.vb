@@ -86,7 +86,7 @@ Namespace CBCommunicationDataElement
             ' Null or empty data, or a family not listed below, leaves the fault number at -1.
             If btar IsNot Nothing AndAlso btar.Length > 0 Then
                 Select Case oFWPlatform
-                    Case enFirmwareFamily.DiagLogicDrive
+                    Case enFirmwareFamily.BasicSFamily
                         ' Major version above 0 reads a two-byte number at offset 0, older
                         ' versions a single byte; a null version throws here whenever data is
                         ' present.
@@ -96,10 +96,10 @@ Namespace CBCommunicationDataElement
                             iFaultNumber = clsConvert.convertByteArray2Int32(btar, 0, 1, False)
                         End If
 
-                    Case enFirmwareFamily.DiagLogicDrive1_6
+                    Case enFirmwareFamily.LOGICdriveFamily
                         iFaultNumber = clsConvert.convertByteArray2Int32(btar, 0, 1, False)
 
-                    Case enFirmwareFamily.DiagLogicDrive2_0
+                    Case enFirmwareFamily.LOGICdrive2_0Family
                         ' Family 2.0 keeps the fault number in byte 4, not byte 0.
                         iFaultNumber = clsConvert.convertByteArray2Int32(btar, 4, 1, False)
 
@@ -171,21 +171,21 @@ Namespace CBCommunicationDataElement
             ' FWPlatform and isFaultDefined read the fields set above, so those assignments must
             ' come first. Numbers not defined for the family's enum are stored as -1 of that enum.
             Select Case FWPlatform
-                Case enFirmwareFamily.DiagLogicDrive2_0
+                Case enFirmwareFamily.LOGICdrive2_0Family
                     If isFaultDefined() Then
                         _oFaultNumber = CType(iFaultNumber, enFaultNumberDiagLOGICDrive2_0)
                     Else
                         _oFaultNumber = CType(-1, enFaultNumberDiagLOGICDrive2_0)
                     End If
 
-                Case enFirmwareFamily.DiagLogicDrive1_6
+                Case enFirmwareFamily.LOGICdriveFamily
                     If isFaultDefined() Then
                         _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     Else
                         _oFaultNumber = CType(-1, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     End If
 
-                Case enFirmwareFamily.DiagLogicDrive
+                Case enFirmwareFamily.BasicSFamily
                     If _oDiagVersion.Major > 0 Then
                         If isFaultDefined() Then
                             _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
@@ -325,13 +325,13 @@ Namespace CBCommunicationDataElement
         Private ReadOnly Property EnumType() As Type
             Get
                 Select Case FWPlatform
-                    Case enFirmwareFamily.DiagLogicDrive
+                    Case enFirmwareFamily.BasicSFamily
                         If _oDiagVersion.Major > 0 Then
                             Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                         Else
                             Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
                         End If
-                    Case enFirmwareFamily.DiagLogicDrive1_6
+                    Case enFirmwareFamily.LOGICdriveFamily
                         Return GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     Case Else
                         Return GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
@@ -343,11 +343,11 @@ Namespace CBCommunicationDataElement
             'Check if the fault number is defined in the enum type of the firmware family
             '----------------------------------------------------------------------------
             Select Case FWPlatform
-                Case enFirmwareFamily.DiagLogicDrive2_0
+                Case enFirmwareFamily.LOGICdrive2_0Family
                     Return [Enum].IsDefined(GetType(enFaultNumberDiagLOGICDrive2_0), CInt(_iFaultNumber))
-                Case enFirmwareFamily.DiagLogicDrive1_6
+                Case enFirmwareFamily.LOGICdriveFamily
                     Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive), CInt(_iFaultNumber))
-                Case enFirmwareFamily.DiagLogicDrive
+                Case enFirmwareFamily.BasicSFamily
                     If _oDiagVersion.Major > 0 Then
                         Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), CInt(_iFaultNumber))
                     Else

@@ -253,7 +253,7 @@ Public Class LogicLinkTreeNode
         If liParameters Is Nothing OrElse liParameters.Count < 1 Then Exit Sub
 
         elLabel = New EnhancedLabel()
-        elLabel._GradientMode = EnhancedLabel.GradientModeEnum.HorizontalCenterToOutside
+        elLabel._GradientMode = EnhancedLabel.GradientModeEnum.HorizontalCenter
         elLabel._BorderStyle3D = Border3DStyle.Etched
         elLabel.Size = New Size(395, 30)
         elLabel.Location = New Point(100, 8)
@@ -442,7 +442,7 @@ Public Class LogicLinkTreeNode
 
         'Setup Select All
         elLabel = New EnhancedLabel()
-        elLabel._GradientMode = EnhancedLabel.GradientModeEnum.HorizontalCenterToOutside
+        elLabel._GradientMode = EnhancedLabel.GradientModeEnum.HorizontalCenter
         elLabel._BorderStyle3D = Border3DStyle.Etched
         elLabel.Size = New Size(355, 30)
         elLabel.Location = New Point(101, 8)

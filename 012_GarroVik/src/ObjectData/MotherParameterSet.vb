@@ -208,7 +208,7 @@ Namespace ObjectData
         ''' </summary>
         Public Shared Function generateenInternalProductVariant() As LOGICdriveParameter.sComboBoxElement()
             Dim liNewListOfProductVariant As List(Of clsProductVariant.SProductVariant) =
-                            Communication.clsProductVariant.GetProductVariantRegister(enInternalProductType.LOGIC)
+                            Communication.clsProductVariant.GetProductVariantRegister(enInternalProductType.LOGICDRIVE)
             Dim iValues(0 To liNewListOfProductVariant.Count - 1) As Integer
             Dim sNames(0 To liNewListOfProductVariant.Count - 1) As String
             For i = 0 To liNewListOfProductVariant.Count - 1
@@ -224,7 +224,7 @@ Namespace ObjectData
         ''' </summary>
         Public Shared Function generateenInternalProductType() As LOGICdriveParameter.sComboBoxElement()
             Dim liNewListOfProductType As New List(Of enInternalProductType) _
-                From {enInternalProductType.LOGIC, enInternalProductType.AF, enInternalProductType.BL}
+                From {enInternalProductType.LOGICDRIVE, enInternalProductType.AF, enInternalProductType.BL}
 
             Dim iValues(0 To liNewListOfProductType.Count - 1) As Integer
             Dim sNames(0 To liNewListOfProductType.Count - 1) As String

@@ -286,7 +286,7 @@ Namespace ObjectData
 
 
             elLabel = New UserControls.EnhancedLabel()
-            elLabel._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.UpDown
+            elLabel._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.Vertical
             elLabel._BorderStyle3D = Border3DStyle.Etched
             elLabel.Size = New Size(455, 30)
             elLabel.Location = New Point(70, 8)
@@ -300,7 +300,7 @@ Namespace ObjectData
             paParameterPanel.Controls.Add(elLabel)
 
             elLabel = New UserControls.EnhancedLabel()
-            elLabel._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.UpDown
+            elLabel._GradientMode = UserControls.EnhancedLabel.GradientModeEnum.Vertical
             elLabel._BorderStyle3D = Border3DStyle.Etched
             elLabel.Size = New Size(455, 30)
             ' The second heading sits at iErrorOffset, between the parameter rows and the error
@@ -712,7 +712,7 @@ Namespace ObjectData
             ' combination throws. CShort, CInt, CUShort and CUInt round halves to even and throw
             ' OverflowException when the value does not fit the width.
             Select Case oItem.TextFieldControl._InputDataType
-                Case EnhancedTextbox.enInputDataType.Int32
+                Case EnhancedTextbox.enInputDataType.INTEGER
                     'Signed
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit16
@@ -734,7 +734,7 @@ Namespace ObjectData
                             Throw New Exception("Parsen Failed!")
                     End Select
 
-                Case EnhancedTextbox.enInputDataType.UInt16, EnhancedTextbox.enInputDataType.UInt32
+                Case EnhancedTextbox.enInputDataType.USHORT, EnhancedTextbox.enInputDataType.UINTEGER, EnhancedTextbox.enInputDataType.DezimalZahl, EnhancedTextbox.enInputDataType.Hexadecimal
                     'Unsigned
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit16
@@ -767,7 +767,7 @@ Namespace ObjectData
             Dim sValue As String
 
             Select Case oItem.TextFieldControl._InputDataType
-                Case EnhancedTextbox.enInputDataType.Int32
+                Case EnhancedTextbox.enInputDataType.INTEGER
                     Dim iValue As Integer
                     'Signed
                     Select Case oItem.DataSize
@@ -792,7 +792,7 @@ Namespace ObjectData
                         sValue = CStr(iValue)
                     End If
 
-                Case EnhancedTextbox.enInputDataType.UInt16, EnhancedTextbox.enInputDataType.UInt32
+                Case EnhancedTextbox.enInputDataType.USHORT, EnhancedTextbox.enInputDataType.UINTEGER, EnhancedTextbox.enInputDataType.DezimalZahl, EnhancedTextbox.enInputDataType.Hexadecimal
                     Dim uValue As UInteger
                     'Unsigned
                     Select Case oItem.DataSize

@@ -80,9 +80,9 @@ Namespace ObjectData
                                                  EnumDataSize.Bit16, EnumParameterType.Parameter, EnumVerify.Yes,
                                                  EnumWriteProtection.No, 6, liVersion.Last, 6))
 
-            ' This is the only entry in the set that uses enInputDataType.HexZahl; every other
+            ' This is the only entry in the set that uses enInputDataType.Hexadecimal; every other
             ' entry uses DezimalZahl.
-            liParameterSet.Add(New sParameterSet("Cooling Constant Indoor Air", "Abkühl Konstante Innenluft", "", enInputDataType.HexZahl,
+            liParameterSet.Add(New sParameterSet("Cooling Constant Indoor Air", "Abkühl Konstante Innenluft", "", enInputDataType.Hexadecimal,
                                                  1200, 100, 20000, EnumUserRights.Invisible,
                                                  EnumDataSize.Bit16, EnumParameterType.Parameter, EnumVerify.Yes,
                                                  EnumWriteProtection.No, 7, liVersion.Last, 7))

@@ -374,15 +374,14 @@ Public Class clsDiagnosisDataFile
     End Property
 
     ''' <summary>
-    ''' Any value not defined in Global.GarroVik.Communication.Base.DataTypes.EDevice maps to CB, including the initial -1. So CB is shown
-    ''' both for real CB boxes and for unknown types.
+    ''' Any value not defined in Global.GarroVik.Communication.Base.DataTypes.EDevice maps to Unknown, including the initial -1.
     ''' </summary>
     Public ReadOnly Property ControlboxDeviceTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDevice
         Get
             If [Enum].IsDefined(GetType(Global.GarroVik.Communication.Base.DataTypes.EDevice), intCBDeviceType) Then
                 Return CType(intCBDeviceType, Global.GarroVik.Communication.Base.DataTypes.EDevice)
             Else
-                Return Global.GarroVik.Communication.Base.DataTypes.EDevice.CB
+                Return Global.GarroVik.Communication.Base.DataTypes.EDevice.Unknown
             End If
         End Get
     End Property
@@ -666,9 +665,9 @@ Public Class clsDiagnosisDataFile
         strReturn += "Report generated at: " & vbTab & SaveDateTimeInfo & vbNewLine
         strReturn += "Used ConfigTool revision: " & vbTab & ConfigToolVersion & vbNewLine
 
-        ' Only LD reports for CB boxes show the raw type number and the control box key. Because
-        ' undefined types map to CB, this also covers unknown types.
-        If (bLD = True) And (Me.ControlboxDeviceTypeEnum = Global.GarroVik.Communication.Base.DataTypes.EDevice.CB) Then
+        ' Only LD reports for boxes of an undefined type show the raw type number and the control
+        ' box key.
+        If (bLD = True) And (Me.ControlboxDeviceTypeEnum = Global.GarroVik.Communication.Base.DataTypes.EDevice.Unknown) Then
             strReturn += "Control box type: " & vbTab & vbTab & Me.ControlboxDeviceTypeEnum.ToString & " (Type = " & Me.ControlboxDeviceType & "/FK = " & Me.FK_ControlboxID & ")" & vbNewLine
         Else
 
@@ -708,11 +707,11 @@ Public Class clsDiagnosisDataFile
 
         End If
 
-        ' This section appears only for LD reports on the CBOS firmware platform. A Nothing list
+        ' This section appears only for LD reports on the LOGICdrive firmware platform. A Nothing list
         ' skips it completely, while an empty list prints "no info available".
         If (bLD = True And (Me.ExtendedParameterConfigRevList IsNot Nothing)) Then
 
-            If (Me.Controlbox IsNot Nothing) AndAlso (Me.Controlbox.FirmwarePlatformEn = enFirmwareFamily.CBOS) Then
+            If (Me.Controlbox IsNot Nothing) AndAlso (Me.Controlbox.FirmwarePlatformEn = enFirmwarePlatform.LogicDriveFamily) Then
                 strReturn += vbNewLine
                 strReturn += "==================================================" & vbNewLine
                 strReturn += "Extended Parameter Config Revs.:" & vbNewLine

@@ -1299,7 +1299,7 @@ Namespace ObjectData
             Dim iValue As Double
 
             Select Case oItem.TextFieldControl._InputDataType
-                Case enInputDataType.Integer
+                Case enInputDataType.Integer, enInputDataType.enmStromInt
                     If oItem.sConvertFunction IsNot Nothing Then
                         iValue = oItem.sConvertFunction(CDbl(sValue), True)
                     Else
@@ -1327,7 +1327,7 @@ Namespace ObjectData
                     aArray = BitConverter.GetBytes(vValues)
 
                     Exit Select
-                Case enInputDataType.Natural, enInputDataType.eRegularExpression
+                Case enInputDataType.Natural, enInputDataType.eRegularExpression, enInputDataType.enmArray, enInputDataType.Hexadecimal
                     If oItem.sConvertFunction IsNot Nothing Then
                         iValue = oItem.sConvertFunction(CDbl(sValue), True)
                     Else
@@ -1365,7 +1365,7 @@ Namespace ObjectData
         ''' </summary>
         Function ConvertAllToString(ByVal oItem As LOGICdriveParameter, ByVal aArray As Byte()) As String
             Select Case oItem.TextFieldControl._InputDataType
-                Case enInputDataType.Integer
+                Case enInputDataType.Integer, enInputDataType.enmStromInt
                     Dim iValue As Integer
 
                     Select Case oItem.DataSize
@@ -1385,7 +1385,7 @@ Namespace ObjectData
                     Else
                         Return iValue
                     End If
-                Case enInputDataType.Natural, enInputDataType.eRegularExpression
+                Case enInputDataType.Natural, enInputDataType.eRegularExpression, enInputDataType.enmArray, enInputDataType.Hexadecimal
                     Dim uiValue As UInt32
 
                     Select Case oItem.DataSize
@@ -1419,7 +1419,7 @@ Namespace ObjectData
             Dim iValue As Long = 0
 
             Select Case oItem.TextFieldControl._InputDataType
-                Case enInputDataType.Integer
+                Case enInputDataType.Integer, enInputDataType.enmStromInt
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8
                             iValue = CShort(sValue)
@@ -1437,7 +1437,7 @@ Namespace ObjectData
 
                     ConvertParameterToValue = iValue
                     Exit Select
-                Case enInputDataType.Natural, enInputDataType.eRegularExpression
+                Case enInputDataType.Natural, enInputDataType.eRegularExpression, enInputDataType.enmArray, enInputDataType.Hexadecimal
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8
                             iValue = CUShort(sValue)
@@ -1465,7 +1465,7 @@ Namespace ObjectData
         ''' </summary>
         Sub ConvertValueToParameter(ByVal oItem As LOGICdriveParameter, ByVal iValue As Long)
             Select Case oItem.TextFieldControl._InputDataType
-                Case enInputDataType.Integer
+                Case enInputDataType.Integer, enInputDataType.enmStromInt
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8, EnumDataSize.Bit16, EnumDataSize.Bit32
                             If oItem.sConvertFunction IsNot Nothing Then
@@ -1478,7 +1478,7 @@ Namespace ObjectData
                     End Select
 
                     Exit Select
-                Case enInputDataType.Natural, enInputDataType.eRegularExpression
+                Case enInputDataType.Natural, enInputDataType.eRegularExpression, enInputDataType.enmArray, enInputDataType.Hexadecimal
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8, EnumDataSize.Bit16, EnumDataSize.Bit32
                             If oItem.sConvertFunction IsNot Nothing Then
@@ -1499,7 +1499,7 @@ Namespace ObjectData
         ''' The CRC is taken over the whole array passed in. Callers store only its low two bytes.
         ''' </summary>
         Private Function Generate_CRC(ByVal aArray As Byte()) As Integer
-            Return clsCRC16.calculateCRC16CCITT1021_0x29B1(aArray, aArray.Count)
+            Return clsCRC.calculateCRC16CCITT1021(aArray, aArray.Count)
         End Function
 
 #End Region

@@ -95,7 +95,7 @@ Public Class clsXmlZipFileHandler
     Public Class clsParameterFile
         Private oFilePath As GarroVik.Tools.Utilities.SFilePath = Nothing
         Private bSingleSet As Boolean = False
-        Private oFirmwarePlatform As GarroVik.Communication.enFirmwareFamily = GarroVik.Communication.enFirmwareFamily.CO
+        Private oFirmwarePlatform As GarroVik.Communication.enFirmwareFamily = GarroVik.Communication.enFirmwareFamily.BasicSFamily
         Private oParameterStructureType As GarroVik.ObjectData.enParameterStructureType = GarroVik.ObjectData.enParameterStructureType.MultiPS
         Private strFWInterlockActiveConfigVersion As String = String.Empty
         Private strFWInterlockBaseConfigVersion As String = String.Empty
@@ -666,7 +666,7 @@ Public Class clsXmlZipFileHandler
                     oParameterFile.SingleSet = clsXMLHelperLPFParameterFile.isSingleExportedSet(oParameterXmlDocument)
 
                     Dim oFirmwarePlatform As Integer = clsXMLHelperLPFParameterFile.getFirmwarePlatform(oParameterXmlDocument)
-                    If oFirmwarePlatform = -1 Then oFirmwarePlatform = GarroVik.Communication.enFirmwareFamily.CO
+                    If oFirmwarePlatform = -1 Then oFirmwarePlatform = GarroVik.Communication.enFirmwareFamily.BasicSFamily
                     oParameterFile.FirmwarePlatform = CType(oFirmwarePlatform, GarroVik.Communication.enFirmwareFamily)
 
                     Dim oParameterStructureType As Integer = clsXMLHelperLPFParameterFile.getParameterStructureType(oParameterXmlDocument)

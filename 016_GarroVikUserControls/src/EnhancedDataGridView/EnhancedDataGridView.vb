@@ -27,12 +27,22 @@ Public Class EnhancedDataGridView
         ''' Groups keep their first-appearance order; rows within a group use natural ordering.
         ''' </summary>
         GroupUnSortedColumnNaturalSortedComparer
+        ''' <summary>
+        ''' Named by the revision comparer of the core. No sort is made for it, so a header click
+        ''' only refills the grid in its current order.
+        ''' </summary>
+        LowerCaseComparer
     End Enum
     Public Enum enPreSelectionRowSelectionMode
         NONE
         HIGHLIGHTED
         NON_HIGHLIGHTED
         ALL
+        ''' <summary>
+        ''' The caller selects the rows that differ itself (SetRowSelectionState); new check boxes
+        ''' start unchecked.
+        ''' </summary>
+        PRESELECTED_ON_DIFFERENCES
     End Enum
 #Region "Members"
     Private oDataSource As DataSourceManager
