@@ -74,6 +74,22 @@ Public Class InputControlsTests
     End Sub
 
     <Fact>
+    Public Sub CoreParameterTypesAreCheckedLikeTheirPlainTypes()
+        ' A current shown in amperes (enmStromInt) takes decimals; a whole unsigned field (enmArray)
+        ' keeps a limit above the Int32 range.
+        Dim tbCurrent As KeyboardTextbox = NewDecimalBox()
+        tbCurrent._InputDataType = EnhancedTextbox.enInputDataType.enmStromInt
+        tbCurrent._NumericPrecision = 3
+        tbCurrent.Type("17" & Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "5")
+        Assert.Equal(17.5, CDbl(tbCurrent.Text))
+
+        Dim tbField As KeyboardTextbox = NewDecimalBox()
+        tbField._InputDataType = EnhancedTextbox.enInputDataType.enmArray
+        tbField._MaxValue = 3000000000.0
+        Assert.Equal(3000000000.0, tbField._MaxValue)
+    End Sub
+
+    <Fact>
     Public Sub TextboxShowsHexOfDecimalValue()
         Dim tb As New EnhancedTextbox()
         tb._InputDataType = EnhancedTextbox.enInputDataType.BYTE
