@@ -141,9 +141,12 @@ namespace ControlBoxSim
             byte[] frame = new byte[packet.Length + 2];
             frame[0] = (byte)packet.Length;
             packet.CopyTo(frame, 1);
-            frame[frame.Length - 1] = Checksum(frame, frame.Length - 1);
+            frame[frame.Length - 1] = (byte)(Checksum(frame, frame.Length - 1) ^ (CorruptAnswers ? 0x5A : 0));
             Write(frame);
         }
+
+        /// <summary>A disturbed line: the box's frames arrive with a wrong checksum.</summary>
+        public bool CorruptAnswers { get; set; }
 
         public void Dispose()
         {

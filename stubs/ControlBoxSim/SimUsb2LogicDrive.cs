@@ -93,7 +93,7 @@ namespace ControlBoxSim
         {
             var (hi, lo) = ResponseId(box);
             byte[] frame = new byte[] { CAN_FRAME, hi, lo, (byte)data.Length }.Concat(data).Concat(new byte[1]).ToArray();
-            frame[frame.Length - 1] = Checksum(frame, frame.Length - 1);
+            frame[frame.Length - 1] = (byte)(Checksum(frame, frame.Length - 1) ^ (CorruptAnswers ? 0x5A : 0));
             Write(frame);
         }
     }

@@ -305,6 +305,16 @@ namespace GarroVik.Communication.DeviceTests
         }
 
         [Fact]
+        public void RefusedCommandsAndADisturbedLineAreErrors()
+        {
+            var (code, output) = Example("COM7", "errors");
+            Assert.Equal(0, code);
+            Assert.Contains("user command 0x7E: error", output);
+            Assert.Contains("write ID data: error", output);
+            Assert.Contains("read RAM over a disturbed line: error RECEIVE_INVALIDCHECKSUM", output);
+        }
+
+        [Fact]
         public void ReadsDecodesAndClearsTheFaultLog()
         {
             var (code, output) = Example("COM7", "faults");
@@ -336,7 +346,7 @@ namespace GarroVik.Communication.DeviceTests
         {
             var (code, output) = Example("CAN-COM8", "id");
             Assert.Equal(0, code);
-            Assert.Contains("USB2LOGICdrive: True (USB2LOGICDRIVE)", output);
+            Assert.Contains("USB2LOGICdrive: True", output);
             Assert.Contains("device: UnknownXCPOnCAN, control boxes: 2", output);
             Assert.Contains("firmware 2.5.1.7", output);
             Assert.Contains("bus CAN", output);

@@ -102,8 +102,11 @@ namespace CommExample
         }
 
         /// <summary>
-        /// The flash job as the programs run it: clsFlasher with the open port finds the device (or its
-        /// bootloader), has it enter its bootloader, and flashes through the flasher of the port type.
+        /// The flash job as the programs run it (clsFlasher with the open port: the flasher of the port type
+        /// finds the device or its bootloader, has it enter its bootloader and flashes), for the LD bootloader.
+        /// FlasherCOM/FlasherLIN pick the Cypress and MISADEX bootloaders from the product the image's app
+        /// header names; the example images carry none, so those go through the bootloader the detection
+        /// finds and the concrete flasher of that bootloader, as the port flashers hand them on.
         /// </summary>
         private static ECommunicationError Flash(string port, clsFlasher flasher, EBootloaderClasses kind)
         {
@@ -115,13 +118,38 @@ namespace CommExample
             {
                 // the Cypress probe is one of the legacy probes
                 Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS;
-                flasher.CBCommunicationObject = comm;
-                flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
-                ECommunicationError error = flasher.FlashFirmware();
-                IBootloader bootloader = comm.Bootloader;
-                StructBootloaderInfo version = bootloader?.BootloaderVersionInfo ?? new StructBootloaderInfo(true);
-                Console.WriteLine("bootloader: " + (bootloader == null || bootloader.GetType() == typeof(UnknownBootloader) ? "none found"
-                    : bootloader.GetType().Name + ", version " + version.SWVersion + ", " + version.BootloaderType + " (" + version.MCUModel + ")" + Geometry(version.SpecificBootloaderInfo)));
+                ECommunicationError error;
+                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8)
+                {
+                    flasher.CBCommunicationObject = comm;
+                    flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
+                    error = flasher.FlashFirmware();
+                    ShowBootloader(comm.Bootloader);
+                }
+                else
+                {
+                    comm.GetConnectedBootloader(kind);
+                    IBootloader bootloader = comm.Bootloader;
+                    ShowBootloader(bootloader);
+                    SCommunicationError info = new SCommunicationError(ECommunicationError.OK);
+                    if (bootloader == null || bootloader.GetType() == typeof(UnknownBootloader))
+                    {
+                        // nothing answered the detection: the bootloader of that kind is asked once more for its info
+                        bootloader = kind == EBootloaderClasses.LD_CYPRESS ? (comm.SerialPort is ISharedPortWrapperLIN ? new CypressBootloaderOnLIN(comm.SerialPort) : (IBootloader)new CypressBootloaderOnUART(comm.SerialPort))
+                            : kind == EBootloaderClasses.MISADEX_LIN ? new UnknownMISADEXBootloaderOnLIN((ISharedPortWrapperLIN)comm.SerialPort, 0) : (IBootloader)new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0);
+                        bootloader.InitSerialInterface();
+                        info = bootloader.GetBootloaderInfo(out StructBootloaderInfo _);
+                        Console.WriteLine("bootloader info: " + (info.IsError ? "error " + info.ErrorCode : "ok"));
+                    }
+                    if (info.IsError) error = info.ErrorCode;
+                    else
+                    {
+                        bootloader.PercentageUpdate = p => { if (p == 100) Console.WriteLine("  100 %"); };
+                        IConcreteFlasher concrete = kind == EBootloaderClasses.LD_CYPRESS ? new LDCypressFlasher(bootloader, flasher.FlashImageParser.FlashData)
+                            : (IConcreteFlasher)new MISADEXFlasher(bootloader, flasher.FlashImageParser.FlashData);
+                        error = concrete.FlashFirmware();
+                    }
+                }
                 Console.WriteLine("flash: " + Text(error));
                 return error;
             }
@@ -129,6 +157,13 @@ namespace CommExample
             {
                 comm.Close();
             }
+        }
+
+        private static void ShowBootloader(IBootloader bootloader)
+        {
+            StructBootloaderInfo version = bootloader?.BootloaderVersionInfo ?? new StructBootloaderInfo(true);
+            Console.WriteLine("bootloader: " + (bootloader == null || bootloader.GetType() == typeof(UnknownBootloader) ? "none found"
+                : bootloader.GetType().Name + ", version " + version.SWVersion + ", " + version.BootloaderType + " (" + version.MCUModel + ")" + Geometry(version.SpecificBootloaderInfo)));
         }
 
         private static string Geometry(object specific)

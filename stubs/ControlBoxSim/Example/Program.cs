@@ -8,7 +8,7 @@
 //          LOGICLINKHS0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
 //            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box),
-//            dorterio (UART: DORTERIO virtual handset keys through XCP)
+//            dorterio (UART: DORTERIO virtual handset keys through XCP), errors (error packets, a disturbed line)
 // COM ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
 using System;
 using System.Collections.Generic;
@@ -34,7 +34,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | LOGICLINKHS0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | LOGICLINKHS0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio, errors");
                 return 1;
             }
             string port = args[0];
@@ -65,7 +65,7 @@ namespace CommExample
 
             try
             {
-                return Run(port, action, argument, boxes, can) ? 0 : 2;
+                return Run(port, action, argument, boxes, can, uart) ? 0 : 2;
             }
             finally
             {
@@ -78,7 +78,7 @@ namespace CommExample
             Console.WriteLine(what + ": " + (error.IsError ? "error " + error.ErrorCode : "ok"));
         }
 
-        private static bool Run(string port, string action, string argument, List<SimControlBox> boxes, bool can)
+        private static bool Run(string port, string action, string argument, List<SimControlBox> boxes, bool can, SimSerialPort line)
         {
             if (action == "handset")
             {
@@ -189,6 +189,14 @@ namespace CommExample
                         return Faults(cb);
                     case "daq":
                         return Daq(cb);
+                    case "errors":
+                        // an unknown user command (the box answers with an error packet), a write to
+                        // its ID data (refused), then a read over a line that corrupts the box's frames
+                        Show("user command 0x7E", cb.UserCommand(new byte[] { 0x7E }));
+                        Show("write ID data", cb.Write(EDataLocation.ID, new byte[] { 1 }, 0x00, 1));
+                        if (line != null) line.CorruptAnswers = true;
+                        Show("read RAM over a disturbed line", error = cb.Read(EDataLocation.RAM, out _, SimControlBox.RAM_POSITION, 2));
+                        return error.IsError;
                     case "dorterio":
                         return Dorterio(cb, port, boxes[0]);
                     default:
