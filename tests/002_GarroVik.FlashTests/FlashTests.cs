@@ -40,7 +40,7 @@ namespace GarroVik.Communication.FlashTests
         public void IntelHexImageIsFlashedAndStarted()
         {
             var (code, output) = Flash("firmware/app.hex");
-            Assert.Contains("bootloader info: version 1.4.0, STM32 (STM32F103RB), page size 256", output);
+            Assert.Contains("bootloader: LDBootloader, version 1.4.0, STM32 (STM32F103RB), page size 256", output);
             Assert.Contains("flash: ok", output);
             Assert.Contains("device: left its bootloader, runs the application, pages programmed 5, checksum errors 0", output);
             // what the box holds is the image
@@ -59,10 +59,12 @@ namespace GarroVik.Communication.FlashTests
         }
 
         [Fact]
-        public void SilentBootloaderTimesOut()
+        public void SilentDeviceIsReportedUnknown()
         {
+            // neither the control box nor a bootloader answers: the COM flasher reports the device type unknown
             var (code, output) = Flash("firmware/app.hex", "silent");
-            Assert.Contains("bootloader info: error RD_TIMEOUT", output);
+            Assert.Contains("bootloader: none found", output);
+            Assert.Contains("flash: UNKNOWN_DEVICE_TYPE", output);
             Assert.Equal(2, code);
         }
     }
@@ -74,8 +76,7 @@ namespace GarroVik.Communication.FlashTests
         public void CypressImageIsProgrammedRowByRow()
         {
             var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.cyacd");
-            Assert.Contains("bootloader detection: CypressBootloaderOnUART", output);
-            Assert.Contains("bootloader info: version 1.30.0, Cypress (CY8C4126AZI_455), rows 32..255", output);
+            Assert.Contains("bootloader: CypressBootloaderOnUART, version 1.30.0, Cypress (CY8C4126AZI_455), rows 32..255", output);
             Assert.Contains("device: left its bootloader, runs the application, rows programmed 4, checksum errors 0", output);
         }
 
@@ -105,8 +106,7 @@ namespace GarroVik.Communication.FlashTests
         public void EncryptedImageIsSentBlockByBlockAndStarted()
         {
             var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_tea.jos");
-            Assert.Contains("bootloader detection: UnknownMISADEXBootloaderOnUART", output);
-            Assert.Contains("bootloader info: version 2.1.0, MISADEX (GD32L233KB), page size 128, 64 application pages, HANDSET", output);
+            Assert.Contains("bootloader: UnknownMISADEXBootloaderOnUART, version 2.1.0, MISADEX (GD32L233KB), page size 128, 64 application pages, HANDSET", output);
             Assert.Contains("flash: ok", output);
             Assert.Contains("device: left its bootloader, runs the application, blocks programmed 8, checksum errors 0", output);
             string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
@@ -131,7 +131,7 @@ namespace GarroVik.Communication.FlashTests
         public void NodeIsFoundAndFlashedOverLin()
         {
             var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_tea.jos");
-            Assert.Contains("bootloader detection: MISADEXBootloaderXModemHS", output);
+            Assert.Contains("bootloader: MISADEXBootloaderXModemHS, version 2.1.0", output);
             Assert.Contains("flash: ok", output);
             Assert.Contains("device: left its bootloader, runs the application, blocks programmed 8, checksum errors 0", output);
             Assert.Equal(0, code);
@@ -141,7 +141,7 @@ namespace GarroVik.Communication.FlashTests
         public void SilentNodeTimesOut()
         {
             var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_tea.jos", "silent");
-            Assert.Contains("bootloader detection: none", output);
+            Assert.Contains("bootloader: none found", output);
             // no answer frame after the header: the read finds no response
             Assert.Contains("bootloader info: error UNEXPECTED_RESPONSE", output);
             Assert.Equal(2, code);
