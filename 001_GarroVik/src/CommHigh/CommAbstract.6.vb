@@ -348,7 +348,7 @@ Namespace CommHigh
         ''' Calibration runs once through the base layer, not once per selected controlbox. The flow
         ''' gets a single entry for the first connected controlbox, with no data.
         ''' </summary>
-        <MethodImpl(MethodImplOptions.Synchronized)> Public Function doShuntCalibration(aChannels() As String, aRelaisMosfetAddresses() As SRelaisAndMosfetAddresses, strShuntCalibFormula As String, oSShuntCalibrationData As SShuntCalibrationData, Optional aHWCalibReplace() As String = Nothing, Optional strHWCalibData As String = "", Optional strCalibrateShuntValuesDebugFilePath As String = "", Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
+        <MethodImpl(MethodImplOptions.Synchronized)> Public Function doShuntCalibration(aChannels() As String, aRelaisMosfetAddresses() As CommData.SRelaisAndMosfetAddresses, strShuntCalibFormula As String, oSShuntCalibrationData As CommData.SShuntCalibrationData, Optional aHWCalibReplace() As String = Nothing, Optional strHWCalibData As String = "", Optional strCalibrateShuntValuesDebugFilePath As String = "", Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
             '.. flow
             Dim newFlow As New CommTaskFlow(Of X)(Me.Self, CType(flow?.Clone, CommTaskFlow(Of X)))
             Dim Result As (code As enCommunicationErrors, result As SCommunicationError)

@@ -706,7 +706,7 @@ Namespace CommHigh
         End Function
 
         Public Function ReadImageFileInfos(ByVal strPath As String,
-                                           ByRef oParameterStructureType As enParameterStructureType,
+                                           ByRef oParameterStructureType As ObjectData.enParameterStructureType,
                                            ByRef intControlboxID As Integer, ByRef strFWRevisionOfFile As String) As (enCommunicationErrors, SCommunicationError)
             ' EDevice.UNKNOWN and -1 are passed for the values this overload does not return. A
             ' constant argument cannot carry a result back to the caller.
@@ -720,7 +720,7 @@ Namespace CommHigh
             End Select
         End Function
         Public Function ReadImageFileInfos(ByVal strPath As String,
-                                           ByRef oParameterStructureType As enParameterStructureType,
+                                           ByRef oParameterStructureType As ObjectData.enParameterStructureType,
                                            ByRef intControlboxID As Integer, ByRef intFWID As Integer) As (enCommunicationErrors, SCommunicationError)
             ' An empty string is passed for the firmware revision, which this overload does not
             ' return.
@@ -735,7 +735,7 @@ Namespace CommHigh
         End Function
 
         Public Function ReadImageFileInfos(ByVal strPath As String,
-                                           ByRef oParameterStructureType As enParameterStructureType,
+                                           ByRef oParameterStructureType As ObjectData.enParameterStructureType,
                                            ByRef oCBTypeOfFile As EDevice,
                                            ByRef strFWRevisionOfFile As String) As (enCommunicationErrors, SCommunicationError)
             ' -1 is passed for the controlbox and firmware IDs, which this overload does not
@@ -750,7 +750,7 @@ Namespace CommHigh
             End Select
         End Function
         Public Function ReadImageFileInfos(ByVal strPath As String,
-                                           ByRef oParameterStructureType As enParameterStructureType,
+                                           ByRef oParameterStructureType As ObjectData.enParameterStructureType,
                                            ByRef oCBTypeOfFile As EDevice,
                                            ByRef strFWRevisionOfFile As String,
                                            ByRef intControlboxID As Integer, ByRef intFWID As Integer) As (enCommunicationErrors, SCommunicationError)

@@ -122,9 +122,9 @@ Namespace CommHigh
       ' to a clean PSC and parses into its active collection. Any other family returns before
       ' parsing.
       If oFWPlatform = EFirmwareFamily.BasicSFamily Then
-        oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.Yes)
+        oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.NotChanged)
       ElseIf oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
-        oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.Yes)
+        oParameterSetCollection = oController.createParameterSetCollection(out_oFirmware, oCommBase.SessionData.Customer, False, IChangeLogInterface.enChangeLog.NotChanged)
       ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
         If oController.createNewCleanPSC(out_oFirmware, False) Then
           oParameterSetCollection = out_oFirmware.ActiveParameterSetCollection

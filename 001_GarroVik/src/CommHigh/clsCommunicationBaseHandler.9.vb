@@ -12,7 +12,6 @@ Imports GarroVik.Communication.Wrapper.Base.DataTypes
 Imports GarroVik.EpromImage
 Imports GarroVik.GUICommunication
 Imports GarroVik.ObjectData
-Imports GarroVik.ObjectData.IChangeLogInterface
 Imports GarroVik.Tools
 Imports GarroVik.Tools.Logging
 #End Region
@@ -508,9 +507,9 @@ quickEnd:
 
             Dim oParameterSetCollection As clsParameterSetCollection = Nothing
             If oFWPlatform = EFirmwareFamily.BasicSFamily Then
-                oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , enChangeLog.Upload)
+                oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , IChangeLogInterface.enChangeLog.NotChanged)
             ElseIf oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
-                oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , enChangeLog.Upload)
+                oParameterSetCollection = oController.createParameterSetCollection(oFirmware, SessionData.Customer, , IChangeLogInterface.enChangeLog.NotChanged)
             ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
                 ' For LOGICdrive 2.0 no separate collection is built. The firmware's own active collection is
                 ' reset and filled in place.

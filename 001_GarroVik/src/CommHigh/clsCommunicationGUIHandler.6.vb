@@ -54,11 +54,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
                                         ByVal oCCThreadHandling As enCCThreadHandling, _
                                         ByVal oCBID As Base.DataTypes.ECBIDData, _
                                         ByRef aDataWrite() As Byte _
-                                        ) As Base.DataTypes.enCommunicationErrors
+                                        ) As enCommunicationErrors
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors
+        Dim eCommErrorCode As enCommunicationErrors
 
         SyncLock padlock
             eCommErrorCode = writeIDData(FirstConnectedControlboxInfo, oCBID, aDataWrite)
@@ -76,13 +76,13 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
                                         ByVal oCCThreadHandling As enCCThreadHandling, _
                                         ByVal oCBID As Base.DataTypes.ECBIDData, _
                                         ByRef aDataWrite() As Byte, _
-                                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, Base.DataTypes.enCommunicationErrors) = Nothing, _
+                                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, _
                                         Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
-                                        ) As Base.DataTypes.enCommunicationErrors
+                                        ) As enCommunicationErrors
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors
+        Dim eCommErrorCode As enCommunicationErrors
 
         SyncLock padlock
             eCommErrorCode = writeIDDataAllConnectedControlboxList(oCBID, aDataWrite, dictConnectedControlboxInfoWithErrors, lstConnectedControlboxInfo)
@@ -347,18 +347,18 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     ''' touching the device when dongles are unsupported or a multi-device system is present.
     ''' </summary>
     Public Overloads Function formatDongle(ByVal oCCThreadHandling As enCCThreadHandling) _
-                                                                    As Base.DataTypes.enCommunicationErrors
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+                                                                    As enCommunicationErrors
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         ' Returns WarningDoNotExecute before pausing the background thread. Unlike
         ' checkIsDongleConnected, this guard does not consult LegacyDeviceDetection.
         If CBCommunicationObject.ControlBox.ControlboxVersionInfo.DongleSupport = False Then
 
-            Return Base.DataTypes.enCommunicationErrors.WarningDoNotExecute
+            Return enCommunicationErrors.WarningDoNotExecute
         End If
         If IsMultiDeviceSystemConnected OrElse FirstConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.MultiDeviceSupport = True Then
 
-            Return Base.DataTypes.enCommunicationErrors.WarningDoNotExecute
+            Return enCommunicationErrors.WarningDoNotExecute
         Else
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -374,19 +374,19 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     End Function
 
     Public Overloads Function formatDongle(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) _
-                                                                    As Base.DataTypes.enCommunicationErrors
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+                                                                    As enCommunicationErrors
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         If CBCommunicationObject.ControlBox.ControlboxVersionInfo.DongleSupport = False Then
 
-            Return Base.DataTypes.enCommunicationErrors.WarningDoNotExecute
+            Return enCommunicationErrors.WarningDoNotExecute
         End If
         ' The multi-device guard reads FirstConnectedControlboxInfo, not oConnectedControlboxInfo.
         ' Whether the passed box is formatted therefore depends on the first connected box's
         ' MultiDeviceSupport and on IsMultiDeviceSystemConnected.
         If IsMultiDeviceSystemConnected OrElse FirstConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.MultiDeviceSupport = True Then
 
-            Return Base.DataTypes.enCommunicationErrors.WarningDoNotExecute
+            Return enCommunicationErrors.WarningDoNotExecute
         Else
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -411,9 +411,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
                                 ByVal bVerifyDongleData As Boolean, _
                                 ByVal bVerifyEpromImage As Boolean, _
                                 ByVal bUseImageFile As Boolean, _
-                                Optional ByVal iVerifyImageSize As Integer = -1) As Base.DataTypes.enCommunicationErrors
+                                Optional ByVal iVerifyImageSize As Integer = -1) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -436,10 +436,10 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
                                         ByVal bVerify As Boolean, _
                                         ByVal bVersioncheck As Boolean, _
                                         ByVal bUseImageFileInfo As Boolean, _
-                                        ByVal bDownwardCompatibilityOnly As Boolean) As Base.DataTypes.enCommunicationErrors
+                                        ByVal bDownwardCompatibilityOnly As Boolean) As enCommunicationErrors
 
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -482,9 +482,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
 
     Public Overloads Function readDongleDataImage( _
                                     ByVal oCCThreadHandling As enCCThreadHandling _
-                                        ) As Base.DataTypes.enCommunicationErrors
+                                        ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -506,9 +506,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
                                     ByVal bUseImageFileInfo As Boolean, _
                                     Optional ByVal bCommit As Boolean = False, _
                                     Optional ByVal iVerifyImageSize As Integer = -1 _
-                                    ) As Base.DataTypes.enCommunicationErrors
+                                    ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -528,9 +528,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function uploadHSTouchParameter( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByRef oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -549,11 +549,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function uploadHSTouchParameterAllConnectedControlboxList( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByRef dictHSTouchParameter As Dictionary(Of clsConnectedControlboxInfo, SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter), _
-                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, Base.DataTypes.enCommunicationErrors) = Nothing, _
+                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, _
                         Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -570,9 +570,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function downloadHSTouchParameter( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -592,11 +592,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function downloadHSTouchParameterAllConnectedControlboxList( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter, _
-                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, Base.DataTypes.enCommunicationErrors) = Nothing, _
+                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, _
                         Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -617,9 +617,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function downloadAndVerifyHSTouchParameter( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -635,11 +635,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function downloadAndVerifyHSTouchParameterAllConnectedControlboxList( _
                         ByVal oCCThreadHandling As enCCThreadHandling, _
                         ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter, _
-                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, Base.DataTypes.enCommunicationErrors) = Nothing, _
+                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, _
                         Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -655,9 +655,9 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     Public Overloads Function verifyHSTouchParameter( _
                             ByVal oCCThreadHandling As enCCThreadHandling, _
                             ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
-                            ) As Base.DataTypes.enCommunicationErrors
+                            ) As enCommunicationErrors
 
-        Dim eCommErrorCode As Base.DataTypes.enCommunicationErrors = 0
+        Dim eCommErrorCode As enCommunicationErrors = 0
 
         pauseCCThreadIfNecessary(oCCThreadHandling)
 
