@@ -72,6 +72,8 @@ namespace ControlBoxSim
             SetId(0x33, 16, 0);                      // fault entry length
             SetId(0x34, 32, 0);                      // maximum fault list entries
             for (int i = 0; i < Eeprom.Length; i++) Eeprom[i] = (byte)(i * 7);
+            Eeprom[0x10] = 50;                       // two parameters with limits the firmware checks at commit
+            Eeprom[0x11] = 120;
             ParameterLimits[0x10] = (0, 100);
             ParameterLimits[0x11] = (10, 200);
             WriteRam16(RAM_POSITION, 500);

@@ -290,18 +290,27 @@ namespace GarroVik.Communication.DeviceTests
             var (code, output) = Example("COM7", "memory");
             Assert.Equal(0, code);
             Assert.Contains("position 500, current 0, temperature 25", output);
-            Assert.Contains("70-77-7E-85", output);
+            Assert.Contains("32-78-7E-85", output);
         }
 
         [Theory]
         [InlineData("42", "commit: ok", "after: 42")]
-        [InlineData("150", "commit result: ParameterError", "after: 112")]
+        [InlineData("150", "commit result: ParameterError", "after: 50")]
         public void CommittedParameterReadsBackAndOutOfRangeIsRefused(string value, string commit, string after)
         {
             var (_, output) = Example("COM7", "commit", value);
-            Assert.Contains("before: 112", output);
+            Assert.Contains("before: 50", output);
             Assert.Contains(commit, output);
             Assert.Contains(after, output);
+        }
+
+        [Fact]
+        public void FactoryImageWrittenToTheBoxReadsBackAndParses()
+        {
+            var (code, output) = Example("COM7", "image");
+            Assert.Equal(0, code);
+            Assert.Contains("built: 256 bytes, MFT header valid True", output);
+            Assert.Contains("read back: MFT header valid True, mode DUMMY, voltage 0.5 V", output);
         }
 
         [Fact]

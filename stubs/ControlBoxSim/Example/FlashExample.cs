@@ -5,9 +5,10 @@
 // containers), Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
 // CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
-// Usage: mono CommExample.exe COMn flash <file> [noise|silent]
+// Usage: mono CommExample.exe COMn flash <file> [noise|silent|running]
 //        mono CommExample.exe LIN1 flash <file.jos|file.cyacd> [noise|silent]   (MISADEX, Cypress on the BabyLIN bus)
-//   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
+//   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
+//   running: the device runs a valid application (XCP), so the flasher has to make it enter its bootloader.
 using System;
 using System.IO;
 using ControlBoxSim;
@@ -46,10 +47,10 @@ namespace CommExample
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
             bool lin = port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase);
             SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin) : (SimBootloader)new SimLDBootloader();
-            bootloader.Active = true;
+            bootloader.Active = mode != "running";
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
-            var box = new SimControlBox(0, 0x5EED0002) { Bootloader = bootloader };
+            var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : SimControlBox.EFamily.Uart) { Bootloader = bootloader };
             if (lin) SimLinBus.Attach(box);
             using (lin ? null : new SimSerialPort(box, port))
             {

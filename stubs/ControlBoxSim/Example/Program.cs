@@ -8,7 +8,8 @@
 //          LOGICLINKHS0 (handset action)
 //   actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0,
 //            faults, daq, handset <script>, pdp (LIN: PDP virtual handset drives the box),
-//            dorterio (UART: DORTERIO virtual handset keys through XCP), errors (error packets, a disturbed line)
+//            dorterio (UART: DORTERIO virtual handset keys through XCP), errors (error packets, a disturbed line),
+//            image (COMPACTneo factory image built, written, committed, read back, parsed)
 // COM ports need LD_PRELOAD=libptyserial.so (see SimSerialPort).
 using System;
 using System.Collections.Generic;
@@ -34,7 +35,7 @@ namespace CommExample
             if (args.Length < 2)
             {
                 Console.WriteLine("usage: CommExample.exe <port> <action> [argument]");
-                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | LOGICLINKHS0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio, errors");
+                Console.WriteLine("  port: LIN1 | LIN-LL0 | COMn | CAN-COMn | LOGICLINKHS0; actions: ports, detect, search, connect [node], id, memory, commit [value], production, s0, faults, daq, handset <script>, pdp, dorterio, errors, image");
                 return 1;
             }
             string port = args[0];
@@ -189,6 +190,8 @@ namespace CommExample
                         return Faults(cb);
                     case "daq":
                         return Daq(cb);
+                    case "image":
+                        return Image(cb);
                     case "errors":
                         // an unknown user command (the box answers with an error packet), a write to
                         // its ID data (refused), then a read over a line that corrupts the box's frames
@@ -316,6 +319,32 @@ namespace CommExample
                 SimLinBus.StopHandsetMaster();
                 handset.Disconnect();
             }
+        }
+
+        /// <summary>
+        /// Factory image of the COMPACTneo family: built from PC values (FactoryPCtoFWConverter, with its
+        /// MFT header), written to the box's image area (EEPROM 0x100), committed, read back and parsed
+        /// (FactoryFWtoPCConverter).
+        /// </summary>
+        private static bool Image(ControlBox cb)
+        {
+            const int C_IMAGE_AREA = 0x100;
+            var pc = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100 { Mode = GarroVik.Communication.UART.Parameter.EDeviceMode.DUMMY, Voltage = 0.5 };
+            var image = (GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryFWImage_V100)GarroVik.Communication.UART.Parameter.FactoryPCtoFWConverter<GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100>.ToFwImage(pc);
+            Console.WriteLine("  built: " + image.RawData.Length + " bytes, MFT header valid " + image.ValidMFTHeader);
+            SCommunicationError error;
+            Show("begin download", error = cb.BeginParameterDownload(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION));
+            if (error.IsError) return false;
+            Show("write image", error = cb.Write(EDataLocation.FACTORY_PARAMETER, image.RawData, C_IMAGE_AREA, image.RawData.Length));
+            if (error.IsError) return false;
+            Show("commit", error = cb.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, true, out _));
+            if (error.IsError) return false;
+            Show("read image", error = cb.Read(EDataLocation.FACTORY_PARAMETER, out byte[] back, C_IMAGE_AREA, image.RawData.Length));
+            if (error.IsError) return false;
+            var read = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryFWImage_V100(back);
+            var parsed = (GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100)GarroVik.Communication.UART.Parameter.FactoryFWtoPCConverter<GarroVik.Communication.UART.DataTypes.Parameter.FactoryFwImage>.ToPcParameters(read);
+            Console.WriteLine("  read back: MFT header valid " + read.ValidMFTHeader + ", mode " + parsed.Mode + ", voltage " + parsed.Voltage.ToString("0.0", System.Globalization.CultureInfo.InvariantCulture) + " V");
+            return read.ValidMFTHeader && parsed.Mode == pc.Mode;
         }
 
         /// <summary>DORTERIO virtual handset through XCP (UART box): up held for a second, then stop.</summary>
