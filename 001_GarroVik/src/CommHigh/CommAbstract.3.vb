@@ -357,7 +357,7 @@ Namespace CommHigh
             ' Only a positive size can pass this test. A size of zero or less always returns
             ' COMM_ERR_CANCELLED with ERR_EPROM_SIZE.
             If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize <> iEpromSize Then
-                Return (enCommunicationErrors.COMM_OK, New SCommunicationError(0))
+                Return (enCommunicationErrors.OK, New SCommunicationError(0))
             Else
                 Return (enCommunicationErrors.COMM_ERR_CANCELLED, New SCommunicationError(ECommunicationError.ERR_EPROM_SIZE))
             End If

@@ -33,7 +33,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)> Private Function GetCBIDDataSingleCastRetry(ByVal bReadOut As Boolean, ByRef dictCBIDData As Dictionary(Of clsConnectedControlboxInfo, List(Of IDataElement)), Optional ByVal bIgnoreSecurity As Boolean = False, Optional lstCBIDFilter As List(Of ECBIDData) = Nothing, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
 
-            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.None
+            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             ' Only a failing device overwrites this, so the overall result is the last failing
             ' controlbox's error, or None if all succeeded.
             Dim Result As (code As enCommunicationErrors, result As SCommunicationError) = (DefaultErrorCode, New SCommunicationError(ECommunicationError.None))
@@ -87,14 +87,14 @@ Namespace CommHigh
                         newFlow.AddDevice(ResultTemp.code, ResultTemp.result, CurrentControlboxInfo, ListCBIDData.lstCBIDData)
 
                         '.. Fehler eintragen
-                        If ResultTemp.code <> enCommunicationErrors.None Then
+                        If ResultTemp.code <> enCommunicationErrors.OK Then
                             Result = ResultTemp
                         End If
 
 
                     Else
                         dictCBIDData.Add(CurrentControlboxInfo, New List(Of IDataElement))
-                        newFlow.AddDevice(enCommunicationErrors.None, New SCommunicationError(ECommunicationError.None), CurrentControlboxInfo, New List(Of IDataElement))
+                        newFlow.AddDevice(enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.None), CurrentControlboxInfo, New List(Of IDataElement))
                     End If
 
                 Next
@@ -369,7 +369,7 @@ Namespace CommHigh
         ''' </summary>
         Protected Function ExecuteTaskFlow_TaskControl_None(command As Func(Of clsConnectedControlboxInfo, CommTaskControl, (code As enCommunicationErrors, result As SCommunicationError)), taskControl As CommTaskControl, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
 
-            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.None
+            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             Dim Result As (code As enCommunicationErrors, result As SCommunicationError) = (DefaultErrorCode, New SCommunicationError(ECommunicationError.None))
 
             Dim newFlow As New CommTaskFlow(Of X)(Me.Self, CType(flow?.Clone, CommTaskFlow(Of X)))
@@ -392,7 +392,7 @@ Namespace CommHigh
 
                     newFlow.AddDevice(ResultTemp.code, ResultTemp.result, CurrentControlboxInfo, Nothing)
 
-                    If ResultTemp.code <> enCommunicationErrors.None Then
+                    If ResultTemp.code <> enCommunicationErrors.OK Then
                         Result = ResultTemp
                     End If
 
@@ -418,7 +418,7 @@ Namespace CommHigh
         ''' </summary>
         Protected Function ExecuteTaskFlow_None_None(command As Func(Of clsConnectedControlboxInfo, (code As enCommunicationErrors, result As SCommunicationError)), taskControl As CommTaskControl, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
 
-            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.None
+            Dim DefaultErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             Dim Result As (code As enCommunicationErrors, result As SCommunicationError) = (DefaultErrorCode, New SCommunicationError(ECommunicationError.None))
 
             Dim newFlow As New CommTaskFlow(Of X)(Me.Self, CType(flow?.Clone, CommTaskFlow(Of X)))
@@ -441,7 +441,7 @@ Namespace CommHigh
 
                     ' Later failures overwrite earlier ones, so the overall result reports the
                     ' last failing controlbox.
-                    If ResultTemp.code <> enCommunicationErrors.None Then
+                    If ResultTemp.code <> enCommunicationErrors.OK Then
                         Result = ResultTemp
                     End If
 

@@ -32,7 +32,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                                                                        ValueTuple(Of enCommunicationErrors, SCommunicationError)),
                                                               ByVal taskControl As CommTaskControl, Optional ByVal param As T = Nothing,
                                                     Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
-        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Okay, New SCommunicationError)
+        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         ' The new flow is built on a clone of the flow passed in, or on Nothing when none is
         ' given. The caller's flow is then replaced by this task on return, so chained calls can
         ' pass the same variable back in.
@@ -55,7 +55,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                 ' The last failing box wins. With box results Okay, Error A, Okay, Error B, the
                 ' overall result is Error B. With no selected boxes, or only Okay results, it
                 ' stays Okay with an empty error.
-                If result.Item1 <> enCommunicationErrors.Okay Then
+                If result.Item1 <> enCommunicationErrors.OK Then
                     err = result
                 End If
             Next
@@ -77,7 +77,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                                                                        ValueTuple(Of enCommunicationErrors, SCommunicationError)),
                                                               ByVal taskControl As CommTaskControl, ByVal value As U, Optional ByVal param As T = Nothing,
                                                       Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
-        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Okay, New SCommunicationError)
+        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim task As New CommTaskFlow(Of X)(Me.Self, If(flow Is Nothing, Nothing, flow.Clone()))
 
         Using MulticastContainer = New MulticastCBContainer(SelectedControlboxList.Select(Function(item) item.Controlbox).ToList)
@@ -90,7 +90,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
 
                 Dim result = command(o, param, value)
                 task.AddDevice(result.Item1, result.Item2, o, Nothing)
-                If result.Item1 <> enCommunicationErrors.Okay Then
+                If result.Item1 <> enCommunicationErrors.OK Then
                     err = result
                 End If
             Next
@@ -113,7 +113,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     Protected Function ExecuteTaskFlow_None_VList(Of V)(ByVal command As CommandDelegateSimple(Of V),
                                                             ByVal taskControl As CommTaskControl, ByRef data As List(Of (clsConnectedControlboxInfo, V)),
                                                         Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
-        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Okay, New SCommunicationError)
+        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim task As New CommTaskFlow(Of X)(Me.Self, If(flow Is Nothing, Nothing, flow.Clone()))
 
         Dim values As V = Nothing
@@ -134,7 +134,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                 Dim result = command(o, values)
                 data.Add((o, values))
                 task.AddDevice(result.Item1, result.Item2, o, values)
-                If result.Item1 <> enCommunicationErrors.Okay Then
+                If result.Item1 <> enCommunicationErrors.OK Then
                     err = result
                 End If
             Next
@@ -153,7 +153,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     Protected Function ExecuteTaskFlow_T_VList(Of T, V)(ByVal command As CommandDelegateRead(Of T, V), ByVal taskControl As CommTaskControl, ByVal o As T,
                                                               ByRef data As List(Of (clsConnectedControlboxInfo, V)),
                                                         Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
-        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Okay, New SCommunicationError)
+        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim task As New CommTaskFlow(Of X)(Me.Self, If(flow Is Nothing, Nothing, flow.Clone()))
 
         Dim values As V = Nothing
@@ -170,7 +170,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                 Dim result = command(info, o, values)
                 data.Add((info, values))
                 task.AddDevice(result.Item1, result.Item2, info, values)
-                If result.Item1 <> enCommunicationErrors.Okay Then
+                If result.Item1 <> enCommunicationErrors.OK Then
                     err = result
                 End If
             Next
@@ -190,7 +190,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     Protected Function ExecuteTaskFlow_TU_None(Of T, U)(ByVal command As CommandDelegateWrite(Of T, U), ByVal o As T, ByVal data As U,
                                                         ByVal taskControl As CommTaskControl,
                                                         Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
-        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Okay, New SCommunicationError)
+        Dim err As ValueTuple(Of enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim task As New CommTaskFlow(Of X)(Me.Self, If(flow Is Nothing, Nothing, flow.Clone()))
 
         Using MulticastContainer = New MulticastCBContainer(SelectedControlboxList.Select(Function(item) item.Controlbox).ToList)
@@ -203,7 +203,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
 
                 Dim result = command(info, o, data)
                 task.AddDevice(result.Item1, result.Item2, info, Nothing)
-                If result.Item1 <> enCommunicationErrors.Okay Then
+                If result.Item1 <> enCommunicationErrors.OK Then
                     err = result
                 End If
             Next

@@ -27,7 +27,7 @@ Namespace CommHigh
 		''' </summary>
 		<MethodImpl(MethodImplOptions.Synchronized)>
 		Private Function VerifyGlobalImageUploadCompareCheck(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByVal bDongle As Boolean = False, Optional ByVal iVerifyImageSize As Integer = -1) As (enCommunicationErrors, SCommunicationError)
-			Dim oCommErr = (enCommunicationErrors.Okay, New SCommunicationError)
+			Dim oCommErr = (enCommunicationErrors.OK, New SCommunicationError)
 
 			'memorize the old image
 			Dim aOldImage As Byte() = CType(CommData.EpromImage.Clone(), Byte())
@@ -77,7 +77,7 @@ Namespace CommHigh
 		''' <summary> Updating interface to receive struct SCommunicationError instead of string vErrorText </summary>
 		<MethodImpl(MethodImplOptions.Synchronized)>
 		Private Function VerifyGlobalImageCRC(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByVal bDongle As Boolean = False) As (enCommunicationErrors, SCommunicationError)
-			Dim oCommErr = (enCommunicationErrors.Okay, New SCommunicationError)
+			Dim oCommErr = (enCommunicationErrors.OK, New SCommunicationError)
 
 			Dim lCRCChecksumCB As Long
 
@@ -173,7 +173,7 @@ Namespace CommHigh
 
 				If Not serr.IsError Then
 					oCommData.LCLImage = CType(aLCLImage, Byte())
-					Return (enCommunicationErrors.Okay, New SCommunicationError)
+					Return (enCommunicationErrors.OK, New SCommunicationError)
 				Else
 					' Cleared on a read failure so no image from an earlier box survives; a length
 					' failure below leaves LCLImage as it was.
@@ -196,7 +196,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -208,7 +208,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -219,7 +219,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -234,7 +234,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -246,7 +246,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -260,7 +260,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
@@ -272,7 +272,7 @@ Namespace CommHigh
 
 			End If
 
-			Return (enCommunicationErrors.Okay, serr)
+			Return (enCommunicationErrors.OK, serr)
 		End Function
 
 		''' <summary> Writes the specified data array and returns the number of bytes written. </summary>
@@ -295,7 +295,7 @@ Namespace CommHigh
 				' The count is the number of bytes the control box reports as affected, which may
 				' differ from Data.Length.
 				iWrittenData = serr.AffectedDataBytesOrElements
-				Return (enCommunicationErrors.Okay, serr)
+				Return (enCommunicationErrors.OK, serr)
 			End If
 		End Function
 

@@ -36,9 +36,9 @@ Namespace CommHigh
         ''' REQ.:KB.DatenHandling
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function CommitGlobalParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal bDongle As Boolean, ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
-            Dim returnVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.Unknown))
+            Dim returnVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.Unknown))
             Dim oError As New SCommunicationError(ECommunicationError.Unknown)
-            Dim iEnumErrorCode As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim iEnumErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             Try
                 oError = oConnectedControlboxInfo.Controlbox.ParameterCommit(CommBase.SendS0, oCommitError)
             Finally
@@ -219,7 +219,7 @@ Namespace CommHigh
             If oError.IsError Then
                 Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_DOWNLOAD_SINGLE_PARAMETER, oError)
             End If
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
 
         End Function
 
@@ -232,7 +232,7 @@ Namespace CommHigh
         Public Function DownloadSingleParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (parameterWrite As List(Of KeyValuePair(Of Integer, Byte())), paramType As EParameterTypes, bCommit As Boolean, bVerify As Boolean, bBreakAfterError As Boolean),
                                                 ByRef oErrorPacketInfo As SPacketInfo) As (enCommunicationErrors, SCommunicationError)
             Dim oError As New SCommunicationError(ECommunicationError.Unknown)
-            Dim returnVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.Unknown))
+            Dim returnVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.Unknown))
             Dim btarData() As Byte
 
             ' Only the first Write and first Read of a pass get True as their last argument. It is
@@ -286,13 +286,13 @@ Namespace CommHigh
             ' bBreakAfterError is set and the list holds more than one parameter, so the writes
             ' that went through before the stop are still committed. And/Or here do not
             ' short-circuit, so every operand is evaluated.
-            If parameter.bCommit AndAlso ((parameter.bBreakAfterError And parameter.parameterWrite.Count > 1) Or returnVal.Item1 = enCommunicationErrors.NoError) Then
+            If parameter.bCommit AndAlso ((parameter.bBreakAfterError And parameter.parameterWrite.Count > 1) Or returnVal.Item1 = enCommunicationErrors.OK) Then
                 oError = CommitSingleParameter(oConnectedControlboxInfo, parameter.paramType).Item2
                 If oError.HasInternalPacketInfo Then
                     oErrorPacketInfo = oError.InternalPacketInfo
                 End If
             ElseIf oConnectedControlboxInfo.CBVersionInfo.SingleParameterParameterization = ESingleParameterParameterizations.DOWNLOAD_ALL_VERIFY Then
-                If returnVal.Item1 = enCommunicationErrors.NoError AndAlso (parameter.bCommit Or parameter.bVerify) Then
+                If returnVal.Item1 = enCommunicationErrors.OK AndAlso (parameter.bCommit Or parameter.bVerify) Then
                     oError = CommitSingleParameter(oConnectedControlboxInfo, parameter.paramType).Item2
                     If oError.HasInternalPacketInfo Then
                         oErrorPacketInfo = oError.InternalPacketInfo
@@ -380,7 +380,7 @@ Namespace CommHigh
                 If oError.IsError Then
                     Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_UPLOAD_SINGLE_PARAMETER, oError)
                 Else
-                    Return (enCommunicationErrors.NoError, oError)
+                    Return (enCommunicationErrors.OK, oError)
                 End If
             Finally
                 ' Assigned in Finally, so the caller gets the partial list and packet info even if
@@ -419,7 +419,7 @@ Namespace CommHigh
                 If oError.IsError Then
                     Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_UPLOAD_SINGLE_PARAMETER, oError)
                 Else
-                    Return (enCommunicationErrors.NoError, oError)
+                    Return (enCommunicationErrors.OK, oError)
                 End If
             Finally
                 result = (byDownloadBack, uSedPacket)
@@ -487,7 +487,7 @@ Namespace CommHigh
                 If oError.IsError Then
                     Return (enCommunicationErrors.ERR_COMM_PARAMETER_VERIFY_READ_DIFFERENCE, oError)
                 Else
-                    Return (enCommunicationErrors.NoError, oError)
+                    Return (enCommunicationErrors.OK, oError)
                 End If
             End If
         End Function
@@ -504,7 +504,7 @@ Namespace CommHigh
             If oError.IsError Then
                 Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_COMMIT_SINGLE_PARAMETER, oError)
             Else
-                Return (enCommunicationErrors.NoError, oError)
+                Return (enCommunicationErrors.OK, oError)
             End If
         End Function
 
@@ -521,7 +521,7 @@ Namespace CommHigh
             If oError.IsError Then
                 Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_READ_ID_DATA, oError)
             Else
-                Return (enCommunicationErrors.NoError, oError)
+                Return (enCommunicationErrors.OK, oError)
             End If
         End Function
 

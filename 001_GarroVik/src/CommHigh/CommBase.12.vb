@@ -41,7 +41,7 @@ Partial Public Class CommBase
         If oCommError.IsError Then
             Return (enCommunicationErrors.READ_ERROR, oCommError)
         Else
-            Return (enCommunicationErrors.NO_ERROR, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
         End If
     End Function
 
@@ -77,7 +77,7 @@ Partial Public Class CommBase
         If oCommError.IsError OrElse iLengthOrResult <> iExpected Then
             Return (enCommunicationErrors.WRITE_ERROR, oCommError)
         Else
-            Return (enCommunicationErrors.NO_ERROR, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
         End If
     End Function
 
@@ -280,7 +280,7 @@ Partial Public Class CommBase
             Next
         End If
 
-        Return (enCommunicationErrors.NO_ERROR, New SCommunicationError(ECommunicationError.NO_ERROR))
+        Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NO_ERROR))
     End Function
 #End Region 'Methods - High Level
 End Class

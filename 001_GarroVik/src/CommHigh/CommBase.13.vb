@@ -65,7 +65,7 @@ Namespace CommHigh
                 Select Case otError
 
                     Case ECommunicationError.EC_NOERROR
-                        result = (enCommunicationErrors.EC_NOERROR, New SCommunicationError)
+                        result = (enCommunicationErrors.OK, New SCommunicationError)
                     Case ECommunicationError.EC_COMM_ERR_XCP_PACKET_NOT_ACKNOWLEDGED
                         result = (enCommunicationErrors.EC_COMM_ERR_XCP_PACKET_NOT_ACKNOWLEDGED, New SCommunicationError(otError))
                     Case ECommunicationError.EC_COMM_ERR_XCP_GENERAL

@@ -232,7 +232,7 @@ Namespace CommHigh
             allowed = IsCBCommunicationAllowedOfBranding(oConnectedControlboxInfo)
 
             If allowed Then
-                Return (enCommunicationErrors.CTR_OK, New SCommunicationError(ECommunicationError.NONE))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NONE))
             Else
                 Return (enCommunicationErrors.CTR_ERROR_COMMUNICATION_NOT_ALLOWED_OF_BRANDING, _
                         New SCommunicationError(ECommunicationError.CBBRANDING_NOT_MATCHING))
@@ -268,7 +268,7 @@ Namespace CommHigh
             allowed = CheckIfCBCommunicationIsAllowed(oConnectedControlboxInfo)
 
             If allowed Then
-                Return (enCommunicationErrors.CTR_OK, New SCommunicationError(ECommunicationError.NONE))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NONE))
             Else
                 ' A False result here may come from visibility or device type, not only from
                 ' branding, but it is still reported with the branding error codes.
@@ -398,7 +398,7 @@ Namespace CommHigh
                                                                    ByVal bUseImageFileInfo As Boolean, _
                                                                    ByVal bDongle As Boolean) As (enCommunicationErrors, SCommunicationError)
 
-            Dim oError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.CTR_OK, New SCommunicationError(ECommunicationError.NONE))
+            Dim oError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NONE))
 
             Dim dicParameterContext As New Dictionary(Of enParameterContextType, SEncodedPValue)
 
@@ -421,7 +421,7 @@ Namespace CommHigh
             ' A missing or empty context sets no constraint and is accepted. This also applies
             ' when the image file handler or its parameter file is Nothing.
             If dicParameterContext Is Nothing OrElse dicParameterContext.Count = 0 Then
-                Return (enCommunicationErrors.CTR_OK, _
+                Return (enCommunicationErrors.OK, _
                         New SCommunicationError(ECommunicationError.NONE))
             End If
 
@@ -602,7 +602,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.userCancelNotAllowed, oError)
             Else
                 lstMetadata = lstReadMetadata
-                Return (enCommunicationErrors.CTR_OK, oError)
+                Return (enCommunicationErrors.OK, oError)
             End If
 
         End Function

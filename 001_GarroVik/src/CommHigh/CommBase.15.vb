@@ -63,7 +63,7 @@ Namespace CommHigh
 			If oError.IsError = True Then
 				Return (enCommunicationErrors.ERR_ID_DATA_READ, oError)
 			Else
-				Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+				Return (enCommunicationErrors.OK, oError)
 			End If
 
 		End Function
@@ -78,7 +78,7 @@ Namespace CommHigh
 			Dim result As (enCommunicationErrors, SCommunicationError)
 
 			oError = New SCommunicationError
-			result = (enCommunicationErrors.ERR_NO_ERROR, New SCommunicationError)
+			result = (enCommunicationErrors.OK, New SCommunicationError)
 			Dim bProductionData() As Byte = New Byte() {}
 			Dim iResultCodeLen As Integer = 0
 			Dim serienNummerLINXCP As String = ""
@@ -217,7 +217,7 @@ Namespace CommHigh
 
 				Return (enCommunicationErrors.ERR_COMM_NOT_POSSIBLE, oError)
 			Else
-				Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+				Return (enCommunicationErrors.OK, oError)
 			End If
 
 		End Function
@@ -250,7 +250,7 @@ Namespace CommHigh
 			If oError.IsError = True Then
 				Return (enCommunicationErrors.ERR_FW_VERSION_READ, oError)
 			Else
-				Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+				Return (enCommunicationErrors.OK, oError)
 			End If
 
 		End Function
@@ -318,7 +318,7 @@ Namespace CommHigh
 
 
 
-			Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+			Return (enCommunicationErrors.OK, oError)
 
 		End Function
 
@@ -328,7 +328,7 @@ Namespace CommHigh
 		''' overload it calls.
 		''' </summary>
 		Public Function ReadInternalProductInfo(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oInternalProductInfo As Communication.Base.DataTypes.SInternalProductInfo) As (enCommunicationErrors, SCommunicationError)
-			Dim result As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ERR_NO_ERROR, New SCommunicationError)
+			Dim result As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 			Dim strInternalProductInfo As String = ""
 			oInternalProductInfo = New SInternalProductInfo
 			result = ReadInternalProductInfo(oConnectedControlboxInfo, False, strInternalProductInfo)
@@ -381,7 +381,7 @@ Namespace CommHigh
 			If oError.IsError = True Then
 				Return (enCommunicationErrors.ERR_ODX_PRODUCT_INFO_READ, oError)
 			Else
-				Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+				Return (enCommunicationErrors.OK, oError)
 			End If
 
 		End Function
@@ -460,7 +460,7 @@ Namespace CommHigh
 			If oError.IsError = True Then
 				Return (enCommunicationErrors.ERR_ID_DATA_WRITE, oError)
 			Else
-				Return (enCommunicationErrors.ERR_NO_ERROR, oError)
+				Return (enCommunicationErrors.OK, oError)
 			End If
 
 		End Function

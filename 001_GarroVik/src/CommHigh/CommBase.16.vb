@@ -42,7 +42,7 @@ Namespace CommHigh
             ' when IsError is false.
             If oError.IsError Then Return (enCommunicationErrors.UpdateRunCounterFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
 #End Region
@@ -57,7 +57,7 @@ Namespace CommHigh
             ' The controlbox error is returned as the second item for the caller to inspect.
             If oError.IsError Then Return (enCommunicationErrors.UpdateRunCounterFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
 #End Region
@@ -72,7 +72,7 @@ Namespace CommHigh
             ' The controlbox error is returned as the second item for the caller to inspect.
             If oError.IsError Then Return (enCommunicationErrors.UpdateRunCounterFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
 #End Region
@@ -127,7 +127,7 @@ Namespace CommHigh
             ' the Catch.
             If oError.IsError Then Return (enCommunicationErrors.ReadIUCharacteristicFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)> _
@@ -210,7 +210,7 @@ Namespace CommHigh
 
             If oError.IsError Then Return (enCommunicationErrors.WriteIUCharacteristic, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
         ''' <summary>
@@ -218,11 +218,11 @@ Namespace CommHigh
         ''' Nothing is not accepted, because reading Length throws.
         ''' </summary>
         Public Function CheckIUCharacteristic(ByVal strIUCharacteristicString As String) As enCommunicationErrors
-            Dim eError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim eError As enCommunicationErrors = enCommunicationErrors.OK
 
             If strIUCharacteristicString.Length <> 32 Then Return enCommunicationErrors.IUCharactericLength
 
-            If eError = enCommunicationErrors.NoError Then
+            If eError = enCommunicationErrors.OK Then
                 For Each ch As Char In strIUCharacteristicString
                     Select Case Char.ToLower(ch)
                         Case "0"c To "9"c     '0-9
@@ -281,7 +281,7 @@ Namespace CommHigh
 
             If oError.IsError Then Return (enCommunicationErrors.ReadIUCharacteristicFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)> _
@@ -352,7 +352,7 @@ Namespace CommHigh
 
             If oError.IsError Then Return (enCommunicationErrors.WriteHWCalibrationDataFailed, oError)
 
-            Return (enCommunicationErrors.NoError, oError)
+            Return (enCommunicationErrors.OK, oError)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)> _
@@ -394,11 +394,11 @@ Namespace CommHigh
         ''' throws on Length.
         ''' </summary>
         Public Function CheckHWCalibrationData(ByVal strHWCalibDataString As String) As enCommunicationErrors
-            Dim eError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim eError As enCommunicationErrors = enCommunicationErrors.OK
 
             If strHWCalibDataString.Length <> 112 Then Return enCommunicationErrors.HWCalibrationDataLength
 
-            If eError = enCommunicationErrors.NoError Then
+            If eError = enCommunicationErrors.OK Then
                 For Each ch As Char In strHWCalibDataString
                     Select Case Char.ToLower(ch)
                         Case "0"c To "9"c     '0-9

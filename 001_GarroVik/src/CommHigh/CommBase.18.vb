@@ -51,7 +51,7 @@ Partial Public Class CommBase
         If commError.IsError Then
             Return (enCommunicationErrors.ERR_PARAMETRIZATIONDATE_READ, commError)
         Else
-            Return (enCommunicationErrors.ERR_NONE, commError)
+            Return (enCommunicationErrors.OK, commError)
         End If
     End Function
 
@@ -163,7 +163,7 @@ Partial Public Class CommBase
         If commError.IsError Then
             Return (enCommunicationErrors.ERR_PARAMETRIZATIONDATE_WRITE, commError)
         Else
-            Return (enCommunicationErrors.ERR_NONE, commError)
+            Return (enCommunicationErrors.OK, commError)
         End If
     End Function
 
@@ -354,7 +354,7 @@ Partial Public Class CommBase
         result = (lstCBIDData, dictErrors)
         ' Always reports ERR_NONE. Read failures show up only in the error dictionary, grouped by
         ' packet code.
-        Return (enCommunicationErrors.ERR_NONE, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
 #End Region

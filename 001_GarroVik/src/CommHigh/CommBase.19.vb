@@ -232,7 +232,7 @@ Partial Public Class CommBase
         If scError.IsError Then
             Return (enCommunicationErrors.FaultEntriesReadSuccess_Error, scError)
         Else
-            Return (enCommunicationErrors.NoError, scError)
+            Return (enCommunicationErrors.OK, scError)
         End If
     End Function
 
@@ -408,7 +408,7 @@ Partial Public Class CommBase
         If comError.IsError Then
             Return (enCommunicationErrors.DownloadSuccess_Error, comError)
         Else
-            Return (enCommunicationErrors.NoError, comError)
+            Return (enCommunicationErrors.OK, comError)
         End If
 
     End Function
@@ -463,7 +463,7 @@ Partial Public Class CommBase
             ' NoError.
             Return (oReadEnCommunicationErrors, oReadSCommunicationError)
         Else
-            Return (enCommunicationErrors.NoError, oReadSCommunicationError)
+            Return (enCommunicationErrors.OK, oReadSCommunicationError)
         End If
 
     End Function
@@ -522,7 +522,7 @@ Partial Public Class CommBase
         If comError.IsError Then
             Return (enCommErrForEnterBootloader, comError)
         Else
-            Return (enCommunicationErrors.NoError, comError)
+            Return (enCommunicationErrors.OK, comError)
         End If
 
     End Function

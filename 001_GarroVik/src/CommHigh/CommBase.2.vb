@@ -116,7 +116,7 @@ Namespace CommHigh
         End Sub
 
         Public Sub PlaySound(bUSB2LOGICdriveConnectedOrBabyLINConnected As Boolean, oResult As enCommunicationErrors)
-            Me.PlaySound(bUSB2LOGICdriveConnectedOrBabyLINConnected, oResult = enCommunicationErrors.NO_ERROR)
+            Me.PlaySound(bUSB2LOGICdriveConnectedOrBabyLINConnected, oResult = enCommunicationErrors.OK)
         End Sub
 
         Public Sub PlaySound(bUSB2LOGICdriveConnectedOrBabyLINConnected As Boolean, bSuccess As Boolean, uVolume As UShort)
@@ -431,7 +431,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.LOGICDDRIVE_ERROR_CB_CONNECT, oCBError) ' Another Problem
             Else
                 oConnectedControlboxInfo.IsControlboxAlive = True
-                Return (enCommunicationErrors.NO_ERROR, oCBError)
+                Return (enCommunicationErrors.OK, oCBError)
             End If
 
         End Function
@@ -446,13 +446,13 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim eoResult As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim eoResult As enCommunicationErrors = enCommunicationErrors.OK
             Dim oCBError As New SCommunicationError(ECommunicationError.NO_ERROR)
             'V7_0_cpgZ08
             Using oMulticastControlboxContainer As New MulticastCBContainer(lstConnectedControlboxInfo.Select(Of ControlBox)(Function(x) x.Controlbox).ToList)
                 For i As Integer = 0 To lstConnectedControlboxInfo.Count - 1
                     Dim oCBTemp = Me.DisconnectControlbox(lstConnectedControlboxInfo(i))
-                    If oCBTemp.Item1 <> enCommunicationErrors.NO_ERROR Then
+                    If oCBTemp.Item1 <> enCommunicationErrors.OK Then
                         ' Every failure overwrites eoResult, so the last failing box decides the
                         ' returned code. The port is still closed afterwards when requested.
                         eoResult = oCBTemp.Item1
@@ -497,7 +497,7 @@ Namespace CommHigh
             If oCBError.IsError Then
                 Return (enCommunicationErrors.LOGICDDRIVE_ERROR_CB_DISCONNECT, oCBError) ' Another Problem
             Else
-                Return (enCommunicationErrors.NO_ERROR, oCBError)
+                Return (enCommunicationErrors.OK, oCBError)
             End If
 
         End Function
@@ -550,7 +550,7 @@ Namespace CommHigh
             End If
 
             If oConnectedControlboxInfo.IsControlboxAlive Then
-                Return (enCommunicationErrors.NO_ERROR, New SCommunicationError(ECommunicationError.NO_ERROR))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NO_ERROR))
             Else
                 ' Any box that is not alive is reported as a connect error with NO_RESPONSE,
                 ' whatever the cause.
@@ -565,7 +565,7 @@ Namespace CommHigh
         Public Function SendBurst(oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
             Dim oCBErrorSendBurst As New SCommunicationError(ECommunicationError.NO_ERROR)
             oConnectedControlboxInfo.Controlbox.SendBurst()
-            Return (enCommunicationErrors.NO_ERROR, oCBErrorSendBurst)
+            Return (enCommunicationErrors.OK, oCBErrorSendBurst)
         End Function
 
 #End Region

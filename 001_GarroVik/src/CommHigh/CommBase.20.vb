@@ -28,13 +28,13 @@ Partial Public Class CommBase
         ' without anything being sent.
         Select Case oConnectedControlboxInfo.Controlbox.DeviceType
             Case EDevice.CBF
-                mError = enCommunicationErrors.Success
+                mError = enCommunicationErrors.OK
             Case EDevice.OPT_ADAPTER_ISOLATOR
-                mError = enCommunicationErrors.Success
+                mError = enCommunicationErrors.OK
             Case Else
                 mError = enCommunicationErrors.CBMCUNotSupported
         End Select
-        If mError = enCommunicationErrors.Success Then
+        If mError = enCommunicationErrors.OK Then
             rError = oConnectedControlboxInfo.Controlbox.GotoBootloader
             If rError.IsError Then
                 mError = enCommunicationErrors.GotoBootloaderError
@@ -56,7 +56,7 @@ Partial Public Class CommBase
         If rError.IsError Then
             Return (mError, rError)
         Else
-            Return (enCommunicationErrors.Success, rError)
+            Return (enCommunicationErrors.OK, rError)
         End If
 
     End Function
@@ -70,7 +70,7 @@ Partial Public Class CommBase
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function SendKillIDCodeBootloaderCommand(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
         '************************************************
-        Dim mError As enCommunicationErrors = enCommunicationErrors.Success
+        Dim mError As enCommunicationErrors = enCommunicationErrors.OK
         Dim rError As New SCommunicationError(ECommunicationError.Success)
         ' If CommData is Nothing, the condition is Nothing and counts as False, giving
         ' FlashImageNotLoadedError.
@@ -99,7 +99,7 @@ Partial Public Class CommBase
         If rError.IsError Then
             Return (mError, rError)
         Else
-            Return (enCommunicationErrors.Success, rError)
+            Return (enCommunicationErrors.OK, rError)
         End If
     End Function
 
@@ -143,7 +143,7 @@ Partial Public Class CommBase
         If hasEEPROMProcessorBugDataFlashNotErasable Then
             Return (enCommunicationErrors.WriteDataError, New SCommunicationError(ECommunicationError.EventCounterEEPROMProcessorBug))
         Else
-            Return (enCommunicationErrors.Success, rError)
+            Return (enCommunicationErrors.OK, rError)
         End If
 
     End Function
@@ -157,7 +157,7 @@ Partial Public Class CommBase
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function SetParametrizationTestMode(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
         '************************************************
-        Dim mError As enCommunicationErrors = enCommunicationErrors.Success
+        Dim mError As enCommunicationErrors = enCommunicationErrors.OK
         Dim rError As New SCommunicationError(ECommunicationError.Success)
         ' A device-side failure is also reported as
         ' CBControlBoxInitialized_Or_CheckAliveStatusNotSet.
@@ -174,7 +174,7 @@ Partial Public Class CommBase
         If rError.IsError Then
             Return (mError, rError)
         Else
-            Return (enCommunicationErrors.Success, rError)
+            Return (enCommunicationErrors.OK, rError)
         End If
     End Function
 
@@ -185,7 +185,7 @@ Partial Public Class CommBase
     ''' </summary>
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function doShuntCalibration(aChannels() As String, aRelaisMosfetAddresses() As CommData.SRelaisAndMosfetAddresses, strShuntCalibFormula As String, oSShuntCalibrationData As CommData.SShuntCalibrationData, Optional aHWCalibReplace() As String = Nothing, Optional strHWCalibData As String = "", Optional strCalibrateShuntValuesDebugFilePath As String = "") As (enCommunicationErrors, SCommunicationError)
-        Dim mError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.Success, New SCommunicationError(ECommunicationError.Success))
+        Dim mError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.Success))
         Dim sb As New StringBuilder
         ' Spreadsheet-style REPLACE formula. "??" takes the current calibration string, "?i" the
         ' channel and "?" the new factor, so each channel owns 4 hex characters starting at

@@ -225,7 +225,7 @@ Namespace CommHigh
                 strBuild.AppendLine("ProductionData:" & New String(Chr(&H9), 2) & Me.ProductionData)
                 ' Only the parameter file line depends on ErrorCode; the creator and change lines
                 ' below are printed either way, possibly empty.
-                If Me.ErrorCode = enCommunicationErrors.CommDataErrorNone Then
+                If Me.ErrorCode = enCommunicationErrors.OK Then
                     strBuild.AppendLine("Metadata:")
                     strBuild.AppendLine("Parameterfile:" & New String(Chr(&H9), 2) & Me.MDFilename)
                 Else 'Error on getting metadata
@@ -250,7 +250,7 @@ Namespace CommHigh
 
             ' Each write below replaces this value, so the caller gets the result of the last
             ' write made.
-            Dim oResult = (enCommunicationErrors.CommDataErrorNone, New SCommunicationError(Communication.Base.DataTypes.ECommunicationError.SUCCESS))
+            Dim oResult = (enCommunicationErrors.OK, New SCommunicationError(Communication.Base.DataTypes.ECommunicationError.SUCCESS))
 
             Dim CurrentPWMValue As Int32 = 0
             Dim CurrentMotDirection As CommData.SRelaisAndMosfetAddresses.enDrivingDirection = CommData.SRelaisAndMosfetAddresses.enDrivingDirection.NONE

@@ -20,7 +20,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)> _
         Public Function ReadAndGetConnectedControlboxVersionInfo(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef data As (sVersionInfo As String, ComparableFormattedConfigRevision As String)) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             Dim sRevision As String = ""
             Dim sDisplayText As String = ""
 
@@ -54,7 +54,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.eConnectedControlboxNotConnected, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eConnectedControlboxNotConnected))
             Else
                 data = (sRevision, sComparableFormattedConfigRevision)
-                Return (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+                Return (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             End If
 
         End Function
@@ -66,7 +66,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function UploadHSTouchParameter(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             Dim iMaxTouchParameterSize As Integer = 256
             Dim enParameterFamily As SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouch
             Dim sDeviceParameter As String = ""
@@ -139,7 +139,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function VerifyHSTouchParameter(oConnectedControlboxInfo As clsConnectedControlboxInfo, oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             Dim sDeviceParameter As String = ""
 
             FeatureResult = CommTouchDeviceCheck(oConnectedControlboxInfo, oTouchParameter.DeviceFamily, oTouchParameter.ParameterStructureVersionAsVersion)
@@ -155,7 +155,7 @@ Namespace CommHigh
                         Dim icompSize As Integer = Math.Min(oTouchParameter.Parameter.Length, sDeviceParameter.Length)
                         sDeviceParameter = sDeviceParameter.Substring(0, icompSize)
                         If String.Compare(oTouchParameter.Parameter, sDeviceParameter) = 0 Then
-                            Return (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+                            Return (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
                         Else
                             Return (enCommunicationErrors.eCommParameterMismatch, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eCommParameterMismatch))
                         End If
@@ -172,7 +172,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function DownloadHSTouchParameter(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (Parameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter, verify As Boolean)) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
 
             FeatureResult = CommTouchDeviceCheck(oConnectedControlboxInfo, parameter.Parameter.DeviceFamily, parameter.Parameter.ParameterStructureVersionAsVersion)
 
@@ -200,7 +200,7 @@ Namespace CommHigh
         ''' Nothing. This method has no lock of its own and runs under its public callers' lock.
         ''' </summary>
         Private Function CommTouchDeviceCheck(oConnectedControlboxInfo As clsConnectedControlboxInfo, deviceType As SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily, structureVersion As Version) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
 
             If (oConnectedControlboxInfo.Controlbox IsNot Nothing) Then
                 If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouchLM Then
@@ -246,7 +246,7 @@ Namespace CommHigh
                 If info.IsError Then
                     Return (enCommunicationErrors.eCommLOGIClinkError, info)
                 Else
-                    Return (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+                    Return (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
                 End If
             Else
                 Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eWrongDeviceType))
@@ -294,7 +294,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eLOGIClink2Device, ex))
             End Try
 
-            Return (enCommunicationErrors.eNone, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
+            Return (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
         End Function
 
 

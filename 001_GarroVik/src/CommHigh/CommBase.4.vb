@@ -73,7 +73,7 @@ Partial Public Class CommBase
             Return (enCommunicationErrors.E_COMM_UNSUPPORTED_DEVICE_ERR, New SCommunicationError(ECommunicationError.E_COMM_UNSUPPORTED_DEVICE_ERR))
         End If
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
 #End Region ' XCP
@@ -104,7 +104,7 @@ Partial Public Class CommBase
         Array.Copy(parameter, convertedParameter, readBytes)
         sPowerSupplyParameter = clsConvert.convertBytesToHexString(convertedParameter)
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError())
+        Return (enCommunicationErrors.OK, New SCommunicationError())
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
@@ -126,7 +126,7 @@ Partial Public Class CommBase
             Return (enCommunicationErrors.E_COMM_POWER_SUPPLY_VERIFY_ERR, New SCommunicationError(ECommunicationError.E_COMM_POWER_SUPPLY_VERIFY_ERR))
         End If
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
@@ -144,7 +144,7 @@ Partial Public Class CommBase
             Return VerifyPowerSupplyParameter(oConnectedControlboxInfo, (parameter.Item1, parameter.Item2))
         End If
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
 #End Region ' Dongle
@@ -188,7 +188,7 @@ Partial Public Class CommBase
             intBuildNr = clsConvert.convertByteArray2Int32(aSpcDataRevBytes, 0, aSpcDataRevBytes.Length, False)
         End If
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, SCommunicationError)
+        Return (enCommunicationErrors.OK, SCommunicationError)
     End Function
 
 
@@ -243,7 +243,7 @@ Partial Public Class CommBase
         oConnectedControlboxInfo.IsDongleConnected = bResultInterpretation
 
         If bResultInterpretation = True Then
-            Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError(ECommunicationError.E_COMM_NO_ERR))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.E_COMM_NO_ERR))
         Else
             Return (enCommunicationErrors.E_COMM_DONGLE_IS_NOT_CONNECTED_ERR, New SCommunicationError(ECommunicationError.E_COMM_DONGLE_IS_NOT_CONNECTED_ERR))
         End If
@@ -275,7 +275,7 @@ Partial Public Class CommBase
                                       bVerifyDongleData As Boolean, bVerifyEpromImage As Boolean, bUseImageFile As Boolean, Optional iVerifyImageSize As Integer = -1) _
                                                                                                                                                  As (enCommunicationErrors As enCommunicationErrors, SCommunicationError As SCommunicationError)
 
-        Dim result = (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Dim result = (enCommunicationErrors.OK, New SCommunicationError)
         Dim iVersion As Integer = 0    ' 0 -> no version supported
 
         ' A failed version read is not fatal. The build proceeds with version 0, meaning no
@@ -323,7 +323,7 @@ Partial Public Class CommBase
     ''' <return>The global error code and the communication error object.</return>
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadDongle(oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors As enCommunicationErrors, SCommunicationError As SCommunicationError)
-        Dim result = (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Dim result = (enCommunicationErrors.OK, New SCommunicationError)
 
         result = ReadDongleDataImage(oConnectedControlboxInfo)
         ' The global image is uploaded only after the dongle data image was read successfully.
@@ -345,7 +345,7 @@ Partial Public Class CommBase
     ''' </history> 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function ReadAndGetConnectedDongleVersionInfo(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef strConfigVersion As String) As (enCommunicationErrors As enCommunicationErrors, SCommunicationError As SCommunicationError)
-        Dim result = (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Dim result = (enCommunicationErrors.OK, New SCommunicationError)
 
         ' The version string stays empty unless the dongle image was read and parsed.
         strConfigVersion = ""
@@ -360,7 +360,7 @@ Partial Public Class CommBase
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function ReadDongleDataImage(oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors As enCommunicationErrors, SCommunicationError As SCommunicationError)
-        Dim oResult = (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Dim oResult = (enCommunicationErrors.OK, New SCommunicationError)
         Dim oConnectedDongle As New clsCommunicationBaseHandler.SDongleData(True)
         ' get and parse connected dongle data
         oResult = ReadDongleDataImage(oConnectedControlboxInfo, oConnectedDongle)
@@ -396,7 +396,7 @@ Partial Public Class CommBase
             Return (enCommunicationErrors.E_COMM_PARSE_DONGLE_DATA_ERR, result)
         End If
 
-        Return (enCommunicationErrors.E_COMM_NO_ERR, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
     Public Function BuildDongleData(oConnectedControlboxInfo As clsConnectedControlboxInfo, iDongleRev As Integer, bUseImageFile As Boolean) As Boolean

@@ -535,7 +535,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.CE_CB_ERROR_NOT_POSSIBLE_WRONG_PHASE, New SCommunicationError(ECommunicationError.CE_CB_ERROR_NOT_POSSIBLE_WRONG_PHASE))
             End If
 
-            Return (enCommunicationErrors.CE_NONE, New SCommunicationError(ECommunicationError.CE_NONE))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.CE_NONE))
         End Function
 
     End Class

@@ -144,7 +144,7 @@ Partial Public Class CommBase
         ' reads back different.
         If oCommError.IsError Then Return (enCommunicationErrors.GlobalPassiveWriteVerificationError, oCommError)
 
-        Return (enCommunicationErrors.NoError, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
 
@@ -155,7 +155,7 @@ Partial Public Class CommBase
                                                            Optional iVerifyImageSize As Integer = -1) _
                                                        As (enCommunicationErrors, SCommunicationError)
 
-        VerifyDongleParameterFileAndDongleData = (enCommunicationErrors.NoError, New SCommunicationError)
+        VerifyDongleParameterFileAndDongleData = (enCommunicationErrors.OK, New SCommunicationError)
         Dim oCommError As New SCommunicationError
 
         ' This uploads the dongle, checks its format and CRC, and compares it with data built from
@@ -245,7 +245,7 @@ Partial Public Class CommBase
                                    DongleDatafromCalibFile) Then
 
                     '-----------------------------------------------------------------------------------------------------------
-                    If DongleDatafromDongle.compareDongleData(DongleDatafromCalibFile) <> enCommunicationErrors.NoError Then
+                    If DongleDatafromDongle.compareDongleData(DongleDatafromCalibFile) <> enCommunicationErrors.OK Then
                         ' A mismatch overwrites any zero-calibration error with a comparison
                         ' failure.
                         VerifyDongleDataUploadFormatAndCRC = New SCommunicationError(ECommunicationError.DONGLE_COMPARISON_CHECK_FAILED)
@@ -267,7 +267,7 @@ Partial Public Class CommBase
         ' different errors, so callers can tell an init problem from a silent device.
         If oConnectedControlboxInfo.Bootloader IsNot Nothing Then
             If oConnectedControlboxInfo.Bootloader.IsAlive() Then
-                Return (enCommunicationErrors.NoError, New SCommunicationError)
+                Return (enCommunicationErrors.OK, New SCommunicationError)
             Else
                 Return (enCommunicationErrors.BOOTLOADER_NOT_ALIVE, New SCommunicationError(ECommunicationError.BOOTLOADER_NOT_ALIVE))
             End If
@@ -369,7 +369,7 @@ Partial Public Class CommBase
         If oCommError.IsError Then
             Return (enCommunicationErrors.BootloaderInitializationError, oCommError)
         Else
-            Return (enCommunicationErrors.NoError, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
         End If
     End Function
 
@@ -435,7 +435,7 @@ Partial Public Class CommBase
         If oCommError.IsError = True Then
             Return (enCommunicationErrors.CBIDReadFailure, oCommError)
         Else
-            Return (enCommunicationErrors.NoError, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
         End If
     End Function
 

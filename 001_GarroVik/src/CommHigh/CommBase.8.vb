@@ -27,7 +27,7 @@ Partial Public Class CommBase
     ''' </summary>
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function DownloadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (aData As Byte(), doCommit As Boolean, verify As Boolean), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim nWrittenData As Integer = 0
 
         clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.Info, enLogStatus.Success)
@@ -65,12 +65,12 @@ Partial Public Class CommBase
         End If
 
         ' Without doCommit the image stays uncommitted on the box and success is returned.
-        Return (enCommunicationErrors.None, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function DownloadFactoryImageAndVerify(oConnectedControlboxInfo As clsConnectedControlboxInfo, aDataWrite As Byte(), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         Try
             ' The image is written with doCommit False and verify True, so programming mode is
@@ -121,12 +121,12 @@ Partial Public Class CommBase
             ' the image length.
             iWrittenData = officialError.AffectedDataBytesOrElements
         End If
-        Return (enCommunicationErrors.None, New SCommunicationError)
+        Return (enCommunicationErrors.OK, New SCommunicationError)
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function CommitWrittenFactoryDataImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim oBusific As New SCommunicationError          'added because of #37635
 
         'ParameterCommit
@@ -234,7 +234,7 @@ Partial Public Class CommBase
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImageConfigVersionIndependend(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oParsedData As Tuple(Of System.Version, Dictionary(Of Integer, Decimal))) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         Dim factoryImage As IFactoryParameter = Nothing
         Dim ConfigVersion = New Version(0, 0, 0)
@@ -312,7 +312,7 @@ Partial Public Class CommBase
 #Region "Import Factory Image"
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, intEPROMImageSize As Integer) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         ' The called overload reallocates this array to exactly intEPROMImageSize bytes, so the
         ' size of this allocation does not matter.
@@ -327,7 +327,7 @@ Partial Public Class CommBase
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, intEPROMImageSize As Integer, ByRef aDataRead As Byte()) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         ' A size of zero or less is rejected before logging or device access.
         If intEPROMImageSize <= 0 Then
@@ -358,7 +358,7 @@ Partial Public Class CommBase
         If oOfficialError.IsError Then
             Return (enCommunicationErrors.V850CommonErrorChip_ReadFactoryImage_BlCmdError, oOfficialError)
         Else
-            Return (enCommunicationErrors.None, New SCommunicationError)
+            Return (enCommunicationErrors.OK, New SCommunicationError)
         End If
     End Function
 #End Region
@@ -366,7 +366,7 @@ Partial Public Class CommBase
 #Region "Verify Factory Image"
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function VerifyFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (aDataWrite As Byte(), doCommit As Boolean), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.None, New SCommunicationError)
+        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.Info, enLogStatus.Success)
 

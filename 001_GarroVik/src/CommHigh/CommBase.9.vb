@@ -82,7 +82,7 @@ Namespace CommHigh
                 ' Item2.
                 Return (enCommunicationErrors.ErrorIgnored, oCommError)
             End If
-            Return (enCommunicationErrors.ErrorNone, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
 
         End Function
 
@@ -93,7 +93,7 @@ Namespace CommHigh
             If oCommError.IsError Then
                 Return (enCommunicationErrors.ErrorIgnored, oCommError)
             End If
-            Return (enCommunicationErrors.ErrorNone, oCommError)
+            Return (enCommunicationErrors.OK, oCommError)
 
         End Function
 
@@ -106,7 +106,7 @@ Namespace CommHigh
             End If
 
             ' On success a fresh no-error value is returned, not the controlbox result.
-            Return (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
         End Function
 
 
@@ -120,7 +120,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.ErrorOnCallingFunction, oS0ResetError)
             End If
 
-            Return (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)>
@@ -138,7 +138,7 @@ Namespace CommHigh
             If oCommunicationError.IsError Then
                 Return (enCommunicationErrors.StandardErrorValue, oCommunicationError)
             End If
-            Return (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)>
@@ -148,7 +148,7 @@ Namespace CommHigh
             If oCommunicationError.IsError Then
                 Return (enCommunicationErrors.ErrorIgnored, oCommunicationError)
             End If
-            Return (enCommunicationErrors.ErrorNone, oCommunicationError)
+            Return (enCommunicationErrors.OK, oCommunicationError)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)>
@@ -159,7 +159,7 @@ Namespace CommHigh
             If oCommunicationError.IsError Then
                 Return (enCommunicationErrors.ErrorIgnored, oCommunicationError)
             End If
-            Return (enCommunicationErrors.ErrorNone, oCommunicationError)
+            Return (enCommunicationErrors.OK, oCommunicationError)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)>
@@ -175,7 +175,7 @@ Namespace CommHigh
             clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
             If (Me.CommData.EpromImage Is Nothing) Then Return (enCommunicationErrors.ErrorNoImageToSend, New SCommunicationError(ECommunicationError.ErrorNoImageToSend)) 'keine Parameter zu downloaden
             Dim oDataToSend() As Byte = Me.CommData.EpromImage
-            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
             ' WriteData overwrites this value: negative means failure, positive is the byte count
             ' the device reported. If it stays at -1, the download is treated as failed.
             Dim iErrorCode As Integer = -1
@@ -223,7 +223,7 @@ Namespace CommHigh
                         Me.LastCommitError = oCommitError
                     End Try
                 Else
-                    Return (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
                 End If
             End If
 
@@ -231,7 +231,7 @@ Namespace CommHigh
 
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function DownloadGlobalImageVerifyVersionCheck(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (bGenerateParameterCrc As Boolean, bCheckImageversion As Boolean, bCommit As Boolean, bFactoryProcess As Boolean, iParameterCrc As Integer), ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
-            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
             If parameter.bCheckImageversion = True Then
                 'check Version is OK
                 oDownloadError = CheckImageVersion(oConnectedControlboxInfo, (False, parameter.bCommit, parameter.bFactoryProcess))
@@ -259,7 +259,7 @@ Namespace CommHigh
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function DownloadGlobalImageAndVerify(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (bCommit As Boolean, bCheckCRC As Boolean, bWriteDNA As Boolean, iParameterCRC As Int32), ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
 
-            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
 
             'For the VLIN mode there is no intermediate execute command before performing the verify command
             Try
@@ -308,7 +308,7 @@ Namespace CommHigh
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function UploadGlobalImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (iImageSize As Integer, bFactory As Boolean)) As (enCommunicationErrors, SCommunicationError)
 
-            Dim oCommError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Dim oCommError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
 
             ' A non-positive size is rejected before any logging or bus traffic, and EpromImage
             ' keeps its previous value.
@@ -353,7 +353,7 @@ Namespace CommHigh
 
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function VerifyGlobalImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (bCommit As Boolean, bCRCCheck As Boolean, iParameterCRC As Integer), ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
-            Dim oCommError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ErrorNone, New SCommunicationError(ECommunicationError.ErrorNone))
+            Dim oCommError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
             clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
 
             ' UseCRCCheck selects the verify method. bCRCCheck is forwarded to whichever one runs.

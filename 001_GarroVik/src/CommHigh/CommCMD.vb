@@ -79,7 +79,7 @@ Namespace CommHigh
 
 
             'Create result information
-            If pFlow.OverallResult.Item1 = enCommunicationErrors.CommDataErrorNone Then
+            If pFlow.OverallResult.Item1 = enCommunicationErrors.OK Then
                 If CBDataSummary?.Count >= 1 Then
                     Dim sBuilder As New StringBuilder
                     ' Only the first box is written out, one "Name,Value" line per element.

@@ -120,8 +120,8 @@ Namespace CommHigh
         ''' </summary>
         Public Shared ErrorMapping As Func(Of enCommunicationErrors, (enCommunicationErrors, SCommunicationError)) = Function(o As enCommunicationErrors)
                 Select Case o
-                    Case enCommunicationErrors.NoError
-                        Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                    Case enCommunicationErrors.OK
+                        Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                     Case enCommunicationErrors.open_dev_fail
                         Return (enCommunicationErrors.open_dev_fail, New SCommunicationError(ECommunicationError.open_dev_fail))
                     Case enCommunicationErrors.find_dev_fail
@@ -638,7 +638,7 @@ Namespace CommHigh
             If GarroVik.ObjectData.clsFileTypes.saveBinaryToHDD(strPath, FactoryImage, True) = False Then
                 Return (enCommunicationErrors.wrong_folder_content, New SCommunicationError(ECommunicationError.wrong_folder_content))
             Else
-                Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             End If
         End Function
         ''' <summary>
@@ -652,7 +652,7 @@ Namespace CommHigh
             Else
                 Return (enCommunicationErrors.wrong_image_file, New SCommunicationError(ECommunicationError.wrong_image_file))
             End If
-            Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
         End Function
         ''' <summary>
         ''' Returns the bytes only through btImage and does not touch EpromImage. btImage is left as
@@ -665,7 +665,7 @@ Namespace CommHigh
             Else
                 Return (enCommunicationErrors.wrong_image_file, New SCommunicationError(ECommunicationError.wrong_image_file))
             End If
-            Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
         End Function
         ''' <summary>
         ''' Writes the current EpromImage. Any save failure is reported as wrong_folder_content.
@@ -675,7 +675,7 @@ Namespace CommHigh
             If GarroVik.ObjectData.clsFileTypes.saveBinaryToHDD(strPath, Me.EpromImage, True) = False Then
                 Return (enCommunicationErrors.wrong_folder_content, New SCommunicationError(ECommunicationError.wrong_folder_content))
             Else
-                Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             End If
         End Function
         ''' <summary>
@@ -686,7 +686,7 @@ Namespace CommHigh
             If GarroVik.ObjectData.clsFileTypes.saveBinaryToHDD(strPath, btImage, True) = False Then
                 Return (enCommunicationErrors.wrong_folder_content, New SCommunicationError(ECommunicationError.wrong_folder_content))
             Else
-                Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             End If
         End Function
 
@@ -698,8 +698,8 @@ Namespace CommHigh
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.getPSCMetadataFromLPFFile(strPath, dictPSCMetadata)
 
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case Else
                     Return (commErr, New SCommunicationError(ECommunicationError.wrong_file_content))
             End Select
@@ -713,8 +713,8 @@ Namespace CommHigh
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.readImageFileInfos(strPath, oParameterStructureType, EDevice.UNKNOWN, strFWRevisionOfFile, intControlboxID, -1)
 
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case Else
                     Return (commErr, New SCommunicationError(ECommunicationError.wrong_file_content))
             End Select
@@ -727,8 +727,8 @@ Namespace CommHigh
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.readImageFileInfos(strPath, oParameterStructureType, EDevice.UNKNOWN, "", intControlboxID, intFWID)
 
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case Else
                     Return (commErr, New SCommunicationError(ECommunicationError.wrong_file_content))
             End Select
@@ -743,8 +743,8 @@ Namespace CommHigh
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.readImageFileInfos(strPath, oParameterStructureType, oCBTypeOfFile, strFWRevisionOfFile, -1, -1)
 
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case Else
                     Return (commErr, New SCommunicationError(ECommunicationError.wrong_file_content))
             End Select
@@ -759,8 +759,8 @@ Namespace CommHigh
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.readImageFileInfos(strPath, oParameterStructureType, oCBTypeOfFile, strFWRevisionOfFile, intControlboxID, intFWID)
 
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case Else
                     Return (commErr, New SCommunicationError(ECommunicationError.wrong_file_content))
             End Select
@@ -780,9 +780,9 @@ Namespace CommHigh
             Dim btarEEPROMImage2 As Byte() = {}
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadEEPROMImageLPFFile(strPath, bCheckBranding, bCheckDeviceType, btarEEPROMImage2)
             Select Case commErr
-                Case enCommunicationErrors.NoError
+                Case enCommunicationErrors.OK
                     Me.EpromImage = btarEEPROMImage2
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -817,8 +817,8 @@ Namespace CommHigh
         Public Function LoadEEPROMImageLFPFile(ByVal strPath As String, ByRef btarFactoryImage As Byte()) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadEEPROMFactoryImageLFPFile(strPath, btarFactoryImage)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -838,9 +838,9 @@ Namespace CommHigh
             Dim btarEEPROMImage2 As Byte() = {}
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadEEPROMImageLPFFile(strPath, oFileCheck, bCheckBranding, bCheckDeviceType, btarEEPROMImage2)
             Select Case commErr
-                Case enCommunicationErrors.NoError
+                Case enCommunicationErrors.OK
                     Me.EpromImage = btarEEPROMImage2
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -855,8 +855,8 @@ Namespace CommHigh
         Public Function LoadAndParseLDAAdaptiveParameterFile(ByVal strPath As String, ByRef oAdaptiveParameter As GarroVik.ObjectData.clsLOGICdriveAFParameterDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLDAAdaptiveParameterFile(strPath, oAdaptiveParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -872,8 +872,8 @@ Namespace CommHigh
         Public Function SaveLDAAdaptiveParameterFile(ByVal strPath As String, ByVal oAdaptiveParameter As GarroVik.ObjectData.clsLOGICdriveAFParameterDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLDAAdaptiveParameterFile(strPath, oAdaptiveParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -891,8 +891,8 @@ Namespace CommHigh
         Public Function LoadAndParseLFPFactoryParameterFile(ByVal strPath As String, ByRef oFactoryParameter As GarroVik.ObjectData.clsLOGICdriveAFParameterDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLFPFactoryParameterFile(strPath, oFactoryParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -908,8 +908,8 @@ Namespace CommHigh
         Public Function SaveLDFFactoryParameterFile(ByVal strPath As String, ByVal oFactoryParameter As GarroVik.ObjectData.clsLOGICdriveAFParameterDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLFPFactoryParameterFile(strPath, oFactoryParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -927,8 +927,8 @@ Namespace CommHigh
         Public Function LoadAndParseLFPFactoryParameterFile(ByVal strPath As String, ByRef oFactoryParameter As GarroVik.ObjectData.clsLOGICdrive2FactoryParameterSetDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLFPFactoryParameterFile(strPath, oFactoryParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -945,8 +945,8 @@ Namespace CommHigh
         Public Function SaveLDFFactoryParameterFile(ByVal strPath As String, ByVal oFactoryParameter As GarroVik.ObjectData.clsLOGICdrive2FactoryParameterSetDefinition) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLFPFactoryParameterFile(strPath, oFactoryParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -992,7 +992,7 @@ Namespace CommHigh
         ''' </summary>
         <Obsolete>
         Public Function LoadAndParseHexFiles_AutoFlasherFormat(ByVal lstFilePath As List(Of Tuple(Of String, Boolean))) As (enCommunicationErrors, SCommunicationError)
-            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             Dim lstFlasher As List(Of GarroVik.FlashTool.IFlasher) = New List(Of GarroVik.FlashTool.IFlasher)()
             Dim ii As Integer = 0
             For Each oFilePath As Tuple(Of String, Boolean) In lstFilePath
@@ -1006,11 +1006,11 @@ Namespace CommHigh
                     ' Inside the loop, Flasher means the single parser wrapper, not the list.
                     Dim Flasher As IFlasher = New clsFlasher(New IntelHexFileParser)
                     Dim commErrTmp As enCommunicationErrors = XmlZipFileHandler.loadHexDataFile(strFilePath, strHexData)
-                    If (commErrTmp = enCommunicationErrors.NoError) Then
+                    If (commErrTmp = enCommunicationErrors.OK) Then
                         commErrTmp = CType(Flasher.ReadFlashImageString(strHexData, bBackup), enCommunicationErrors)
-                        If (commErrTmp = enCommunicationErrors.NoError) Then
+                        If (commErrTmp = enCommunicationErrors.OK) Then
                             lstFlasher.Add(Flasher)
-                        ElseIf Not (commErrTmp = enCommunicationErrors.wrong_flash_image_file Or commErrTmp = enCommunicationErrors.Pilot_failed) AndAlso commErrTmp <> enCommunicationErrors.NoError Then
+                        ElseIf Not (commErrTmp = enCommunicationErrors.wrong_flash_image_file Or commErrTmp = enCommunicationErrors.Pilot_failed) AndAlso commErrTmp <> enCommunicationErrors.OK Then
                             commErrTmp = enCommunicationErrors.Pilot_failed_timeout
                         End If
                     End If
@@ -1035,7 +1035,7 @@ Namespace CommHigh
         ''' </summary>
         <Obsolete>
         Public Function LoadAndParseBinFiles_AutoFlasherFormat(ByVal lstFilePath As List(Of Tuple(Of String, Boolean))) As (enCommunicationErrors, SCommunicationError)
-            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             Dim lstFlasher As List(Of GarroVik.FlashTool.IFlasher) = New List(Of GarroVik.FlashTool.IFlasher)()
             Dim ii As Integer = 0
             For Each oFilePath As Tuple(Of String, Boolean) In lstFilePath
@@ -1048,13 +1048,13 @@ Namespace CommHigh
                     ' Parser errors are reduced as elsewhere: wrong_flash_image_file and
                     ' Pilot_failed are kept, and anything else becomes Pilot_failed_timeout.
                     Dim commErrTmp As enCommunicationErrors = CType(Flasher.ReadFlashImageFile(strFilePath), enCommunicationErrors)
-                    If (commErrTmp = enCommunicationErrors.NoError) Then
+                    If (commErrTmp = enCommunicationErrors.OK) Then
                         lstFlasher.Add(Flasher)
                     ElseIf (commErrTmp = enCommunicationErrors.wrong_flash_image_file) Then
                         commErr = (enCommunicationErrors.wrong_flash_image_file, New SCommunicationError(ECommunicationError.wrong_flash_image_file))
                     ElseIf (commErrTmp = enCommunicationErrors.Pilot_failed) Then
                         commErr = (enCommunicationErrors.Pilot_failed, New SCommunicationError(ECommunicationError.Pilot_failed))
-                    ElseIf (commErrTmp <> enCommunicationErrors.NoError) Then
+                    ElseIf (commErrTmp <> enCommunicationErrors.OK) Then
                         commErr = (enCommunicationErrors.Pilot_failed_timeout, New SCommunicationError(ECommunicationError.Pilot_failed_timeout))
                     End If
                 Else
@@ -1073,7 +1073,7 @@ Namespace CommHigh
         End Function
 
         Public Function ParseFlashImageString(ByVal strHexData As String) As (enCommunicationErrors, SCommunicationError)
-            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             Dim ObjHexParser As IHexFileParser
 
             ' In Visual Basic, Nothing compares equal to "". So both an empty and a Nothing string
@@ -1091,7 +1091,7 @@ Namespace CommHigh
                     commErr = (enCommunicationErrors.wrong_flash_image_file, New SCommunicationError(ECommunicationError.wrong_flash_image_file))
                 ElseIf commErrTmp = enCommunicationErrors.Pilot_failed Then
                     commErr = (enCommunicationErrors.Pilot_failed, New SCommunicationError(ECommunicationError.Pilot_failed))
-                ElseIf commErrTmp <> enCommunicationErrors.NoError Then
+                ElseIf commErrTmp <> enCommunicationErrors.OK Then
                     commErr = (enCommunicationErrors.Pilot_failed_timeout, New SCommunicationError(ECommunicationError.Pilot_failed_timeout))
                 End If
             Else
@@ -1112,7 +1112,7 @@ Namespace CommHigh
         ''' list gives an empty Flasher list and NoError.
         ''' </summary>
         Public Function LoadAndParseFlashHexFile(ByVal lstFilePath As List(Of String)) As (enCommunicationErrors, SCommunicationError)
-            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             Dim ObjHexParser As IHexFileParser
             Dim lstFlasher As List(Of IFlasher) = New List(Of IFlasher)()
             Dim booFlasherWithJosFormat As Boolean = False
@@ -1133,7 +1133,7 @@ Namespace CommHigh
                         ObjHexParser = New IntelHexFileParser
                     End If
 
-                    Dim commErrTmp As enCommunicationErrors = enCommunicationErrors.NoError
+                    Dim commErrTmp As enCommunicationErrors = enCommunicationErrors.OK
                     Dim Flasher As IFlasher = New clsFlasher(ObjHexParser)
                     ' The flasher is added before it is parsed. This does no harm because a
                     ' failure discards the whole list at the Exit For below.
@@ -1144,7 +1144,7 @@ Namespace CommHigh
                         'this is Just an InterMediate solution , since on the final 
                         'Solution must be While use Tmp file stored on HDD
                         commErrTmp = clsFileTypes.loadZipFileToString(clsFileTypes.EnumEncr.Brand, Content, Item, "Images.xml")
-                        If commErrTmp = enCommunicationErrors.NoError Then
+                        If commErrTmp = enCommunicationErrors.OK Then
                             commErrTmp = CType(Flasher.ReadFlashImageString(Content), enCommunicationErrors)
                             ' The path is set only after a successful zip read. Parsing from a
                             ' string gives the parser no file path of its own, and later code that
@@ -1162,7 +1162,7 @@ Namespace CommHigh
                         commErr = (enCommunicationErrors.wrong_flash_image_file, New SCommunicationError(ECommunicationError.wrong_flash_image_file))
                     ElseIf commErrTmp = enCommunicationErrors.Pilot_failed Then
                         commErr = (enCommunicationErrors.Pilot_failed, New SCommunicationError(ECommunicationError.Pilot_failed))
-                    ElseIf commErrTmp <> enCommunicationErrors.NoError Then
+                    ElseIf commErrTmp <> enCommunicationErrors.OK Then
                         commErr = (enCommunicationErrors.Pilot_failed_timeout, New SCommunicationError(ECommunicationError.Pilot_failed_timeout))
                     End If
                 Else
@@ -1190,7 +1190,7 @@ Namespace CommHigh
         ''' failed parse is not rolled back.
         ''' </summary>
         Public Function LoadAndParseFlashHexFile(ByVal strPath As String) As (enCommunicationErrors, SCommunicationError)
-            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+            Dim commErr As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
             Dim ObjHexParser As IHexFileParser
             Dim booFlasherWithJosFormat As Boolean = False
 
@@ -1207,7 +1207,7 @@ Namespace CommHigh
                 End If
 
 
-                Dim commErrTmp As enCommunicationErrors = enCommunicationErrors.NoError
+                Dim commErrTmp As enCommunicationErrors = enCommunicationErrors.OK
                 ' Flasher is replaced before parsing starts. On a parse error the list holds one
                 ' flasher whose parse failed. Whether IsFlashImageFileLoaded is then True depends
                 ' on whether the parser set FlashData. A missing file leaves Flasher untouched.
@@ -1217,7 +1217,7 @@ Namespace CommHigh
                 If booFlasherWithJosFormat Then
                     Dim Content As String = String.Empty
                     commErrTmp = clsFileTypes.loadZipFileToString(clsFileTypes.EnumEncr.Brand, Content, strPath, "Images.xml")
-                    If commErrTmp = enCommunicationErrors.NoError Then
+                    If commErrTmp = enCommunicationErrors.OK Then
                         commErrTmp = CType(Flasher.Item(0).ReadFlashImageString(Content), enCommunicationErrors)
                         ' Same reason as in the list overload: after ReadFlashImageString, the
                         ' parser only has a path if it is set here.
@@ -1232,7 +1232,7 @@ Namespace CommHigh
                     commErr = (enCommunicationErrors.wrong_flash_image_file, New SCommunicationError(ECommunicationError.wrong_flash_image_file))
                 ElseIf commErrTmp = enCommunicationErrors.Pilot_failed Then
                     commErr = (enCommunicationErrors.Pilot_failed, New SCommunicationError(ECommunicationError.Pilot_failed))
-                ElseIf commErrTmp <> enCommunicationErrors.NoError Then
+                ElseIf commErrTmp <> enCommunicationErrors.OK Then
                     commErr = (enCommunicationErrors.Pilot_failed_timeout, New SCommunicationError(ECommunicationError.Pilot_failed_timeout))
                 End If
             Else
@@ -1353,7 +1353,7 @@ Namespace CommHigh
                 If GarroVik.ObjectData.clsFileTypes.saveBinaryToHDD(strPath, CType(Flasher(iIndex).FlashImageParser.FlashData, DataTypes.FlashImageStructure).FlashImageData, True) = False Then
                     Return (enCommunicationErrors.wrong_folder_content, New SCommunicationError(ECommunicationError.wrong_folder_content))
                 Else
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 End If
             Else
                 'No data available
@@ -1508,8 +1508,8 @@ Namespace CommHigh
             Application.DoEvents()
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadIUCharacteristicFile(strPath, strIUCharacteristic)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1526,8 +1526,8 @@ Namespace CommHigh
         Public Function SaveIUCharacteristicTable(ByVal strFilename As String, ByVal sIUCharacteristic As String) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveIUCharacteristicTable(strFilename, sIUCharacteristic)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1563,8 +1563,8 @@ Namespace CommHigh
             Application.DoEvents()
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLDDDiagnosisFile(strPath, oDiagnosisData)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1579,8 +1579,8 @@ Namespace CommHigh
         Public Function SaveLDDDiagnosisFile(ByVal strPath As String, ByVal lstDiagnosisData As List(Of GarroVik.ObjectData.clsDiagnosisDataFile)) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLDDDiagnosisFile(strPath, lstDiagnosisData)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1592,8 +1592,8 @@ Namespace CommHigh
         Public Function SaveLDDDiagnosisFile(ByVal strPath As String, ByVal oDiagnosisData As GarroVik.ObjectData.clsDiagnosisDataFile) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLDDDiagnosisFile(strPath, oDiagnosisData)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1612,8 +1612,8 @@ Namespace CommHigh
             Application.DoEvents()
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLPTParameterFile(strPath, oTouchParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1626,8 +1626,8 @@ Namespace CommHigh
         Public Function SaveLPTParameterFile(ByVal strFilename As String, ByVal oTouchParameter As GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLPTParameterFile(strFilename, oTouchParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1667,7 +1667,7 @@ Namespace CommHigh
 
             ' Both values change together and only on NoError. On failure both keep their previous
             ' values.
-            If commErr = enCommunicationErrors.NoError Then
+            If commErr = enCommunicationErrors.OK Then
                 LL_Productionparameter = lstloGarroVik
                 LL_SelectedLayer = oLLDefinition.Parameter_Layer
             End If
@@ -1683,8 +1683,8 @@ Namespace CommHigh
             Application.DoEvents()
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.loadLPCParameterFile(strPath, sPowerSupplyParameter, sVersion)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error
@@ -1701,8 +1701,8 @@ Namespace CommHigh
         Public Function SaveLPCParameterFile(ByVal strFilename As String, ByVal sPowerSupplyParameter As String) As (enCommunicationErrors, SCommunicationError)
             Dim commErr As enCommunicationErrors = XmlZipFileHandler.saveLPCParameterFile(strFilename, sPowerSupplyParameter)
             Select Case commErr
-                Case enCommunicationErrors.NoError
-                    Return (enCommunicationErrors.NoError, New SCommunicationError(ECommunicationError.NoError))
+                Case enCommunicationErrors.OK
+                    Return (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.NoError))
                 Case enCommunicationErrors.failBuiltLabelforPDFfiles
                     Return (enCommunicationErrors.failBuiltLabelforPDFfiles, New SCommunicationError(ECommunicationError.failBuiltLabelforPDFfiles))
                 Case enCommunicationErrors.access_error

@@ -61,7 +61,7 @@ Namespace CommHigh
     End Function
 
     Public Function BuildBinaryImageAndSave(ByVal strPath As String, ByVal oController As IPSCreator, ByVal oFirmwarePlatform As EFirmwareFamily, ByVal oFirmware As clsFirmware) As (enCommunicationErrors, SCommunicationError)
-      Dim oRes As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.ER_SUCCESS, New SCommunicationError())
+      Dim oRes As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError())
 
       ' Nothing is saved if the build fails. This path never checks the image size against the
       ' control box.
@@ -98,7 +98,7 @@ Namespace CommHigh
         If bCheckSizeToCB = True Then
           Return CheckEPROMSize(True, oConnectedControlboxInfo)
         Else
-          Return (enCommunicationErrors.ER_SUCCESS, New SCommunicationError())
+          Return (enCommunicationErrors.OK, New SCommunicationError())
         End If
       End If
     End Function
@@ -108,7 +108,7 @@ Namespace CommHigh
                                Optional ByRef bEpromImage As Byte() = Nothing,
                                Optional ByVal strCustomControlboxName As String = "",
                                Optional ByVal bIgnoreCRCErrors As Boolean = False) As (enCommunicationErrors, SCommunicationError)
-      Dim oRes As enCommunicationErrors = enCommunicationErrors.ER_SUCCESS
+      Dim oRes As enCommunicationErrors = enCommunicationErrors.OK
       Dim out_oFirmware As clsFirmware = oCommBase.SessionData.getFirmware
       Dim btEPROMImage As Byte()
       ' With no image passed, the image last stored in CommData is parsed.
@@ -140,15 +140,15 @@ Namespace CommHigh
                                                          btEPROMImage,
                                                          oParameterSetCollection, bIgnoreCRCErrors)
 
-      If oRes <> enCommunicationErrors.ER_SUCCESS Then
+      If oRes <> enCommunicationErrors.OK Then
         Return (oRes, New SCommunicationError(ECommunicationError.ER_PARSE_ERROR))
       Else
-        If oRes = enCommunicationErrors.ER_SUCCESS Then
+        If oRes = enCommunicationErrors.OK Then
           If oParameterSetCollection Is Nothing OrElse oParameterSetCollection.ParameterSetList Is Nothing Then
             Return (enCommunicationErrors.ER_UNKNOWN_ERROR, New SCommunicationError(ECommunicationError.ER_UNDEFINED_ERROR))
           End If
         End If
-        If oRes = enCommunicationErrors.ER_SUCCESS Then
+        If oRes = enCommunicationErrors.OK Then
           Dim oCurrDate As String = Now().ToString("yyyy-MM-dd HH: mm : ss")
           If oFWPlatform = EFirmwareFamily.BasicSFamily Or oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
             oParameterSetCollection.ToolTip = "PSC uploaded @ " & oCurrDate
@@ -177,7 +177,7 @@ Namespace CommHigh
           End If
         End If
       End If
-      Return (enCommunicationErrors.ER_SUCCESS, New SCommunicationError())
+      Return (enCommunicationErrors.OK, New SCommunicationError())
     End Function
     Public Function UploadLCLImage(ByVal oController As IPSCreator, Optional ByVal bIgnoreCBSizeCheck As Boolean = False, Optional ByRef flow As CommTaskFlow(Of CommGUI) = Nothing) As CommTaskFlow(Of CommGUI)
       ' Runs the private overload for each device, with a connect sent first, and returns the flow
@@ -195,7 +195,7 @@ Namespace CommHigh
                                   ByVal oFWPlatform As EFirmwareFamily,
                                   ByVal oFirmware As clsFirmware,
                                   Optional ByRef btLCLImage As Byte() = Nothing) As (enCommunicationErrors, SCommunicationError)
-      Dim oRes As enCommunicationErrors = enCommunicationErrors.ER_SUCCESS
+      Dim oRes As enCommunicationErrors = enCommunicationErrors.OK
       Dim out_oFirmware As clsFirmware = oCommBase.SessionData.getFirmware
       Dim btLCLImageParse As Byte()
       ' With no image passed, the LCL image held in CommData is parsed.
@@ -210,13 +210,13 @@ Namespace CommHigh
                                                          oFirmware,
                                                          btLCLImageParse)
 
-      If oRes = enCommunicationErrors.ER_SUCCESS Then
+      If oRes = enCommunicationErrors.OK Then
         ' The recalculation covers the session firmware's active collection. It runs only after a
         ' successful parse.
         For Each oParameterSet As clsParameterSet In out_oFirmware.ActiveParameterSetCollection.ParameterSetList
           oParameterSet.recalculateLCL_FWtoPC(out_oFirmware)
         Next
-        Return (enCommunicationErrors.ER_SUCCESS, New SCommunicationError())
+        Return (enCommunicationErrors.OK, New SCommunicationError())
       Else
         Return (oRes, New SCommunicationError(ECommunicationError.ER_LCL_PARSE_ERROR))
       End If
@@ -268,7 +268,7 @@ Namespace CommHigh
     Public Sub AddDevice(result As enCommunicationErrors, detailResult As SCommunicationError, device As clsConnectedControlboxInfo, Optional data As Object = Nothing)
       ' Every device is recorded here whatever its result, and duplicates are not filtered.
       UsedDeviceList.Add(device)
-      If result = enCommunicationErrors.ER_SUCCESS Then
+      If result = enCommunicationErrors.OK Then
         ' Extra data is kept only for successful devices.
         SuccessfulDevices.Add((detailResult, device, data))
       Else
@@ -294,7 +294,7 @@ Namespace CommHigh
 
     Public Property FlowSuccessSuccessor As CommTaskFlow(Of T)
 
-    Public Property OverallResult As (enCommunicationErrors, GarroVik.Communication.Base.DataTypes.SCommunicationError) = (enCommunicationErrors.ER_SUCCESS, New SCommunicationError())
+    Public Property OverallResult As (enCommunicationErrors, GarroVik.Communication.Base.DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError())
 
     Private precessor As CommTaskFlow(Of T)
 

@@ -84,12 +84,12 @@ Namespace CommHigh
         ''' <param name="oController">reference to the PSCreator</param>
         ''' <param name="oConnectedControlboxInfo">connected controlbox and related information for which the action is performed</param>
         ''' <param name="bIgnoreCBSizeCheck">Should an error be returned if the size of the data to be read from the controlbox goes beyond the bounds of the controlbox?</param>
-        ''' <returns>an error of enum type enCommunicationErrors in case of an error or 'enCommunicationErrors.Success' if not errors occured </returns>
+        ''' <returns>an error of enum type enCommunicationErrors in case of an error or 'enCommunicationErrors.OK' if not errors occured </returns>
         Protected Function uploadLCL(ByVal oController As IPSCreator,
                                      ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                      Optional ByVal bIgnoreCBSizeCheck As Boolean = False) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
 
             'declare useful variables
             Dim oPrevLastOCommError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
@@ -118,7 +118,7 @@ Namespace CommHigh
                 If Not oPrevLastOCommError.IsError Then
                     'Read was successfull -> Store LCL image
                     Me.LCLImage = abtLCLImage
-                    oTmpError = enCommunicationErrors.Success
+                    oTmpError = enCommunicationErrors.OK
                 Else
                     'Read failed
                     'Reset internal LCL parameter image
@@ -139,12 +139,12 @@ Namespace CommHigh
         ''' </summary>
         ''' <param name="oConnectedControlboxInfo">Wrapper with information on the current connected controlbox</param>
         ''' <param name="aDataRead">Reference to the buffer for the read data from the specified address, unit:: [byte]</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function readDataFromCB(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                               ByRef aDataRead As Byte()) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Reads aDataRead.Length bytes from address 0, so the caller has to size the buffer
             ' first. A buffer of Nothing throws when Length is read.
@@ -164,14 +164,14 @@ Namespace CommHigh
         ''' <param name="aDataRead">Reference to the buffer for the read data from the specified address, unit:: [byte]</param>
         ''' <param name="lngAddress">Address of the controlbox which will be read</param>
         ''' <param name="intLength">Number of bytes which will be read</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function readDataFromCB(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                ByRef aDataRead As Byte(),
                                lngAddress As Long,
                                intLength As Integer) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             If Not oConnectedControlboxInfo.Controlbox.Read(aDataRead, lngAddress, intLength).IsError Then
                 'Return success
             Else
@@ -188,7 +188,7 @@ Namespace CommHigh
         ''' <param name="aDataRead">Reference to the buffer for the read data from the specified address, unit:: [byte]</param>
         ''' <param name="lngAddress">Address of the controlbox which will be read</param>
         ''' <param name="intLength">Number of bytes which will be read</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function readDataFromCB(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                               ByVal EDataLocation As EDataLocation,
@@ -196,7 +196,7 @@ Namespace CommHigh
                               lngAddress As Long,
                               intLength As Integer) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             If Not oConnectedControlboxInfo.Controlbox.Read(EDataLocation, aDataRead, lngAddress, intLength).IsError Then
                 'Return success
             Else
@@ -213,7 +213,7 @@ Namespace CommHigh
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">Reference to the dictionary which will be filled in case of error on writing to any controlbox. key [clsConnectedControlboxInfo] : clsConnectedControlboxInfo for which an error occured; value [enCommunicationErrors] : error code</param>
         ''' <param name="lstConnectedControlboxInfo">(Optional) connected controlbox and related information for which the action is performed</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function writeDataToCBAllConnectedControlboxList(oLocation As EDataLocation, ByVal btData As Byte, lngAddress As Long,
                                               Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -223,7 +223,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             ' The caller's dictionary is always replaced by a new one, so results from an earlier
             ' call are discarded.
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -248,11 +248,11 @@ Namespace CommHigh
         ''' <param name="oLocation">Type of memory location to which the data will be written</param>
         ''' <param name="btData">Byte value which will be written to the all connected controlboxes at the specified address</param>
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Private Function writeDataToCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, oLocation As EDataLocation, ByVal btData As Byte, lngAddress As Long) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oLastError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
 
             ' A bound of 0 creates a one-element array holding btData.
@@ -273,7 +273,7 @@ Namespace CommHigh
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">Reference to the dictionary which will be filled in case of error on writing to any controlbox. key [clsConnectedControlboxInfo] : clsConnectedControlboxInfo for which an error occured; value [enCommunicationErrors] : error code</param>
         ''' <param name="lstConnectedControlboxInfo">(Optional) connected controlbox and related information for which the action is performed</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function writeDataToCBAllConnectedControlboxList(oLocation As EDataLocation, ByVal btData As Byte(), lngAddress As Long,
                                               Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -283,7 +283,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oError As enCommunicationErrors = Me.writeDataToCB(oConnectedControlboxInfo, oLocation, btData, lngAddress)
@@ -303,11 +303,11 @@ Namespace CommHigh
         ''' <param name="oLocation">Type of memory location to which the data will be written</param>
         ''' <param name="btData">Byte array with values which will be written to the specified address of the all connected controlboxes</param>
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Private Function writeDataToCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, oLocation As EDataLocation, ByVal btData As Byte(), lngAddress As Long) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oLastError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
 
             ' The whole array is written. Its length sets the byte count.
@@ -326,7 +326,7 @@ Namespace CommHigh
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">Reference to the dictionary which will be filled in case of error on writing to any controlbox. key [clsConnectedControlboxInfo] : clsConnectedControlboxInfo for which an error occured; value [enCommunicationErrors] : error code</param>
         ''' <param name="lstConnectedControlboxInfo">(Optional) connected controlbox and related information for which the action is performed</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function writeDataToCBAllConnectedControlboxList(ByVal btData As Byte, lngAddress As Long,
                                               Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -336,7 +336,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oError As enCommunicationErrors = Me.writeDataToCB(oConnectedControlboxInfo, btData, lngAddress)
@@ -355,11 +355,11 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">Wrapper with information on the current connected controlbox</param>
         ''' <param name="btData">Byte value which will be written to the all connected controlboxes at the specified address</param>
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Private Function writeDataToCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal btData As Byte, lngAddress As Long) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oLastError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
 
             Dim abtTmp As Byte() = New Byte(0) {btData}
@@ -378,7 +378,7 @@ Namespace CommHigh
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">Reference to the dictionary which will be filled in case of error on writing to any controlbox. key [clsConnectedControlboxInfo] : clsConnectedControlboxInfo for which an error occured; value [enCommunicationErrors] : error code</param>
         ''' <param name="lstConnectedControlboxInfo">(Optional) connected controlbox and related information for which the action is performed</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function writeDataToCBAllConnectedControlboxList(ByVal btData As Byte(), lngAddress As Long,
                                               Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -388,7 +388,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oError As enCommunicationErrors = Me.writeDataToCB(oConnectedControlboxInfo, btData, lngAddress)
@@ -407,11 +407,11 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">Wrapper with information on the current connected controlbox</param>
         ''' <param name="btData">Byte array with values which will be written to the specified address of the all connected controlboxes</param>
         ''' <param name="lngAddress">Address of the controlbox which will be written</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Private Function writeDataToCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal btData As Byte(), lngAddress As Long) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oLastError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
 
             oLastError = oConnectedControlboxInfo.Controlbox.Write(btData, lngAddress, btData.Length)
@@ -514,7 +514,7 @@ Namespace CommHigh
             End If
 
             'Delete old data
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
             ' Reset before the loop so flags from a previous commit run do not carry over.
@@ -547,7 +547,7 @@ Namespace CommHigh
                                                  ByRef oCommitError As EXCPCommitErrors,
                                                  Optional bDongle As Boolean = False) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
 
             'declare useful variables
             Dim oPrevLastOCommError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
@@ -693,7 +693,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
@@ -720,11 +720,11 @@ Namespace CommHigh
         ''' <param name="oParameterType">Type of parameter which will be written to the cb</param>
         ''' <param name="bCommit">Define if execute commit is performed (True) or not (False)</param>
         ''' <param name="bFirstDeviceAccess">Indicate if this write command will be executed as first command in the current session</param>
-        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.Success' if not errors occured</returns>
+        ''' <returns>an error of enum type <see cref="enCommunicationErrors"/> in case of an error or 'enCommunicationErrors.OK' if not errors occured</returns>
         ''' <remarks></remarks>
         Protected Function downloadSingleParameter(ByRef oErrorPacketInfo As SPacketInfo, ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal kvpSingleParameter As KeyValuePair(Of Integer, Byte()), ByVal oParameterType As EParameterTypes, ByVal bCommit As Boolean, ByVal bFirstDeviceAccess As Boolean) As enCommunicationErrors
 
-            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oTmpError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oLastCBCommError As SCommunicationError = New SCommunicationError(ECommunicationError.NoError)
 
             ' Each call works on a copy, so reversing it never changes the caller's array. This

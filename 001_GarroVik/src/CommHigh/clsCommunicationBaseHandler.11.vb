@@ -121,7 +121,7 @@ Namespace CommHigh
             ' Writes each value in list order, optionally reads it back, then commits according to
             ' the box's single-parameter mode. The return value holds the last error recorded;
             ' later successes never clear it.
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oSingleParameterResult As New SCommunicationError(ECommunicationError.None,
                                                                   "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", _
                                                                   "downloadSingleParameter" _
@@ -188,20 +188,20 @@ Namespace CommHigh
 
             ' With bCommit set and this condition true, this branch is taken instead of the Direct
             ' branch below, so a Direct box is committed once, not twice.
-            If bCommit AndAlso ((bBreakOnError And lstSingleParameterParameterization.Count > 1) Or oResultError = enCommunicationErrors.None) Then
+            If bCommit AndAlso ((bBreakOnError And lstSingleParameterParameterization.Count > 1) Or oResultError = enCommunicationErrors.OK) Then
                 oResultError = commitSingleParameter(oConnectedControlboxInfo, oParameterType)
                 ' commit is needed for SolarPack for each set of parameter values
             ElseIf oConnectedControlboxInfo.CBVersionInfo.SingleParameterParameterization = ESingleParameterParameterizations.Direct Then
                 ' This is only reached when the commit branch above was skipped. With no error, a
                 ' Direct box is committed even when only verification was requested.
-                If oResultError = enCommunicationErrors.None AndAlso (bCommit Or bVerify) Then
+                If oResultError = enCommunicationErrors.OK AndAlso (bCommit Or bVerify) Then
                     ' even if commit only without verify is selected we have to commit for direct write parameterization after each single verification
                     oResultError = commitSingleParameter(oConnectedControlboxInfo, oParameterType)
                 End If
             End If
             ' if parameterization was done successfully but commit failed, we do not want to verify 
             ' because it is too late to verify an inwork parameterization
-            If bVerify AndAlso oResultError = enCommunicationErrors.None Then
+            If bVerify AndAlso oResultError = enCommunicationErrors.OK Then
                 ' for SolarPack we do complete verification after die commit
                 If oConnectedControlboxInfo.CBVersionInfo.SingleParameterParameterization = ESingleParameterParameterizations.Direct Then
                     ' The read-back after the commit is a new pass, so its first read is flagged
@@ -251,7 +251,7 @@ Namespace CommHigh
 
             ' A null list means all connected boxes.
             If IsNothing(lstConnectedControlboxInfo) Then lstConnectedControlboxInfo = ConnectedControlboxInfoList
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
 
 
             ' Both ByRef outputs are always replaced, so dictionaries passed in by the caller are
@@ -266,7 +266,7 @@ Namespace CommHigh
                                                                                         oConnectedControlBoxInfo, lstParameterList, _
                                                                                         oParameterType, _
                                                                                         lstSingleParameterParameterization)
-                If oExceptionHandling <> enCommunicationErrors.None Then
+                If oExceptionHandling <> enCommunicationErrors.OK Then
                     ' The return value is the error of the last failing box. Errors of earlier
                     ' boxes are kept only in the dictionary.
                     oResultError = oExceptionHandling
@@ -293,7 +293,7 @@ Namespace CommHigh
             ' Reads each id as 4 bytes and stops at the first read that fails. The returned list
             ' then holds only the ids read before that point. An empty id list returns None with
             ' an empty list.
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oSingleParameterResult As New SCommunicationError(ECommunicationError.None,
                                                                   "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", _
                                                                   "uploadSingleParameter" _
@@ -356,7 +356,7 @@ Namespace CommHigh
                                                  bFirstDeviceAccess As Boolean _
                                                  ) As enCommunicationErrors
 
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oSingleParameterResult As New SCommunicationError(ECommunicationError.None,
                                                                   "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", _
                                                                   "uploadSingleParameter" _
@@ -409,7 +409,7 @@ Namespace CommHigh
 
             ' A null list means all connected boxes.
             If IsNothing(lstConnectedControlboxInfo) Then lstConnectedControlboxInfo = ConnectedControlboxInfoList
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' The ByRef error dictionary is always replaced. Only boxes that failed are added to
             ' it.
@@ -419,7 +419,7 @@ Namespace CommHigh
                                                                                         bCommit, _
                                                                                         bFirstDeviceAccess, _
                                                                                         oParameterType)
-                If oExceptionHandling <> enCommunicationErrors.None Then
+                If oExceptionHandling <> enCommunicationErrors.OK Then
                     oResultError = oExceptionHandling
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, oExceptionHandling)
                 End If
@@ -440,7 +440,7 @@ Namespace CommHigh
                                                      Optional ByVal oParameterType As Base.CB.DataTypes.EParameterTypes = Base.CB.DataTypes.EParameterTypes.PARAMETER_GLOBAL _
                                                      ) As enCommunicationErrors
 
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oSingleParameterResult As New SCommunicationError(ECommunicationError.None,
                                                                   "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", _
                                                                   "verifySingleParameter" _
@@ -501,12 +501,12 @@ Namespace CommHigh
                     ' Skipped ids do not reach this line, so the first id actually read carries
                     ' the first-access flag.
                     bFirstDeviceAccess = False
-                    If Not oResultError = enCommunicationErrors.None Then Exit For
+                    If Not oResultError = enCommunicationErrors.OK Then Exit For
                 End If
             Next
 
             ' if everything is OK, so verify was done successfully
-            If bCommit AndAlso oResultError = enCommunicationErrors.None Then
+            If bCommit AndAlso oResultError = enCommunicationErrors.OK Then
                 ' A failed commit is returned as FailedWriteCommit.
                 oResultError = commitSingleParameter(oConnectedControlboxInfo, oParameterType)
             End If
@@ -526,12 +526,12 @@ Namespace CommHigh
 
             ' A null list means all connected boxes.
             If IsNothing(lstConnectedControlboxInfo) Then lstConnectedControlboxInfo = ConnectedControlboxInfoList
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlBoxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oExceptionHandling As enCommunicationErrors = commitSingleParameter(oConnectedControlBoxInfo, oParameterType)
-                If oExceptionHandling <> enCommunicationErrors.None Then
+                If oExceptionHandling <> enCommunicationErrors.OK Then
                     oResultError = oExceptionHandling
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlBoxInfo, oExceptionHandling)
                 End If
@@ -548,7 +548,7 @@ Namespace CommHigh
         ''' </summary>
         Protected Function commitSingleParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, _
                                                  ByVal oParameterType As EParameterTypes) As enCommunicationErrors
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
 
             If oConnectedControlboxInfo.Controlbox.SingleParameterCommit(oParameterType).IsError Then
                 oResultError = enCommunicationErrors.FailedWriteCommit
@@ -643,7 +643,7 @@ Namespace CommHigh
             ' A null list means all connected boxes.
             If IsNothing(lstConnectedControlboxInfo) Then lstConnectedControlboxInfo = ConnectedControlboxInfoList
 
-            Dim oResultError As enCommunicationErrors = enCommunicationErrors.None
+            Dim oResultError As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             dictIDRawData = New Dictionary(Of clsConnectedControlboxInfo, Byte())
@@ -653,7 +653,7 @@ Namespace CommHigh
                 ' The local array is replaced inside readIDDataRaw. It is stored only when the
                 ' read succeeded.
                 Dim oExceptionHandling As enCommunicationErrors = readIDDataRaw(oConnectedControlboxInfo, oEnCBID, aIDRawData)
-                If oExceptionHandling <> enCommunicationErrors.None Then
+                If oExceptionHandling <> enCommunicationErrors.OK Then
                     oResultError = oExceptionHandling
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, oExceptionHandling)
                 Else
@@ -675,7 +675,7 @@ Namespace CommHigh
                                                         "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", _
                                                         "readIDDataRaw" _
                                                         , 8704)
-            Dim iReturnError As enCommunicationErrors = enCommunicationErrors.None
+            Dim iReturnError As enCommunicationErrors = enCommunicationErrors.OK
             ' declaration of data type and length identifier of the requested id data
             Dim iDataTypeIdentifier As Integer = 0
 
@@ -695,7 +695,7 @@ Namespace CommHigh
             ' An error or a negative identifier both map to FailedRead, and the detailed low-level
             ' error is dropped.
             If Not oResultError.IsError AndAlso iDataTypeIdentifier >= 0 Then
-                iReturnError = enCommunicationErrors.None
+                iReturnError = enCommunicationErrors.OK
             Else
                 iReturnError = enCommunicationErrors.FailedRead
             End If

@@ -251,7 +251,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
         ' The caller's dictionary is always replaced, so entries from an earlier call never
         ' survive. Boxes that wrote without error get no entry.
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, _
@@ -264,7 +264,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             Dim oErrorTmp As enCommunicationErrors = writeIDData(oItem, oCBID, aDataWrite)
 
-            If Not oErrorTmp = enCommunicationErrors.NO_ERROR Then
+            If Not oErrorTmp = enCommunicationErrors.OK Then
                 oErrorCode = oErrorTmp
                 ' Dictionary.Add throws if the same box appears twice in the list.
                 dictConnectedControlboxInfoWithErrors.Add(oItem, oErrorTmp)
@@ -284,7 +284,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                                    aDataWrite() As Byte) _
         As enCommunicationErrors
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
         Dim iWrittenBytes As Integer = 0
 
@@ -314,7 +314,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 enCommunicationErrors.CB_WRITE_ERROR
         Else
             oErrorCode = _
-                enCommunicationErrors.NO_ERROR
+                enCommunicationErrors.OK
         End If
         Return oErrorCode
     End Function
@@ -541,7 +541,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
         lstConnectedControlboxInfoWithoutErrors = New List(Of clsConnectedControlboxInfo)
         lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
@@ -560,7 +560,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 Dim oCheckConnectedControlboxError As enCommunicationErrors = _
                     oItem.isCorrectControlboxSetForCBComm(oParameterType)
 
-                If Not oCheckConnectedControlboxError = enCommunicationErrors.NO_ERROR Then
+                If Not oCheckConnectedControlboxError = enCommunicationErrors.OK Then
                     oErrorCode = oCheckConnectedControlboxError
                     lstConnectedControlboxInfoWithErrors.Add(oItem)
 
@@ -596,7 +596,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
         lstConnectedControlboxInfoWithoutErrors = New List(Of clsConnectedControlboxInfo)
         lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
@@ -611,7 +611,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             ' The per-box compare text is not passed back to the caller.
             Dim oCheckConnectedControlboxError As enCommunicationErrors = oItem.isCorrectControlboxSetForCBComm(bUseImageFileInfo, bDongle, "", "", False)
 
-            If Not oCheckConnectedControlboxError = enCommunicationErrors.NO_ERROR Then
+            If Not oCheckConnectedControlboxError = enCommunicationErrors.OK Then
                 oErrorCode = oCheckConnectedControlboxError
                 lstConnectedControlboxInfoWithErrors.Add(oItem)
 
@@ -655,7 +655,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
         lstConnectedControlboxInfoWithoutErrors = New List(Of clsConnectedControlboxInfo)
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -669,7 +669,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             Dim oCheckConnectedControlboxError As enCommunicationErrors = oItem.isCorrectFWRevisionSetForCBComm(bUseImageFileRev, bDongle, bDownwardCompatibilityOnly, "", "")
 
-            If Not oCheckConnectedControlboxError = enCommunicationErrors.NO_ERROR Then
+            If Not oCheckConnectedControlboxError = enCommunicationErrors.OK Then
                 oErrorCode = oCheckConnectedControlboxError
                 ' Each failing box keeps its own error code here, while the return value holds
                 ' only the last one.
@@ -695,7 +695,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
         lstConnectedControlboxInfoWithoutErrors = New List(Of clsConnectedControlboxInfo)
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -711,7 +711,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Dim oCheckError As enCommunicationErrors = _
                 oItem.isCorrectFWRevisionSetForCBComm(oParameterType, oAdaptiveFactoryParameterfileVersion)
 
-            If Not oCheckError = enCommunicationErrors.NO_ERROR Then
+            If Not oCheckError = enCommunicationErrors.OK Then
                 oErrorCode = oCheckError
                 ' Adding the same box twice throws, so the list must not contain duplicates.
                 dictConnectedControlboxInfoWithErrors.Add(oItem, oCheckError)

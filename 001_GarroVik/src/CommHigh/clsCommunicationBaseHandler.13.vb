@@ -466,7 +466,7 @@ Namespace CommHigh
 						' parsed. If the archive cannot be read, that error also passes through
 						' the -181 normalisation below.
 						iError = clsFileTypes.loadZipFileToString(clsFileTypes.EnumEncr.LOGIClinkEncrMode, xmlimagestring, item, "Images.xml")
-						If iError = enCommunicationErrors._OK Then
+						If iError = enCommunicationErrors.OK Then
 
 
 							iError = CType(oFlasher.ReadFlashImageString(xmlimagestring), enCommunicationErrors)
@@ -478,7 +478,7 @@ Namespace CommHigh
 						iError = CType(oFlasher.ReadFlashImageFile(item), enCommunicationErrors)
 					End If
 
-					If iError <> CType(-102L, enCommunicationErrors) AndAlso iError <> CType(-182L, enCommunicationErrors) AndAlso iError <> enCommunicationErrors._OK Then
+					If iError <> CType(-102L, enCommunicationErrors) AndAlso iError <> CType(-182L, enCommunicationErrors) AndAlso iError <> enCommunicationErrors.OK Then
 						iError = CType(-181L, enCommunicationErrors)
 					End If
 				Else
@@ -486,12 +486,12 @@ Namespace CommHigh
 				End If
 
 
-				If iError <> enCommunicationErrors._OK Then
+				If iError <> enCommunicationErrors.OK Then
 					oHexFileParser = Nothing
 					Exit For
 				End If
 			Next
-			If iError = enCommunicationErrors._OK Then
+			If iError = enCommunicationErrors.OK Then
 				Me.CommunicationHelper.Flasher = lstFlasher
 			End If
 			Return iError
@@ -517,7 +517,7 @@ Namespace CommHigh
 				If bIsJosFileLoaded Then
 					Dim xmlimagestring As String = String.Empty
 					iError = clsFileTypes.loadZipFileToString(clsFileTypes.EnumEncr.LOGIClinkEncrMode, xmlimagestring, strPath, "Images.xml")
-					If iError = enCommunicationErrors._OK Then
+					If iError = enCommunicationErrors.OK Then
 
 						iError = CType(Me.CommunicationHelper.Flasher(0).ReadFlashImageString(xmlimagestring), enCommunicationErrors)
 						Me.CommunicationHelper.Flasher(0).FlashImageParser.FilePath = strPath
@@ -526,14 +526,14 @@ Namespace CommHigh
 					iError = CType(Me.CommunicationHelper.Flasher(0).ReadFlashImageFile(strPath), enCommunicationErrors)
 				End If
 
-				If iError <> CType(-102L, enCommunicationErrors) AndAlso iError <> CType(-182L, enCommunicationErrors) AndAlso iError <> enCommunicationErrors._OK Then
+				If iError <> CType(-102L, enCommunicationErrors) AndAlso iError <> CType(-182L, enCommunicationErrors) AndAlso iError <> enCommunicationErrors.OK Then
 					iError = CType(-181L, enCommunicationErrors)
 				End If
 			Else
 				iError = CType(-182L, enCommunicationErrors)
 			End If
 
-			If iError <> enCommunicationErrors._OK Then
+			If iError <> enCommunicationErrors.OK Then
 				oHexFileParser = Nothing
 			End If
 			Return iError
@@ -645,7 +645,7 @@ Namespace CommHigh
 				Return enCommunicationErrors._UpdateFirmwareNoFirmwareHexFileLoaded
 			End If
 
-			Return enCommunicationErrors._OK
+			Return enCommunicationErrors.OK
 		End Function
 
 		Public Function getFlashImageFWRev() As Version

@@ -331,7 +331,7 @@ Namespace CommHigh
             ' no image loaded, ?.Length gives Nothing, the condition is False, and
             ' INVALID_EPROM_SIZE is returned.
             If fCBEpromSize > 0 AndAlso Me.EpromImage?.Length = fCBEpromSize Then
-                Return enCommunicationErrors.NO_ERR
+                Return enCommunicationErrors.OK
             End If
             Return enCommunicationErrors.INVALID_EPROM_SIZE
         End Function
@@ -354,7 +354,7 @@ Namespace CommHigh
             End If
 
             Dim enCommunicationError As enCommunicationErrors
-            Dim enCBCommunicationStatus As enCommunicationErrors = enCommunicationErrors.NO_ERR
+            Dim enCBCommunicationStatus As enCommunicationErrors = enCommunicationErrors.OK
 
             ' The ByRef dictionary is always replaced, so it is empty when the list is empty or
             ' every box passes.
@@ -365,7 +365,7 @@ Namespace CommHigh
 
             For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
                 enCommunicationError = Me.isCBCommunicationAllowedOfParameterContext(oConnectedControlboxInfo, bUseImageFileInfo, bDongle)
-                If enCommunicationError <> enCommunicationErrors.NO_ERR Then
+                If enCommunicationError <> enCommunicationErrors.OK Then
                     ' Only the last failing box's error is returned. Every failing box, with its
                     ' own error, is in the dictionary.
                     enCBCommunicationStatus = enCommunicationError
@@ -379,7 +379,7 @@ Namespace CommHigh
 
         <MethodImpl(MethodImplOptions.Synchronized)>
         Private Function isCBCommunicationAllowedOfParameterContext(oConnectedControlboxInfo As clsConnectedControlboxInfo, bUseImageFileInfo As Boolean, bDongle As Boolean) As enCommunicationErrors
-            Dim enCBCommunicationStatus As enCommunicationErrors = enCommunicationErrors.NO_ERR
+            Dim enCBCommunicationStatus As enCommunicationErrors = enCommunicationErrors.OK
             Dim dictParameterContext As New Dictionary(Of enParameterContextType, SEncodedPValue)
 
             ' The context comes from the loaded image file when bUseImageFileInfo is True,
@@ -398,7 +398,7 @@ Namespace CommHigh
 
             ' A missing or empty parameter context places no restriction on the box.
             If dictParameterContext Is Nothing OrElse dictParameterContext.Count = 0 Then
-                Return enCommunicationErrors.NO_ERR
+                Return enCommunicationErrors.OK
             End If
 
             Dim eProductType As EInternalProductType = EInternalProductType.NotDefined

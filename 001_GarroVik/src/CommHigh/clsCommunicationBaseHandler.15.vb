@@ -30,7 +30,7 @@ Namespace CommHigh
 				lstConnectedControlboxInfo = ConnectedControlboxInfoList
 			End If
 
-			Dim commError As enCommunicationErrors = enCommunicationErrors.NoError
+			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			dictMetadata = New Dictionary(Of clsConnectedControlboxInfo, List(Of clsMetadataElement))
 			dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 			For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
@@ -39,7 +39,7 @@ Namespace CommHigh
 
 				dictMetadata.Add(oConnectedControlboxInfo, lstMetadata)
 
-				If (iTmpCommError <> enCommunicationErrors.NoError) Then
+				If (iTmpCommError <> enCommunicationErrors.OK) Then
 					commError = iTmpCommError
 					dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, iTmpCommError)
 				End If
@@ -48,7 +48,7 @@ Namespace CommHigh
 			Return commError
 		End Function
 		Protected Function uploadMetadataFromCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef lstMetadata As List(Of clsMetadataElement)) As enCommunicationErrors
-			Dim commError As enCommunicationErrors = enCommunicationErrors.NoError
+			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			Dim oSCommError As New SCommunicationError()
 
 			' Metadata can only be read from these three device classes. Any other class is
@@ -94,7 +94,7 @@ Namespace CommHigh
 			' If the header read failed, offset and length are both still -1. The range check
 			' above lets that pass, so this iLength test is what routes a failed header read to
 			' InvalidParameter.
-			If (commError = enCommunicationErrors.NoError And iLength >= 0) Then
+			If (commError = enCommunicationErrors.OK And iLength >= 0) Then
 				' VB array bounds are upper indexes, so this buffer holds iLength + 1 bytes and
 				' that many are read. For example, a length field of 10 reads 11 bytes starting at
 				' iOffset.
@@ -120,7 +120,7 @@ Namespace CommHigh
 
 			' The caller gets either the full parsed list or an empty list, never a partial
 			' result.
-			If (commError = enCommunicationErrors.NoError) Then
+			If (commError = enCommunicationErrors.OK) Then
 				lstMetadata = lstMetadataTmp
 			Else
 				lstMetadata = New List(Of clsMetadataElement)
@@ -146,7 +146,7 @@ Namespace CommHigh
 			Return dictReturn
 		End Function
 		Protected Function writeProductionData(oConnectedControlboxInfo As clsConnectedControlboxInfo, sDataString As String) As enCommunicationErrors
-			Dim commError As enCommunicationErrors = enCommunicationErrors.NoError
+			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			Dim oSCommError As New SCommunicationError()
 			Dim oTmpControlbox As IControlBox
 			' A unit that is not yet initialized is reached through a temporary UART controlbox on
@@ -176,7 +176,7 @@ Namespace CommHigh
 						commError = enCommunicationErrors.rbUnknown
 				End Select
 			Else
-				commError = enCommunicationErrors.NoError
+				commError = enCommunicationErrors.OK
 			End If
 			Return commError
 		End Function
@@ -185,7 +185,7 @@ Namespace CommHigh
 				lstConnectedControlboxInfo = ConnectedControlboxInfoList
 			End If
 
-			Dim commError As enCommunicationErrors = enCommunicationErrors.NoError
+			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			dictProductionData = New Dictionary(Of clsConnectedControlboxInfo, String)
 			dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 			For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
@@ -195,7 +195,7 @@ Namespace CommHigh
 
 				dictProductionData.Add(oConnectedControlboxInfo, sProductionData)
 
-				If (iTmpCommError <> enCommunicationErrors.NoError) Then
+				If (iTmpCommError <> enCommunicationErrors.OK) Then
 					commError = iTmpCommError
 					dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, iTmpCommError)
 				End If
@@ -224,7 +224,7 @@ Namespace CommHigh
 			If oSCommError.IsError Then
 				Return enCommunicationErrors.InvalidParameter
 			Else
-				Return enCommunicationErrors.NoError
+				Return enCommunicationErrors.OK
 			End If
 		End Function
 		Protected Function readIDProductionDataParsedAllConnectedControlboxList(Optional bReadProductionDataFromImage As Boolean = False, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
@@ -287,7 +287,7 @@ Namespace CommHigh
 							' back to bytes so that the same LIN serial parser can be used as for
 							' a direct read.
 							Dim iErr As enCommunicationErrors = readProductionData(oConnectedControlboxInfo, sProdDataFromImage, bReadProductionDataFromImage)
-							If (iErr = enCommunicationErrors.NoError) Then
+							If (iErr = enCommunicationErrors.OK) Then
 								byArrProductionData = clsConvert.convertHexStringToBytes(sProdDataFromImage)
 								sProductionDataHexString = sProdDataFromImage
 								sProductionData = clsCBIDData.parseProductionDataToSerialNumberLINXCP(byArrProductionData, False, True)
@@ -298,7 +298,7 @@ Namespace CommHigh
 					If (bReadProductionDataFromImage) Then
 						Dim sProdDataFromImage As String = ""
 						Dim iErr As enCommunicationErrors = readProductionData(oConnectedControlboxInfo, sProdDataFromImage, bReadProductionDataFromImage)
-						If (iErr = enCommunicationErrors.NoError) Then
+						If (iErr = enCommunicationErrors.OK) Then
 							byArrProductionData = clsConvert.convertHexStringToBytes(sProdDataFromImage)
 							sProductionDataHexString = sProdDataFromImage
 							sProductionData = clsCBIDData.parseProductionDataToSerialNumberLINXCP(byArrProductionData, False, True)
@@ -506,12 +506,12 @@ Namespace CommHigh
 				lstConnectedControlboxInfo = ConnectedControlboxInfoList
 			End If
 
-			Dim commError As enCommunicationErrors = enCommunicationErrors.NoError
+			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 			For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
 				Dim iTmpCommError As enCommunicationErrors = readInternalProductInfo(oConnectedControlboxInfo, oInternalProductInfo)
 
-				If (iTmpCommError <> enCommunicationErrors.NoError) Then
+				If (iTmpCommError <> enCommunicationErrors.OK) Then
 					commError = iTmpCommError
 					dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, iTmpCommError)
 				End If
@@ -525,7 +525,7 @@ Namespace CommHigh
 			Dim enErr As enCommunicationErrors = readInternalProductInfo(oConnectedControlboxInfo, sProductInfo, False)
 			' The product info string is only parsed on success. Otherwise the caller receives a
 			' default SInternalProductInfo.
-			If (enErr = enCommunicationErrors.NoError) Then
+			If (enErr = enCommunicationErrors.OK) Then
 				oInternalProductInfo = New SInternalProductInfo(sProductInfo)
 			End If
 

@@ -12,7 +12,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' read Internal Product Info from controlbox
   ''' </summary>
   ''' <param name="strInternalProductInfo">string to save Internal Product Info (hex-coded string)</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function readInternalProductInfo(oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                           ByRef strInternalProductInfo As String,
@@ -64,7 +64,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
           strInternalProductInfo += Format(aByte(i), "X2")            ' get ASCII coded hex value
         Next
         strInternalProductInfo = strInternalProductInfo.ToUpper
-        errCode = enCommunicationErrors.No_error
+        errCode = enCommunicationErrors.OK
 
       Catch ex As Exception
         strInternalProductInfo = ""
@@ -83,7 +83,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Write Internal Product Info into controlbox
   ''' </summary>
   ''' <param name="strInternalProductInfo">real Internal Product Info as hex-number-string </param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function writeInternalProductInfo(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
   ByVal strInternalProductInfo As String) As enCommunicationErrors
@@ -127,7 +127,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Write Internal Product Info into controlbox
   ''' </summary>
   ''' <param name="aInternalProductInfo">real Internal Product Info as byte-array </param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Private Function writeInternalProductInfo(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                     ByVal aInternalProductInfo As Byte()) As enCommunicationErrors
@@ -182,7 +182,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
 
     oErr = oCB.WriteInternalProductInfo(aInternalProductInfo)
     If oErr.IsError = False Then
-      errCode = enCommunicationErrors.No_error
+      errCode = enCommunicationErrors.OK
     Else
       errCode = enCommunicationErrors.WriteInternalProductInfo_failed
     End If
@@ -199,11 +199,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' </summary>
   ''' <param name="dictConnectedControlboxInfoWithErrors">controlboxes that returned an error, with their error</param>
   ''' <param name="lstConnectedControlboxInfo">List of connected control boxes</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function clearDriveStatisticsAllConnectedControlboxList(Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                   Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     If lstConnectedControlboxInfo Is Nothing Then
       lstConnectedControlboxInfo = ConnectedControlboxInfoList
@@ -220,7 +220,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       oConnectedControlboxInfo.Controlbox.IsAlive()
 
       Dim errCodeTemp As enCommunicationErrors = clearDriveStatistics(oConnectedControlboxInfo)
-      If errCodeTemp <> enCommunicationErrors.No_error Then
+      If errCodeTemp <> enCommunicationErrors.OK Then
         errCode = errCodeTemp
         ' Add throws if the same entry appears twice in the list and fails both times.
         dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errCodeTemp)
@@ -233,11 +233,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' <summary>
   ''' clear DriveStatistics in controlbox
   ''' </summary>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function clearDriveStatistics(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
 
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     If oConnectedControlboxInfo.Controlbox.ClearDriveStatistics.IsError Then
       errCode = enCommunicationErrors.ClearFaultMemoryFailed
@@ -252,11 +252,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' clear fault memory all connected controlboxes
   ''' </summary>
   ''' <param name="lstConnectedControlboxInfo">List of connected control boxes</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function clearFaultMemoryAllConnectedControlboxList(Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     If lstConnectedControlboxInfo Is Nothing Then
       lstConnectedControlboxInfo = ConnectedControlboxInfoList
@@ -270,7 +270,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       oConnectedControlboxInfo.Controlbox.IsAlive()
 
       Dim errCodeTemp As enCommunicationErrors = clearFaultMemory(oConnectedControlboxInfo)
-      If errCodeTemp <> enCommunicationErrors.No_error Then
+      If errCodeTemp <> enCommunicationErrors.OK Then
         errCode = errCodeTemp
         dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errCodeTemp)
       End If
@@ -282,11 +282,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' <summary>
   ''' clear fault memory in controlbox
   ''' </summary>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function clearFaultMemory(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
 
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     If oConnectedControlboxInfo.Controlbox.ClearFaultMemory.IsError Then
       errCode = enCommunicationErrors.ClearFaultMemoryFailed
@@ -301,11 +301,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' clear LoggedCurrents in all connected Controlboxes
   ''' </summary>
   ''' <param name="lstConnectedControlboxInfo">List of connected control boxes</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function clearLoggedCurrentsAllConnectedControlboxList(Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                 Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     If lstConnectedControlboxInfo Is Nothing Then
       lstConnectedControlboxInfo = ConnectedControlboxInfoList
@@ -319,7 +319,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       oConnectedControlboxInfo.Controlbox.IsAlive()
 
       Dim errCodeTemp As enCommunicationErrors = clearLoggedCurrents(oConnectedControlboxInfo)
-      If errCodeTemp <> enCommunicationErrors.No_error Then
+      If errCodeTemp <> enCommunicationErrors.OK Then
         errCode = errCodeTemp
         dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errCodeTemp)
       End If
@@ -331,11 +331,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' <summary>
   ''' clear LoggedCurrents in controlbox
   ''' </summary>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function clearLoggedCurrents(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
 
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
     If oConnectedControlboxInfo.Controlbox.ClearCurrents.IsError Then
       errCode = enCommunicationErrors.ClearFaultMemoryFailed
     End If
@@ -364,10 +364,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Check IU_Characteristic
   ''' </summary>
   ''' <param name="strIUCharacteristicString">IU_Characteristic as hex-number-string (32 characters)</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Public Function checkIUCharacteristic(ByVal strIUCharacteristicString As String) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     ' 32 hex characters are 16 bytes, the count writeIUCharacteristic sends. The string must not
     ' be Nothing, as Length is read directly.
@@ -375,7 +375,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Return enCommunicationErrors.Invalid_IU_Characteristic
     End If
 
-    If errCode = enCommunicationErrors.No_error Then
+    If errCode = enCommunicationErrors.OK Then
       For Each c In strIUCharacteristicString
         ' Hex digits are accepted in either case.
         Select Case Char.ToLower(c)
@@ -397,7 +397,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' read IU_Characteristic from controlbox
   ''' </summary>
   ''' <param name="strIUCharacteristic">string to save IU_Characteristic (32 bytes or 34 bytes (with CRC))</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function readIUCharacteristic(oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                             ByRef strIUCharacteristic As String,
@@ -443,7 +443,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
           strIUCharacteristic += Format(aByte(i), "X2")            ' get ASCII coded hex value
         Next
         strIUCharacteristic = strIUCharacteristic.ToUpper
-        errCode = enCommunicationErrors.No_error
+        errCode = enCommunicationErrors.OK
 
       Catch ex As Exception
         strIUCharacteristic = ""
@@ -462,7 +462,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Write IU_Characteristic into controlbox
   ''' </summary>
   ''' <param name="strIUCharacteristicString">IUChar as hex-number-string (16 bytes)</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function writeIUCharacteristic(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                          ByVal strIUCharacteristicString As String) As enCommunicationErrors
@@ -509,7 +509,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Write IU_Characteristic into controlbox
   ''' </summary>
   ''' <param name="aIUCharacteristic">IU_Characteristic as byte-array (16 bytes)</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function writeIUCharacteristic(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal aIUCharacteristic As Byte()) As enCommunicationErrors
 
@@ -560,7 +560,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     oErr = oCB.WriteIUCharacteristic(aIUCharacteristic)
 
     If oErr.IsError = False Then
-      errCode = enCommunicationErrors.No_error
+      errCode = enCommunicationErrors.OK
     Else
       errCode = enCommunicationErrors.WriteIUCharacteristic_failed
     End If
@@ -593,10 +593,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Check HW-Calib-Data
   ''' </summary>
   ''' <param name="strHWCalibDataString">HW-Calib-Data as hex-number-string (112 characters)</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Public Function checkHWCalibData(ByVal strHWCalibDataString As String) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
 
     ' 112 hex characters are the 56 bytes writeHWCalibData sends. The string must not be Nothing,
     ' as Length is read directly.
@@ -604,7 +604,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Return enCommunicationErrors.InvalidCalibrationData
     End If
 
-    If errCode = enCommunicationErrors.No_error Then
+    If errCode = enCommunicationErrors.OK Then
       For Each c In strHWCalibDataString
         Select Case Char.ToLower(c)
           Case "0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c, "a"c, "b"c, "c"c, "d"c, "e"c, "f"c
@@ -625,7 +625,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' read HW-Calib-Data from controlbox
   ''' </summary>
   ''' <param name="strHWCalibData">string to save HW-Calib-Data</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function readHWCalibData(oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                      ByRef strHWCalibData As String,
@@ -671,7 +671,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
           strHWCalibData += Format(aByte(i), "X2")            ' get ASCII coded hex value
         Next
         strHWCalibData = strHWCalibData.ToUpper
-        errCode = enCommunicationErrors.No_error
+        errCode = enCommunicationErrors.OK
 
       Catch ex As Exception
         strHWCalibData = ""
@@ -690,7 +690,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   '''Write HW-Calib-Data in controlbox
   ''' </summary>
   ''' <param name="strHWCalibDataString">real strHWCalibData data as hex-number-string </param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function writeHWCalibData(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                      ByVal strHWCalibDataString As String) As enCommunicationErrors
@@ -737,7 +737,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' Write HW-Calib-Data in controlbox
   ''' </summary>
   ''' <param name="aHWCalibData">real HW-Calib-Data as byte-array </param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx</returns>
   Protected Function writeHWCalibData(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                     ByVal aHWCalibData As Byte()) As enCommunicationErrors
@@ -788,7 +788,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     oErr = oCB.WriteHWCalibrationData(aHWCalibData)
 
     If oErr.IsError = False Then
-      errCode = enCommunicationErrors.No_error
+      errCode = enCommunicationErrors.OK
     Else
       errCode = enCommunicationErrors.ProgramHWCalibDataFailed
     End If
@@ -804,21 +804,21 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' <param name="strHWCalibDataMergePattern">merge pattern; positions marked with "*" are filled with columns of strHWCalibDataString, 
   ''' positions marked with "#" are filled with columns of strUploadedHWCalibData; 
   ''' the function isn't case sensitive</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function mergeAndWriteHWCalibData(oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                        ByVal strHWCalibDataString As String,
                                        ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
     Dim strUploadedHWCalibData As String = ""
     Dim strMergedHWCalibDataString As String = ""
     ' The read needs an initialized box. So unlike writeHWCalibData, this returns
     ' No_controlbox_initialized on an uninitialized one. The read leaves out the CRC, so the merge
     ' sees only the 56 data bytes.
     errCode = readHWCalibData(oConnectedControlboxInfo, strUploadedHWCalibData)
-    If errCode = enCommunicationErrors.No_error Then
+    If errCode = enCommunicationErrors.OK Then
       errCode = mergeHWCalibData(strHWCalibDataString, strUploadedHWCalibData, strHWCalibDataMergePattern, strMergedHWCalibDataString)
-      If errCode = enCommunicationErrors.No_error Then
+      If errCode = enCommunicationErrors.OK Then
         errCode = writeHWCalibData(oConnectedControlboxInfo, strMergedHWCalibDataString)
       End If
     End If
@@ -833,7 +833,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
   ''' <param name="strHWCalibDataMergePattern">merge pattern; positions marked with "*" are filled with columns of strHWCalibDataString, 
   ''' positions marked with "#" are filled with columns of strUploadedHWCalibData; 
   ''' the function isn't case sensitive</param>
-  ''' <returns>enCommunicationErrors.No_error on Success
+  ''' <returns>enCommunicationErrors.OK on Success
   ''' or other value from enCommunicationErrors.xxx </returns>
   Protected Function mergeHWCalibData(ByVal strHWCalibDataString As String,
                                        ByVal strUploadedHWCalibData As String,
@@ -842,7 +842,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     ' Results are appended to strMergedHWCalibDataString, which is not cleared here, so the caller
     ' has to pass it empty. The data strings are not checked for hex digits in this method;
     ' writeHWCalibData checks them.
-    Dim errCode As enCommunicationErrors = enCommunicationErrors.No_error
+    Dim errCode As enCommunicationErrors = enCommunicationErrors.OK
     Dim bNumberIsActive As Boolean = False
     Dim index As Integer = 0
     Dim amount As Integer = 0
@@ -890,7 +890,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Next
 
       'check items
-      If errCode = enCommunicationErrors.No_error Then
+      If errCode = enCommunicationErrors.OK Then
         ' At this point index counts bytes, and the pattern must cover exactly 56 of them. Digits
         ' at the end with no following "*" or "#" add nothing here. Both data strings must be 112
         ' characters, which is 56 bytes each.
@@ -903,7 +903,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
         End If
       End If
 
-      If errCode = enCommunicationErrors.No_error Then
+      If errCode = enCommunicationErrors.OK Then
         ' From here on index counts characters, two per byte, so range "3#" copies 6 characters.
         ' Both sources are read at the same offset, so every byte keeps its position and only its
         ' source changes. Example: "50*6#" takes characters 0 to 99 from strHWCalibDataString and

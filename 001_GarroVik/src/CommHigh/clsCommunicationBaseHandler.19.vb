@@ -287,7 +287,7 @@ Namespace CommHigh
                 oControlBox = oConnectedControlboxInfo.Controlbox
             End If
 
-            If commError = enCommunicationErrors.NoError AndAlso Not oControlBox Is Nothing AndAlso IsCOMPortOpen Then
+            If commError = enCommunicationErrors.OK AndAlso Not oControlBox Is Nothing AndAlso IsCOMPortOpen Then
                 ' DirectCast needs the box object to be a ControlBoxXCP. A failed command is
                 ' reported as KillIDCodes_Error.
                 sCommunicationError = DirectCast(oControlBox, GarroVik.Communication.Base.CB.ControlBoxXCP).ManageAdapterInterface(GarroVik.Communication.Base.CB.ControlBoxXCP.ECMD_USER_SUB_COMMAND_MANAGE_ADAPTER_INTERFACE_OPERATION_MODE.HANDLE_ADAPTER_INTERFACE_SETTINGS, enableDisable)
@@ -332,7 +332,7 @@ Namespace CommHigh
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
 
                 Dim EErr2 As enCommunicationErrors = Me.DownloadKeySet(oConnectedControlboxInfo, bArray)
-                If Not EErr2 = enCommunicationErrors.NoError Then
+                If Not EErr2 = enCommunicationErrors.OK Then
                     ' The last error wins. If box A fails and then box B fails, B's code is
                     ' returned and both are in the dictionary. A box that fails twice in the list
                     ' makes Add throw.
@@ -347,23 +347,23 @@ Namespace CommHigh
         Protected Function DownloadKeySet(oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                             ByVal bArray As Byte()) As enCommunicationErrors
 
-            Dim EErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim EErr As enCommunicationErrors = enCommunicationErrors.OK
             Dim errCode As New SCommunicationError(ECommunicationError.NoError)
 
             ' Only these two bootloader classes proceed. Every other class ends as
             ' FirmwareUpdate_NotSupported without contacting the box.
             Select Case oConnectedControlboxInfo.Bootloader.GetDeviceType
                 Case EBootloaderClasses.Bootloader_1to2
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case EBootloaderClasses.Bootloader_UnknownMISADEXBootloader
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
                 Case Else
                     ' this one should be fixed by conn.init, so it should never reached, but must be good coding (always else statement)
                     EErr = enCommunicationErrors.FirmwareUpdate_NotSupported
             End Select
 
-            If EErr = enCommunicationErrors.NoError Then
+            If EErr = enCommunicationErrors.OK Then
                 ' The key set is sent only after a successful bootloader Connect; a failed Connect
                 ' reports Bootloader_ConnectError.
                 errCode = DirectCast(oConnectedControlboxInfo.Bootloader, IDevice).Connect
@@ -396,7 +396,7 @@ Namespace CommHigh
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim EErr2 As enCommunicationErrors = Me.sendEnterROMBootloaderCommand(oConnectedControlboxInfo, bLinOnly)
-                If Not EErr2 = enCommunicationErrors.NoError Then
+                If Not EErr2 = enCommunicationErrors.OK Then
                     EErr = EErr2
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, EErr2)
                 End If
@@ -418,7 +418,7 @@ Namespace CommHigh
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim EErr2 As enCommunicationErrors = Me.sendEnterBootloaderCommand(oConnectedControlboxInfo, bLinOnly)
-                If Not EErr2 = enCommunicationErrors.NoError Then
+                If Not EErr2 = enCommunicationErrors.OK Then
                     EErr = EErr2
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, EErr2)
                 End If
@@ -440,7 +440,7 @@ Namespace CommHigh
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim EErr2 As enCommunicationErrors = Me.sendStartApplication(oConnectedControlboxInfo)
-                If Not EErr2 = enCommunicationErrors.NoError Then
+                If Not EErr2 = enCommunicationErrors.OK Then
                     EErr = EErr2
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, EErr2)
                 End If
@@ -451,7 +451,7 @@ Namespace CommHigh
 
         Protected Function sendEnterROMBootloaderCommand(oConnectedControlboxInfo As clsConnectedControlboxInfo, bLinOnly As Boolean) As enCommunicationErrors
 
-            Dim EErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim EErr As enCommunicationErrors = enCommunicationErrors.OK
             Dim eErrCode As New SCommunicationError(ECommunicationError.NoError)
 
             'suitable Bootloader is checked on Connect
@@ -459,11 +459,11 @@ Namespace CommHigh
                 Case GarroVik.Communication.Base.DataTypes.EDevice.MIRABEX_SAT_CBV2,
                     GarroVik.Communication.Base.DataTypes.EDevice.MIRABEX_GESENID_CB
 
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case GarroVik.Communication.Base.DataTypes.EDevice.ControlBox_MISADEX
 
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 ' With bLinOnly, only the MIRABEX and ControlBox_MISADEX device types are allowed.
                 ' Others are rejected before Connect.
@@ -471,11 +471,11 @@ Namespace CommHigh
                     If bLinOnly Then
                         EErr = enCommunicationErrors.CBFirmwareVersionNotSupportXCP_UART ' !!!
                     Else
-                        EErr = enCommunicationErrors.NoError
+                        EErr = enCommunicationErrors.OK
                     End If
             End Select
 
-            If EErr = enCommunicationErrors.NoError Then
+            If EErr = enCommunicationErrors.OK Then
                 eErrCode = oConnectedControlboxInfo.Controlbox.Connect
                 If False = eErrCode.IsError Then
                     eErrCode = oConnectedControlboxInfo.Controlbox.EnterROMBootloader
@@ -497,7 +497,7 @@ Namespace CommHigh
 
         Protected Function sendEnterBootloaderCommand(oConnectedControlboxInfo As clsConnectedControlboxInfo, bLinOnly As Boolean) As enCommunicationErrors
 
-            Dim EErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim EErr As enCommunicationErrors = enCommunicationErrors.OK
             Dim eErrCode As New SCommunicationError(ECommunicationError.NoError)
 
             'suitable Bootloader is checked on Connect
@@ -505,27 +505,27 @@ Namespace CommHigh
                 Case GarroVik.Communication.Base.DataTypes.EDevice.MIRABEX_SAT_CBV2,
                     GarroVik.Communication.Base.DataTypes.EDevice.MIRABEX_GESENID_CB
 
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case GarroVik.Communication.Base.DataTypes.EDevice.ControlBox_MISADEX
 
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case Else
                     If bLinOnly Then
                         ' With bLinOnly, an UnknownMISADEX bootloader returns success at once. No
                         ' Connect, no EnterBootloader and no reinitCB happen for it.
                         If oConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.BootloaderType = GarroVik.Communication.Base.DataTypes.EBootloader.MISADEX Then
-                            Return enCommunicationErrors.NoError
+                            Return enCommunicationErrors.OK
                         Else
                             EErr = enCommunicationErrors.CBFirmwareVersionNotSupportXCP_UART ' !!!
                         End If
                     Else
-                        EErr = enCommunicationErrors.NoError
+                        EErr = enCommunicationErrors.OK
                     End If
             End Select
 
-            If EErr = enCommunicationErrors.NoError Then
+            If EErr = enCommunicationErrors.OK Then
                 eErrCode = oConnectedControlboxInfo.Controlbox.Connect
                 If False = eErrCode.IsError Then
                     eErrCode = oConnectedControlboxInfo.Controlbox.EnterBootloader
@@ -547,20 +547,20 @@ Namespace CommHigh
 
         Protected Function sendStartApplication(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
 
-            Dim EErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim EErr As enCommunicationErrors = enCommunicationErrors.OK
             Dim eErrCode As New SCommunicationError(ECommunicationError.NoError)
 
             ' Only an UnknownMISADEX bootloader is started. Any other type reports
             ' FirmwareUpdate_NotSupported without contact.
             Select Case oConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.BootloaderType
                 Case EBootloader.MISADEX
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case Else
                     EErr = enCommunicationErrors.FirmwareUpdate_NotSupported
             End Select
 
-            If EErr = enCommunicationErrors.NoError Then
+            If EErr = enCommunicationErrors.OK Then
                 eErrCode = DirectCast(oConnectedControlboxInfo.Bootloader, IDevice).Connect
                 If False = eErrCode.IsError Then
                     eErrCode = oConnectedControlboxInfo.Bootloader.StartApplication
@@ -573,16 +573,16 @@ Namespace CommHigh
 
         Protected Function sendGotoBootloaderCommand(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
 
-            Dim EErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim EErr As enCommunicationErrors = enCommunicationErrors.OK
             Dim eErrCode As New SCommunicationError(ECommunicationError.NoError)
 
             'suitable Bootloader is checked on Connect
             Select Case oConnectedControlboxInfo.Controlbox.DeviceType
                 Case GarroVik.Communication.Base.DataTypes.EDevice.ControlBox_J2534
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case GarroVik.Communication.Base.DataTypes.EDevice.MIRABEX_SAT_CBV2_MULTI
-                    EErr = enCommunicationErrors.NoError
+                    EErr = enCommunicationErrors.OK
 
                 Case Else
                     ' Only ControlBox_J2534 and MIRABEX_SAT_CBV2_MULTI get the command; every
@@ -590,7 +590,7 @@ Namespace CommHigh
                     EErr = enCommunicationErrors.CBFirmwareVersionNotSupportXCP_CAN ' !! 
             End Select
 
-            If EErr = enCommunicationErrors.NoError Then
+            If EErr = enCommunicationErrors.OK Then
 
                 ' Unlike the enter commands, GotoBootloader is sent without a Connect first, and
                 ' reinitCB follows even when it fails.
@@ -684,7 +684,7 @@ Namespace CommHigh
             If hasEEPROMProcessorBugDataFlashNotErasable Then
                 commError = enCommunicationErrors.No_TransferDataAllowed_EEPROMProcessorBugDataFlashNotErasable
             Else
-                commError = enCommunicationErrors.NoError
+                commError = enCommunicationErrors.OK
             End If
 
             Return commError

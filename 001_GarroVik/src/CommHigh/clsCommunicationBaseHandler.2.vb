@@ -451,7 +451,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        oResult = enCommunicationErrors.SUCCESS
+        oResult = enCommunicationErrors.OK
 
         ' MulticastCBContainer for sending commands in a multicast manner
         Using oMulticastCBContainer As New CB.MulticastCBContainer(
@@ -460,7 +460,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oErrorCode = connectControlbox(oConnectedControlboxInfo)
-                If oErrorCode <> enCommunicationErrors.SUCCESS Then
+                If oErrorCode <> enCommunicationErrors.OK Then
                     ' Every box is still attempted. The last failing code is the one returned.
                     oResult = oErrorCode
                 End If
@@ -507,7 +507,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Return enCommunicationErrors.HARDWARE_NOT_INITIALIZED
         Else
             oConnectedControlboxInfo.IsControlboxAlive = True
-            Return enCommunicationErrors.SUCCESS
+            Return enCommunicationErrors.OK
         End If
     End Function
 
@@ -527,7 +527,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = ConnectedControlboxInfoList
         End If
 
-        oResult = enCommunicationErrors.SUCCESS
+        oResult = enCommunicationErrors.OK
 
         ' MulticastCBContainer for sending commands in a multicast manner
         Using oMulticastCBContainer As New CB.MulticastCBContainer(
@@ -540,7 +540,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 ' is set.
                 Dim oErrorCode = disconnectControlbox(lstConnectedControlboxInfo(iDUTControlBoxIndex), (bReinitRequired = True) And (iDUTControlBoxIndex = lstConnectedControlboxInfo.Count - 1))
 
-                If oErrorCode <> enCommunicationErrors.SUCCESS Then
+                If oErrorCode <> enCommunicationErrors.OK Then
                     ' The last failing code wins. Earlier failures are not reported separately.
                     oResult = oErrorCode
                 End If
@@ -596,7 +596,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         If oCommunicationError.IsError = True Then
             Return enCommunicationErrors.Disconnect_failed
         Else
-            Return enCommunicationErrors.SUCCESS
+            Return enCommunicationErrors.OK
         End If
 
     End Function
@@ -708,7 +708,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim oResult As enCommunicationErrors
 
 
-        oResult = enCommunicationErrors.SUCCESS
+        oResult = enCommunicationErrors.OK
 
         If SessionData.isFirmwareAvailable(strFWRev_MajorDotMinor, True) = False Then
             oResult = enCommunicationErrors.FIRMWARE_NOT_AVAILABLE
@@ -723,7 +723,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim strUsedFirmwareVersion As String
 
 
-        oResult = enCommunicationErrors.SUCCESS
+        oResult = enCommunicationErrors.OK
 
         For Each oConnectedControlboxInfo In ConnectedControlboxInfoList
             strUsedFirmwareVersion = oConnectedControlboxInfo.getComparableFormattedFWRevision(bDongle)
@@ -746,7 +746,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim oResult As enCommunicationErrors
 
         Dim oDeviceType = EDevice.NO_Controlbox_FOUND
-        oResult = enCommunicationErrors.SUCCESS
+        oResult = enCommunicationErrors.OK
 
         For Each oConnectedControlboxInfo In ConnectedControlboxInfoList
 

@@ -151,7 +151,7 @@ Namespace CommHigh
             ''' <returns></returns>
             ''' <remarks></remarks>
             Public Function compareDongleData(ByVal oParsedDongleData As clsCommunicationBaseHandler.SDongleData) As enCommunicationErrors
-                Dim iRetVal As enCommunicationErrors = enCommunicationErrors.Success
+                Dim iRetVal As enCommunicationErrors = enCommunicationErrors.OK
 
                 ' The leading 1 = 1 only lets every real condition start with AndAlso. ValidByte,
                 ' InternalProductVariant, BuildNr, FileName and the parameterization info are not
@@ -263,7 +263,7 @@ Namespace CommHigh
                 sb.AppendLine("ProductionData:" & New String(ControlChars.Tab, 2) & Me.ProductionData)
                 ' The parameter file name is shown only on success. Creator and change lines are
                 ' always printed, even with the error text.
-                If Me.ErrorCode = enCommunicationErrors.Success Then
+                If Me.ErrorCode = enCommunicationErrors.OK Then
                     sb.AppendLine("Metadata:")
                     sb.AppendLine("Parameterfile:" & New String(ControlChars.Tab, 2) & Me.MDFilename)
                 Else
@@ -388,7 +388,7 @@ Namespace CommHigh
         ''' Only possible for dongle-less controlbox devices.
         ''' </summary>
         Protected Function setParametrizationTestMode(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-            Dim iRetVal As enCommunicationErrors = enCommunicationErrors.Success
+            Dim iRetVal As enCommunicationErrors = enCommunicationErrors.OK
             Dim sCommunicationError As New SCommunicationError
 
             'To prevent that we set the parametrization test mode in a degenerated state
@@ -425,7 +425,7 @@ Namespace CommHigh
             ' for the whole call, so calibrations on the same handler run one after another.
             Const strADCDataConvert As String = "REPLACE(""??"";((?i-1)*4)+1;4;""?"")"
 
-            Dim iRetVal As enCommunicationErrors = enCommunicationErrors.Success
+            Dim iRetVal As enCommunicationErrors = enCommunicationErrors.OK
             Dim oTextFileWriter As StringBuilder = New StringBuilder()
             Dim strLoadHWCalibDataString As String = ""
 
@@ -472,7 +472,7 @@ Namespace CommHigh
             End If
 
             'calibrate only if no error occured
-            If iRetVal = enCommunicationErrors.Success Then
+            If iRetVal = enCommunicationErrors.OK Then
                 Try
                     strLoadHWCalibDataString = strHWCalibData
 
@@ -519,7 +519,7 @@ Namespace CommHigh
                         Try
                             ' Warm-up runs WarmUpTime waits of 1000 ms each, so 5 means about 5 s.
                             ' Zero or less skips the warm-up.
-                            If iRetVal = enCommunicationErrors.Success Then
+                            If iRetVal = enCommunicationErrors.OK Then
                                 'warm up the measurement controller
                                 For iWarmUpCount As Integer = 0 To iWarmUpTime - 1
                                     'check if alive
@@ -564,14 +564,14 @@ Namespace CommHigh
                                         oTextFileWriter.AppendLine("---------------------------------------------------------")
                                         oTextFileWriter.AppendLine("  Iteration: " & iSample + 1 & " of " & iSampleRate & " @ " & Now.ToString("dd.MM.yyyy HH:mm:ss.fff"))
 
-                                        If iRetVal = enCommunicationErrors.Success Then
+                                        If iRetVal = enCommunicationErrors.OK Then
                                             oTextFileWriter.AppendLine(String.Format("Chan {0}: current= {1}", iChannelInt, Format((CInt(abtReadIDCBReturnData(iRelaisMosfetCurrentChannelAddress + 1)) * 256 + CInt(abtReadIDCBReturnData(iRelaisMosfetCurrentChannelAddress))) * Math.Pow(2, iMotCurrentScalingFactor), "0.000") & " A"))
                                         Else
                                             oTextFileWriter.AppendLine("  Error: " & iRetVal.ToString())
                                         End If
                                     End If
 
-                                    If iRetVal = enCommunicationErrors.Success Then
+                                    If iRetVal = enCommunicationErrors.OK Then
                                         ' The raw value is little endian: the byte at the offset
                                         ' is low and the one after it is high. The value is scaled
                                         ' by 2^MotCurrentScalingFactor. For example, bytes {&H10,
@@ -658,7 +658,7 @@ Namespace CommHigh
                                 End If
 
                                 'check for error
-                                If iRetVal = enCommunicationErrors.Success Then
+                                If iRetVal = enCommunicationErrors.OK Then
                                     'do nothing
                                 Else
                                     ' Leaves the channel loop after the inner Finally has switched
@@ -670,7 +670,7 @@ Namespace CommHigh
 
                         Finally
                             'deactivate channel
-                            If iRetVal = enCommunicationErrors.Success Then
+                            If iRetVal = enCommunicationErrors.OK Then
                                 iRetVal = setRelaisAndMosfetChannelPin(False, oRelaisAndMosfetAddresses)
                             Else
                                 setRelaisAndMosfetChannelPin(False, oRelaisAndMosfetAddresses)
@@ -703,7 +703,7 @@ Namespace CommHigh
                 End Try
 
                 'write the hw calib data
-                If iRetVal = enCommunicationErrors.Success Then
+                If iRetVal = enCommunicationErrors.OK Then
                     ' The calib data is written once, after all channels, and only when every step
                     ' succeeded.
                     iRetVal = writeHWCalibData(FirstConnectedControlboxInfo, strLoadHWCalibDataString)
@@ -722,7 +722,7 @@ Namespace CommHigh
         ''' <remarks></remarks>
         Private Function setRelaisAndMosfetChannelPin(ByVal bSet As Boolean, ByVal oRelaisAndMosfetAddresses As SRelaisAndMosfetAddresses) As enCommunicationErrors
 
-            Dim iRetval As enCommunicationErrors = enCommunicationErrors.Success
+            Dim iRetval As enCommunicationErrors = enCommunicationErrors.OK
 
             'variable declarations 
             Dim iMosfetValue As Integer
@@ -744,12 +744,12 @@ Namespace CommHigh
             iRetval = writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, bMagicBoxEnableValue, oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
             ' Order is: enable current measurement, then relay direction, then PWM. Switching on
             ' sets 0xFF, UP and &H8000. Switching off writes zeros along the same path.
-            If iRetval = enCommunicationErrors.Success Then
+            If iRetval = enCommunicationErrors.OK Then
                 'Relais direction
                 iRetval = writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, CByte(eMosfetDirection), oRelaisAndMosfetAddresses.DirectionAddress)
 
                 'mosfet value
-                If iRetval = enCommunicationErrors.Success Then
+                If iRetval = enCommunicationErrors.OK Then
                     ' &H8000 goes out as PWM_BYTE_LENGTH (2) bytes at the PWM address.
                     iRetval = writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, clsConvert.convertInteger2ByteArray(iMosfetValue, SRelaisAndMosfetAddresses.PWM_BYTE_LENGTH), oRelaisAndMosfetAddresses.PWMAddress)
                 Else

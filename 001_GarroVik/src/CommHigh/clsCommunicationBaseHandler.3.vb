@@ -68,7 +68,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' Assigning to the function name sets the return value. The same code is tested below and
         ' returned unchanged.
         readBinaryFactoryImage = readBinaryImage(strPath, btarFactoryImage)
-        If (readBinaryFactoryImage = enCommunicationErrors.NO_ERROR) Then
+        If (readBinaryFactoryImage = enCommunicationErrors.OK) Then
             FactoryImage = btarFactoryImage
         End If
 
@@ -86,7 +86,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         If clsFileTypes.saveBinaryToHDD(strPath, FactoryImage, True) = False Then
             etmpError = enCommunicationErrors.ERR_FILE_SAVE
         Else
-            etmpError = enCommunicationErrors.NO_ERROR
+            etmpError = enCommunicationErrors.OK
         End If
 
         Return etmpError
@@ -107,7 +107,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Return enCommunicationErrors.ERR_FILE_LOAD
         End If
 
-        Return enCommunicationErrors.NO_ERROR
+        Return enCommunicationErrors.OK
 
     End Function
 
@@ -127,7 +127,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Return enCommunicationErrors.ERR_FILE_LOAD
         End If
 
-        Return enCommunicationErrors.NO_ERROR
+        Return enCommunicationErrors.OK
 
     End Function
 
@@ -142,7 +142,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Return enCommunicationErrors.ERR_FILE_SAVE
         End If
 
-        Return enCommunicationErrors.NO_ERROR
+        Return enCommunicationErrors.OK
 
     End Function
 
@@ -157,7 +157,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Return enCommunicationErrors.ERR_FILE_SAVE
         End If
 
-        Return enCommunicationErrors.NO_ERROR
+        Return enCommunicationErrors.OK
 
     End Function
 
@@ -169,12 +169,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="oFirmwarePlatform">stores the version and dll information</param>
     Protected Function buildBinaryImageAndSave(ByVal strPath As String, ByVal oController As IPSCreator, ByVal oFirmwarePlatform As EFirmwareFamily, ByVal oFirmware As clsFirmware) As enCommunicationErrors
 
-        Dim eTmpError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eTmpError As enCommunicationErrors = enCommunicationErrors.OK
 
         ' A build error returns before saving, so no file is written for a failed build.
         eTmpError = buildImage(oController, oFirmwarePlatform, oFirmware)
 
-        If eTmpError <> enCommunicationErrors.NO_ERROR Then Return eTmpError
+        If eTmpError <> enCommunicationErrors.OK Then Return eTmpError
 
         ' The one-argument overload saves EpromImage, not a standalone array.
         eTmpError = saveBinaryImage(strPath)
@@ -271,7 +271,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         ' EpromImage is replaced only on NO_ERROR. A file rejected by the branding or device type
         ' check leaves the current image in place.
-        If etmpError = enCommunicationErrors.NO_ERROR Then
+        If etmpError = enCommunicationErrors.OK Then
             Me.EpromImage = btarEEPROMImage
         End If
 
@@ -293,7 +293,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         ' The result goes to FactoryImage, not EpromImage. It is only replaced on NO_ERROR, so a
         ' failed load keeps the previous factory image.
-        If etmpError = enCommunicationErrors.NO_ERROR Then FactoryImage = btarEEPROMImage
+        If etmpError = enCommunicationErrors.OK Then FactoryImage = btarEEPROMImage
 
         Return etmpError
 
@@ -320,7 +320,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' the file handler.
         etmpError = XmlZipFileHandler.loadEEPROMImageLPFFile(strPath, oFileCheck, bCheckBranding, bCheckDeviceType, btarEEPROMImage)
 
-        If etmpError = enCommunicationErrors.NO_ERROR Then
+        If etmpError = enCommunicationErrors.OK Then
             Me.EpromImage = btarEEPROMImage
         End If
 
@@ -373,7 +373,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
         End If
 
-        Dim lastError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim lastError As enCommunicationErrors = enCommunicationErrors.OK
         ' Both output dictionaries are always created new. Any dictionary the caller passed in is
         ' replaced, not extended, even when the list is empty.
         dictHSTouchParameter = New Dictionary(Of clsConnectedControlboxInfo, STouchParameter)
@@ -391,7 +391,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             ' structure. Add throws if the same info object appears twice in the list.
             dictHSTouchParameter.Add(oConnectedControlboxInfo, tmpHSTouchParameter)
 
-            If lasttmpError <> enCommunicationErrors.NO_ERROR Then
+            If lasttmpError <> enCommunicationErrors.OK Then
                 ' Only the code of the last failing controlbox is returned. The code for each
                 ' failing box is kept in the error dictionary.
                 lastError = lasttmpError
@@ -410,7 +410,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <returns>communication error</returns>
     Protected Function uploadHSTouchParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oTouchParameter As STouchParameter) As enCommunicationErrors
 
-        Dim eComError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eComError As enCommunicationErrors = enCommunicationErrors.OK
         Dim oSCommunicationError = New SCommunicationError(ECommunicationError.NO_ERROR)
         ' Any device type other than the three named below keeps these defaults. It is then read
         ' as 256 bytes in the HS family.
@@ -492,7 +492,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
         End If
 
-        Dim lastError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim lastError As enCommunicationErrors = enCommunicationErrors.OK
         ' The error dictionary is always created new. Controlboxes that verify without error get
         ' no entry.
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -502,7 +502,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             lasttmpError = verifyHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
 
-            If lasttmpError <> enCommunicationErrors.NO_ERROR Then
+            If lasttmpError <> enCommunicationErrors.OK Then
                 lastError = lasttmpError
                 dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, lasttmpError)
             End If
@@ -519,7 +519,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="deviceType">contains the device-type of the parameter which should be written</param>
     ''' <param name="structureVersion">version of the parameter verify to check</param>
     Private Function commTouchDeviceCheck(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal deviceType As EnDeviceFamily, ByVal structureVersion As Version) As enCommunicationErrors
-        Dim eComError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eComError As enCommunicationErrors = enCommunicationErrors.OK
 
         ' A missing Controlbox yields ERR_CONTROLBOX_NULL. oConnectedControlboxInfo itself must
         ' not be Nothing.
@@ -567,7 +567,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
         End If
 
-        Dim lastError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim lastError As enCommunicationErrors = enCommunicationErrors.OK
         ' A failing controlbox does not stop the loop. Every box in the list gets a write attempt,
         ' and only the last failure's code is returned.
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -577,7 +577,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             lasttmpError = downloadHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
 
-            If lasttmpError <> enCommunicationErrors.NO_ERROR Then
+            If lasttmpError <> enCommunicationErrors.OK Then
                 lastError = lasttmpError
                 dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, lasttmpError)
             End If
@@ -593,13 +593,13 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="oConnectedControlboxInfo">controlbox-info of controlbox to write</param>
     ''' <param name="oTouchParameter">touch parameter which should be download in all connected devices</param>
     Protected Function downloadHSTouchParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oTouchParameter As STouchParameter) As enCommunicationErrors
-        Dim eComError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eComError As enCommunicationErrors = enCommunicationErrors.OK
         Dim oSCommunicationError = New SCommunicationError(ECommunicationError.NO_ERROR)
 
         ' The device family and structure version must fit the connected controlbox before
         ' anything is written. On a mismatch nothing is sent to the device.
         eComError = commTouchDeviceCheck(oConnectedControlboxInfo, oTouchParameter.DeviceFamily, oTouchParameter.ParameterStructureVersionAsVersion)
-        If eComError <> enCommunicationErrors.NO_ERROR Then
+        If eComError <> enCommunicationErrors.OK Then
             Return eComError
         End If
 
@@ -630,7 +630,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
         End If
 
-        Dim lastError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim lastError As enCommunicationErrors = enCommunicationErrors.OK
         ' Download and verify run per controlbox, so a box that fails does not keep the next one
         ' from being written.
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -640,7 +640,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             lasttmpError = downloadAndVerifyHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
 
-            If lasttmpError <> enCommunicationErrors.NO_ERROR Then
+            If lasttmpError <> enCommunicationErrors.OK Then
                 lastError = lasttmpError
                 dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, lasttmpError)
             End If
@@ -661,7 +661,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' Verification runs only after a successful write. A failed write is returned as is,
         ' without reading anything back.
         eComError = downloadHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
-        If eComError <> enCommunicationErrors.NO_ERROR Then
+        If eComError <> enCommunicationErrors.OK Then
             Return eComError
 
         End If
@@ -677,7 +677,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="oTouchParameter">touch parameter which should be verified</param>
     Protected Function verifyHSTouchParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oTouchParameter As STouchParameter) As enCommunicationErrors
 
-        Dim eComError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eComError As enCommunicationErrors = enCommunicationErrors.OK
         Dim btarParameter As String = ""
         ' set default return value
 
@@ -685,10 +685,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         eComError = commTouchDeviceCheck(oConnectedControlboxInfo, oTouchParameter.DeviceFamily, oTouchParameter.ParameterStructureVersionAsVersion)
         ' The device check runs before any read, so an incompatible controlbox is reported as such
         ' rather than as a read error.
-        If eComError <> enCommunicationErrors.NO_ERROR Then Return eComError
+        If eComError <> enCommunicationErrors.OK Then Return eComError
 
         eComError = uploadHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
-        If eComError <> enCommunicationErrors.NO_ERROR Then Return eComError
+        If eComError <> enCommunicationErrors.OK Then Return eComError
 
         If btarParameter.Length > 0 Then
 
@@ -696,7 +696,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             btarParameter = btarParameter.Substring(0, min)
 
             If String.Compare(oTouchParameter.Parameter, btarParameter) = 0 Then
-                eComError = enCommunicationErrors.NO_ERROR
+                eComError = enCommunicationErrors.OK
             Else
                 eComError = enCommunicationErrors.ERR_FILE_INCONSISTENCY
             End If
@@ -718,7 +718,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="bClearActiveLayer">should active layer also be cleared</param>
     ''' <remarks>if clear is successful then also the shadow (above) react correctly</remarks>
     Protected Function clearLayers(ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal bAllLayerAbove As Boolean, ByVal bClearActiveLayer As Boolean) As enCommunicationErrors
-        Dim eComError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim eComError As enCommunicationErrors = enCommunicationErrors.OK
 
         ' Only the first connected controlbox is used. If it is not a LOGIClink,
         ' ERR_INCOMPATIBLE_FILE_DEVICE is returned and nothing is sent.
@@ -771,7 +771,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <remarks>will always check with the first connected controlbox</remarks>
     Protected Function checkLOGIClinkImageVersion(ByVal oLOGIClinkLLParameterDefinition As GarroVik.ObjectData.LOGIClinkLLParameterDefinition) As enCommunicationErrors
 
-        Dim enCom As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+        Dim enCom As enCommunicationErrors = enCommunicationErrors.OK
         ' The check is always made against the first connected controlbox, even when several are
         ' connected.
         Dim oConnectedControlboxInfo As clsConnectedControlboxInfo = Me.FirstConnectedControlboxInfo
@@ -927,7 +927,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         etmpError = XmlZipFileHandler.loadLLPLOGIClinkProductionParameter(strPath, oLOGIClinkDefinition, lstProductionParameter)
 
-        If etmpError = enCommunicationErrors.NO_ERROR Then
+        If etmpError = enCommunicationErrors.OK Then
             ' Both properties are set together, so the list and the selected layer always come
             ' from the same file.
             Me.LL_ProductionList = lstProductionParameter

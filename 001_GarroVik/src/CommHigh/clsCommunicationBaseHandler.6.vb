@@ -29,7 +29,7 @@ Namespace CommHigh
 
             ' The total keeps the error of the last failing box, so earlier errors are only
             ' visible in the dictionary.
-            Dim enResultFWImageCheck As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultFWImageCheck As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Always replaced with a new dictionary, so anything the caller passed in is lost; on
             ' return it holds only the boxes that failed.
@@ -43,7 +43,7 @@ Namespace CommHigh
 
                     Dim enResult As enCommunicationErrors = Me.checkImageVersion(oConnectedControlboxInfo, [bDongle]:=False, bUseImageFileInfo, bDownwardCompatibilityOnly)
 
-                    If enResult <> enCommunicationErrors.CLEAR Then
+                    If enResult <> enCommunicationErrors.OK Then
 
                         enResultFWImageCheck = enResult
 
@@ -85,19 +85,19 @@ Namespace CommHigh
 
             ' A connect failure is returned unchanged and no dongle, type or firmware check is
             ' made.
-            If enResult = enCommunicationErrors.CLEAR Then
+            If enResult = enCommunicationErrors.OK Then
                 If [bDongle] Then
                     Dim oNewDongleData = New SDongleData(True)
                     enResult = uploadDongleData(oConnectedControlboxInfo)
-                    If enResult = enCommunicationErrors.CLEAR Then
+                    If enResult = enCommunicationErrors.OK Then
                         enResult = parseDongleData(oConnectedControlboxInfo, oNewDongleData)
-                        If enResult = enCommunicationErrors.CLEAR Then
+                        If enResult = enCommunicationErrors.OK Then
                             oConnectedControlboxInfo.ConnectedDongle = oNewDongleData
                         End If
                     End If
                 End If
 
-                If enResult = enCommunicationErrors.CLEAR Then
+                If enResult = enCommunicationErrors.OK Then
 
                     Dim strCPErrInfo As String = ""
 
@@ -105,14 +105,14 @@ Namespace CommHigh
 
                     enResult = oConnectedControlboxInfo.isCorrectControlboxSetForCBComm(bUseImageFileInfo, [bDongle], strCPErrInfo, strExpectedIDs, False)
 
-                    If enResult = enCommunicationErrors.CLEAR Then
+                    If enResult = enCommunicationErrors.OK Then
 
                         ' Version info is read only after the box type matched, and any failure
                         ' here is reported as RetrieveFWVersionInfo, whatever the underlying code
                         ' was.
                         enResult = updateGetVersionInfo(oConnectedControlboxInfo)
 
-                        If enResult = enCommunicationErrors.CLEAR Then
+                        If enResult = enCommunicationErrors.OK Then
 
                             Dim strFirmwareErrInfo As String = ""
                             Dim strFirmwareExpectedInfos As String = ""
@@ -123,7 +123,7 @@ Namespace CommHigh
                                                                                                 strFirmwareErrInfo,
                                                                                                 strFirmwareExpectedInfos)
 
-                            If enResult <> enCommunicationErrors.CLEAR Then
+                            If enResult <> enCommunicationErrors.OK Then
                                 clsFastDebugLogger.doFastLoggingDebugMode("INCOMPATIBLE_FIRMWARE_REV", strFirmwareErrInfo & " <> " & strFirmwareExpectedInfos, "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
                             End If
                         Else
@@ -227,7 +227,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -242,7 +242,7 @@ Namespace CommHigh
                 ' This overload begins the parameter download and commits.
                 Dim enResult As enCommunicationErrors = Me.downloadAdaptiveImage(oConnectedControlboxInfo, aDataWrite)
 
-                If enResult <> enCommunicationErrors.CLEAR Then
+                If enResult <> enCommunicationErrors.OK Then
 
                     enResultDownload = enResult
 
@@ -302,7 +302,7 @@ Namespace CommHigh
             Else
                 ' Without commit the data is written but not committed;
                 ' commitWrittenAdaptiveDataToCB or verifyAdaptiveImage with bCommit has to follow.
-                Return enCommunicationErrors.CLEAR
+                Return enCommunicationErrors.OK
             End If
 
         End Function
@@ -320,7 +320,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -334,7 +334,7 @@ Namespace CommHigh
                 ' only on a match.
                 Dim enResult As enCommunicationErrors = Me.downloadAdaptiveImageAndVerify(oConnectedControlboxInfo, aDataWrite)
 
-                If enResult <> enCommunicationErrors.CLEAR Then
+                If enResult <> enCommunicationErrors.OK Then
 
                     enResultDownload = enResult
 
@@ -355,7 +355,7 @@ Namespace CommHigh
 
             ' Any failure of the uncommitted write, including NoImageData for a missing image, is
             ' reported as DeviceIO, so a Nothing image never reaches the verify.
-            If downloadAdaptiveImage(oConnectedControlboxInfo, aDataWrite, bCommit:=False, bBeginParameterDownload:=True) <> enCommunicationErrors.CLEAR Then
+            If downloadAdaptiveImage(oConnectedControlboxInfo, aDataWrite, bCommit:=False, bBeginParameterDownload:=True) <> enCommunicationErrors.OK Then
                 Return enCommunicationErrors.DeviceIO
             End If
 
@@ -436,7 +436,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultCommit As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultCommit As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -445,7 +445,7 @@ Namespace CommHigh
                 ' Commits what was written earlier to each box, without a new write.
                 Dim enResult As enCommunicationErrors = Me.commitWrittenAdaptiveDataToCB(oConnectedControlboxInfo)
 
-                If enResult <> enCommunicationErrors.CLEAR Then
+                If enResult <> enCommunicationErrors.OK Then
 
                     enResultCommit = enResult
 
@@ -494,7 +494,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultUpload As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultUpload As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -513,7 +513,7 @@ Namespace CommHigh
 
                 Dim enResult As enCommunicationErrors = Me.uploadAdaptiveImage(oConnectedControlboxInfo, aDataRead, intEPROMImageSize)
 
-                If enResult <> enCommunicationErrors.CLEAR Then
+                If enResult <> enCommunicationErrors.OK Then
 
                     enResultUpload = enResult
 
@@ -550,7 +550,7 @@ Namespace CommHigh
 
             Dim enResult As enCommunicationErrors = uploadAdaptiveImage(oConnectedControlboxInfo, aDataRead, intEPROMImageSize)
             ' EpromImage changes only on success; after a failed upload the previous image stays.
-            If enResult = enCommunicationErrors.CLEAR Then
+            If enResult = enCommunicationErrors.OK Then
 
                 'Set EpromImage as new Elegant upload way...
                 Me.EpromImage = aDataRead
@@ -584,11 +584,11 @@ Namespace CommHigh
 
             'READ Parameter-Image into aDataRead ByteArray
             enResult = Me.readAdaptiveDataFromCB(oConnectedControlboxInfo, aDataRead)
-            If enResult <> enCommunicationErrors.CLEAR Then
+            If enResult <> enCommunicationErrors.OK Then
                 Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.uploadAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
                 Return enResult
             Else
-                Return enCommunicationErrors.CLEAR
+                Return enCommunicationErrors.OK
             End If
 
         End Function
@@ -599,7 +599,7 @@ Namespace CommHigh
         Protected Function readAdaptiveDataFromCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef aDataRead As Byte()) As enCommunicationErrors
 
             Dim oResult As New SCommunicationError(ECommunicationError.NO_ERROR, "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", "readAdaptiveDataFromCB", 5436)
-            readAdaptiveDataFromCB = enCommunicationErrors.CLEAR
+            readAdaptiveDataFromCB = enCommunicationErrors.OK
 
             'Read
             oResult = oConnectedControlboxInfo.Controlbox.Read(EDataLocation.EEPROM, aDataRead, 0, aDataRead.Length)
@@ -624,7 +624,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultVerify As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultVerify As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -638,7 +638,7 @@ Namespace CommHigh
                 ' independent of other boxes.
                 Dim enResult As enCommunicationErrors = Me.verifyAdaptiveImage(oConnectedControlboxInfo, aDataVerify, bCommit)
 
-                If enResult <> enCommunicationErrors.CLEAR Then
+                If enResult <> enCommunicationErrors.OK Then
 
                     enResultVerify = enResult
 
@@ -667,7 +667,7 @@ Namespace CommHigh
             'READ/UPLOAD USER-Image Parameter-Image and compare with aDataVerify ByteArray
             verifyAdaptiveImage = verifyAdaptiveImageUploadCompareCheck(oConnectedControlboxInfo, aDataVerify)
 
-            If verifyAdaptiveImage <> enCommunicationErrors.CLEAR Then
+            If verifyAdaptiveImage <> enCommunicationErrors.OK Then
                 Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
             Else
                 'OK
@@ -710,7 +710,7 @@ Namespace CommHigh
                 'read Image from CB into Byte Array
                 enResult = Me.uploadAdaptiveImage(oConnectedControlboxInfo, aCBImage, iImageSize)
 
-                If enResult = enCommunicationErrors.CLEAR Then
+                If enResult = enCommunicationErrors.OK Then
 
                     'Compare source and copy
                     If aDataVerify.Length > aCBImage.Length Then
@@ -780,7 +780,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.CLEAR
+            Dim enResultDownload As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -805,7 +805,7 @@ Namespace CommHigh
                     ' box stays set.
                     LastCommitError = LastCommitError Or oCommitError
 
-                    If enResult <> enCommunicationErrors.CLEAR Then
+                    If enResult <> enCommunicationErrors.OK Then
 
                         enResultDownload = enResult
 

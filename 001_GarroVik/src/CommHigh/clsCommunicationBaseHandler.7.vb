@@ -26,7 +26,7 @@ Namespace CommHigh
         ''' <param name="aDataWrite">Data to write</param>
         ''' <param name="bCommit">Flag to mark if the Factory has to be committed to EEPROM</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         ''' <remarks>Use <see cref="clsCommunicationBaseHandler.commitWrittenFactoryDataToCB"></see> to Commit</remarks>
         Protected Function downloadFactoryImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal aDataWrite As Byte(), ByVal bCommit As Boolean, ByVal bBeginParameterDownload As Boolean, ByRef oCommitError As ControlBoxXCP.EXCPCommitErrors) As enCommunicationErrors
@@ -57,7 +57,7 @@ Namespace CommHigh
                 Return commitWrittenFactoryDataToCB(oConnectedControlboxInfo, oCommitError)
             End If
 
-            Return enCommunicationErrors.ERROR_NONE
+            Return enCommunicationErrors.OK
 
         End Function
 
@@ -81,7 +81,7 @@ Namespace CommHigh
         ''' </param>
         ''' <returns>
         '''     <para>
-        '''         <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''         <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         '''     </para>
         ''' </returns>
         Protected Function downloadVerifyFactoryImageAllConnectedControlboxList(ByVal aDataWrite As Byte(),
@@ -93,7 +93,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
 
             'reset connected controlbox info with errors
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -143,7 +143,7 @@ Namespace CommHigh
             enError = downloadFactoryImage(oConnectedControlboxInfo, aDataWrite, False, True, oCommitError)
             ' Every write error collapses to CB_DOWNLOAD_ERROR, including PARAMETER_IS_NOTHING.
             ' The write is called without commit so that the commit happens below.
-            If (enError <> enCommunicationErrors.ERROR_NONE) Then
+            If (enError <> enCommunicationErrors.OK) Then
                 Return enCommunicationErrors.CB_DOWNLOAD_ERROR
             End If
 
@@ -267,7 +267,7 @@ Namespace CommHigh
         '''     </para>
         ''' </param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function commitWrittenFactoryDataToCBAllConnectedControlboxList(Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                                             Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
@@ -276,7 +276,7 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
 
             'reset connected controlbox info with errors
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -307,7 +307,7 @@ Namespace CommHigh
                                                     ByRef oCommitError As ControlBoxXCP.EXCPCommitErrors
                                                     ) As enCommunicationErrors
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oError As New SCommunicationError
 
             ' oCommitError is passed through to the caller unchanged, whatever the outcome.
@@ -416,7 +416,7 @@ Namespace CommHigh
         ''' <param name="bSendConnect"><see langword="True"/> if a "connect" command should be sent to the CB</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">[out] Dictionary with connected CBs which had errors</param>
         ''' <param name="lstConnectedControlboxInfo">List of Connected CBs to iterate</param>
-        ''' <returns><see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse</returns>
+        ''' <returns><see cref="enCommunicationErrors.OK"/> on success, an error code erlse</returns>
         Protected Function uploadFactoryImageAllConnectedControlboxListConfigVersionIndependend(
                                             ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Tuple(Of Version, Dictionary(Of Integer, Decimal))),
                                             Optional ByVal bSendConnect As Boolean = True,
@@ -428,8 +428,8 @@ Namespace CommHigh
                 lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
             End If
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
-            Dim enErrorCurrent As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
+            Dim enErrorCurrent As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             dictDataRead = New Dictionary(Of clsConnectedControlboxInfo, Tuple(Of Version, Dictionary(Of Integer, Decimal)))
@@ -442,7 +442,7 @@ Namespace CommHigh
 
                     enErrorCurrent = Me.uploadFactoryImageConfigVersionIndependend(oConnectedControlboxInfo, oRealConfigVersion, oParsedData, bSendConnect)
 
-                    If enErrorCurrent = enCommunicationErrors.ERROR_NONE Then
+                    If enErrorCurrent = enCommunicationErrors.OK Then
                         ' Only boxes that parsed successfully appear in dictDataRead.
                         dictDataRead.Add(oConnectedControlboxInfo, oParsedData)
                     Else
@@ -467,14 +467,14 @@ Namespace CommHigh
         ''' <param name="oParsedData">[Out] Factory data in form of a dictionary</param>
         ''' <param name="oRealConfigVersion">[Out] Config version</param>
         ''' <param name="oConnectedControlboxInfo">ControlBox container</param>
-        ''' <returns><see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse</returns>
+        ''' <returns><see cref="enCommunicationErrors.OK"/> on success, an error code erlse</returns>
         Protected Function uploadFactoryImageConfigVersionIndependend(
                                             ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                             ByRef oRealConfigVersion As Version,
                                             ByRef oParsedData As Tuple(Of Version, Dictionary(Of Integer, Decimal)),
                                             Optional ByVal bSendConnect As Boolean = True) As enCommunicationErrors
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oFactory As IFactoryParameter = Nothing
             ' The version is reset so callers see 0.0.0 on unsupported devices or early failures.
             oRealConfigVersion = New Version(0, 0, 0)
@@ -502,7 +502,7 @@ Namespace CommHigh
 
                 ' Download without header, but note that the controlbox reads the header per default
                 enError = uploadFactoryImage(oConnectedControlboxInfo, iSizeToDownload)
-                If (enError = enCommunicationErrors.ERROR_NONE) Then
+                If (enError = enCommunicationErrors.OK) Then
                     ' EpromImage was set by the size-only uploadFactoryImage overload just above.
                     Dim iDataRead As Byte() = Me.EpromImage
                     oRealConfigVersion = iFactoryDownloadConfigVersion
@@ -521,14 +521,14 @@ Namespace CommHigh
 
                                 ' If the second read fails, enError carries that error and no
                                 ' parsing takes place.
-                                If (enError = enCommunicationErrors.ERROR_NONE) Then
+                                If (enError = enCommunicationErrors.OK) Then
                                     iDataRead = Me.EpromImage
                                     iFactoryDownloadConfigVersion = oRealConfigVersion
                                 End If
                             End If
                         End If
 
-                        If enError = enCommunicationErrors.ERROR_NONE Then
+                        If enError = enCommunicationErrors.OK Then
                             'Load Factoryparameters
                             Dim oFactoryDownload As IFactoryParameter = Nothing
                             Select Case oConnectedControlboxInfo.Controlbox.DeviceType
@@ -593,7 +593,7 @@ Namespace CommHigh
 
             dictDataRead = New Dictionary(Of clsConnectedControlboxInfo, Byte())
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
 
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
@@ -644,7 +644,7 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">ControlBox container</param>
         ''' <param name="intEPROMImageSize">Size in bytes to uploaded</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function uploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, intEPROMImageSize As Integer) As enCommunicationErrors
             ' New Byte(n) creates n + 1 elements, but the overload below takes the array ByRef and
@@ -667,10 +667,10 @@ Namespace CommHigh
         ''' <param name="aDataRead">[out] factory data</param>
         ''' <param name="intEPROMImageSize">[in] image size without zero</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function uploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef aDataRead As Byte(), intEPROMImageSize As Integer) As enCommunicationErrors
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
             ' A size of zero or below is rejected before any logging or device access.
             If (intEPROMImageSize <= 0) Then
                 Return enCommunicationErrors.PARAMETER_OUT_OF_RANGE
@@ -688,7 +688,7 @@ Namespace CommHigh
             enError = Me.readFactoryDataFromCB(oConnectedControlboxInfo, aDataRead)
 
             ' An error occurred
-            If enError <> enCommunicationErrors.ERROR_NONE Then
+            If enError <> enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "STOP", "CT-CMD", enLogType.ERROR_LOG, enLogStatus.FAILED)
                 ' On failure the caller's array is already the new zero-filled buffer of the
                 ' requested size, not the one it passed in.
@@ -696,7 +696,7 @@ Namespace CommHigh
             End If
 
 
-            Return enCommunicationErrors.ERROR_NONE
+            Return enCommunicationErrors.OK
         End Function
 
         ''' --------------------------------------------------------------------------------
@@ -706,7 +706,7 @@ Namespace CommHigh
         ''' <param name="aDataReadPrototype">[in] Prototyping of the factory data</param>
         ''' <param name="dictConnectedControlboxInfoWithErrors">[out] Dictionary per CB with read errors</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function readFactoryDataFromCBAllConnectedControlboxList(aDataReadPrototype As Byte(), ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                            Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -719,7 +719,7 @@ Namespace CommHigh
 
             dictDataRead = New Dictionary(Of clsConnectedControlboxInfo, Byte())
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
@@ -747,11 +747,11 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">ControlBox container</param>
         ''' <param name="aDataRead">[out] factory data</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function readFactoryDataFromCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef aDataRead As Byte()) As enCommunicationErrors
 
-            Dim enError As enCommunicationErrors = enCommunicationErrors.ERROR_NONE
+            Dim enError As enCommunicationErrors = enCommunicationErrors.OK
             Dim oError As New SCommunicationError
 
             ' Offset 0 and the full array length are requested. Any communication error is
@@ -773,7 +773,7 @@ Namespace CommHigh
         ''' <param name="aDataVerify">Data to verify</param>
         ''' <param name="bCommit">Flag to mark if the Factory has to be committed to EEPROM</param>
         ''' <returns>
-        '''     <see cref="enCommunicationErrors.ERROR_NONE"/> on success, an error code erlse
+        '''     <see cref="enCommunicationErrors.OK"/> on success, an error code erlse
         ''' </returns>
         Protected Function verifyFactoryImage(aDataVerify As Byte(), Optional bCommit As Boolean = False) As enCommunicationErrors
             ' Only the first connected box is verified, and LastCommitError is passed as its

@@ -21,7 +21,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 		Dim oCommitErrorResult As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
 
 		' The output dictionary is always replaced, even if the caller passed one in, so it only
@@ -47,7 +47,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 					' runs and the previous value is ORed again, which adds nothing.
 					LastCommitError = CType((LastCommitError Or oCommitErrorResult), GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)
 				End If
-				If errorInternal <> enCommunicationErrors.None Then
+				If errorInternal <> enCommunicationErrors.OK Then
 					' A failure does not stop the loop, so every box is still handled. The
 					' returned code is the error of the last box that failed.
 					errResult = errorInternal
@@ -78,7 +78,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
 		errResult = verifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo, aDataVerify)
 
-		If errResult = enCommunicationErrors.None Then
+		If errResult = enCommunicationErrors.OK Then
 			Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
 			If bCommit = True Then
 				' Commit runs only after the compare has passed, and its result replaces the
@@ -117,7 +117,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 			Dim aDataRead(lengthOfFacotryParemterSpace) As Byte
 			errInternal = uploadFactoryImage(oConnectedControlboxInfo, aDataRead, lengthOfFacotryParemterSpace)
 
-			If errInternal = enCommunicationErrors.None Then
+			If errInternal = enCommunicationErrors.OK Then
 				'===>vergleichen
 				If aDataVerify.Length <> aDataRead.Length Then
 					errResult = enCommunicationErrors.IncompatibleFirmware
@@ -155,12 +155,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 		For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
 			Dim errorInternal As enCommunicationErrors = sendIdentificationDriveCMD(oConnectedControlboxInfo)
-			If errorInternal <> enCommunicationErrors.None Then
+			If errorInternal <> enCommunicationErrors.OK Then
 				errResult = errorInternal
 				dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 			End If
@@ -175,7 +175,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	''' <param name="oConnectedControlboxInfo">connected controlbox</param>
 	''' <returns>error or errorcode</returns>
 	Protected Function sendIdentificationDriveCMD(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		' Boxes without drive identification support get CommandNotSupported and are never
 		' connected.
@@ -201,7 +201,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	''' <param name="oConnectedControlboxInfo">connected controlbox</param>
 	''' <returns>error or errorcode</returns>
 	Protected Function sendRestartDeviceCMD(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		' Unlike the identification command, this does not connect the box first.
 		If oConnectedControlboxInfo.Controlbox.RestartDevice().IsError Then
@@ -225,12 +225,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 		For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
 			Dim errorInternal As enCommunicationErrors = sendS0ResetCMD(oConnectedControlboxInfo)
-			If errorInternal <> enCommunicationErrors.None Then
+			If errorInternal <> enCommunicationErrors.OK Then
 				errResult = errorInternal
 				dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 			End If
@@ -245,7 +245,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	''' <param name="oConnectedControlboxInfo">connected controlbox</param>
 	''' <returns>error or errorcode</returns>
 	Private Function sendS0ResetCMD(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		If oConnectedControlboxInfo.Controlbox.SendS0ResetCommand.IsError Then
 			errResult = enCommunicationErrors.NoCommunicationWithCB
@@ -268,12 +268,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 		For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
 			Dim errorInternal As enCommunicationErrors = sendS0DefaultAdaptive(oConnectedControlboxInfo)
-			If errorInternal <> enCommunicationErrors.None Then
+			If errorInternal <> enCommunicationErrors.OK Then
 				errResult = errorInternal
 				dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 			End If
@@ -288,7 +288,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	''' <param name="oConnectedControlboxInfo">connected controlbox</param>
 	''' <returns>error or errorcode</returns>
 	Private Function sendS0DefaultAdaptive(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		If oConnectedControlboxInfo.Controlbox.SendS0ReloadDefault.IsError Then
 			errResult = enCommunicationErrors.NoCommunicationWithCB
@@ -319,7 +319,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 				If GarroVik.Communication.LIN.Base.UnknownXCPOnLINControlbox.ResolveBusCollision(Me.CBCommunicationObject.SerialPort).IsError Then
 					errResult = enCommunicationErrors.NoCommunicationWithCB
 				Else
-					errResult = enCommunicationErrors.None
+					errResult = enCommunicationErrors.OK
 				End If
 			Case Else
 				errResult = enCommunicationErrors.NoCommunicationWithCB
@@ -337,7 +337,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.SendRestartBroadcast(CBCommunicationObject.SerialPort, GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.EUSB2LogicDriveBroadcastRestartCMD.FindControlbox).IsError Then
 			Return enCommunicationErrors.NoComPortAvailable
 		Else
-			Return enCommunicationErrors.None
+			Return enCommunicationErrors.OK
 		End If
 
 	End Function
@@ -351,7 +351,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If GarroVik.Communication.LIN.Base.UnknownXCPOnLINControlbox.ResolveBusCollision(Me.CBCommunicationObject.SerialPort).IsError Then
 			Return enCommunicationErrors.NoComPortAvailable
 		Else
-			Return enCommunicationErrors.None
+			Return enCommunicationErrors.OK
 		End If
 
 	End Function
@@ -363,7 +363,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 		Dim oCommitErrorResult As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -376,7 +376,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
 			Dim errorInternal As enCommunicationErrors = downloadImage(oConnectedControlboxInfo, bUseImageFileInfo, False, bSendConnect, oCommitErrorResult)
 			LastCommitError = CType((LastCommitError Or oCommitErrorResult), GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)
-			If errorInternal <> enCommunicationErrors.None Then
+			If errorInternal <> enCommunicationErrors.OK Then
 				errResult = errorInternal
 				dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 			End If
@@ -405,7 +405,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 		Dim oCommitErrorResult As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -423,7 +423,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 				If bCommit = True Then
 					LastCommitError = CType((LastCommitError Or oCommitErrorResult), GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)
 				End If
-				If errorInternal <> enCommunicationErrors.None Then
+				If errorInternal <> enCommunicationErrors.OK Then
 					errResult = errorInternal
 					dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 				End If
@@ -491,7 +491,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If bCommit = True Then
 			Return commitWrittenDataToCB(oConnectedControlboxInfo, oCommitError, bDongle)
 		Else
-			Return enCommunicationErrors.None
+			Return enCommunicationErrors.OK
 		End If
 
 	End Function
@@ -504,7 +504,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		If lstConnectedControlboxInfo Is Nothing Then
 			lstConnectedControlboxInfo = ConnectedControlboxInfoList
 		End If
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 		Dim oCommitErrorResult As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
 
 		dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
@@ -513,9 +513,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		oSW.Start()
 		Using c As New GarroVik.Communication.Base.CB.MulticastCBContainer(lstConnectedControlboxInfo.Select(Function(x) x.Controlbox).ToList)
 			Dim errVersioncheck As New GarroVik.Communication.Base.DataTypes.SCommunicationError(Communication.Base.DataTypes.ECommunicationError.None, "CommHigh\SRC\CoreClassesHelper\clsCommunicationBaseHandler.vb", "downloadVerifyVersionCheckOfImageAllConnectedControlboxList", 6827)
-			If errResult = enCommunicationErrors.None Then
+			If errResult = enCommunicationErrors.OK Then
 				For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
-					Dim errorInternal As enCommunicationErrors = enCommunicationErrors.None
+					Dim errorInternal As enCommunicationErrors = enCommunicationErrors.OK
 					' BeginInvoke runs the progress callback asynchronously and does not wait for
 					' it, so it may fire after this box's download has started. The position is
 					' 1-based, so the third of five boxes reports (3, 5). IndexOf finds the first
@@ -530,7 +530,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 					' The flags are ORed even when this box failed, because the commit value is
 					' reused from one iteration to the next.
 					LastCommitError = CType((LastCommitError Or oCommitErrorResult), GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)
-					If errorInternal <> enCommunicationErrors.None Then
+					If errorInternal <> enCommunicationErrors.OK Then
 						errResult = errorInternal
 						dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, errorInternal)
 					End If
@@ -546,13 +546,13 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	''' The version check runs first, and a failure there stops this box before anything is written.
 	''' </summary>
 	Protected Function downloadVerifyVersionCheckOfImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal bVerify As Boolean, ByVal bVersioncheck As Boolean, ByVal bUseImageFileInfo As Boolean, ByVal bDownwardCompatibilityOnly As Boolean, ByRef oCommitError As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors, Optional ByVal iVerifyImageSize As Integer = -1) As enCommunicationErrors
-		Dim errResult As enCommunicationErrors = enCommunicationErrors.None
+		Dim errResult As enCommunicationErrors = enCommunicationErrors.OK
 
 		If bVersioncheck Then
 			errResult = checkImageVersion(oConnectedControlboxInfo, False, bUseImageFileInfo, bDownwardCompatibilityOnly)
 		End If
 
-		If errResult = enCommunicationErrors.None Then
+		If errResult = enCommunicationErrors.OK Then
 			If bVerify = True Then
 				errResult = downloadImageAndVerify(oConnectedControlboxInfo, bUseImageFileInfo, oCommitError, False, True, iVerifyImageSize)
 			Else

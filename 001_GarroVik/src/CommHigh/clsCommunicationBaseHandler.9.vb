@@ -129,7 +129,7 @@ Namespace CommHigh
                 If bCheckSizeToCB Then
                     Return checkEPROMSize(True, oConnectedControlboxInfo)
                 Else
-                    Return enCommunicationErrors.USM_NoError
+                    Return enCommunicationErrors.OK
                 End If
             End If
 
@@ -526,7 +526,7 @@ quickEnd:
 
             intLastError = EpromImageHandler.parseEpromImage(oController, oFWPlatform, btEpromImage, oParameterSetCollection, bIgnoreCRCErrors)
 
-            If intLastError = enCommunicationErrors.USM_NoError Then
+            If intLastError = enCommunicationErrors.OK Then
                 ' A successful parse still fails if there is no collection or no parameter set
                 ' list to work on.
                 If oParameterSetCollection Is Nothing OrElse oParameterSetCollection.ParameterSetList Is Nothing Then
@@ -534,7 +534,7 @@ quickEnd:
                 End If
             End If
 
-            If intLastError = enCommunicationErrors.USM_NoError Then
+            If intLastError = enCommunicationErrors.OK Then
                 Dim strDateTime As String = Now.ToString("yyyy-MM-dd HH: mm : ss")
 
                 ' The new BasicS/LOGICdrive collection is recalculated, limit checked and given rule
@@ -576,7 +576,7 @@ quickEnd:
 
             intLastError = EpromImageHandler.parseLCLImage(oController, oFWPlatform, oFirmware, btTmpImage)
 
-            If intLastError = enCommunicationErrors.USM_NoError Then
+            If intLastError = enCommunicationErrors.OK Then
                 ' Recalculates the sets of the session firmware's active collection, not those of
                 ' the oFirmware argument.
                 For Each oParameterSet As clsParameterSet In SessionData.getFirmware.ActiveParameterSetCollection.ParameterSetList

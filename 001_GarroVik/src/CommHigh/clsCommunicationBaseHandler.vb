@@ -698,7 +698,7 @@ Namespace CommHigh
         End Function
 
         Public Function areAllConnectedDevicesSameDeviceTypes() As enCommunicationErrors
-            Dim eResult As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim eResult As enCommunicationErrors = enCommunicationErrors.OK
             Dim eDeviceType As EDevice = EDevice.None
             Dim lstControlboxInfo As List(Of clsConnectedControlboxInfo) = ConnectedControlboxInfoList
             ' An empty list or a single entry gives NoError. An entry whose DeviceType is None

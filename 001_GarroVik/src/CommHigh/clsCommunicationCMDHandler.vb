@@ -202,7 +202,7 @@ Namespace CommHigh
 
             ' Starts as COMM_OK. It only changes in the branch where the box is already online and
             ' the base connect runs.
-            Dim oReturnCode As enCommunicationErrors = enCommunicationErrors.COMM_OK
+            Dim oReturnCode As enCommunicationErrors = enCommunicationErrors.OK
             clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "START", "CT-CMD")
 
             ' Two paths. An offline box needs the port opened and the bus searched, while a box
@@ -239,7 +239,7 @@ Namespace CommHigh
             End If
 
             ' Either STOP entry is logged exactly once per call that reaches this point.
-            If oReturnCode <> enCommunicationErrors.COMM_OK Then
+            If oReturnCode <> enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD")
@@ -291,7 +291,7 @@ Namespace CommHigh
             ' Reached for an alive box and after a successful port init alike.
             Dim oReturnCode As enCommunicationErrors = MyBase.connectControlbox(oConnectedControlboxInfo)
 
-            If oReturnCode <> enCommunicationErrors.COMM_OK Then
+            If oReturnCode <> enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD")
@@ -319,12 +319,12 @@ Namespace CommHigh
 
             ' Both branches return the base code. The Else branch returns COMM_OK, which is what
             ' oReturnCode holds there.
-            If oReturnCode <> enCommunicationErrors.COMM_OK Then
+            If oReturnCode <> enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("disconnectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
                 Return oReturnCode
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("disconnectControlbox", "STOP", "CT-CMD")
-                Return enCommunicationErrors.COMM_OK
+                Return enCommunicationErrors.OK
             End If
         End Function
 
@@ -786,7 +786,7 @@ Namespace CommHigh
 
             ' Both outcomes log a STOP entry under the same "flashFirmwareProduction" name used by
             ' the other overload.
-            If oReturnCode = enCommunicationErrors.COMM_OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
             Return oReturnCode
         End Function
         ''' <summary>
@@ -797,7 +797,7 @@ Namespace CommHigh
             ' Same fixed first two arguments as the overload above.
             Dim oReturnCode As enCommunicationErrors = flashFirmware(False, True)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
             Return oReturnCode
         End Function
 
@@ -901,7 +901,7 @@ Namespace CommHigh
             ' Nothing list is forwarded unchanged.
             Dim oReturnCode As enCommunicationErrors = commitWrittenDataToCB(Nothing, lstConnectedControlboxInfo)
 
-            If oReturnCode <> enCommunicationErrors.COMM_OK Then
+            If oReturnCode <> enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("commitDataToCB", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("commitDataToCB", "STOP", "CT-CMD")
@@ -1154,13 +1154,13 @@ Namespace CommHigh
         Public Function uploadMetaData(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef strFilename As String, ByRef strUserChanged As String, ByRef strDateChanged As String, ByRef strUserCreator As String, ByRef strDateCreator As String) As enCommunicationErrors
             ' Holds the code of the last read attempt. The list is parsed even when both attempts
             ' failed.
-            Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.COMM_OK
+            Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             Dim lstMetadata As New List(Of clsMetadataElement)
             ' Two attempts at most. The second runs only if the first did not return COMM_OK.
             For iRetryCounterFlow As Integer = 0 To 1
                 oErrorCode = readMetadata(oConnectedControlboxInfo, lstMetadata)
 
-                If oErrorCode = enCommunicationErrors.COMM_OK Then Exit For
+                If oErrorCode = enCommunicationErrors.OK Then Exit For
             Next
 
             ' Only element types found in the list overwrite the ByRef outputs. Absent types keep
@@ -1188,13 +1188,13 @@ Namespace CommHigh
         Public Function uploadMetaData(ByRef strFilename As String, ByRef strUserChanged As String, ByRef strDateChanged As String, ByRef strUserCreator As String, ByRef strDateCreator As String) As enCommunicationErrors
             ' Same retry and parsing rules as the overload above, but for
             ' FirstConnectedControlboxInfo.
-            Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.COMM_OK
+            Dim oErrorCode As enCommunicationErrors = enCommunicationErrors.OK
             Dim lstMetadata As New List(Of clsMetadataElement)
             ' Up to two attempts, stopping at the first COMM_OK.
             For iRetryCounterFlow As Integer = 0 To 1
                 oErrorCode = readMetadataFirstConnectedControlbox(lstMetadata)
 
-                If oErrorCode = enCommunicationErrors.COMM_OK Then Exit For
+                If oErrorCode = enCommunicationErrors.OK Then Exit For
             Next
 
             ' Outputs for missing metadata types are left as the caller passed them. A duplicate
@@ -1269,7 +1269,7 @@ Namespace CommHigh
             ' False is passed as the last argument of the base read.
             Dim oReturnCode As enCommunicationErrors = readInternalProductInfo(FirstConnectedControlboxInfo, strInternalProductInfoString, False)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("readInternalProdcutInfo", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1285,7 +1285,7 @@ Namespace CommHigh
             ' overload.
             Dim oReturnCode As enCommunicationErrors = writeInternalProductInfo(FirstConnectedControlboxInfo, oInternalProductInfo.ToHexString())
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD")
                 ' After a successful write the displayed controlbox name is written as an empty
                 ' string. Its result is ignored, so the return value reflects only the product
@@ -1303,7 +1303,7 @@ Namespace CommHigh
             Application.DoEvents()
             Dim oReturnCode As enCommunicationErrors = writeInternalProductInfo(FirstConnectedControlboxInfo, strProdInfo)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD")
                 ' Same follow-up as the struct overload: the displayed name is cleared and its
                 ' result is not checked.
@@ -1323,7 +1323,7 @@ Namespace CommHigh
             ' False is passed as the last argument, as in the other read wrappers of this region.
             Dim oReturnCode As enCommunicationErrors = readIUCharacteristic(FirstConnectedControlboxInfo, strIUCharacteristicString, False)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("readIUCharacteristic", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1337,7 +1337,7 @@ Namespace CommHigh
             Application.DoEvents()
             Dim oReturnCode As enCommunicationErrors = writeIUCharacteristic(FirstConnectedControlboxInfo, strIUCharacteristicString)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("writeIUCharacteristic", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1351,7 +1351,7 @@ Namespace CommHigh
             Application.DoEvents()
             Dim oReturnCode As enCommunicationErrors = readHWCalibData(FirstConnectedControlboxInfo, strHWCalibDataString, False)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("readHWCalibData", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1365,7 +1365,7 @@ Namespace CommHigh
             Application.DoEvents()
             Dim oReturnCode As enCommunicationErrors = writeHWCalibData(FirstConnectedControlboxInfo, strHWCalibDataString)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("writeHWCalibData", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1381,7 +1381,7 @@ Namespace CommHigh
             ' is passed unchanged.
             Dim oReturnCode As enCommunicationErrors = mergeAndWriteHWCalibData(FirstConnectedControlboxInfo, strHWCalibDataString, strHWCalibDataMergePattern)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("mergeAndWriteHWCalibData", "STOP", "CT-CMD")
                 Return oReturnCode
             End If
@@ -1397,7 +1397,7 @@ Namespace CommHigh
             ' result through the ByRef argument.
             Dim oReturnCode As enCommunicationErrors = MyBase.mergeHWCalibData(strHWCalibDataString, strUploadedHWCalibData, strHWCalibDataMergePattern, strMergedHWCalibDataString)
 
-            If oReturnCode = enCommunicationErrors.COMM_OK Then
+            If oReturnCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("mergeHWCalibData", "STOP", "CT-CMD")
                 Return oReturnCode
             End If

@@ -33,7 +33,7 @@ Namespace CommHigh
             ' After the loop this holds only the result of the last box, because every box
             ' overwrites it. For example, if box A fails and box B succeeds, NoError is returned
             ' and A's error appears only in dictConnectedControlboxInfoWithErrors.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             ' The CC thread is paused before padlock is taken and resumed after it is released.
             ' The per-box calls below pass DontPauseResumeCCThread so the thread is not paused or
             ' resumed again for each box.
@@ -117,7 +117,7 @@ Namespace CommHigh
                                             Optional bCommit As Boolean = False) As enCommunicationErrors
 
             ' Stays NoError unless the delegated verify or the time-out replaces it.
-            Dim oCommErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim oCommErr As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Paused outside the lock and resumed with Check4Alive after it, even on time-out.
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -162,7 +162,7 @@ Namespace CommHigh
 
             ' Like the adaptive upload for all boxes, this returns the last box's result and keeps
             ' each box's result in the dictionary.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
 
@@ -229,7 +229,7 @@ Namespace CommHigh
                                             ) As enCommunicationErrors
 
             ' Stays NoError unless the download or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Pause and resume sit outside the lock, so the CC thread stays paused while this call
             ' waits for padlock.
@@ -267,7 +267,7 @@ Namespace CommHigh
                                              bBeginParameterDownload As Boolean) As enCommunicationErrors
 
             ' Stays NoError unless the download or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Paused before waiting for padlock and resumed with Check4Alive afterwards.
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -308,7 +308,7 @@ Namespace CommHigh
                                                                       ) As enCommunicationErrors
 
             ' Holds only the last box's result. The full per-box results go to dict.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
             ' padlock is held for up to five minutes, so every other transfer in this class waits.
@@ -374,7 +374,7 @@ Namespace CommHigh
                                                                             ) As enCommunicationErrors
 
             ' Returns the last box's result, and each box's result is kept in dict.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
             ' padlock is held for the whole run of up to five minutes.
@@ -555,7 +555,7 @@ Namespace CommHigh
                                                                               ) As enCommunicationErrors
             ' The result comes directly from the overload and is never replaced by a time-out
             ' value.
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -590,7 +590,7 @@ Namespace CommHigh
                                            intEPROMImageSize As Integer) As enCommunicationErrors
 
             ' Stays NoError unless the upload or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Paused outside the lock and resumed with Check4Alive after it.
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -626,7 +626,7 @@ Namespace CommHigh
                                            intEPROMImageSize As Integer) As enCommunicationErrors
 
             ' Stays NoError unless the upload or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -667,7 +667,7 @@ Namespace CommHigh
 
             ' Returns the last box's result. Each box's result is in
             ' dictConnectedControlboxInfoWithErrors.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -738,7 +738,7 @@ Namespace CommHigh
                                                                                             ) As enCommunicationErrors
             ' Returns the last box's result. Each box's result is in
             ' dictConnectedControlboxInfoWithErrors.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -800,7 +800,7 @@ Namespace CommHigh
                                                                    ByRef oParsedData As Tuple(Of Version, Dictionary(Of Integer, [Decimal])),
                                                                    Optional bSendConnect As Boolean = True) As enCommunicationErrors
             ' Stays NoError unless the upload or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -846,7 +846,7 @@ Namespace CommHigh
                                               ByRef aDataRead As Byte()) As enCommunicationErrors
 
             ' Stays NoError unless the read or the time-out sets it.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -893,7 +893,7 @@ Namespace CommHigh
 
             ' Returns the last box's result. Each box's result is in
             ' dictConnectedControlboxInfoWithErrors.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -969,7 +969,7 @@ Namespace CommHigh
                                            Optional bCommit As Boolean = False) As enCommunicationErrors
 
             ' Stays NoError unless the verify or the time-out sets it.
-            Dim oCommErr As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim oCommErr As enCommunicationErrors = enCommunicationErrors.OK
 
             ' Paused outside the lock and resumed with Check4Alive after it, even on time-out.
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -1013,7 +1013,7 @@ Namespace CommHigh
                                                                     ) As enCommunicationErrors
 
             ' Returns the last box's result. Each box's result is in dict.
-            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.NoError
+            Dim CommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
 

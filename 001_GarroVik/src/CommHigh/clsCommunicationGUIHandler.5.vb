@@ -19,14 +19,14 @@ Namespace CommHigh
 		''' Oeffnet einen Verify-Mode, zuerst wird in normalem Sync-Mode ein openConnection2CB mit 2s Timeout gesendet, wartet bis zur Antwort
 		''' </summary>
 		''' <param name="bCommit">Ob der Verify-Download commited werden soll, also Image in Serial Flash gespeichert wird (erst ab v2.56)</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function verifyImageAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional bCommit As Boolean = False, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			' Pattern shared by the long operations: pause the background check, take the lock,
 			' and run the base worker on a pool thread with a 300000 ms (5 minute) limit. Then
 			' resume the check. Inside Task.Run the call binds to the overload without
 			' oCCThreadHandling, not back to this method.
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			' The pause happens before the lock is taken, so a caller still waiting on padlock has
 			' already paused the check thread.
@@ -64,12 +64,12 @@ Namespace CommHigh
 		''' Oeffnet einen Verify-Mode, zuerst wird in normalem Sync-Mode ein openConnection2CB mit 2s Timeout gesendet, wartet bis zur Antwort
 		''' </summary>
 		''' <param name="bCommit">Ob der Verify-Download commited werden soll, also Image in Serial Flash gespeichert wird (erst ab v2.56)</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Overloads Function verifyImage(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional bCommit As Boolean = False, Optional bDongle As Boolean = False, Optional iVerifyImageSize As Integer = -1) As enCommunicationErrors
 
 			' This is the single-box form of the list verify. bDongle and iVerifyImageSize
 			' (default -1) pass through to the worker unchanged.
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -89,7 +89,7 @@ Namespace CommHigh
 
 		Public Function downloadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -110,7 +110,7 @@ Namespace CommHigh
 
 		Public Function downloadSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -136,7 +136,7 @@ Namespace CommHigh
 
 		Public Function uploadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), ByRef ErrorPacketInfo As SPacketInfo) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -168,7 +168,7 @@ Namespace CommHigh
 
 		Public Function uploadSingleParameterAllConnectedControlboxList(ByRef ErrorPacketInfo As SPacketInfo, oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef dictSingleParameterList As Dictionary(Of clsConnectedControlboxInfo, List(Of KeyValuePair(Of Integer, Byte()))), Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -203,12 +203,12 @@ Namespace CommHigh
 		''' Versucht einen Parameter upzuloaden, muss weiters commited werden mit commitSingleParameter, damit es bei z.B. Powerloss erhalten bleibt
 		''' </summary>
 		''' <param name="lstSingleParameterList">Parameter in Plain; beim Upload werden einfach die lenCategory Categorys angefordert</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function verifySingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL) As enCommunicationErrors
 
 			' oParameterType defaults to APP, and bFirstDeviceAccess defaults to True. Both are
 			' forwarded unchanged.
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -228,7 +228,7 @@ Namespace CommHigh
 
 		Public Function verifySingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -255,10 +255,10 @@ Namespace CommHigh
 		''' <summary>
 		''' Commitet alle zuvor mit der COMCmd=3 (one-way) uploadedeten Parameter; nur noetig bei RAM-Modus, im EEPROM-Modus teilweise faelschlicherweise auch noetig bei Tasteneingabe bis zum ersten Edit
 		''' </summary>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function commitSingleParameter(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -279,7 +279,7 @@ Namespace CommHigh
 
 		Public Function commitSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -307,10 +307,10 @@ Namespace CommHigh
 		''' Liest maximal Limit ab Offset aus dem ControlBox in das Array aDataRead; kann auch lngBytesToRead groesser sein, als verfuegbar ist
 		''' </summary>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -335,10 +335,10 @@ Namespace CommHigh
 		''' <param name="lngAddress">Adresse ab der, in das aDataRead-Array geschrieben wird; wird auch als Adresse des CB-Speichers verwendet</param>
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -362,10 +362,10 @@ Namespace CommHigh
 		''' <param name="lngAddress">Adresse ab der, in das aDataRead-Array geschrieben wird; wird auch als Adresse des CB-Speichers verwendet</param>
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -389,10 +389,10 @@ Namespace CommHigh
 		''' <param name="lngAddress">Adresse ab der, in das aDataRead-Array geschrieben wird; wird auch als Adresse des CB-Speichers verwendet</param>
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -461,10 +461,10 @@ Namespace CommHigh
 		''' <summary>
 		''' Versucht, das ControlBox zu einem COMMIT zu bringen; siehe verifyImage
 		''' </summary>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByRef oCommitError As EXCPCommitErrors = EXCPCommitErrors.XCP_COMMIT_OK, Optional bDongle As Boolean = False) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -484,7 +484,7 @@ Namespace CommHigh
 
 		Public Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -506,10 +506,10 @@ Namespace CommHigh
 		''' Liest die Rohdaten; je kompletes ID, die damit verschieden dargestellt werden koennen
 		''' </summary>
 		''' <param name="btar">Verlangtes Byte()-Array</param>
-		''' <returns>enCommunicationErrors.AllOK oder Fehlergrund</returns>
+		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
 		Public Function readIDDataRaw(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef btar() As Byte) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -529,7 +529,7 @@ Namespace CommHigh
 
 		Public Function readIDDataRawAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef dictIDRawData As Dictionary(Of clsConnectedControlboxInfo, Byte()), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
-			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.AllOK
+			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
 			pauseCCThreadIfNecessary(oCCThreadHandling)
 

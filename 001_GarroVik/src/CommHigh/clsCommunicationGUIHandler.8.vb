@@ -22,7 +22,7 @@ Namespace CommHigh
                                                   ByRef dictCBSummary As Dictionary(Of clsConnectedControlboxInfo, SControlboxIDDataSummary))
 
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             Dim strTypePlateString As String = ""
             ' This is paired with the release at the end of the method. Every branch falls through
             ' to that release, so a Return added inside a branch would leave long-term
@@ -128,8 +128,8 @@ Namespace CommHigh
                         ' The dictionary is new and at most one Add runs in this branch, so no
                         ' ContainsKey guard is needed. The key is a new placeholder, not an entry
                         ' of ConnectedControlboxInfoList.
-                        dictCBSummary.Add(New clsConnectedControlboxInfo(New ControlBox(), oSessionData), New SControlboxIDDataSummary(enCommunicationErrors.NO_ERROR, dongleInfo, strTypePlateString, dongleFilename, "N/A", "", "N/A", ""))
-                        oCommunicationError = enCommunicationErrors.NO_ERROR
+                        dictCBSummary.Add(New clsConnectedControlboxInfo(New ControlBox(), oSessionData), New SControlboxIDDataSummary(enCommunicationErrors.OK, dongleInfo, strTypePlateString, dongleFilename, "N/A", "", "N/A", ""))
+                        oCommunicationError = enCommunicationErrors.OK
                     Else
                         dictCBSummary.Add(New clsConnectedControlboxInfo(New ControlBox(), oSessionData), New SControlboxIDDataSummary(enCommunicationErrors.ERROR_DONGLE_DATA_INVALID, "Invalid data", strTypePlateString, "Invalid data", "N/A", "", "N/A", ""))
                         oCommunicationError = enCommunicationErrors.ERROR_DONGLE_DATA_INVALID
@@ -167,13 +167,13 @@ Namespace CommHigh
                                                   ByRef strUserCreator As String, ByRef strDateCreator As String) As enCommunicationErrors
 
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             Dim lstMetadata As New List(Of clsMetadataElement)
             ' The read gets at most two attempts. The loop exits at the first NO_ERROR, and the
             ' returned code is that of the last attempt.
             For i = 0 To 1
                 oCommunicationError = readMetadata(oCCThreadHandling, oConnectedControlboxInfo, lstMetadata)
-                If (oCommunicationError = enCommunicationErrors.NO_ERROR) Then Exit For
+                If (oCommunicationError = enCommunicationErrors.OK) Then Exit For
             Next
 
             ' This runs even after two failed attempts and maps whatever the list holds. A type
@@ -197,13 +197,13 @@ Namespace CommHigh
                                                        ByRef strUserCreator As String, ByRef strDateCreator As String) As enCommunicationErrors
 
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             Dim lstMetadata As New List(Of clsMetadataElement)
             ' This is the same two-attempt read as the other overload, applied to the first
             ' connected unit only.
             For i = 0 To 1
                 oCommunicationError = readMetadataFirstConnectedControlbox(oCCThreadHandling, lstMetadata)
-                If (oCommunicationError = enCommunicationErrors.NO_ERROR) Then Exit For
+                If (oCommunicationError = enCommunicationErrors.OK) Then Exit For
             Next
 
             For Each oMetadata As clsMetadataElement In lstMetadata
@@ -252,7 +252,7 @@ Namespace CommHigh
 
 #Region "ID Production Data (Serial No., Material No., Part No, etc..)"
         Public Overloads Function writeProductionData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal sHexString As String) As enCommunicationErrors
-            Dim oCommError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommError As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock Me.padlock
                 oCommError = MyBase.writeProductionData(FirstConnectedControlboxInfo, sHexString)
@@ -273,7 +273,7 @@ Namespace CommHigh
 
         Public Overloads Function readProductionData(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strProductionData As String) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             ' The string is cleared before the read, so the caller's variable starts from an empty
             ' string instead of its old value.
             strProductionData = ""
@@ -288,7 +288,7 @@ Namespace CommHigh
 
         Public Overloads Function readProductionDataAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictProductionData As Dictionary(Of clsConnectedControlboxInfo, String), Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
             ' The dictionary is created before the read, so the caller receives one, possibly
             ' empty, even when the read fails.
             dictProductionData = New Dictionary(Of clsConnectedControlboxInfo, String)
@@ -328,7 +328,7 @@ Namespace CommHigh
 #Region "Product Info"
         Public Overloads Function writeInternalProductInfo(ByVal strProductInfo As String, Optional ByVal oCCThreadHandling As enCCThreadHandling = enCCThreadHandling.PAUSEANDRESUME) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             ' PAUSE only acquires and RESUME only releases long-term communication. A series of
             ' writes can hold it across calls by passing PAUSE on the first call, NONE in between
@@ -340,7 +340,7 @@ Namespace CommHigh
             oCommunicationError = writeInternalProductInfo(enCCThreadHandling.NONE, strProductInfo)
 
             'Type Plate Serial Number Writing & Verification
-            If oCommunicationError = enCommunicationErrors.NO_ERROR Then
+            If oCommunicationError = enCommunicationErrors.OK Then
                 ' The displayed name write, the reinitialisation and the sound follow only a
                 ' successful write.
                 writeAndVerifyDisplayedControlboxName(enCCThreadHandling.NONE, "")
@@ -356,7 +356,7 @@ Namespace CommHigh
 
         Public Overloads Function writeInternalProductInfo(ByVal oInternalProductInfo As SInternalProductInfo) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             Dim iResult As Integer = 1
             Dim iRelCnt As Integer = -1
@@ -428,7 +428,7 @@ Namespace CommHigh
 
             ' The parsed numbers serve only as a validity check. The write below sends
             ' oInternalProductInfo itself.
-            If oCommunicationError = enCommunicationErrors.NO_ERROR Then
+            If oCommunicationError = enCommunicationErrors.OK Then
                 ' Long-term communication is taken only after validation passed and is released in
                 ' the same block, so rejected input never reaches the device.
                 setLongTermCommunication()
@@ -438,7 +438,7 @@ Namespace CommHigh
                 ' here.
                 oCommunicationError = writeInternalProductInfo(enCCThreadHandling.NONE, oInternalProductInfo)
 
-                If oCommunicationError = enCommunicationErrors.NO_ERROR Then
+                If oCommunicationError = enCommunicationErrors.OK Then
                     writeAndVerifyDisplayedControlboxName(enCCThreadHandling.NONE, "")
                     reinitCB(enCCThreadHandling.NONE)
                 End If
@@ -454,7 +454,7 @@ Namespace CommHigh
 
         Public Overloads Function readInternalProductInfo(ByVal oCCThreadHandling As enCCThreadHandling, ByRef oInternalProductInfo As SInternalProductInfo) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -469,7 +469,7 @@ Namespace CommHigh
 
         Public Overloads Function readInternalProductInfoAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef oInternalProductInfo As SInternalProductInfo, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -484,7 +484,7 @@ Namespace CommHigh
 
         Public Overloads Function readInternalProductInfo(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strInternalProductInfo As String) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -499,7 +499,7 @@ Namespace CommHigh
 
         Public Overloads Function writeInternalProductInfo(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oInternalProductInfo As SInternalProductInfo) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -514,7 +514,7 @@ Namespace CommHigh
 
         Public Overloads Function writeInternalProductInfo(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strProdInfo As String) As enCommunicationErrors
             'Set Error
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -538,14 +538,14 @@ Namespace CommHigh
         End Function
 
         Public Function compareUploadIUCharacteristicTable(ByVal strIUCharacteristicTable As String) As enCommunicationErrors
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             Dim sTableFromCB As String = ""
             ' The read uses bIncludeCRC False, so the given table must be in the same form to
             ' compare equal.
             oCommunicationError = readIUCharacteristic(enCCThreadHandling.PAUSEANDRESUME, sTableFromCB, False)
 
-            If oCommunicationError = enCommunicationErrors.NO_ERROR Then
+            If oCommunicationError = enCommunicationErrors.OK Then
                 'compare table from DB-file with table from CB
                 If strIUCharacteristicTable.ToUpper <> sTableFromCB.ToUpper Then
                     oCommunicationError = enCommunicationErrors.ERROR_INVALID_CONFIGDATA
@@ -557,7 +557,7 @@ Namespace CommHigh
 
         Public Function readIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strIUCharacteristic As String, _
                                            Optional ByVal bIncludeCRC As Boolean = False) As enCommunicationErrors
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -571,7 +571,7 @@ Namespace CommHigh
         End Function
 
         Public Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strIUCharacteristicString As String) As enCommunicationErrors
-            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
+            Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
 

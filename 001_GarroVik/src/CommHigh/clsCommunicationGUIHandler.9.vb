@@ -23,7 +23,7 @@ Namespace CommHigh
         ''' Writes the IU characteristic to the first connected control box.
         ''' </summary>
         Public Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aIUCharacteristic() As Byte) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             ' The connection check is paused before the lock is taken and resumed with Check4Alive
             ' after the lock is released, so the check never runs while a command holds the box.
@@ -42,7 +42,7 @@ Namespace CommHigh
         ''' bIncludeCRC is passed through unchanged.
         ''' </summary>
         Public Function readHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strHWCalibData As String, Optional bIncludeCRC As Boolean = False) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -57,7 +57,7 @@ Namespace CommHigh
         ''' Writes HW calib data given as a string to the first connected control box.
         ''' </summary>
         Public Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -72,7 +72,7 @@ Namespace CommHigh
         ''' Writes HW calib data given as raw bytes to the first connected control box.
         ''' </summary>
         Public Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aHWCalibData() As Byte) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -88,7 +88,7 @@ Namespace CommHigh
         ''' control box.
         ''' </summary>
         Public Function mergeAndWriteHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String, ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -106,7 +106,7 @@ Namespace CommHigh
         ''' resuming the connection check.
         ''' </summary>
         Public Function mergeHWCalibData(ByVal strHWCalibDataString As String, ByVal strUploadedHWCalibData As String, ByVal strHWCalibDataMergePattern As String, ByRef strMergedHWCalibDataString As String) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             SyncLock padlock
                 result = MyBase.mergeHWCalibData(strHWCalibDataString, strUploadedHWCalibData, strHWCalibDataMergePattern, strMergedHWCalibDataString)
@@ -127,11 +127,11 @@ Namespace CommHigh
         Public Function compareUploadHWCalibDataTable(strHWCalibDataTable As String) As enCommunicationErrors
             ' Compares the given "HW=..." table with the one read from the first connected control
             ' box.
-            Dim eReturn As enCommunicationErrors = enCommunicationErrors.Success
+            Dim eReturn As enCommunicationErrors = enCommunicationErrors.OK
             Dim strReadData As String = ""
             ' A failed read returns the read error unchanged, and no comparison is made.
             eReturn = readHWCalibData(enCCThreadHandling.PauseAndResume, strReadData)
-            If eReturn = enCommunicationErrors.Success Then
+            If eReturn = enCommunicationErrors.OK Then
                 ' The comparison ignores case, so "HW=0a1f" and "HW=0A1F" match.
                 ' strHWCalibDataTable must not be Nothing, or ToUpper throws.
                 If strHWCalibDataTable.ToUpper <> strReadData.ToUpper Then
@@ -168,7 +168,7 @@ Namespace CommHigh
         '! \param Output variable.
         '! \return Return code indicating communication result.
         Public Function readBuildNr(ByVal oCCThreadHandling As enCCThreadHandling, ByRef intBuildNr As Integer) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -186,7 +186,7 @@ Namespace CommHigh
         '! \param lstConnectedControlboxInfo connected control box List
         '! \return Return code indicating communication result.
         Public Function readBuildNrAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictBuildNr As Dictionary(Of clsConnectedControlboxInfo, Integer), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -200,7 +200,7 @@ Namespace CommHigh
         '! Uploads DiagnosisFile and generates DiagnosisData.
         '! \return Return code indicating communication result.
         Public Function uploadAndGenerateDiagnosisData(ByVal oCCThreadHandling As enCCThreadHandling, oController As ObjectData.IPSCreator, ByRef oDiagnosisData As clsDiagnosisDataFile) As enCommunicationErrors
-            Dim oReturn As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oReturn As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
                 ' A ByRef parameter cannot be captured inside a lambda in VB, so the upload fills
@@ -226,7 +226,7 @@ Namespace CommHigh
 
         '! Sends \ref doUploadAndGenerateDiagnosisData command to every connected CB and reads the DiagnosisFile. Generate DiagnosisData directly for every CB and avoid storing the whole file in memory.
         Public Function uploadAndGenerateDiagnosisDataAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, oController As IPSCreator, ByRef dictDiagnosisData As Dictionary(Of clsConnectedControlboxInfo, clsDiagnosisDataFile), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-            Dim oReturn As enCommunicationErrors = enCommunicationErrors.Success
+            Dim oReturn As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
             SyncLock padlock
@@ -310,7 +310,7 @@ Namespace CommHigh
 
         '! Sends EnterParametrizationTestMode to the first connected CB.
         Public Function setParametrizationTestMode(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -324,7 +324,7 @@ Namespace CommHigh
         '! Sends enable or disable CARB bridge.
         '! \return Return code indicating communication result.
         Public Function sendBridgeCommand(ByVal oCCThreadHandling As enCCThreadHandling, ByVal enableDisable As ECMD_SUB_USER_COMMAND_MANAGE_ADAPTER_INTERFACE_SETTINGS) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -338,7 +338,7 @@ Namespace CommHigh
         '! Sends a keyset to the first connected CB.
         '! \return Return code indicating communication result.
         Public Function DownloadKeySet(ByVal oCCThreadHandling As enCCThreadHandling, bArray() As Byte) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -352,7 +352,7 @@ Namespace CommHigh
         '! Sends \ref doDownloadKeySet command to every connected CB and write keyset.
         Public Function DownloadKeySetAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal bArray() As Byte,
                                                                          Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -369,7 +369,7 @@ Namespace CommHigh
         ''' True as the second argument.
         ''' </summary>
         Public Function sendEnterROMBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -381,7 +381,7 @@ Namespace CommHigh
 
         Public Function sendEnterROMBootloaderCommandtAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                          Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -397,7 +397,7 @@ Namespace CommHigh
         ''' Sends the go to bootloader command to the first connected control box.
         ''' </summary>
         Public Function sendGotoBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -411,7 +411,7 @@ Namespace CommHigh
         ''' bReconnectAfterFlash defaults to False and is passed to the base unchanged.
         ''' </summary>
         Public Function sendKillIDCodeBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling, Optional bReconnectAfterFlash As Boolean = False) As enCommunicationErrors
-            Dim result As enCommunicationErrors = enCommunicationErrors.Success
+            Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock

@@ -689,7 +689,7 @@ Namespace CommHigh
                 Dim oControlBox = SessionData.getControlbox
                 With oControlBox
                     Dim result = Me.isCorrectControlboxSetForCBComm(bUseImageFileInfo, False)
-                    If result <> enCommunicationErrors.none Then
+                    If result <> enCommunicationErrors.OK Then
                         Dim oRetCB As clsControlbox = SessionData.getControlbox(Me.Controlbox.DeviceType, False)
                         ' With no database entry for the connected type, the text is built as in
                         ' the named branch and returned at once.
@@ -744,7 +744,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function isCorrectControlboxSetForCBComm(ByVal oParameterType As EnumParameterKind) As enCommunicationErrors
-            Dim oResult As enCommunicationErrors = enCommunicationErrors.none
+            Dim oResult As enCommunicationErrors = enCommunicationErrors.OK
             Select Case oParameterType
                 Case EnumParameterKind.LD
                     If Me.Controlbox.DeviceClassType <> EDeviceClasses.LOGICDRIVE Then
@@ -782,7 +782,7 @@ Namespace CommHigh
                             , Optional ByVal bCheckHSTouch As Boolean = False _
                        ) As enCommunicationErrors
 
-            Dim oResult As enCommunicationErrors = enCommunicationErrors.none
+            Dim oResult As enCommunicationErrors = enCommunicationErrors.OK
             ' Without a controlbox in the session, the image file is the only source for the
             ' expected type.
             If Me.SessionData.getControlbox Is Nothing Then
@@ -847,7 +847,7 @@ Namespace CommHigh
                       ) As enCommunicationErrors
             ' Returns as soon as an FWInterlock check fails. Otherwise sCB and sCompare are
             ' overwritten below with the revisions that were actually compared.
-            Dim oResult As enCommunicationErrors = enCommunicationErrors.none
+            Dim oResult As enCommunicationErrors = enCommunicationErrors.OK
             ' Without a firmware entry in the session, the image file's parameter file is the only
             ' source for the revision.
             If Me.SessionData.getFirmware Is Nothing Then
@@ -906,7 +906,7 @@ Namespace CommHigh
                 End If
             End If
 
-            If oResult = enCommunicationErrors.none Then
+            If oResult = enCommunicationErrors.OK Then
                 Try
                     If bDongle = False Then
                         sCB = Me.ComparableFormattedConfigRevision
@@ -928,7 +928,7 @@ Namespace CommHigh
                                 oResult = enCommunicationErrors.REQUESTED_PARAMETERFILES_MISSMATCH_CBFW
                             End If
                         Else
-                            oResult = enCommunicationErrors.none
+                            oResult = enCommunicationErrors.OK
                         End If
                     End If
                 Catch ex As Exception
@@ -948,7 +948,7 @@ Namespace CommHigh
         ''' <remarks></remarks>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function isCorrectFWRevisionSetForCBComm(ByVal oParameterType As EnumParameterKind, ByVal oAdaptiveFactoryParameterfileVersion As System.Version) As enCommunicationErrors
-            Dim oResult As enCommunicationErrors = enCommunicationErrors.none
+            Dim oResult As enCommunicationErrors = enCommunicationErrors.OK
             ' An unidentified device class cannot host any parameter file type.
             If Me.Controlbox.DeviceClassType = EDeviceClasses.None Then
                 Return enCommunicationErrors.REQUESTED_PFM_FILETYPE_NOT_SUPPORTED_BY_CB

@@ -607,7 +607,7 @@ Public Class clsConnectionCheckThread
                                                 Exit Select
                                             End If
                                             Dim etError As enCommunicationErrors = Me.CommunicationGUIHandler.readDongleDataImage(enCCThreadHandling.NONE)
-                                            If etError = enCommunicationErrors.NONE Then
+                                            If etError = enCommunicationErrors.OK Then
                                                 If Me.IsCBCommunicationPaused Then
                                                     Exit Select
                                                 End If
@@ -1192,7 +1192,7 @@ Public Class clsConnectionCheckThread
                                                     ' after a hard reset.
                                                     If bDongleDataReadMustBeTransmitted Then
                                                         Dim etError As enCommunicationErrors = Me.CommunicationGUIHandler.readDongleDataImage(enCCThreadHandling.NONE)
-                                                        If etError = enCommunicationErrors.NONE Then
+                                                        If etError = enCommunicationErrors.OK Then
                                                             If Not Me.IsCBCommunicationPaused Then
                                                                 If Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.ConnectedDongle.IsValid Then
                                                                     Me.updateCommStatusInfo(New SConnectedDeviceInfo(True,

@@ -139,7 +139,7 @@ Namespace EpromImage
                                         ByVal bImageData As Byte(), _
                                         ByVal oParameterSetCollection As clsParameterSetCollection) _
                                         As enCommunicationErrors
-            Dim eCommErr As enCommunicationErrors = enCommunicationErrors.DREAM_OK
+            Dim eCommErr As enCommunicationErrors = enCommunicationErrors.OK
             Me.EEPROMImage = bImageData
             Me.oParamSc = oParameterSetCollection
 
