@@ -106,7 +106,10 @@ namespace GarroVik.Communication
                BOOTLOADER_DETECTION = 21,
                BOOTLOADER_DETECTED = 22,
                BOOTLOADER_INFO_READOUT = 23,
-               BOOTLOADER_DETECTION_FAILED = 24
+               BOOTLOADER_DETECTION_FAILED = 24,
+
+               // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+               SET_COMPORT2CONTROLBOXTITLEBAR = 28672,
           }
           /// <summary>
           /// Null by default; raising code must check for null before invoking it.

@@ -1486,6 +1486,12 @@ namespace GarroVik.Communication.Accessory
         {
             UserID = 0x01000091,
             DateID = 0x01000092,
+
+            // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+            DONGLEDATA_PARAMETERIZATIONINFO_DATETIME = 16777363,
+            DONGLEDATA_PARAMETERIZATIONINFO_USERPC = 16777364,
+            EEPROM_PARAMETERIZATIONINFO_DATETIME = 16777365,
+            EEPROM_PARAMETERIZATIONINFO_USERPC = 16777366,
         }
 
 
@@ -1507,6 +1513,10 @@ namespace GarroVik.Communication.Accessory
             // Summary:
             //     WiFi-Modul
             WIFI_Module = 3,
+
+            // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+            USB = 28672,
+            Unknown = 28673,
         }
 
         /// <summary>

@@ -10,6 +10,9 @@ namespace GarroVik.FlashTool.DataTypes
         /// </summary>
         UNKNOWN = 0,
         DEBUG = 1,
-        RELEASE = 2
+        RELEASE = 2,
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        boot = 28672,
     }
 }

@@ -25,6 +25,12 @@ namespace GarroVik.FlashTool.DataTypes
         INFINEON_TLE = 0x61,
         CYPRESS_PSOC4 = 0x71,
         GIGADEVICE32E = 0x81,
-        GIGADEVICE32L = 0x82
+        GIGADEVICE32L = 0x82,
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        P32PIC24FV32KA301 = 28672,
+        P32PIC24FV32KA305 = 28673,
+        _0002_ARM_Kinetis = 28674,
+        _0040_ARM_Kinetis = 28675,
     }
 }

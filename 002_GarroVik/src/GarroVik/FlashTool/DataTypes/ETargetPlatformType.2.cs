@@ -31,6 +31,11 @@ namespace GarroVik.FlashTool.DataTypes
         GIGADEVICE32 = 0x0A,
         ARM = 0x3E8,
         ARM32 = 0x3E9,
-        
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        CT315 = 28672,
+        CTFamily = 28673,
+        LCK01_TS11 = 28674,
+        LDA2_Atmega64 = 28675,
     }
 }

@@ -44,7 +44,15 @@ namespace GarroVik.Communication.Base.DataTypes
         COMPACT_SINGLE_HALL = 3,
         SMART_KB_PLUS = 3,
         SMART_NEO_SGA = 3,
-        COMPACT_SINGLE_HALL__SMART_KB_PLUS__SMART_NEO_SGA = 3
+        COMPACT_SINGLE_HALL__SMART_KB_PLUS__SMART_NEO_SGA = 3,
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        BASIS = 28672,
+        BASIS_WITH_WIFI = 28673,
+        NOT_DEFINED = 28674,
+        NO_DEFINITION = 28675,
+        PART_1 = 28676,
+        PERFORMANCE_0 = 28677,
     }
 
     /// <summary>

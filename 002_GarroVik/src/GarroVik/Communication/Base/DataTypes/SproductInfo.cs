@@ -303,7 +303,10 @@ namespace GarroVik.Communication.Base.DataTypes
         {
             STANDARD = 0x102,
             COMPACT = 0x101,
-            LOGICDRIVE1 = 0xBAAE
+            LOGICDRIVE1 = 0xBAAE,
+
+            // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+            eFeatureSet = 47791,
         }
 
         public enum EAlignmentModel

@@ -470,7 +470,11 @@ namespace GarroVik.Communication.Wrapper.Adapter
 
         public enum EUSB2LogicDriveBroadcastRestartCMD
         {
-            RESTART_ALL_MCDS = 0
+            RESTART_ALL_MCDS = 0,
+
+            // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+            FindControlbox = 28672,
+            eStandard = 28673,
         }
         static readonly Byte[] SYSTEMRESTARTBROADCAST = new Byte[] { 0xCF, 0x08, 0x00 }; // only one command, no command parameter
         /// <summary>

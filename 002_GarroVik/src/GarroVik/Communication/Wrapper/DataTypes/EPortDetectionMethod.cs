@@ -16,6 +16,9 @@ namespace GarroVik.Communication.Wrapper.DataTypes
         /// <summary>
         /// System.IO.Ports.SerialPort.GetPortNames() = Logiclink ... Serial assumption
         /// </summary>
-        SerialPort_PortNames = 3
+        SerialPort_PortNames = 3,
+
+        // Names 009 uses that no 002 source defines. Values are chosen, not from a device.
+        INSTALL_INFORMATION = 28672,
     }
 }

@@ -71,5 +71,17 @@ namespace GarroVik.Communication.Base.CB.DataTypes
         NVDATA = 0x13,
         RAM_DATA = 0x14,
         eLocMFS_NonSensitive = 0x15,
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        DL_EXTERN = 224,
+        DONGLE_DATA = 225,
+        DongleData = 226,
+        EXTERNAL_RAM = 227,
+        FACTORY = 228,
+        FactoryImage = 229,
+        LCL = 230,
+        NONE = 231,
+        PIG_SERVICE = 232,
+        eDL_RAM = 233,
     }
 }

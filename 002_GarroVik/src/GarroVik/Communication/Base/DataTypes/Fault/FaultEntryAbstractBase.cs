@@ -29,6 +29,13 @@ namespace GarroVik.Communication.Base.DataTypes.Fault
             /// the fault entry contains no diagnosis-standard -- no format defined
             /// </summary>
             NonDiagElement = 2,
+
+            // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+            BASE_ELEMENT = 28672,
+            FAULT_ENTRY_DETAIL = 28673,
+            FAULT_ENTRY_TEXT = 28674,
+            MeasurementValue = 28675,
+            Status = 28676,
         }
 
 

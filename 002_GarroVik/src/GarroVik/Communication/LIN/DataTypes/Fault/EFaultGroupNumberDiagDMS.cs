@@ -33,6 +33,28 @@ namespace GarroVik.Communication.LIN.DataTypes.Fault
         /// </summary>
         FLT_EXT_COLLISION_SENSOR = 0x11,
         FLT_CAN_NOT_FOLLOW = 0x12,
-        FLT_HALSAFETY_STOP_MOVEMENT = 0x13
+        FLT_HALSAFETY_STOP_MOVEMENT = 0x13,
+
+        // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+        SNAPSHOT_10 = 28672,
+        SNAPSHOT_12 = 28673,
+        SNAPSHOT_13 = 28674,
+        SNAPSHOT_14 = 28675,
+        SNAPSHOT_15 = 28676,
+        SNAPSHOT_16 = 28677,
+        SNAPSHOT_17 = 28678,
+        SNAPSHOT_18 = 28679,
+        SNAPSHOT_19 = 28680,
+        SNAPSHOT_6 = 28681,
+        SNAPSHOT_7 = 28682,
+        SNAPSHOT_9 = 28683,
+        SNAPSHOT_BLI = 28684,
+        SNAPSHOT_CPUV = 28685,
+        SNAPSHOT_DEFAULT = 28686,
+        SNAPSHOT_HALLSAFETY_POSITION_MOTOR = 28687,
+        SNAPSHOT_PERSISTENT_STORAGE_VIOLATION = 28688,
+        SNAPSHOT_PWSTG = 28689,
+        SNAPSHOT_SIZE14 = 28690,
+        SNAPSHOT_VDDEXT = 28691,
     }
 }

@@ -28,5 +28,9 @@ public enum EBlinkFrequency
     /// <summary>
     /// Toggle 2Hz/0.5Hz
     /// </summary>
-    Blink_Freq_250_1000
+    Blink_Freq_250_1000,
+
+    // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+    eNone = 28672,
+    eTwoHz = 28673,
 }

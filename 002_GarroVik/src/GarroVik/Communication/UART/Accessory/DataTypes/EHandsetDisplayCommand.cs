@@ -80,5 +80,28 @@ public enum EHandsetDisplayCommand
     /// <summary>
     /// Turn on  Display PosN
     /// </summary>
-    Command_PosN = 0xF5
+    Command_PosN = 0xF5,
+
+    // Names 001 uses that no 002 source defines. Values are chosen, not from a device.
+    CMD_DSP_ALLOFF = 28672,
+    CMD_DSP_ALLON = 28673,
+    CMD_DSP_ALLSEG = 28674,
+    CMD_DSP_AMPS = 28675,
+    CMD_DSP_BAT = 28676,
+    CMD_DSP_CAL = 28677,
+    CMD_DSP_CTRLID = 28678,
+    CMD_DSP_EFF = 28679,
+    CMD_DSP_HALL = 28680,
+    CMD_DSP_HOT = 28681,
+    CMD_DSP_LOC = 28682,
+    CMD_DSP_NONE = 28683,
+    CMD_DSP_NUM = 28684,
+    CMD_DSP_OFF = 28685,
+    CMD_DSP_OFF_HANDSET = 28686,
+    CMD_DSP_ON = 28687,
+    CMD_DSP_ON_HANDSET = 28688,
+    CMD_DSP_POSN = 28689,
+    CMD_DSP_RES = 28690,
+    CMD_DSP_SPEED = 28691,
+    CMD_DSP_SPEED2 = 28692,
 }
