@@ -351,7 +351,7 @@ Namespace CBCommunicationDataElement
         ''' The lookup chain runs from minor version to snapshot table, from fault number to group,
         ''' from group to snapshot number, and from snapshot number to text.
         ''' </summary>
-        Protected Overrides Function getDiagElementPattern(ByVal oVersion As Version, ByVal intFaultNumber As Integer, ByVal intFaultEntryLength As Integer, ByRef bFaultEntryDefined As Boolean, ByRef iSnapshotNumber As Integer, ByRef dFullReplaceDelegate As Func(Of Byte(), String)) As String
+        Protected Overrides Function getDiagElementPattern(ByVal oVersion As Version, ByVal intFaultNumber As Integer, ByVal intFaultEntryLength As Integer, ByRef bFaultEntryDefined As Boolean, ByRef iSnapshotNumber As Integer, Optional ByRef dFullReplaceDelegate As Func(Of Byte(), String) = Nothing) As String
             Dim strError As String = "" 'no error allowed!!!
             ' This starts as True and is cleared only when a lookup fails below.
             bFaultEntryDefined = True
@@ -394,7 +394,7 @@ Namespace CBCommunicationDataElement
         ''' This always reports CSV as unsupported and the entry as undefined, whatever the
         ''' arguments. It returns an empty pattern map with no delegate.
         ''' </summary>
-        Public Overrides Function getCSVDataElementPattern(ByVal oFEET As FaultEntryAbstractBase.EFaultEntryElementType, ByVal oVersion As Version, ByVal intFaultNumber As Integer, ByRef bCSVPatternSupported As Boolean, ByRef bFaultEntryDefined As Boolean) As Tuple(Of Dictionary(Of [Enum], String), Func(Of Byte(), Dictionary(Of [Enum], String)))
+        Public Overrides Function getCSVDataElementPattern(ByVal oFEET As Global.GarroVik.Communication.CBCommunicationDataElement.clsFaultEntryAbstractBase.enFaultEntryElementType, ByVal oVersion As Version, ByVal intFaultNumber As Integer, ByRef bCSVPatternSupported As Boolean, ByRef bFaultEntryDefined As Boolean) As Tuple(Of Dictionary(Of [Enum], String), Func(Of Byte(), Dictionary(Of [Enum], String)))
             Dim dicFaultElementPattern As New Dictionary(Of [Enum], String)
             bCSVPatternSupported = False
             bFaultEntryDefined = False

@@ -1629,7 +1629,7 @@ Namespace CBCommunicationDataElement
         ''' defines snapshot number for new database
         ''' parse function can be used instead of string
         ''' </remarks>
-        Protected Overrides Function getDiagElementPattern(oVersion As Version, intFaultNumber As Integer, intFaultEntryLength As Integer, ByRef bFaultEntryDefined As Boolean, ByRef iSnapshotNumber As Integer, ByRef dFullReplaceDelegate As Func(Of Byte(), String)) As String
+        Protected Overrides Function getDiagElementPattern(oVersion As Version, intFaultNumber As Integer, intFaultEntryLength As Integer, ByRef bFaultEntryDefined As Boolean, ByRef iSnapshotNumber As Integer, Optional ByRef dFullReplaceDelegate As Func(Of Byte(), String) = Nothing) As String
             'add base strings
             Dim strBase As String = ""
 
@@ -1722,7 +1722,7 @@ Namespace CBCommunicationDataElement
         ''' does not log any problems; any necesarry logging should happen in the calling VB.Net control
         '''   - VB-control should handle "bCSVPatternSupported" = true and "<CSVPattern> = Nothing" / "<CSVPattern> = Empty-Dictionary" as undefined
         ''' </remarks>
-        Public Overrides Function getCSVDataElementPattern(oFEET As GarroVik.Communication.Base.DataTypes.Fault.FaultEntryAbstractBase.EFaultEntryElementType, oVersion As Version, intFaultNumber As Integer, ByRef bCSVPatternSupported As Boolean, ByRef bFaultEntryDefined As Boolean) As Tuple(Of Dictionary(Of [Enum], String), Func(Of Byte(), Dictionary(Of [Enum], String)))
+        Public Overrides Function getCSVDataElementPattern(oFEET As Global.GarroVik.Communication.CBCommunicationDataElement.clsFaultEntryAbstractBase.enFaultEntryElementType, oVersion As Version, intFaultNumber As Integer, ByRef bCSVPatternSupported As Boolean, ByRef bFaultEntryDefined As Boolean) As Tuple(Of Dictionary(Of [Enum], String), Func(Of Byte(), Dictionary(Of [Enum], String)))
             Dim tpRetVar As Tuple(Of Dictionary(Of [Enum], String), Func(Of Byte(), Dictionary(Of [Enum], String)))
 
             ' Only BASE_ELEMENT and FAULT_ENTRY_DETAIL have CSV columns. Every branch sets both

@@ -773,7 +773,7 @@ Namespace EpromImage
         'overloaded GetFWGroupLengths function used in Build function.
         'Address Generated here in the page is only for controlbox with one page.
         'Decision making for pages is done before this step
-        Public Overloads Overrides Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.eglobal) As SortedList(Of Integer, Integer)
+        Public Overloads Overrides Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
             ' Before build has run there is no MFT, so the result is an empty list.
             If oMft IsNot Nothing Then
                 Return oMft.getFWGroupLengths(oFWGroupType)

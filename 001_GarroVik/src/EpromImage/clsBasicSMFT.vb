@@ -529,7 +529,7 @@ Namespace EpromImage
         ''' Maps group number to byte length. FBL_GROUP reads the local-group list; every other type
         ''' reads the main list.
         ''' </summary>
-        Friend Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.CAL_GROUP _
+        Friend Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.GLOBAL _
                                           ) As SortedList(Of Integer, Integer)
 
             Dim slLengths As New SortedList(Of Integer, Integer)
