@@ -5,10 +5,9 @@
 // containers), Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
 // CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
-// Usage: mono CommExample.exe COMn flash <file> [noise|silent|running]
+// Usage: mono CommExample.exe COMn flash <file> [noise|silent]
 //        mono CommExample.exe LIN1 flash <file.jos|file.cyacd> [noise|silent]   (MISADEX, Cypress on the BabyLIN bus)
-//   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
-//   running: the device runs a valid application (XCP), so the flasher has to make it enter its bootloader.
+//   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
 using System.IO;
 using ControlBoxSim;
@@ -47,7 +46,7 @@ namespace CommExample
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
             bool lin = port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase);
             SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin) : (SimBootloader)new SimLDBootloader();
-            bootloader.Active = mode != "running";
+            bootloader.Active = true;
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
             var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : SimControlBox.EFamily.Uart) { Bootloader = bootloader };
