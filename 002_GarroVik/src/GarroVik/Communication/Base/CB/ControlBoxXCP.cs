@@ -23,7 +23,6 @@ namespace GarroVik.Communication.Base.CB
         {
             XCP_COMMIT_OK = 0x00,
             NoError = 0x00,
-            None = 0x00,
             NONE = 0x00,
             EXCP_ERR_RESERVED_00 = 0x01,
             ParameterError = 0x02,
@@ -79,7 +78,6 @@ namespace GarroVik.Communication.Base.CB
             NONE = ERR_NONE,
             NO_ERROR = ERR_NONE,
             NoError = ERR_NONE,
-            None = ERR_NONE,
         }
 
         /// <summary>XCP resources (CONNECT response / GET_SEED).</summary>
