@@ -98,6 +98,9 @@ namespace GarroVik.Communication.Tests
             Assert.Equal(0x29B1, ControlBoxXCP.CalculateCRC16CCITT1021(Check));
             Assert.Equal(0x29B1, ControlBoxXCP.CalculateCRC16CCITT1021(new System.Collections.Generic.List<byte[]> { Encoding.ASCII.GetBytes("1234"), Encoding.ASCII.GetBytes("56789") }));
             Assert.Equal(0x29B1, UnknownBootloader.CalculateChecksumCRC16CCITT(Check, 0, Check.Length, 0xFFFF));
+            // the (image, length) form: only the first bytes count
+            byte[] aImage = Encoding.ASCII.GetBytes("123456789XYZ");
+            Assert.Equal(0x29B1, ControlBoxXCP.CalculateCRC16CCITT1021(aImage, 9));
         }
 
         [Fact]

@@ -547,6 +547,12 @@ namespace GarroVik.Communication.Base.CB
             return CalculateCRC16CCITT1021(aData, 0, aData.Length);
         }
 
+        /// <summary>CRC over the first iLength bytes (the form CommHigh (001) calls for the EEPROM image).</summary>
+        public static ushort CalculateCRC16CCITT1021(byte[] aData, int iLength)
+        {
+            return CalculateCRC16CCITT1021(aData, 0, Math.Min(iLength, aData.Length));
+        }
+
         /// <summary>CRC over the blocks one after the other.</summary>
         public static ushort CalculateCRC16CCITT1021(List<byte[]> lstData)
         {
