@@ -168,8 +168,9 @@ namespace GarroVik.FlashTool.Flasher
     }
 
     /// <summary>
-    /// Flashes a TLE987 through its FastLIN BootROM. The BootROM protocol stands in the VB side
-    /// (FastLINBootROMBootloader.vb) and is not ported to the C# bootloader class yet.
+    /// Flashes a TLE987 through its FastLIN BootROM. The BootROM's modes (erase, NVM download,
+    /// checksum checks, reads) are in FastLINBootROMBootloader; no source holds the order in which
+    /// a flashing run uses them (the VB side had none either), so this flasher answers not supported.
     /// </summary>
     [EditorBrowsable(EditorBrowsableState.Always)]
     public class TLEFastLINFlasher : LDFlasher
