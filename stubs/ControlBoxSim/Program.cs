@@ -1,8 +1,10 @@
-// Stand-in program for a UART control box: serves one simulated box (SimControlBox) on a
-// pseudo-terminal linked as the COM name given, until Enter is pressed or the process ends.
-// Usage: mono ControlBoxSim.exe COM7   (then open COM7 from the same folder under
-// LD_PRELOAD=libptyserial.so, see SimSerialPort). LIN boxes live in the program that uses the bus
-// (SimLinBus), since the simulated LIN bus is a library within that process.
+// Stand-in program for a UART control box, or for a USB2LOGICdrive adapter with two CAN boxes:
+// serves the simulated device on a pseudo-terminal linked as the COM name given, until Enter is
+// pressed or the process ends.
+// Usage: mono ControlBoxSim.exe COM7  |  mono ControlBoxSim.exe CAN-COM8
+// (then open COM7/COM8 from the same folder under LD_PRELOAD=libptyserial.so, see SimSerialPort).
+// LIN boxes live in the program that uses the bus (SimLinBus), since the simulated LIN bus is a
+// library within that process.
 using System;
 using System.Threading;
 
@@ -12,12 +14,16 @@ namespace ControlBoxSim
     {
         public static int Main(string[] args)
         {
-            if (args.Length < 1 || !args[0].StartsWith("COM", StringComparison.OrdinalIgnoreCase))
+            bool can = args.Length > 0 && args[0].StartsWith("CAN-COM", StringComparison.OrdinalIgnoreCase);
+            if (args.Length < 1 || !(can || args[0].StartsWith("COM", StringComparison.OrdinalIgnoreCase)))
             {
-                Console.WriteLine("usage: ControlBoxSim.exe COMn");
+                Console.WriteLine("usage: ControlBoxSim.exe COMn | CAN-COMn");
                 return 1;
             }
-            using (var port = new SimSerialPort(new SimControlBox(0, 0x5EED0001, SimControlBox.EFamily.Uart), args[0]))
+            SimSerialPort port = can
+                ? new SimUsb2LogicDrive(new[] { new SimControlBox(0, 0x11223344, SimControlBox.EFamily.Can), new SimControlBox(1, 0x55667788, SimControlBox.EFamily.Can) }, args[0].Substring(4))
+                : new SimSerialPort(new SimControlBox(0, 0x5EED0001, SimControlBox.EFamily.Uart), args[0]);
+            using (port)
             {
                 Console.WriteLine(port.PortName + " -> " + port.Device);
                 if (Console.IsInputRedirected) Thread.Sleep(Timeout.Infinite);

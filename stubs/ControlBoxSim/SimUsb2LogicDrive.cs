@@ -76,7 +76,7 @@ namespace ControlBoxSim
             if (frame[1] == 0x03 && frame[2] == 0xE0)
             {
                 if (data.Length == 6 && data[0] == 0xF2 && data[1] == 0xFF && data[2] == 'X' && data[3] == 'C' && data[4] == 'P')
-                    foreach (SimControlBox box in Boxes.Where(b => b.Answering))
+                    foreach (SimControlBox box in Boxes.Where(b => b.Answering && b.Bootloader?.Active != true))   // XCP runs in the application only
                     {
                         var (hi, lo) = CommandId(box);
                         byte[] xcp = data[5] == 1 ? new byte[] { 0xA7, 0xBC, 0xAF } : new byte[] { 0x58, 0x43, 0x50 };
@@ -84,6 +84,8 @@ namespace ControlBoxSim
                     }
                 return;
             }
+            // a box in its bootloader takes the frames on its bootloader identifier
+            if (SimBootloaderOnCan.Received(Boxes, frame[1], frame[2], data, out List<byte[]> replies)) { replies.ForEach(Write); return; }
             SimControlBox target = Boxes.FirstOrDefault(b => CommandId(b) == (frame[1], frame[2]));
             byte[] answer = target?.Handle(data);
             if (answer != null) Reply(target, answer);

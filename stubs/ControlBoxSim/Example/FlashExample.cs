@@ -45,15 +45,19 @@ namespace CommExample
             bool cypress = CypressRows(parser) != null;
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
             bool lin = port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase);
-            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin) : (SimBootloader)new SimLDBootloader();
+            // CAN-COMn: a USB2LOGICdrive adapter on COMn with a CAN box behind it (an FM3, MB9BF504N, pages of 64 bytes)
+            bool can = port.StartsWith("CAN-", StringComparison.OrdinalIgnoreCase);
+            if (can) port = port.Substring(4);
+            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
+                : can ? new SimLDBootloader(0x1017, 6, 1024) : (SimBootloader)new SimLDBootloader();
             bootloader.Active = true;
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
-            var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : SimControlBox.EFamily.Uart) { Bootloader = bootloader };
+            var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : can ? SimControlBox.EFamily.Can : SimControlBox.EFamily.Uart) { Bootloader = bootloader };
             if (lin) SimLinBus.Attach(box);
-            using (lin ? null : new SimSerialPort(box, port))
+            using (lin ? null : can ? new SimUsb2LogicDrive(new[] { box }, port) : new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, flasher, cypress ? EBootloaderClasses.LD_CYPRESS
+                ECommunicationError result = Flash(port, flasher, can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
                     : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
@@ -119,11 +123,12 @@ namespace CommExample
                 // the Cypress probe is one of the legacy probes
                 Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS;
                 ECommunicationError error;
-                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8)
+                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8 || kind == EBootloaderClasses.LD_CAN__FM3)
                 {
                     flasher.CBCommunicationObject = comm;
                     flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
-                    error = flasher.FlashFirmware();
+                    // on the adapter's COM port the XCP-on-CAN device class chooses the CAN flasher
+                    error = kind == EBootloaderClasses.LD_CAN__FM3 ? flasher.FlashFirmware(EDeviceClasses.XCPOnCANDevices) : flasher.FlashFirmware();
                     ShowBootloader(comm.Bootloader);
                 }
                 else
