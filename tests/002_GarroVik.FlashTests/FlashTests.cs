@@ -147,4 +147,20 @@ namespace GarroVik.Communication.FlashTests
             Assert.Equal(2, code);
         }
     }
+
+    /// <summary>Flashing through the LD bootloader on CAN: the USB2LOGICdrive adapter, a CAN box in its bootloader, the CAN flasher.</summary>
+    public class LdBootloaderOnCanTests
+    {
+        [Fact]
+        public void IntelHexImageIsFlashedInCanFrames()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("CAN-COM9", "firmware/app.hex");
+            Assert.Contains("bootloader: LDCANBootloader, version 1.4.0, FM3 (MB9BF504N), page size 64", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, pages programmed 20, checksum errors 0", output);
+            string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
+            Assert.Contains("flash CRC " + image, output);
+            Assert.Equal(0, code);
+        }
+    }
 }
