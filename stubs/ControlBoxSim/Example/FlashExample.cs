@@ -1,12 +1,14 @@
-// Flash action of the example program (CommExample): flashes a firmware file into a simulated UART
-// device whose flash holds no application yet, so it sits in its bootloader (SimLDBootloader or
-// SimCypressBootloader or SimMISADEXBootloader behind SimSerialPort). The library's own classes do the
-// work: the file parsers (IntelHexFileParser for .hex, CypressParser for .cyacd, SolleDex for .jos
-// containers), Communication (port, bootloader detection), the bootloader protocols (LDBootloader,
-// CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART) and the flashers (LDFlasher,
+// Flash action of the example program (CommExample): flashes a firmware file into a simulated device
+// whose flash holds no application yet, so it sits in its bootloader (SimLDBootloader, SimCypressBootloader
+// or SimMISADEXBootloader behind SimSerialPort, the BabyLIN bus or the USB2LOGICdrive adapter). The
+// library's own classes do the work: clsFlasher with the file parsers (IntelHexFileParser for .hex,
+// CypressParser for .cyacd, SolleDex for .jos containers), Communication (port, bootloader detection),
+// the port flashers (FlasherCOM, FlasherCAN), the bootloader protocols (LDBootloader, LDCANBootloader,
+// CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART/OnLIN) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
-// Usage: mono CommExample.exe COMn flash <file> [noise|silent]
-//        mono CommExample.exe LIN1 flash <file.jos|file.cyacd> [noise|silent]   (MISADEX, Cypress on the BabyLIN bus)
+// Usage: mono CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]
+//        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]       (MISADEX on the BabyLIN bus)
+//        mono CommExample.exe CAN-COMn flash <file.hex>                  (LD bootloader on CAN)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
 using System;
 using System.IO;
