@@ -184,7 +184,7 @@ Namespace EpromImage
         ''' <summary>
         ''' Used for identifying RC Offsets etc.
         ''' </summary>
-        Private Sub initHardwareInfo(ByVal oFW As ObjectData.clsFirmware)
+        Protected Overrides Sub initHardwareInfo(ByVal oFW As ObjectData.clsFirmware)
             oHardwareInfo = New Communication.Base.DataTypes.HardwareInfo()
             With oFW
                 oHardwareInfo.UseAlignment = .Alignment
@@ -212,14 +212,14 @@ Namespace EpromImage
         ''' Returns 0 on success or a parse error code. A mismatched magic number returns before any
         ''' other field is read.
         ''' </summary>
-        Public Overrides Function parse(ByVal oImageType As enFWParameterGroupType, ByVal bImageData() As Byte, ByVal oParamSetCollection As ObjectData.clsParameterSetCollection) As enCommunicationErrors
+        Public Overrides Function parse(ByVal oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, ByVal bImageData() As Byte, ByVal oParamSetCollection As ObjectData.clsParameterSetCollection) As enCommunicationErrors
 
             parse = CType(0, enCommunicationErrors)
             bEpromImage = bImageData
             oParamSc = oParamSetCollection
             'Check
             Select Case oImageType
-                Case enFWParameterGroupType.eglobal
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL
                     'check if magic Number matches
                     iMagicNumber = getMagicNumber()
 
@@ -243,7 +243,7 @@ Namespace EpromImage
                     End If
                 ' An LCL image has no header, magic number or CRCs, so only the group count is
                 ' taken.
-                Case enFWParameterGroupType.eLCL
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.LCL
                     iNumberOfParamGroups = Me.Firmware.FWParameterGroupListLCL.Count
                 Case Else
                     ' An unknown type is thrown to the caller, unlike parse errors, which are
@@ -264,10 +264,10 @@ Namespace EpromImage
         ''' Initiate this parser object. Load the Parse Templates for the image
         ''' Used for parsing or building an image. General initialization. 
         ''' </summary>
-        Protected Function init(ByVal oImageType As enFWParameterGroupType) As enCommunicationErrors
+        Protected Function init(ByVal oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType) As enCommunicationErrors
             Dim iParseResult As enCommunicationErrors = CType(0, enCommunicationErrors)
             Select Case oImageType
-                Case enFWParameterGroupType.eglobal
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL
                     Try
                         'Pre Mapped Serial EEPROM Item
                         initFwGroupHelper(Me.Firmware.FWParameterGroupListGlobal(True))
@@ -294,7 +294,7 @@ Namespace EpromImage
                     Catch exAll As Exception
                         iParseResult = enCommunicationErrors.eImagePArseUnhandledException
                     End Try
-                Case enFWParameterGroupType.eLCL
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.LCL
                     Try
                         initFwGroupHelper(Me.Firmware.FWParameterGroupListLCL)
 
@@ -759,7 +759,7 @@ Namespace EpromImage
         End Function
 
 
-        Public Overloads Overrides Function getParameterValue(ByVal oFW As clsFirmware, ByVal iParameterSet As Integer, ByVal iFK_F_ParameterID As Integer, ByVal iArrayIndex As Integer, ByVal iArrayIndexX As Integer, ByVal iArrayIndexY As Integer) As Integer
+        Public Overloads Overrides Function getParameterValue(ByVal oFW As clsFirmware, ByVal iParameterSet As Integer, ByVal iFK_F_ParameterID As Integer, ByVal iArrayIndex As Integer, ByVal iArrayIndexX As Integer, ByVal iArrayIndexY As Integer) As Long
             ' An unknown parameter ID or group throws KeyNotFoundException from the dictionary or
             ' the sorted list.
             Dim oFWParamHelper As clsFwParamHelper = dicFwParamHelper.Item(iFK_F_ParameterID)
@@ -773,7 +773,7 @@ Namespace EpromImage
         'overloaded GetFWGroupLengths function used in Build function.
         'Address Generated here in the page is only for controlbox with one page.
         'Decision making for pages is done before this step
-        Public Overloads Overrides Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
+        Public Overloads Overrides Function getFWGroupLengths(Optional ByVal oFWGroupType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType = Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
             ' Before build has run there is no MFT, so the result is an empty list.
             If oMft IsNot Nothing Then
                 Return oMft.getFWGroupLengths(oFWGroupType)
@@ -802,7 +802,7 @@ Namespace EpromImage
         End Sub
 
 
-        Public Overloads Overrides Function build(ByVal oImageType As enFWParameterGroupType, ByVal oPSC As clsParameterSetCollection, ByVal lstParameterSet As List(Of clsParameterSet), ByRef btImage() As Byte, ByRef intFreeSpace As Integer) As Boolean
+        Public Overloads Overrides Function build(ByVal oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, ByVal oPSC As clsParameterSetCollection, ByVal lstParameterSet As List(Of clsParameterSet), ByRef btImage() As Byte, ByRef intFreeSpace As Integer) As Boolean
 
             Me.oParamSc = oPSC
             'create new eprom Image
@@ -811,7 +811,7 @@ Namespace EpromImage
 
             'Write headlines
             Select Case oImageType
-                Case enFWParameterGroupType.eglobal
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL
                     'Post Mapped Serial EEPROM Items
                     Me.iMagicNumber = Me.Firmware.Magicnumber
                     Me.iEpromImageSize = Me.Firmware.EpromImageSize
@@ -830,7 +830,7 @@ Namespace EpromImage
                     btPayloadDataArray = New Byte(iNumberOfParamGroups - 1) {}
                     iPayloadDataArraySize = New Integer(iNumberOfParamGroups - 1) {}
 
-                Case enFWParameterGroupType.eLCL
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.LCL
                     'Post Mapped Serial EEPROM Items
                     Me.iNumberOfParamGroups = Me.Firmware.FWParameterGroupListLCL.Count
 

@@ -7,9 +7,11 @@ Namespace EpromImage
     ''' the overloads here only narrow their input down to a list of parameter sets.
     ''' </summary>
     Public MustInherit Class clsControlboxImage
-        Public MustOverride Function parse(oImageType As ObjectData.enFWParameterGroupType, ByVal bImageData As Byte(), oParamSetCollection As ObjectData.clsParameterSetCollection) As enCommunicationErrors
+        Implements IControlboxImage
 
-        Public MustOverride Function build(oImageType As ObjectData.enFWParameterGroupType, _
+        Public MustOverride Function parse(oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, ByVal bImageData As Byte(), oParamSetCollection As ObjectData.clsParameterSetCollection) As enCommunicationErrors
+
+        Public MustOverride Function build(oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, _
                                            oPSC As ObjectData.clsParameterSetCollection, _
                                    lstParameterSet As List(Of ObjectData.clsParameterSet), _
                                     ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
@@ -18,7 +20,7 @@ Namespace EpromImage
         ''' Only the first parameter set collection of the firmware is used. Returns False when the
         ''' firmware has none.
         ''' </summary>
-        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oFW As ObjectData.clsFirmware, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+        Public Overridable Function build(oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, oFW As ObjectData.clsFirmware, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
             If oFW.ParameterSetCollectionCount > 0 Then
                 Return build(oImageType, oFW.ParameterSetCollectionList.Item(0), btImage, intFreeSpace)
             Else
@@ -30,7 +32,7 @@ Namespace EpromImage
         ''' An empty set list returns False, so the list overload is never reached with zero sets
         ''' from here.
         ''' </summary>
-        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+        Public Overridable Function build(oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
             If oPSC.ParameterSetList.Count > 0 Then
                 Return build(oImageType, oPSC, oPSC.ParameterSetList, btImage, intFreeSpace)
             Else
@@ -38,11 +40,16 @@ Namespace EpromImage
             End If
         End Function
 
-        Public Overridable Function build(oImageType As ObjectData.enFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, oParameterSet As ObjectData.clsParameterSet, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+        Public Overridable Function build(oImageType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType, oPSC As ObjectData.clsParameterSetCollection, oParameterSet As ObjectData.clsParameterSet, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
             Return build(oImageType, oPSC, New List(Of ObjectData.clsParameterSet) From {oParameterSet}, btImage, intFreeSpace)
         End Function
 
-        Public MustOverride Function getFWGroupLengths(Optional oFWGroupType As ObjectData.enFWParameterGroupType = ObjectData.enFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
+        ''' <summary>
+        ''' A family that keeps no group table returns an empty list.
+        ''' </summary>
+        Public Overridable Function getFWGroupLengths(Optional oFWGroupType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType = Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL) As SortedList(Of Integer, Integer)
+            Return New SortedList(Of Integer, Integer)
+        End Function
         Public Overridable Function getMetaData(bMetaData As Byte()) As List(Of ObjectData.clsMetadataElement)
             Return New List(Of ObjectData.clsMetadataElement)
         End Function
@@ -129,9 +136,17 @@ Namespace EpromImage
             Next
         End Sub
 
-        Default Public MustOverride ReadOnly Property ParameterSet(iParameterSet As Integer) As ObjectData.clsParameterSet
+        Default Public Overridable ReadOnly Property ParameterSet(iParameterSet As Integer) As ObjectData.clsParameterSet
+            Get
+                Return ParameterSetCollection.ParameterSetList(iParameterSet)
+            End Get
+        End Property
 
-        Public MustOverride ReadOnly Property ParameterSetCollection() As ObjectData.clsParameterSetCollection
+        Public Overridable ReadOnly Property ParameterSetCollection() As ObjectData.clsParameterSetCollection
+            Get
+                Return oParamSc
+            End Get
+        End Property
 
         Private bIgnoreCRCErrors As Boolean = False
         Public Property IgnoreCRCErrors() As Boolean
@@ -163,12 +178,73 @@ Namespace EpromImage
         End Function
 
         Public MustOverride Function getParameterValue(oFW As ObjectData.clsFirmware, iParameterSet As Integer, iFK_F_ParameterID As Integer, _
-                                                       iArrayIndex As Integer, iArrayIndexX As Integer, iArrayIndexY As Integer) As Integer
+                                                       iArrayIndex As Integer, iArrayIndexX As Integer, iArrayIndexY As Integer) As Long Implements IControlboxImage.getParameterValue
 
-        Public MustOverride ReadOnly Property MagicNumber() As Integer
-        Public MustOverride ReadOnly Property Password() As Integer
-        Public MustOverride ReadOnly Property Branding() As Integer
-        Public MustOverride ReadOnly Property CountPstEntries() As Integer
+        Public Overridable ReadOnly Property MagicNumber() As Integer
+            Get
+                Return iMagicNumber
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Password() As Integer
+            Get
+                Return iPassword
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Branding() As Integer
+            Get
+                Return iCustomerIDBranding
+            End Get
+        End Property
+        Public Overridable ReadOnly Property CountPstEntries() As Integer
+            Get
+                Return iCountPstEntries
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Each family derives the hardware info (magic number, alignment, endianness, image size)
+        ''' from the firmware in its own way.
+        ''' </summary>
+        Protected MustOverride Sub initHardwareInfo(oFW As ObjectData.clsFirmware)
+
+        ''' <summary>
+        ''' Setting the firmware rebuilds the hardware info, so alignment, endianness and image size
+        ''' follow the new firmware.
+        ''' </summary>
+        Public Property Firmware() As ObjectData.clsFirmware
+            Get
+                Return oFirmware
+            End Get
+            Set(value As ObjectData.clsFirmware)
+                oFirmware = value
+                initHardwareInfo(oFirmware)
+            End Set
+        End Property
+
+        Public ReadOnly Property HardwareInfo As Communication.Base.DataTypes.HardwareInfo
+            Get
+                Return oHardwareInfo
+            End Get
+        End Property
+
+        Public Property EEPROMImage() As Byte()
+            Get
+                Return bEpromImage
+            End Get
+            Protected Set(value As Byte())
+                bEpromImage = value
+            End Set
+        End Property
+
+        Protected oController As ObjectData.IPSCreator
+        Protected oFirmware As ObjectData.clsFirmware
+        Protected oHardwareInfo As Communication.Base.DataTypes.HardwareInfo
+        Protected oParamSc As ObjectData.clsParameterSetCollection
+        Protected bEpromImage As Byte()
+        Protected iMagicNumber As Integer
+        Protected iPassword As Integer
+        Protected iCustomerIDBranding As Integer
+        Protected iCountPstEntries As Integer
 
 
     End Class
