@@ -32,7 +32,7 @@ Namespace CommHigh
 			'memorize the old image
 			Dim aOldImage As Byte() = CType(CommData.EpromImage.Clone(), Byte())
 
-			clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "START", "CT-CMD", enLogType.Debug, enLogStatus.OK)
+			clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "START", "CT-CMD", enLogType.Debug, enLogStatus.SUCCESS)
 			'compare  image in cb by reading
 			oCommErr = UploadGlobalImage(oConnectedControlboxInfo, (iVerifyImageSize, bDongle))
 			If Not oCommErr.Item2.IsError Then
@@ -57,7 +57,7 @@ Namespace CommHigh
 							' The snapshot is put back so the caller's image remains the one that
 							' was written, not the differing read-back.
 							CommData.EpromImage = aOldImage
-							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 							If Not bDongle Then
 								Return (enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommErr_IsrCommNotActivated))
 							Else
@@ -66,10 +66,10 @@ Namespace CommHigh
 						End If
 					Next
 				End If
-				clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "STOP", "CT-CMD", enLogType.Debug, enLogStatus.OK)
+				clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "STOP", "CT-CMD", enLogType.Debug, enLogStatus.SUCCESS)
 			Else
 				' An upload failure is returned unchanged, as no read-back exists to compare.
-				clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+				clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 			End If
 			Return oCommErr
 		End Function
@@ -86,7 +86,7 @@ Namespace CommHigh
 			' The local CRC covers all EpromImage.Length bytes, while the box CRC covers the size
 			' the box reports for its parameter image, so they can only match when those lengths
 			' agree.
-			clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC", "START", "CT-CMD", enLogType.Debug, enLogStatus.OK)
+			clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC", "START", "CT-CMD", enLogType.Debug, enLogStatus.SUCCESS)
 
 			'get data from current oCommData
 			iCalculatedChecksum = CalculateCRC16CCITT1021(CommData.EpromImage, CommData.EpromImage.Length)
@@ -103,7 +103,7 @@ Namespace CommHigh
 					' escape.
 					Try
 						If iCalculatedChecksum <> CInt(lCRCChecksumCB) Then
-							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-Checksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-Checksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 							If Not bDongle Then
 								Return (enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommErr_IsrCommNotActivated))
 							Else
@@ -112,15 +112,15 @@ Namespace CommHigh
 						End If
 
 					Catch ex As Exception
-						clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-ChecksumException", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+						clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-ChecksumException", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 						Return (enCommErr_GetChecksumFailed, New SCommunicationError(enCommErr_ControlBoxCheckSquareSizeFailed, ex))
 
 					End Try
 
-					clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC", "STOP", "CT-CMD", enLogType.Debug, enLogStatus.OK)
+					clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC", "STOP", "CT-CMD", enLogType.Debug, enLogStatus.SUCCESS)
 
 				Else
-					clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-GetChecksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+					clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-GetChecksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 					Return (enCommErr_GetChecksumFailed, serr)
 				End If
 

@@ -140,8 +140,8 @@ Namespace CommHigh
             clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", _
                                                       "START", _
                                                       "CT-CMD", _
-                                                      enLogType.ALL, _
-                                                      enLogStatus.ALL)
+                                                      enLogType.General, _
+                                                      enLogStatus.OTHER)
 
             If bReadSizeFromCB Then
                 'Retry down loading of Image Size ..sometimes the image size was not received was 0 ,retry 3 times 
@@ -170,8 +170,8 @@ Namespace CommHigh
                 clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", _
                                                           "STOP", _
                                                           "CT-CMD", _
-                                                          enLogType.ALL, _
-                                                          enLogStatus.ALL)
+                                                          enLogType.General, _
+                                                          enLogStatus.OTHER)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", _
                                                           "STOP", _

@@ -38,7 +38,7 @@ Namespace CommHigh
 
             ' Connects, optionally refreshes the coding, then checks the controlbox type and
             ' firmware revision. Each step runs only if the previous one reported no error.
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("checkImageVersion", "START", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("checkImageVersion", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
             ' Saved so that the coding parsed in step #1 can be undone at the end.
             Dim oOldDongleData As clsCommunicationBaseHandler.SDongleData = oConnectedControlboxInfo.ConnectedDongle
@@ -102,7 +102,7 @@ Namespace CommHigh
                 End If
             End If
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("checkImageVersion", "STOP", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("checkImageVersion", "STOP", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
             Return functionReturnValue
 
@@ -203,7 +203,7 @@ Namespace CommHigh
             Dim iWrittenData As Integer = 0
 
             ' Without bCommit the image is written but left uncommitted.
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
             ' Only Nothing is rejected here; an empty array goes on to Write with length 0.
             If (parameter.aDataWrite Is Nothing) Then
@@ -354,7 +354,7 @@ Namespace CommHigh
                 functionReturnValue = (CInt(enCommunicationErrors.ERROR_PARAMETER_VALIDATION), New SCommunicationError(ECommunicationError.Argument_Out_Of_Range_BiggerEqual0))
             Else
 
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("uploadAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("uploadAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
                 ' ReDim without Preserve creates a new zeroed array, which goes back through
                 ' ByRef; the array the caller passed in is not filled.
@@ -406,11 +406,11 @@ Namespace CommHigh
 
             Dim functionReturnValue As (enCommunicationErrors, SCommunicationError) = (CInt(enCommunicationErrors.OK), New SCommunicationError(ECommunicationError.Success))
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImage", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
             functionReturnValue = VerifyAdaptiveImageUploadCompareCheck(oConnectedControlboxInfo, parameter.aDataVerify)
             If (Not functionReturnValue.Item2.IsError) Then
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImage", "STOP", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImage", "STOP", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
                 ' The commit only follows a successful compare.
                 If parameter.bCommit Then
                     ' Parameter is valid ==> Do commit
@@ -431,7 +431,7 @@ Namespace CommHigh
             Dim functionReturnValue As (enCommunicationErrors, SCommunicationError) = (CInt(enCommunicationErrors.OK), New SCommunicationError(ECommunicationError.Success))
             Dim intSizeEprom As Integer = 0
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImageUploadCompareCheck", "START", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImageUploadCompareCheck", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
             ' A size of zero passes this test, but UploadAdaptiveImage then rejects it. The caller
             ' gets ERROR_PARAMETER_VALIDATION rather than the verify error.
             If Not ReadAdaptiveParameterSize(oConnectedControlboxInfo, intSizeEprom).IsError AndAlso intSizeEprom >= 0 Then
@@ -458,7 +458,7 @@ Namespace CommHigh
                             Return (CInt(enCommunicationErrors.ERROR_ADAPTIVE_IMAGE_VERIFY), New SCommunicationError(ECommunicationError.Communication_Conversion_Inconsistent_Parameter_Length)) ' 'SS.866.A
                         End If
                     Next
-                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImageUploadCompareCheck", "STOP", "CT-CMD", Tools.Logging.enLogType.Info, Tools.Logging.enLogStatus.Success)
+                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyAdaptiveImageUploadCompareCheck", "STOP", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
                 Else
                     Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", Tools.Logging.enLogType.Error, Tools.Logging.enLogStatus.Failure)

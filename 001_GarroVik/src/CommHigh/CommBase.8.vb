@@ -30,7 +30,7 @@ Partial Public Class CommBase
         Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim nWrittenData As Integer = 0
 
-        clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.Info, enLogStatus.Success)
+        clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
 
         ' A null image is rejected before the control box is touched. An empty array is not
         ' rejected here and goes on to a zero-length write.
@@ -334,7 +334,7 @@ Partial Public Class CommBase
             Return (enCommunicationErrors.V850CommonErrorChip_UploadFactoryImage_InvalidParameter, New SCommunicationError(ECommunicationError.V850_EpromSizeInvalid))
         End If
 
-        clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "START", "CT-CMD", enLogType.Info, enLogStatus.Success)
+        clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
 
         ' The ReDim discards the caller's array and gives exactly intEPROMImageSize bytes (upper
         ' bound size - 1), which sets how many bytes are read.
@@ -368,7 +368,7 @@ Partial Public Class CommBase
     Public Function VerifyFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (aDataWrite As Byte(), doCommit As Boolean), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
         Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
-        clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.Info, enLogStatus.Success)
+        clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
 
         ' The upload is compared with the written data. A commit can follow only after the
         ' comparison passes, and only when doCommit is set.
@@ -376,7 +376,7 @@ Partial Public Class CommBase
         If oBusific.oErrorText.IsError Then
             clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failure)
         Else
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.Info, enLogStatus.Success)
+            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
             If parameter.doCommit Then
                 'ParameterCommit
                 Try

@@ -25,7 +25,7 @@ Namespace CommHigh
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>
         Private Function VerifyFactoryImageUploadCompareCheck(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal aDataVerify As Byte()) As (enCommunicationErrors, SCommunicationError)
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
 
             Dim iVerifyParameterCount = 0
 
@@ -38,7 +38,7 @@ Namespace CommHigh
             Dim aDataUploadVerify(iVerifyParameterCount) As Byte
             Dim oUploadFactoryImageResult = UploadFactoryImage(oConnectedControlboxInfo, iVerifyParameterCount, aDataUploadVerify)
             If oUploadFactoryImageResult.Item2.IsError Then
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.iError, enLogStatus.iError)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
                 Return oUploadFactoryImageResult
             End If
 
@@ -48,11 +48,11 @@ Namespace CommHigh
 
             For i = 0 To aDataUploadVerify.Length - 1
                 If aDataUploadVerify(i) <> aDataVerify(i) Then
-                    clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.iError, enLogStatus.iError)
+                    clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
                     Return (enCommunicationErrors.ErrorVerifyData, New SCommunicationError(ECommunicationError.ErrorParameterInvalid))
                 End If
             Next
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "STOP", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
 
             ' On success the upload's own result tuple is returned, not a fresh no-error value, so
             ' Item1 carries whatever UploadFactoryImage reported.
@@ -172,7 +172,7 @@ Namespace CommHigh
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function DownloadGlobalImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (bCommit As Boolean, bCompareCheck As Boolean, bCheckVersion As Boolean, bFactoryProcess As Boolean, bWriteDNA As Boolean), ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
 
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
             If (Me.CommData.EpromImage Is Nothing) Then Return (enCommunicationErrors.ErrorNoImageToSend, New SCommunicationError(ECommunicationError.ErrorNoImageToSend)) 'keine Parameter zu downloaden
             Dim oDataToSend() As Byte = Me.CommData.EpromImage
             Dim oDownloadError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
@@ -185,7 +185,7 @@ Namespace CommHigh
             ' A count of 0 with no error reaches the success branch, because only positive counts
             ' are checked against the image length below.
             If oDownloadError.Item2.IsError Or iErrorCode < 0 Then 'Errorcode >0 Datenl채nge empfangen
-                clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ErrorCode " & iErrorCode, "CT-CMD", enLogType.iError, enLogStatus.iError)
+                clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ErrorCode " & iErrorCode, "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
 
                 ' The factory process gets its own error code, so callers can tell factory
                 ' download failures from normal ones.
@@ -197,7 +197,7 @@ Namespace CommHigh
 
 
             ElseIf iErrorCode > 0 AndAlso iErrorCode <> Me.CommData.EpromImage.Length Then 'downgeloadete Parameteranzahl stimmt nicht mit zu sendenen Parameteranzahl
-                clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ByteCount " & iErrorCode, "CT-CMD", enLogType.iError, enLogStatus.iError)
+                clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ByteCount " & iErrorCode, "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
 
                 If parameter.bFactoryProcess = False Then
                     Return (enCommunicationErrors.ErrorDownloadImage, New SCommunicationError(ECommunicationError.ErrorWrongParameterCountReceived))
@@ -316,7 +316,7 @@ Namespace CommHigh
                 Return (enCommunicationErrors.StandardErrorValue, New SCommunicationError(ECommunicationError.ErrorCountInvalidParameter))
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+            clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
 
             ' With an explicit 0 To size - 1 range the buffer has exactly iImageSize bytes. A size
             ' of 512 gives indices 0..511.
@@ -325,7 +325,7 @@ Namespace CommHigh
             oCommError = ReadData(oConnectedControlboxInfo, oData)
 
             If oCommError.Item2.IsError Then
-                clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "STOP", "CT-CMD", enLogType.iError, enLogStatus.iError)
+                clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
 
                 If Not parameter.bFactory Then
                     Return oCommError
@@ -354,7 +354,7 @@ Namespace CommHigh
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function VerifyGlobalImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (bCommit As Boolean, bCRCCheck As Boolean, iParameterCRC As Integer), ByRef oCommitError As EXCPCommitErrors) As (enCommunicationErrors, SCommunicationError)
             Dim oCommError As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(ECommunicationError.ErrorNone))
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "START", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+            clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
 
             ' UseCRCCheck selects the verify method. bCRCCheck is forwarded to whichever one runs.
             If UseCRCCheck Then
@@ -364,7 +364,7 @@ Namespace CommHigh
             End If
 
             If Not oCommError.Item2.IsError Then
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.iInfo, enLogStatus.iOk)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.SUCCESS)
 
                 If parameter.bCommit Then
                     Try
@@ -374,7 +374,7 @@ Namespace CommHigh
                     End Try
                 End If
             Else
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.iError, enLogStatus.iError)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
 
             End If
             ' Reached when verify failed or no commit was requested. The verify result is returned

@@ -596,13 +596,13 @@ Namespace CommHigh
 						ret = 0
 					End If
 				Catch ex As ObjectDisposedException
-					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-ObjectDisposedException: " & ex.Message, "STOP", "CT-CMD", enLogType.SILENT, enLogStatus.ERROR)
+					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-ObjectDisposedException: " & ex.Message, "STOP", "CT-CMD", enLogType.DEBUG, enLogStatus.ERROR)
 					ret = -1
 				Catch ex As UnauthorizedAccessException
-					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-UnauthorizedAccessException: " & ex.Message, "STOP", "CT-CMD", enLogType.SILENT, enLogStatus.ERROR)
+					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-UnauthorizedAccessException: " & ex.Message, "STOP", "CT-CMD", enLogType.DEBUG, enLogStatus.ERROR)
 					ret = -1
 				Catch ex As Exception
-					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-GeneralException: " & ex.Message, "STOP", "CT-CMD", enLogType.SILENT, enLogStatus.ERROR)
+					clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-GeneralException: " & ex.Message, "STOP", "CT-CMD", enLogType.DEBUG, enLogStatus.ERROR)
 					ret = -1
 				End Try
 				If Err.Number <> 0 Then

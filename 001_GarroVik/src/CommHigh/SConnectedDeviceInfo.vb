@@ -28,7 +28,7 @@ Public Structure SConnectedDeviceInfo
     Public Structure SDeviceInfo
         Implements IComparable, IComparer
 
-        Public ConnectionType As enDeviceConnectionType
+        Public ConnectionType As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType
         Public DeviceType As Communication.Base.DataTypes.EDevice
         Public BootloaderType As Communication.Base.DataTypes.EBootloader
         Public DeviceVersion As Version
@@ -133,7 +133,7 @@ Public Structure SConnectedDeviceInfo
         Me.DeviceID = ""
         Me.DisplayNameAndVersion = ""
 
-        Me.DeviceInfo.ConnectionType = enDeviceConnectionType.NONE
+        Me.DeviceInfo.ConnectionType = Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType.NONE
         Me.DeviceInfo.DeviceType = 0
         Me.DeviceInfo.BootloaderType = 0
         Me.DeviceInfo.DeviceVersion = New Version(0, 0, 0, 0)
@@ -145,7 +145,7 @@ Public Structure SConnectedDeviceInfo
     End Sub
 
     Public Sub New(ByVal bConnection As Boolean,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    Optional ByVal sDeviceID As String = "")
 
         Me.Connection = bConnection
@@ -166,7 +166,7 @@ Public Structure SConnectedDeviceInfo
 
     Public Sub New(ByVal bConnection As Boolean,
                    ByVal oConnectedDeviceInfo As clsConnectedControlboxInfo,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    ByVal sDisplayNameAndVersion As String,
                    Optional ByVal sDeviceID As String = "")
 
@@ -204,7 +204,7 @@ Public Structure SConnectedDeviceInfo
 
 
     Public Sub New(ByVal bConnection As Boolean,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                    ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
@@ -231,7 +231,7 @@ Public Structure SConnectedDeviceInfo
 
 
     Public Sub New(ByVal bConnection As Boolean,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                    ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
@@ -256,7 +256,7 @@ Public Structure SConnectedDeviceInfo
     End Sub
 
     Public Sub New(ByVal bConnection As Boolean,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                    ByVal oDeviceType As Communication.Base.DataTypes.EDevice,
                    ByVal oDeviceVersion As Version,
@@ -287,7 +287,7 @@ Public Structure SConnectedDeviceInfo
     ''' DeviceVersion, so bootloader entries sort by it.
     ''' </summary>
     Public Sub New(ByVal bConnection As Boolean,
-                   ByVal oCBTypeEnum As enDeviceConnectionType,
+                   ByVal oCBTypeEnum As Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType,
                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo,
                    ByVal oBootloaderType As Communication.Base.DataTypes.EBootloader,
                    ByVal oBootloaderVersion As Version,

@@ -263,7 +263,7 @@ Namespace CommHigh
             Dim fResult As Integer = 0
             Dim iCount As Integer
 
-            clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "START", "CT-CMD", enLogType.ctCMD, enLogStatus.ctOK)
+            clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "START", "CT-CMD", enLogType.ACTIVITY_APP, enLogStatus.SUCCESS)
             If bReadSizeFromCB Then
                 iCount = 0
                 ' Makes at most four reads. After the fourth failure iCount reaches 4 and the loop
@@ -288,9 +288,9 @@ Namespace CommHigh
             End If
 
             If fResult > 0 Then
-                clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "STOP", "CT-CMD", enLogType.ctCMD, enLogStatus.ctOK)
+                clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "STOP", "CT-CMD", enLogType.ACTIVITY_APP, enLogStatus.SUCCESS)
             Else
-                clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "STOP", "CT-CMD", enLogType.ctNone, enLogStatus.ctError)
+                clsFastDebugLogger.doFastLoggingDebugMode("getEpromImageSize", "STOP", "CT-CMD", enLogType.General, enLogStatus.[Error])
             End If
 
             Return fResult

@@ -75,7 +75,7 @@ Namespace CommHigh
 
             Dim enResult As enCommunicationErrors = Nothing
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(checkImageVersion), "START", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(checkImageVersion), "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             ' Kept so the box's dongle data can be restored after the checks.
             Dim oSDongleData As SDongleData = oConnectedControlboxInfo.ConnectedDongle
@@ -124,14 +124,14 @@ Namespace CommHigh
                                                                                                 strFirmwareExpectedInfos)
 
                             If enResult <> enCommunicationErrors.OK Then
-                                clsFastDebugLogger.doFastLoggingDebugMode("INCOMPATIBLE_FIRMWARE_REV", strFirmwareErrInfo & " <> " & strFirmwareExpectedInfos, "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                                clsFastDebugLogger.doFastLoggingDebugMode("INCOMPATIBLE_FIRMWARE_REV", strFirmwareErrInfo & " <> " & strFirmwareExpectedInfos, "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                             End If
                         Else
                             'can't get Version-Info
                             enResult = enCommunicationErrors.RetrieveFWVersionInfo
                         End If
                     Else
-                        clsFastDebugLogger.doFastLoggingDebugMode("INCOMPATIBLE_CONTROLBOX", strCPErrInfo & " <> " & strExpectedIDs, "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                        clsFastDebugLogger.doFastLoggingDebugMode("INCOMPATIBLE_CONTROLBOX", strCPErrInfo & " <> " & strExpectedIDs, "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                     End If
 
                     ' The dongle data uploaded above is only used during the type and firmware
@@ -144,7 +144,7 @@ Namespace CommHigh
             End If
 
             ' There is no early return above, so STOP is logged on every path.
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(checkImageVersion), "STOP", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(checkImageVersion), "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             Return enResult
 
@@ -267,7 +267,7 @@ Namespace CommHigh
             downloadAdaptiveImage = Nothing
             Dim iResult As Integer = 0
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "START", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             'Is Image Data available?
             If aDataWrite Is Nothing Then
@@ -281,7 +281,7 @@ Namespace CommHigh
 
             ' writeAdaptiveDataToCB returns -1 when beginning the download or writing failed.
             If iResult < 0 Then
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "STOP - ErrorCode " & iResult, "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "STOP - ErrorCode " & iResult, "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                 Return enCommunicationErrors.DeviceIO
             Else
                 ' Only a positive count that differs from the image length fails, so 0 bytes
@@ -289,7 +289,7 @@ Namespace CommHigh
                 ' bytes gives DeviceIO.
                 If iResult > 0 Then
                     If iResult <> aDataWrite.Length Then
-                        Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "STOP - ByteCount " & iResult, "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                        Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.downloadAdaptiveImage), "STOP - ByteCount " & iResult, "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                         Return enCommunicationErrors.DeviceIO
                     End If
                 End If
@@ -576,7 +576,7 @@ Namespace CommHigh
                 Return enCommunicationErrors.EpromImageSizeInvalid
             End If
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.uploadAdaptiveImage), "START", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.uploadAdaptiveImage), "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             ' ReDim without Preserve drops the old contents and, through ByRef, replaces the
             ' caller's array.
@@ -585,7 +585,7 @@ Namespace CommHigh
             'READ Parameter-Image into aDataRead ByteArray
             enResult = Me.readAdaptiveDataFromCB(oConnectedControlboxInfo, aDataRead)
             If enResult <> enCommunicationErrors.OK Then
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.uploadAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.uploadAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                 Return enResult
             Else
                 Return enCommunicationErrors.OK
@@ -662,16 +662,16 @@ Namespace CommHigh
 
             verifyAdaptiveImage = Nothing
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "START", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             'READ/UPLOAD USER-Image Parameter-Image and compare with aDataVerify ByteArray
             verifyAdaptiveImage = verifyAdaptiveImageUploadCompareCheck(oConnectedControlboxInfo, aDataVerify)
 
             If verifyAdaptiveImage <> enCommunicationErrors.OK Then
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
             Else
                 'OK
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "STOP", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImage), "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
                 ' Commit happens only after the compare passed, and a commit error replaces the
                 ' CLEAR result.
@@ -694,7 +694,7 @@ Namespace CommHigh
 
             Dim enResult As enCommunicationErrors = Nothing
 
-            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck), "START", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck), "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
             'Read Image-Size from Eprom
             Dim iImageSize As Integer = Me.readAdaptiveParameterSize(oConnectedControlboxInfo)
@@ -720,18 +720,18 @@ Namespace CommHigh
 
                     For i As Integer = 0 To aDataVerify.Length - 1
                         If aCBImage(i) <> aDataVerify(i) Then
-                            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck) & "-ByteCompare", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                            Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck) & "-ByteCompare", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
                             verifyAdaptiveImageUploadCompareCheck = enCommunicationErrors.VerifyDataAreDifferent
                             Exit Function
                         End If
 
                     Next
 
-                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck), "STOP", "CT-CMD", enLogType.INFO, enLogStatus.STATUS)
+                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode(NameOf(Me.verifyAdaptiveImageUploadCompareCheck), "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.INFO)
 
                 Else
                     'READ/UPLOAD Error
-                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                    Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
 
                     ' Upload errors are passed through unchanged instead of being mapped to
                     ' VerifyDataAreDifferent.
@@ -743,7 +743,7 @@ Namespace CommHigh
             Else
                 ' A failed size read is reported as different data, not as a read error.
                 verifyAdaptiveImageUploadCompareCheck = enCommunicationErrors.VerifyDataAreDifferent
-                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.ERR)
+                Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.[Error])
 
                 Exit Function
             End If

@@ -33,7 +33,7 @@ Namespace CommHigh
 
             Dim intWrittenBytes As Integer = 0
 
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.DEBUG_LOG, enLogStatus.OK)
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.DEBUG, enLogStatus.SUCCESS)
 
             ' writeFactoryDataToCB reads aDataWrite.Length, so Nothing is rejected first.
             If (aDataWrite Is Nothing) Then
@@ -45,10 +45,10 @@ Namespace CommHigh
             ' writeFactoryDataToCB returns -1 on any error. A count of 0 passes as success; only a
             ' non-zero count that differs from the array length fails.
             If (intWrittenBytes < 0) Then
-                clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ErrorCode " & CStr(intWrittenBytes), "CT-CMD", enLogType.ERROR_LOG, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ErrorCode " & CStr(intWrittenBytes), "CT-CMD", enLogType.[ERROR], enLogStatus.FAILURE)
                 Return enCommunicationErrors.CB_DOWNLOAD_ERROR
             ElseIf (intWrittenBytes > 0 AndAlso intWrittenBytes <> aDataWrite.Length) Then
-                clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ByteCount " & CStr(intWrittenBytes), "CT-CMD", enLogType.ERROR_LOG, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ByteCount " & CStr(intWrittenBytes), "CT-CMD", enLogType.[ERROR], enLogStatus.FAILURE)
                 Return enCommunicationErrors.CB_DOWNLOAD_ERROR
             End If
 
@@ -676,7 +676,7 @@ Namespace CommHigh
                 Return enCommunicationErrors.PARAMETER_OUT_OF_RANGE
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "START", "CT-CMD", enLogType.DEBUG_LOG, enLogStatus.OK)
+            clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "START", "CT-CMD", enLogType.DEBUG, enLogStatus.SUCCESS)
 
 
             'Do NOT delete this as its currently necessary
@@ -689,7 +689,7 @@ Namespace CommHigh
 
             ' An error occurred
             If enError <> enCommunicationErrors.OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "STOP", "CT-CMD", enLogType.ERROR_LOG, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.FAILURE)
                 ' On failure the caller's array is already the new zero-filled buffer of the
                 ' requested size, not the one it passed in.
                 Return enError

@@ -74,19 +74,19 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 	Protected Function verifyFactoryImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal aDataVerify() As Byte, ByRef oCommitError As GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors, Optional ByVal bCommit As Boolean = False) As enCommunicationErrors
 		Dim errResult As enCommunicationErrors = 0
 
-		Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
+		Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
 		errResult = verifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo, aDataVerify)
 
 		If errResult = enCommunicationErrors.OK Then
-			Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
+			Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 			If bCommit = True Then
 				' Commit runs only after the compare has passed, and its result replaces the
 				' compare result.
 				errResult = commitWrittenFactoryDataToCB(oConnectedControlboxInfo, oCommitError)
 			End If
 		Else
-			Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+			Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 		End If
 
 		Return errResult
@@ -104,7 +104,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		Dim errInternal As enCommunicationErrors = 0
 		Dim errResult As enCommunicationErrors = 0
 
-		Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "START", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
+		Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 		'===>lesen
 		Dim lengthOfFacotryParemterSpace As Integer
 		lengthOfFacotryParemterSpace = readFactoryParameterSize(oConnectedControlboxInfo)
@@ -126,18 +126,18 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 				For i As Integer = 0 To aDataRead.Length - 1 Step 1
 					' The first differing byte ends the compare and returns IncompatibleFirmware.
 					If aDataRead(i) <> aDataVerify(i) Then
-						Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+						Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 						errResult = enCommunicationErrors.IncompatibleFirmware
 						Return errResult
 					End If
 				Next i
-				Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "STOP", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
+				Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "STOP", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 			Else
-				Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+				Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 			End If
 		Else
 			errInternal = enCommunicationErrors.IncompatibleFirmware
-			Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+			Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 		End If
 
 		errResult = errInternal
@@ -442,7 +442,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		Dim iErrCode As Integer = 0
 		Dim iErrByteCount As Integer = 0
 
-		Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", Logging.enLogType.InfoLog, Logging.enLogStatus.Success)
+		Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", Tools.Logging.enLogType.INFORMATION, Tools.Logging.enLogStatus.Success)
 
 		' Without an image nothing is written to the box.
 		If EpromImage Is Nothing Then
@@ -454,7 +454,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		' the download, while a return of zero is taken as success.
 		iErrCode = writeDataToCB(oConnectedControlboxInfo, EpromImage, bBeginParameterDownload)
 		If iErrCode < 0 Then
-			Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ErrorCode " & iErrCode, "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+			Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ErrorCode " & iErrCode, "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 			' In dongle mode every write failure is reported as DongleFilterDoesNotMatch instead
 			' of CBDataDownloadError.
 			If bDongle = False Then
@@ -467,7 +467,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 				' case of successfully written Byte > 0!
 				iErrByteCount = iErrCode
 				If iErrByteCount <> EpromImage.Length Then
-					Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ByteCount " & iErrByteCount, "CT-CMD", Logging.enLogType.ErrorLog, Logging.enLogStatus.Error)
+					Tools.Logging.clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "STOP - ByteCount " & iErrByteCount, "CT-CMD", Tools.Logging.enLogType.[ERROR], Tools.Logging.enLogStatus.Error)
 					If bDongle = False Then
 						Return enCommunicationErrors.CBDataDownloadError
 					Else

@@ -296,7 +296,7 @@ Namespace CommHigh
             ReDim btTempArray(intEPROMImageSize - 1)
             lastDataReadError = readDataFromCB(oConnectedControlboxInfo, btTempArray)
             If lastDataReadError <> CType(0, enCommunicationErrors) Then
-                clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                clsFastDebugLogger.doFastLoggingDebugMode("uploadImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
 
                 If Not bDongle Then
                     Return lastDataReadError
@@ -376,7 +376,7 @@ Namespace CommHigh
                     lastError = commitWrittenDataToCB(oConnectedControlboxInfo, oCommitError, bDongle)
                 End If
             Else
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
             End If
 
             Return lastError
@@ -406,7 +406,7 @@ Namespace CommHigh
                             ' Me.EpromImage keeps the uploaded copy, whose content is identical.
                             Me.EpromImage = btEpromImageBup
 
-                            clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                            clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
 
                             If Not bDongle Then
                                 Return enCommunicationErrors.USM_Port_ERROR_VERIFY_FAILED
@@ -419,7 +419,7 @@ Namespace CommHigh
                     clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "STOP", "CT-CMD")
                 End If
             Else
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
             End If
 
             Return lastError
@@ -445,14 +445,14 @@ Namespace CommHigh
             If lastError <> CType(0, enCommunicationErrors) Then GoTo quickEnd
             lastError = getChecksumFromCB(oConnectedControlboxInfo, iCBChecksum)
             If lastError <> CType(0, enCommunicationErrors) Then
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-GetChecksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-GetChecksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
                 GoTo quickEnd
             End If
             Try
                 ' CInt throws OverflowException for a Long outside the Int32 range. The Catch
                 ' turns that into USM_Generic_Error instead of a verify failure.
                 If iCalculatedChecksum <> CInt(iCBChecksum) Then
-                    clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-Checksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                    clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-Checksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
                     If Not bDongle Then
                         Return enCommunicationErrors.USM_Port_ERROR_VERIFY_FAILED
                     Else
@@ -461,7 +461,7 @@ Namespace CommHigh
                 End If
 
             Catch ex As Exception
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-ChecksumException", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Exception)
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-ChecksumException", "STOP", "CT-CMD", enLogType.Error, enLogStatus.[Error])
                 Return enCommunicationErrors.USM_Generic_Error
             End Try
             clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC", "STOP", "CT-CMD")

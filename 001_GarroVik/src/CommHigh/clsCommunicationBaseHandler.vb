@@ -636,13 +636,13 @@ Namespace CommHigh
                         iResult = 0
                     End If
                 Catch ex As ObjectDisposedException
-                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-ObjectDisposedException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-ObjectDisposedException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
                     iResult = -1
                 Catch ex As UnauthorizedAccessException
-                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-UnauthorizedAccessException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-UnauthorizedAccessException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
                     iResult = -1
                 Catch ex As Exception
-                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-GeneralException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failed)
+                    clsFastDebugLogger.doFastLoggingDebugMode("openCOMPort-GeneralException: " & ex.Message, "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
                     iResult = -1
                 End Try
                 ' VB sets Err when an exception is caught, and a stale value may remain from

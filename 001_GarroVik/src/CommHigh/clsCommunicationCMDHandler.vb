@@ -240,7 +240,7 @@ Namespace CommHigh
 
             ' Either STOP entry is logged exactly once per call that reaches this point.
             If oReturnCode <> enCommunicationErrors.OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD")
             End If
@@ -292,7 +292,7 @@ Namespace CommHigh
             Dim oReturnCode As enCommunicationErrors = MyBase.connectControlbox(oConnectedControlboxInfo)
 
             If oReturnCode <> enCommunicationErrors.OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("connectControlbox", "STOP", "CT-CMD")
             End If
@@ -320,7 +320,7 @@ Namespace CommHigh
             ' Both branches return the base code. The Else branch returns COMM_OK, which is what
             ' oReturnCode holds there.
             If oReturnCode <> enCommunicationErrors.OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("disconnectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("disconnectControlbox", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
                 Return oReturnCode
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("disconnectControlbox", "STOP", "CT-CMD")
@@ -786,7 +786,7 @@ Namespace CommHigh
 
             ' Both outcomes log a STOP entry under the same "flashFirmwareProduction" name used by
             ' the other overload.
-            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
         ''' <summary>
@@ -797,7 +797,7 @@ Namespace CommHigh
             ' Same fixed first two arguments as the overload above.
             Dim oReturnCode As enCommunicationErrors = flashFirmware(False, True)
 
-            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            If oReturnCode = enCommunicationErrors.OK Then clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD") Else clsFastDebugLogger.doFastLoggingDebugMode("flashFirmwareProduction", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -902,7 +902,7 @@ Namespace CommHigh
             Dim oReturnCode As enCommunicationErrors = commitWrittenDataToCB(Nothing, lstConnectedControlboxInfo)
 
             If oReturnCode <> enCommunicationErrors.OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("commitDataToCB", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("commitDataToCB", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("commitDataToCB", "STOP", "CT-CMD")
             End If
@@ -927,7 +927,7 @@ Namespace CommHigh
                 Return bReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("readParametrizationInfos", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("readParametrizationInfos", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILURE)
             Return bReturnCode
         End Function
 
@@ -945,7 +945,7 @@ Namespace CommHigh
                 Return bReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("writeParametrizationInfos", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("writeParametrizationInfos", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILURE)
             Return bReturnCode
         End Function
 
@@ -972,7 +972,7 @@ Namespace CommHigh
             If bReturnCode Then
                 clsFastDebugLogger.doFastLoggingDebugMode("uploadControlboxName", "STOP", "CT-CMD")
             Else
-                clsFastDebugLogger.doFastLoggingDebugMode("uploadControlboxName", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILED)
+                clsFastDebugLogger.doFastLoggingDebugMode("uploadControlboxName", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILURE)
             End If
 
             Return bReturnCode
@@ -993,7 +993,7 @@ Namespace CommHigh
                 Return bReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadControlboxName", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadControlboxName", "STOP", "CT-CMD", enLogType.WARNING, enLogStatus.FAILURE)
             Return bReturnCode
         End Function
 
@@ -1274,7 +1274,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("readInternalProdcutInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("readInternalProdcutInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1294,7 +1294,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1311,7 +1311,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("writeInternalProductInfo", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1328,7 +1328,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("readIUCharacteristic", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("readIUCharacteristic", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1342,7 +1342,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("writeIUCharacteristic", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("writeIUCharacteristic", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1356,7 +1356,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("readHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("readHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1370,7 +1370,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("writeHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("writeHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1386,7 +1386,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("mergeAndWriteHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("mergeAndWriteHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 
@@ -1402,7 +1402,7 @@ Namespace CommHigh
                 Return oReturnCode
             End If
 
-            clsFastDebugLogger.doFastLoggingDebugMode("mergeHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILED)
+            clsFastDebugLogger.doFastLoggingDebugMode("mergeHWCalibData", "STOP", "CT-CMD", enLogType.ERROR, enLogStatus.FAILURE)
             Return oReturnCode
         End Function
 

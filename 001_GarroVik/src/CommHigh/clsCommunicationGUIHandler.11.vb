@@ -380,7 +380,7 @@ Partial Public Class clsCommunicationGUIHandler
         ' PAUSE leaves the thread paused while the status is cleared and the port is switched. The
         ' resume at the end uses GotoDisconnect. The new port is not opened here.
         Call disconnectControlbox(enCCThreadHandling.PAUSE, True)
-        CommunicationHelper.CommHigh.ConnectionCheckThread.updateCommStatusInfo(New SConnectedDeviceInfo(False, enDeviceConnectionType.NONE, ""))
+        CommunicationHelper.CommHigh.ConnectionCheckThread.updateCommStatusInfo(New SConnectedDeviceInfo(False, Global.GarroVik.Communication.Base.DataTypes.EDeviceConnectionType.NONE, ""))
         COMPort = strCOMPort
         SessionData.updateGUIDisplayUpdate(New clsDisplayUpdateInfo(clsDisplayUpdateInfo.enDisplayUpdateScope.enUpdateScopeTotal))
         CommunicationHelper.CommHigh.ConnectionCheckThread.resume_CBCommunication(enConnectionState.GotoDisconnect)

@@ -873,7 +873,7 @@ Namespace EpromImage
             If oMft.setPointer(intFreeSpace) Then
                 btImage = oMft.buildMft()
             Else
-                clsHandledExceptionReport.logLog(New clsLog("CT", Tools.Logging.enLogType.lt_Error, enLogStatus.ls_Error, "Build EEPROM Image", "Not enough bytes free to build image. Free Space Difference: " & intFreeSpace, True), "", "", "", "ConfigTool has encountered a problem", Nothing, False, False, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, "")
+                clsHandledExceptionReport.logLog(New clsLog("CT", Tools.Logging.enLogType.[ERROR], enLogStatus.[Error], "Build EEPROM Image", "Not enough bytes free to build image. Free Space Difference: " & intFreeSpace, True), "", "", "", "ConfigTool has encountered a problem", Nothing, False, False, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, "")
                 Return False
             End If
             Return True

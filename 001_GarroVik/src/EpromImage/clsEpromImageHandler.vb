@@ -145,7 +145,7 @@ Namespace EpromImage
                 End If
 
             Catch ex As Exception
-                clsHandledExceptionReport.logLog(Of clsLog)(New clsLog("CT", enLogType.Exception, enLogStatus.Failed, "Build EEPROM Image", "Build error: " & ex.Message, True), "", "", "", "ConfigTool has encountered a problem", Nothing, False, False, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, "")
+                clsHandledExceptionReport.logLog(Of clsLog)(New clsLog("CT", enLogType.Exception, enLogStatus.FAILURE, "Build EEPROM Image", "Build error: " & ex.Message, True), "", "", "", "ConfigTool has encountered a problem", Nothing, False, False, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, "")
                 ' Any exception reports zero free space and failure, whatever earlier passes
                 ' produced.
                 intFreeSpace = 0

@@ -117,9 +117,9 @@ Public Class clsEpromImageHelper
             oFWParamCommon = oBitArraycontainer.FWParamCommon
 
             Select Case oBitArraycontainer.DataType
-                Case enParameterDataType.Bit
+                Case enParameterDataType.BITFIELD
                     oBitArray = oBitArraycontainer.BitStream
-                Case enParameterDataType.Bitpattern, enParameterDataType.Integer
+                Case enParameterDataType.BITVECTOR, enParameterDataType.GENERAL
                     'Bitfield bearbeiten
                     If oTempFWParamCommon Is Nothing = False Then
                         If oTempFWParamCommon.ParameterTypeEn = oBitArraycontainer.DataType Then
@@ -153,13 +153,13 @@ Public Class clsEpromImageHelper
                     ' oTempBitArray holds the accumulated container of the current run, and this
                     ' is what gets emitted when the run is closed.
                     oTempBitArray = oBitArray
-                Case enParameterDataType.String
+                Case enParameterDataType.[String]
                     oBitArray = oBitArraycontainer.BitStream
                 Case enParameterDataType.Block
                     oBitArray = oBitArraycontainer.BitStream
             End Select
 
-            If oBitArraycontainer.DataType = enParameterDataType.Bitpattern Or oBitArraycontainer.DataType = enParameterDataType.Integer Then
+            If oBitArraycontainer.DataType = enParameterDataType.BITVECTOR Or oBitArraycontainer.DataType = enParameterDataType.GENERAL Then
                 If bField Then
                     Dim useAlignment As Boolean = oHardwareInfo.UseAlignment
                     bField = False
@@ -170,7 +170,7 @@ Public Class clsEpromImageHelper
             Else
                 ' A run of bitfield entries was open before this non-bitfield entry, so its
                 ' container is emitted first to keep the result in parameter order.
-                If oBitfieldStartParameterBitArray Is Nothing = False AndAlso (oBitfieldStartParameterBitArray.DataType = enParameterDataType.Bitpattern Or oBitfieldStartParameterBitArray.DataType = enParameterDataType.Integer) Then
+                If oBitfieldStartParameterBitArray Is Nothing = False AndAlso (oBitfieldStartParameterBitArray.DataType = enParameterDataType.BITVECTOR Or oBitfieldStartParameterBitArray.DataType = enParameterDataType.GENERAL) Then
                     'Last command had no bitfield and bitfield active
                     If oTempFWParamCommon Is Nothing = False Then
                         If Not oTempFWParamCommon.Equals(oBitfieldStartFWParamCommon) Then
@@ -193,13 +193,13 @@ Public Class clsEpromImageHelper
 
             oTempFWParamCommon = oBitArraycontainer.FWParamCommon
 
-            If (oBitArraycontainer.DataType = enParameterDataType.Bitpattern Or oBitArraycontainer.DataType = enParameterDataType.Integer) And oBitfieldStartFWParamCommon IsNot oFWParamCommon Then
+            If (oBitArraycontainer.DataType = enParameterDataType.BITVECTOR Or oBitArraycontainer.DataType = enParameterDataType.GENERAL) And oBitfieldStartFWParamCommon IsNot oFWParamCommon Then
                 ' The last entry is never followed by a non-bitfield entry, so an open run is
                 ' emitted here instead.
                 If iStep = alParameterBitArrays.Count - 1 Then
                     alBitFields.Add(New clsBitArrayHelper(oBitArray))
                 End If
-            ElseIf (oBitArraycontainer.DataType = enParameterDataType.Bitpattern Or oBitArraycontainer.DataType = enParameterDataType.Integer) And oBitfieldStartFWParamCommon Is oFWParamCommon Then
+            ElseIf (oBitArraycontainer.DataType = enParameterDataType.BITVECTOR Or oBitArraycontainer.DataType = enParameterDataType.GENERAL) And oBitfieldStartFWParamCommon Is oFWParamCommon Then
 
             End If
             iStep += 1
@@ -373,7 +373,7 @@ Public Class clsEpromImageHelper
         If oParameterParent Is Nothing Then
             iArraySize = oFirmware.getArraySizeForParameter(oParameterCommon)
         Else
-            If oParameterCommon.ParameterTypeEn = enParameterDataType.Integer Then
+            If oParameterCommon.ParameterTypeEn = enParameterDataType.GENERAL Then
                 iArraySize = oFirmware.getArraySizeForParameter(oParameterCommon)
             Else
                 iArraySize = oFirmware.getArraySizeForParameter(oParameterParent)
@@ -387,7 +387,7 @@ Public Class clsEpromImageHelper
         End If
 
         'Create parameterBitArrayContainer
-        If oParameterCommon.ParameterTypeEn = enParameterDataType.Bit Then
+        If oParameterCommon.ParameterTypeEn = enParameterDataType.BITFIELD Then
             Dim oTempBitArray(0) As BitArray
 
             ' One bit per element, with element i at index i, all in a single BitArray.
@@ -409,10 +409,10 @@ Public Class clsEpromImageHelper
                 End If
             Next
 
-            oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.Bit, 1, oHardwareInfo)
+            oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.BITFIELD, 1, oHardwareInfo)
             oBitArrayContainer.Values = oTempBitArray
         Else
-            If oParameterCommon.ParameterTypeEn = enParameterDataType.Bitpattern Then
+            If oParameterCommon.ParameterTypeEn = enParameterDataType.BITVECTOR Then
                 If oParameterParent Is Nothing Then
                     Dim oTempBitArray(0) As BitArray
 
@@ -429,7 +429,7 @@ Public Class clsEpromImageHelper
 
                     clsEpromImageHelper.insertIntValueIntoBitArray(iValue, oTempValueBitArray)
 
-                    oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.Bitpattern, iArraySize, oHardwareInfo)
+                    oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.BITVECTOR, iArraySize, oHardwareInfo)
 
                     oTempBitArray(0) = oTempValueBitArray
                     oBitArrayContainer.Values = oTempBitArray
@@ -450,7 +450,7 @@ Public Class clsEpromImageHelper
                         oTempValueBitArray = New BitArray(oParameterCommon.Container_Size)
 
                         clsEpromImageHelper.insertIntValueIntoBitArray(iValue, oTempValueBitArray)
-                        oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.Bitpattern, iArraySize, oHardwareInfo)
+                        oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.BITVECTOR, iArraySize, oHardwareInfo)
 
                         oTempBitArray(i) = oTempValueBitArray
                     Next
@@ -458,7 +458,7 @@ Public Class clsEpromImageHelper
                     oBitArrayContainer.Values = oTempBitArray
                 End If
             Else
-                If oParameterCommon.ParameterTypeEn = enParameterDataType.Integer Then
+                If oParameterCommon.ParameterTypeEn = enParameterDataType.GENERAL Then
                     If oParameterCommon.Container_Size < 1 Then
                         Throw New exConfigurationException("Configuration Error: Container_Size for Parameter ID: " &
                                                            oParameterCommon.ID.ToString & " is lower then 1!")
@@ -509,10 +509,10 @@ Public Class clsEpromImageHelper
                     Next
 
                     oReturnBitArray(0) = oTempParameterBitArray
-                    oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.Integer, iArraySize, oHardwareInfo)
+                    oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.GENERAL, iArraySize, oHardwareInfo)
                     oBitArrayContainer.Values = oReturnBitArray
                 Else
-                    If oParameterCommon.ParameterTypeEn = enParameterDataType.String Then
+                    If oParameterCommon.ParameterTypeEn = enParameterDataType.[String] Then
                         ' Size is the bit count rounded up to whole bytes, e.g. 12 bits become 16,
                         ' so each character slot occupies full bytes.
                         Dim Size As Integer = getBitArraySizeForSingleParameter(oParameterCommon, True)
@@ -569,7 +569,7 @@ Public Class clsEpromImageHelper
                             oreturnBitArray(i) = oTempParameterBitArray
                         Next
 
-                        oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.String, iArraySize, oHardwareInfo)
+                        oBitArrayContainer = New clsBitArrayContainer(oFirmware, oParameterCommon, enParameterDataType.[String], iArraySize, oHardwareInfo)
                         oBitArrayContainer.Values = oreturnBitArray
                     End If
                 End If

@@ -156,7 +156,7 @@ Public Class clsFwParamHelper
             iArrayZ = 0
         End If
         iOffset = arOffset(iArrayX, iArrayY, iArrayZ)
-        If oFwParamCommon.ParameterTypeEn = enParameterDataType.StructOfBitField Or oFwParamCommon.ParameterTypeEn = enParameterDataType.PCC Then
+        If oFwParamCommon.ParameterTypeEn = enParameterDataType.BITFIELDCOMPOUND Or oFwParamCommon.ParameterTypeEn = enParameterDataType.PCC Then
             iOffset += ContainerSize
         Else
             iOffset += Bitcount

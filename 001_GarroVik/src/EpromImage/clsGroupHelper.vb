@@ -179,7 +179,7 @@ Public Class clsGroupHelper
                     Me.StartPaddingByte = iAbsoluteStartOffset Mod Me.FwParameterGroup.GroupAlignment
                 Else
                     Dim iOffsetMulHw As Integer = 0
-                    If oPC.ParameterTypeEn = enParameterDataType.Struct Then
+                    If oPC.ParameterTypeEn = enParameterDataType.COMPLEX Then
                         If oPC.Alignment > 0 Then
                             iOffsetMulHw = oPC.Alignment
                         Else
@@ -189,7 +189,7 @@ Public Class clsGroupHelper
                         ' Bitfield structs, PCC and FW_Para align by container width instead of
                         ' bit count.
                         Dim iBitcount As Integer = oPC.Bitcount
-                        If oPC.ParameterTypeEn = enParameterDataType.StructOfBitField Or oPC.ParameterType = enParameterDataType.PCC Or oPC.ParameterType = enParameterDataType.FW_Para Then
+                        If oPC.ParameterTypeEn = enParameterDataType.BITFIELDCOMPOUND Or oPC.ParameterType = enParameterDataType.PCC Or oPC.ParameterType = enParameterDataType.FW_Para Then
                             iBitcount = oPC.Container_Size
                         End If
                         ' IIf evaluates both branches, and CInt rounds half to even. Example: 12 /
@@ -213,7 +213,7 @@ Public Class clsGroupHelper
                 oLastParameter = Nothing
             End If
 
-            If oPC.ParameterTypeEn = enParameterDataType.Struct Then
+            If oPC.ParameterTypeEn = enParameterDataType.COMPLEX Then
                 Dim iAlignmentPadding As Integer = 0
                 'Iss: 2698
                 If Me.oHWInfo.UseAlignment Then
@@ -221,7 +221,7 @@ Public Class clsGroupHelper
                     ' structure's tail padding. The skipped bytes are kept to be added to this
                     ' parameter's padding. Example: 72 to 96 bits counts 3 bytes.
                     If iLastParameterAlignment > 1 Then
-                        If oLastParameter IsNot Nothing AndAlso oLastParameter.ParameterTypeEn = enParameterDataType.Struct Then
+                        If oLastParameter IsNot Nothing AndAlso oLastParameter.ParameterTypeEn = enParameterDataType.COMPLEX Then
                             Dim iDbLastOffset As Integer = intOffset
                             intOffset = clsConvert.getAlignedOffset(intOffset, iLastParameterAlignment)
                             If iDbLastOffset <> intOffset Then
@@ -309,7 +309,7 @@ Public Class clsGroupHelper
                             lLastParameter = Nothing
                         End If
 
-                        If oPC_child.ParameterTypeEn = enParameterDataType.Struct Then
+                        If oPC_child.ParameterTypeEn = enParameterDataType.COMPLEX Then
                             ' A nested structure uses this structure as parent and the current
                             ' instance index, so its members write into that instance's slot. The
                             ' returned offset is byte-aligned.
@@ -322,7 +322,7 @@ Public Class clsGroupHelper
                             intOffset = initOffset(intOffset, lLastParameter, oPC_child, oPC, iActArrayIndexRecursivly, iDbLastOffset)
 
                             'I-3986
-                            If oPC_child.ParameterTypeEn <> enParameterDataType.StructOfBitField And oPC_child.ParameterTypeEn <> enParameterDataType.PCC Then
+                            If oPC_child.ParameterTypeEn <> enParameterDataType.BITFIELDCOMPOUND And oPC_child.ParameterTypeEn <> enParameterDataType.PCC Then
                                 ' Only standalone members record padding; bitfield-struct and PCC
                                 ' members share containers.
                                 If Me.oHWInfo.UseAlignment Then
@@ -362,7 +362,7 @@ Public Class clsGroupHelper
                 'I-3340
                 If Me.oHWInfo.UseAlignment Then
                     If iLastParameterAlignment > 1 Then
-                        If oLastParameter IsNot Nothing AndAlso oLastParameter.ParameterTypeEn = enParameterDataType.Struct Then
+                        If oLastParameter IsNot Nothing AndAlso oLastParameter.ParameterTypeEn = enParameterDataType.COMPLEX Then
                             Dim iDbLastOffset As Integer = intOffset
                             intOffset = clsConvert.getAlignedOffset(intOffset, iLastParameterAlignment)
                             If iDbLastOffset <> intOffset Then
@@ -486,7 +486,7 @@ Public Class clsGroupHelper
 
             ' The explicit alignment of the structure itself is kept apart in iparentAlignment so
             ' the hardware limit cannot cut it.
-            If oFwParam.ParameterTypeEn = enParameterDataType.Struct AndAlso oFwParam.HasAlignment Then
+            If oFwParam.ParameterTypeEn = enParameterDataType.COMPLEX AndAlso oFwParam.HasAlignment Then
 
                 If oFwParam.Alignment > iAlignmentParameter Then
                     iAlignmentParameter = oFwParam.Alignment
@@ -499,7 +499,7 @@ Public Class clsGroupHelper
             Dim lstFwParamCommon As New List(Of clsFWParamCommon)
             ' For a structure only its direct members are examined, nested structures recursively.
             ' Any other type is examined alone.
-            If oFwParam.ParameterTypeEn = enParameterDataType.Struct Then
+            If oFwParam.ParameterTypeEn = enParameterDataType.COMPLEX Then
                 lstFwParamCommon = oFwParam.FWParamCommonList
             Else
                 lstFwParamCommon.Add(oFwParam)
@@ -510,12 +510,12 @@ Public Class clsGroupHelper
                     iAlignmentParameter = oFWParamCommon.Alignment
                 End If
                 Select Case oFWParamCommon.ParameterTypeEn
-                    Case enParameterDataType.Struct
+                    Case enParameterDataType.COMPLEX
                         Dim iAlignment As Integer = calcAlignmentParameter(oFWParamCommon)
                         If iAlignment > iAlignmentParameter Then
                             iAlignmentParameter = iAlignment
                         End If
-                    Case enParameterDataType.Bitfild
+                    Case enParameterDataType.BITFIELD
                         'Iss: 2698
                         Dim iContainerSize As Integer = clsConvert.calcNumberOfBytesFromBitCount(oFWParamCommon.Bitcount)
                         If iContainerSize > iAlignmentParameter Then
@@ -534,7 +534,7 @@ Public Class clsGroupHelper
                             iAlignmentParameter = iBitcount
                         End If
 
-                    Case enParameterDataType.StructOfBitField, enParameterDataType.PCC 'Iss: 5485
+                    Case enParameterDataType.BITFIELDCOMPOUND, enParameterDataType.PCC 'Iss: 5485
                         'Iss: 2592
                         'Änderung des Alignments wenn Parameterbit größer als Containerbit
                         If oFWParamCommon.Container_Size > 0 Then
@@ -599,7 +599,7 @@ Public Class clsGroupHelper
         ElseIf oFwComHlp.FwParameterCommon.ParameterTypeEn = enParameterDataType.PCC Then
             'C-Logic Bearbeitung
             intFwArraySize = oFwComHlp.ArraySize
-        ElseIf (oFwComHlp.FwParameterCommon.ParentID <> oParent.ID) AndAlso (oFwComHlp.FwParameterCommon.ParameterTypeEn = enParameterDataType.StructOfBitField) Then
+        ElseIf (oFwComHlp.FwParameterCommon.ParentID <> oParent.ID) AndAlso (oFwComHlp.FwParameterCommon.ParameterTypeEn = enParameterDataType.BITFIELDCOMPOUND) Then
             'Strukur notwandig wegen Bitfield
             bAsArrayIndex = True
             intFwArraySize = 1
@@ -625,7 +625,7 @@ Public Class clsGroupHelper
                             iOffsetCopy += 1
                         Next
                     End If
-                Case enParameterDataType.StructOfBitField
+                Case enParameterDataType.BITFIELDCOMPOUND
                     If bAsArrayIndex Then
                         'FW Parameter der struktur müssen immer als ArrayIndex geführt werden. Sind nur die größten Werte als X und Y im parameter enthalten.
                         oFwComHlp.setOffset(iArrayIndex, 0, 0, iOffsetCopy)
@@ -667,7 +667,7 @@ Public Class clsGroupHelper
                     Next
 
 
-                Case enParameterDataType.Bitfild
+                Case enParameterDataType.BITFIELD
 
                     For arrayIndex As Integer = 0 To intFwArraySize - 1
                         ' Top-level bitfields store each array element in its own slot.
@@ -722,7 +722,7 @@ Public Class clsGroupHelper
                 oFwComHlp = dicOffset(oPrecursor.ID)
 
                 'Prüfung der Größe des Containers.
-                If ((oFwComHlp.ParameterType = enParameterDataType.StructOfBitField And oFwParam.ParameterTypeEn = enParameterDataType.StructOfBitField) Or _
+                If ((oFwComHlp.ParameterType = enParameterDataType.BITFIELDCOMPOUND And oFwParam.ParameterTypeEn = enParameterDataType.BITFIELDCOMPOUND) Or _
                     (oFwComHlp.ParameterType = enParameterDataType.PCC And oFwParam.ParameterTypeEn = enParameterDataType.PCC)) AndAlso _
                     oFwComHlp.ContainerSize = oFwParam.Container_Size Then
 
@@ -757,7 +757,7 @@ Public Class clsGroupHelper
         'then the start position is the actual offset+ContainerStartAddress+containerBitSize.
 
         If oPrecursor IsNot Nothing Then
-            If oPrecursor.ParameterTypeEn = enParameterDataType.StructOfBitField Or oPrecursor.ParameterTypeEn = enParameterDataType.PCC Then
+            If oPrecursor.ParameterTypeEn = enParameterDataType.BITFIELDCOMPOUND Or oPrecursor.ParameterTypeEn = enParameterDataType.PCC Then
                 Dim oFwComHlp As clsFwParamHelper = dicOffset(oPrecursor.ID)
                 iOffset = iOffset - oPrecursor.Bitcount - oPrecursor.Bitoffset + oPrecursor.Container_Size
             End If

@@ -255,6 +255,20 @@ Namespace ObjectData
         GENERAL = 3
         COMPLEX = 4
         BITFIELDCOMPOUND = 5
+        ''' <summary>
+        ''' Kinds the EEPROM image helpers (CommHigh) tell apart beside the stored types: PC-side
+        ''' parameter, firmware parameter, text, block of parameters, register array and the
+        ''' physical calibration helpers.
+        ''' </summary>
+        PCC = 6
+        FW_Para = 7
+        [String] = 8
+        Block = 9
+        cArrayRegisterFwParameterCommon = 10
+        CPhysCalHlpSimpleInt = 11
+        CPhysCalHlpSimpleFloat = 12
+        CPhysCalHlpSimpleDouble = 13
+        CPhysCalHlpComplex = 14
     End Enum
 
     ''' <summary>
