@@ -311,7 +311,9 @@ namespace GarroVik.Communication.Base.DataTypes
 
         public enum EAlignmentModel
         {
-            LINEAR = 0
+            LINEAR = 0,
+            // The EEPROM image families (001) set this where the firmware gives no model.
+            UNKNOWN = -1
         }
 
         private enum EPaddingByte : byte
