@@ -119,7 +119,7 @@ Namespace EpromImage
 
             Try
                 EEPROMImage = bImageData
-                iNumberOfParamGroups = Firmware.get_FWParameterGroupListGlobal(True).Count
+                iNumberOfParamGroups = Firmware.FWParameterGroupListGlobal(True).Count
 
                 initFwGroupHelper(True)
                 initPayloadData(HardwareInfo.EFWParameterGroupType.Global, 0)
@@ -158,7 +158,7 @@ Namespace EpromImage
                         If MagicNumber = HardwareInfo.MagicNumber Then
                             ' Every later step reads the header pointers set here.
                             parseMFTElements()
-                            iNumberOfParamGroups = Firmware.get_FWParameterGroupListGlobal(False).Count
+                            iNumberOfParamGroups = Firmware.FWParameterGroupListGlobal(False).Count
 
                             ' Walks the whole interlock chain, from the loaded firmware back to
                             ' its base, so every firmware's groups get helpers.
@@ -224,7 +224,7 @@ Namespace EpromImage
             Dim oError As enCommunicationErrors = 0
 
             Try
-                initFwGroupHelper(Firmware.get_FWParameterGroupListsGlobal(False))
+                initFwGroupHelper(Firmware.FWParameterGroupListsGlobal(False))
                 initFwGroupHelperLCL()
 
             Catch ex As exGeneralException
@@ -268,7 +268,7 @@ Namespace EpromImage
             Dim oFW As clsFirmware = Firmware
 
             Do
-                iReturn += initFwGroupHelper(oFW, oFW.get_FWParameterGroupListGlobal(True))
+                iReturn += initFwGroupHelper(oFW, oFW.FWParameterGroupListGlobal(True))
                 If Not oFW.IsFWInterlockBase Then
                     oFW = oFW.FWInterlockPrecursor
                 Else
@@ -377,7 +377,7 @@ Namespace EpromImage
         Private Sub initPayloadData(oImageType As HardwareInfo.EFWParameterGroupType, iPayloadStartAddress As Integer)
             Dim oPayloadDataObject As clsPayload
             Dim iLength As Integer = 0
-            Dim oParameterSet As clsParameterSet = oController.createParameterSet(ParameterSetCollection, 0, IChangeLogInterface.enChangeLog.NEW_OBJECT)
+            Dim oParameterSet As clsParameterSet = oController.createParameterSet(ParameterSetCollection, 0, IChangeLogInterface.enChangeLog.NewEntry)
             Dim oGroupHelper As clsGroupHelper
 
             Select Case oImageType
@@ -490,7 +490,7 @@ Namespace EpromImage
             oParameterSetCollection.Branding = Branding
             oParameterSetCollection.BuildNr = ConfigBuild
             oParameterSetCollection.clearParameterSetList()
-            oParameterSet = oController.createParameterSet(oParameterSetCollection, iParameterSetId, IChangeLogInterface.enChangeLog.NEW_OBJECT)
+            oParameterSet = oController.createParameterSet(oParameterSetCollection, iParameterSetId, IChangeLogInterface.enChangeLog.NewEntry)
             oParameterSet.PSGroupNumber = iPSGroupNumber
             oParameterSet.UserStickMask = iUsersticksMask
             oParameterSetCollection.addParameterSet(oParameterSet)
@@ -778,14 +778,14 @@ Namespace EpromImage
             If iPointerToMetadataStart <= iPointerToPayloadDataStart - 1 Then
                 Dim bMetadata As Byte()
                 bMetadata = clsControlboxImage.getByteBlockFromByteArray(EEPROMImage, iPointerToMetadataStart, iPointerToPayloadDataStart - 1)
-                lstMetaDataForPSC = clsControlboxImage.parseMetadata(OD.enParameterStructureType.LOGICdrive, OD.enMetadataScope.PS, bMetadata)
+                lstMetaDataForPSC = clsControlboxImage.parseMetdata(OD.enParameterStructureType.FWInterlock, OD.enMetadataScope.PARAMETERSET, bMetadata)
             End If
         End Sub
 
         Private Sub checkOverallCRC()
             ' Covers everything from byte 0 up to the CRC field at the end of the image, not
             ' including that field.
-            Dim lCRC As Long = clsCRC16.calculateCRC16CCITT_0x29B1(EEPROMImage, 0, iPointerToOverAllCRC)
+            Dim lCRC As Long = Tools.Utilities.clsCRC.calcCrc16(EEPROMImage, 0, iPointerToOverAllCRC)
 
             If Not IgnoreCRCErrors AndAlso lCRC <> OverallCRC Then
                 Throw New exGeneralException("Error: Overall CRC for the image is not correct", enCommunicationErrors.OverallCrcNotCorrect)
@@ -795,7 +795,7 @@ Namespace EpromImage
         Private Sub checkMftCRC()
             ' Covers the header from byte 0 up to the MFT CRC field. This matches buildMFT, which
             ' computes it over the bytes written before appending it.
-            Dim lCRC As Long = clsCRC16.calculateCRC16CCITT_0x29B1(EEPROMImage, 0, iPointerToMftCRC)
+            Dim lCRC As Long = Tools.Utilities.clsCRC.calcCrc16(EEPROMImage, 0, iPointerToMftCRC)
 
             If Not IgnoreCRCErrors AndAlso lCRC <> MFTCRC Then
                 Throw New exGeneralException("Error: Mft CRC is not correct", enCommunicationErrors.MftCrcNotCorrect)
@@ -935,7 +935,7 @@ Namespace EpromImage
             slPayload = New Dictionary(Of clsFirmware, SortedList(Of Integer, clsPayload))
             slPayloadLCL = New SortedList(Of Integer, clsPayload)
 
-            For Each item As KeyValuePair(Of clsFirmware, List(Of clsFWParametergroup)) In Firmware.get_FWParameterGroupListsGlobal(False)
+            For Each item As KeyValuePair(Of clsFirmware, List(Of clsFWParametergroup)) In Firmware.FWParameterGroupListsGlobal(False)
                 Dim oFW As OD.clsFirmware = item.Key
                 ' Each firmware's values come from the first parameter set of its first
                 ' collection, so both must exist.
@@ -1046,7 +1046,7 @@ Namespace EpromImage
 
         Private Function calcCRC(lstBytes As List(Of Byte())) As Integer
             Dim btBytes As Byte() = clsConvert.convertListOfByteArraysToByteArray(lstBytes)
-            Return clsCRC16.calculateCRC16CCITT_0x29B1(btBytes, 0, btBytes.Length)
+            Return Tools.Utilities.clsCRC.calcCrc16(btBytes, 0, btBytes.Length)
         End Function
 #End Region
 

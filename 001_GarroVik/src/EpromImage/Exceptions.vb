@@ -38,6 +38,31 @@ End Namespace
 
 Namespace EpromImage
    ''' <summary>
+   ''' A firmware parameter definition that the image helpers cannot lay out (missing generic
+   ''' parameter, container size below 1, wrong child field type). Fields and constructors match
+   ''' exEpromSizeException.
+   ''' </summary>
+   Public Class exConfigurationException : Inherits System.Exception
+      Private _exMessage As String
+      Private _strClass As String = String.Empty
+      Private _strMethod As String = String.Empty
+
+      Sub New(ByVal strMessage As String)
+         MyBase.New(strMessage)
+         Me._exMessage = strMessage
+      End Sub
+
+      Sub New(ByVal strMessage As String, ByVal strClass As String, ByVal strMethod As String)
+         MyBase.New(strMessage)
+         Me._exMessage = strMessage
+         Me._strClass = strClass
+         Me._strMethod = strMethod
+      End Sub
+   End Class
+End Namespace
+
+Namespace EpromImage
+   ''' <summary>
    ''' Fields and constructors match exEpromSizeException one for one.
    ''' </summary>
    Public Class exParameterdetailNotFoundException : Inherits System.Exception

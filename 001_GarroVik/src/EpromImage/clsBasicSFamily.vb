@@ -507,7 +507,7 @@ Namespace EpromImage
                 If iPDefEndAddress <= iPsDefEndAddress Then Exit For
 
                 btMetadata = getByteBlockFromByteArray(bEpromImage, iPsDefEndAddress, iPDefEndAddress)
-                oParamSetDef.MetaData = parseMetdata(enParameterStructureType.psd, enMetadataScope.ParameterSetDefinition, btMetadata)
+                oParamSetDef.MetaData = parseMetdata(ObjectData.enParameterStructureType.MultiPS, ObjectData.enMetadataScope.PARAMETERSET, btMetadata)
             Next
         End Sub
 
@@ -524,7 +524,7 @@ Namespace EpromImage
             'Set MetaData for Parameterset Collection---------------
             If iPsdStartAddress >= iPstEndAddress Then
                 Dim btMetadata As Byte() = getByteBlockFromByteArray(bEpromImage, iPstEndAddress, iPsdStartAddress)
-                lstMetaDataForPSC = parseMetdata(enParameterStructureType.psd, enMetadataScope.ParameterSetCollection, btMetadata)
+                lstMetaDataForPSC = parseMetdata(ObjectData.enParameterStructureType.MultiPS, ObjectData.enMetadataScope.PARAMETERSETCOLLECTION, btMetadata)
             End If
         End Sub
 
@@ -661,7 +661,7 @@ Namespace EpromImage
             For Each oMftRowElement As clsBasicSMftRowElement In lstMftRowElements
                 iHandsetNr = oMftRowElement.HandsetNumber
                 'Update ParameterSet Collection
-                oNewParameterset = oController.createParameterSet(ParameterSetCollection, iHandsetNr, ObjectData.IChangeLogInterface.enChangeLog.eLogNever)
+                oNewParameterset = oController.createParameterSet(ParameterSetCollection, iHandsetNr, ObjectData.IChangeLogInterface.enChangeLog.NotChanged)
 
                 'Update the Parameterset
                 oNewParameterset.PSGroupNumber = oMftRowElement.ParameterSetGroupNumber
@@ -786,7 +786,7 @@ Namespace EpromImage
         Private Sub checkOverallCrc()
             ' As with the MFT CRC, the range starts at offset 0 and is bounded by the stored field
             ' position.
-            Dim iCalcCrc As Long = clsCRC16.calculateCRC16CCITT_0x29B1(Me.bEpromImage, 0, iPointerToOverAllCRC)
+            Dim iCalcCrc As Long = Tools.Utilities.clsCRC.calcCrc16(Me.bEpromImage, 0, iPointerToOverAllCRC)
             If (Not IgnoreCRCErrors) AndAlso (iCalcCrc <> Me.iOverallCrc) Then
                 Throw New exGeneralException("Error: Overall CRC for the image is not correct", enCommunicationErrors.eImageParseInvalidOverallCrc)
             End If
@@ -795,7 +795,7 @@ Namespace EpromImage
         Private Sub checkMftCrc()
             ' The range starts at offset 0 and is bounded by the CRC field position. A -1 stored
             ' for an unreadable field never equals a 16-bit CRC.
-            Dim iCalcCrc As Long = clsCRC16.calculateCRC16CCITT_0x29B1(Me.bEpromImage, 0, iPointerToMftCRC)
+            Dim iCalcCrc As Long = Tools.Utilities.clsCRC.calcCrc16(Me.bEpromImage, 0, iPointerToMftCRC)
             If (Not IgnoreCRCErrors) AndAlso (Not iCalcCrc = iMftCrc) Then
                 Throw New exGeneralException("Error: Mft CRC is not correct", enCommunicationErrors.eImageParseInvalidMftCrc)
             End If

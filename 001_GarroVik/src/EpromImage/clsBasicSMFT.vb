@@ -443,7 +443,7 @@ Namespace EpromImage
 
             lstMFT.Add(Me.OverAllCRC)
 
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lstMFT)
+            Return clsConvert.convertListOfByteArraysToByteArray(lstMFT)
         End Function
 
         ''' <summary>
@@ -526,19 +526,19 @@ Namespace EpromImage
         End Function
 
         ''' <summary>
-        ''' Maps group number to byte length. FBL_GROUP reads the local-group list; every other type
+        ''' Maps group number to byte length. LCL reads the local-group list; every other type
         ''' reads the main list.
         ''' </summary>
-        Friend Function getFWGroupLengths(Optional ByVal oFWGroupType As enFWParameterGroupType = enFWParameterGroupType.GLOBAL _
+        Friend Function getFWGroupLengths(Optional ByVal oFWGroupType As Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType = Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL _
                                           ) As SortedList(Of Integer, Integer)
 
             Dim slLengths As New SortedList(Of Integer, Integer)
             Dim slPayload As SortedList(Of Integer, clsPayload) = _slPayload
 
             Select Case oFWGroupType
-                Case enFWParameterGroupType.FBL_GROUP
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.LCL
                     slPayload = _slPayloadLCL
-                Case enFWParameterGroupType.CAL_GROUP
+                Case Communication.Base.DataTypes.HardwareInfo.EFWParameterGroupType.GLOBAL
                     slPayload = _slPayload
                 Case Else
                     slPayload = _slPayload
@@ -562,9 +562,9 @@ Namespace EpromImage
         ''' </summary>
         Private Function calcCRC(ByVal lstBytes As List(Of Byte())) As Integer
             Dim intCRC As Integer = 0
-            Dim arData As Byte() = clsConvert.convertListOfByteArraysToSingleByteArray(lstBytes)
+            Dim arData As Byte() = clsConvert.convertListOfByteArraysToByteArray(lstBytes)
 
-            intCRC = clsCRC16.calculateCRC16CCITT_0x29B1(arData, 0, arData.Length)
+            intCRC = Tools.Utilities.clsCRC.calcCrc16(arData, 0, arData.Length)
 
             Return intCRC
         End Function
@@ -626,7 +626,7 @@ Namespace EpromImage
             lstBtImage.Add(clsConvert.convertInteger2ByteArray(_intBuildNr, C_BUILD_NR \ 8)) 'Build Number
             lstBtImage.Add(clsConvert.convertInteger2ByteArray(Me.NumberOfParameterSets, C_PST_COUNT \ 8)) 'countPST
 
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lstBtImage)
+            Return clsConvert.convertListOfByteArraysToByteArray(lstBtImage)
         End Function
 
         ''' <summary>
@@ -641,7 +641,7 @@ Namespace EpromImage
                 lstBtMFTRowImages.Add(oMftRowElement.getMftRowElementAsByteArray())
             Next
 
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lstBtMFTRowImages)
+            Return clsConvert.convertListOfByteArraysToByteArray(lstBtMFTRowImages)
         End Function
 
         Public Function getPayloadIndex() As Byte()
@@ -657,7 +657,7 @@ Namespace EpromImage
                 lstPayLoadElements.Add(oPayLoad.getPayloadObjectAsByteArray)
             Next
 
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lstPayLoadElements)
+            Return clsConvert.convertListOfByteArraysToByteArray(lstPayLoadElements)
         End Function
 
         Public Function getParamSetDefinition() As Byte()
@@ -668,7 +668,7 @@ Namespace EpromImage
                 lstPSD.Add(oParamSetDef.getParamSetDefinitionAsByteArray)
             Next
 
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lstPSD)
+            Return clsConvert.convertListOfByteArraysToByteArray(lstPSD)
         End Function
 
         ''' <summary>

@@ -73,7 +73,7 @@ Namespace EpromImage
                 aBitPayloadIndex = clsEpromImageHelper.insertIntValueIntoBitArray(payload.StartAddress, New BitArray(I_POINTER_TO_PARAMETERGROUP))
                 lByteList.Add(clsConvert.convertBitArrayToByteArray(aBitPayloadIndex))
             Next
-            Return clsConvert.convertListOfByteArraysToSingleByteArray(lByteList)
+            Return clsConvert.convertListOfByteArraysToByteArray(lByteList)
         End Function
 
 

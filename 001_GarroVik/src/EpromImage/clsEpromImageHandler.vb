@@ -85,7 +85,7 @@ Namespace EpromImage
         End Function
 
         Public Shared Function parseMetdata(ByVal oParameterStructureType As enParameterStructureType, ByVal oMetadataScope As enMetadataScope, ByVal btarMetaData As Byte()) As List(Of clsMetadataElement)
-            Return clsControlboxImage.parseMetadata(oParameterStructureType, oMetadataScope, btarMetaData)
+            Return clsControlboxImage.parseMetdata(oParameterStructureType, oMetadataScope, btarMetaData)
         End Function
 
         Public Function buildEEPROMImage(ByVal oController As IPSCreator, ByVal oFWPlatform As EFirmwareFamily, ByVal oFirmware As clsFirmware, ByRef btImage() As Byte, Optional bReduceMetadataIfNecessary As Boolean = True, Optional bDeleteMetadataIfNecessary As Boolean = False, Optional ByRef intFreeSpace As Integer = 0) As Boolean

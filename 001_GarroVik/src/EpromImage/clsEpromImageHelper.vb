@@ -253,7 +253,7 @@ Public Class clsEpromImageHelper
         For Each oFWParamplain As clsFWParamCommon In oFWParamSortList.Values
 
             'create entry for bitarray collection
-            If oFWParamplain.DatatypeEn = enFWParameterType.Block Then
+            If oFWParamplain.DatatypeEn = enFWParameterType.COMPLEX Then
 
                 '-----------------------------------------------------------------------------------------------------
                 ' block creation handling
@@ -265,9 +265,9 @@ Public Class clsEpromImageHelper
                     ' When this call already has a block parent, the recursion keeps that
                     ' outermost block as parent. Array counts and containers of deeper children
                     ' then come from the outer block rather than from intermediate ones.
-                    If oChildFWParam.DatatypeEn = enFWParameterType.Block Then
+                    If oChildFWParam.DatatypeEn = enFWParameterType.COMPLEX Then
                         'child is another block -> recursive call
-                        If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.Block Then
+                        If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.COMPLEX Then
                             'current block is also part of an bockparent (multdim)
                             lstBitArrayBlockParameterContainerList.AddRange(getParameterBitArrays(oFirmware, oFWParamParent, oChildFWParam.FWParamCommonList, oParameterSet, oHardwareInfo))
                         Else
@@ -288,7 +288,7 @@ Public Class clsEpromImageHelper
                             Dim oContainer As clsBitArrayContainer
                             ' Inside nested blocks, leaf children are sized against the outermost
                             ' block parent.
-                            If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.Block Then
+                            If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.COMPLEX Then
                                 oContainer = getBitArrayContainer(oFirmware, oParameterSet, oChildFWParam, oFWParamParent, oHardwareInfo)
                             Else
                                 oContainer = getBitArrayContainer(oFirmware, oParameterSet, oChildFWParam, oFWParamplain, oHardwareInfo)
@@ -311,7 +311,7 @@ Public Class clsEpromImageHelper
 
                 ' Array count of the block container: the outermost block parent's count when
                 ' nested, otherwise this block's own count.
-                If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.Block Then
+                If Not oFWParamParent Is Nothing AndAlso oFWParamParent.DatatypeEn = enFWParameterType.COMPLEX Then
                     iCount = oFirmware.getArraySizeForParameter(oFWParamParent) ''' !!arraycount!
                 Else
                     iCount = oFirmware.getArraySizeForParameter(oFWParamplain) ''' !!arraycount!

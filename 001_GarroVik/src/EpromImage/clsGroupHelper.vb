@@ -171,12 +171,12 @@ Public Class clsGroupHelper
             'Start Offset bei Gruppenumrechnung
             If Me.oHWInfo.UseAlignment AndAlso i = 0 AndAlso iAbsoluteStartOffset > 0 Then
                 'I-6592
-                If Me.FwParameterGroup.HasGroupAlignment Then
+                If Me.FwParameterGroup.MaxAlignment > 1 Then
                     ' With a fixed group alignment the start padding is the byte offset modulo
                     ' that alignment. Example: offset 10 and alignment 4 give 2. This runs only
                     ' for the first parameter, with alignment on and a positive absolute offset.
                     ' Otherwise StartPaddingByte keeps its value, which is 0 initially.
-                    Me.StartPaddingByte = iAbsoluteStartOffset Mod Me.FwParameterGroup.GroupAlignment
+                    Me.StartPaddingByte = iAbsoluteStartOffset Mod Me.FwParameterGroup.MaxAlignment
                 Else
                     Dim iOffsetMulHw As Integer = 0
                     If oPC.ParameterTypeEn = enParameterDataType.COMPLEX Then

@@ -7,7 +7,7 @@ Namespace EpromImage
     ''' alignment, a 1024-byte image and 0x00 padding.
     ''' </summary>
     Public Class clsHardwareInfo
-        Private intEndian As enEndian = enEndian.Little
+        Private intEndian As enEndian = enEndian.LITTLE_ENDIAN
         Private bUseAlignment As Boolean = False
         Private intEpromImageSize As Integer = 1024
         ''' <summary>

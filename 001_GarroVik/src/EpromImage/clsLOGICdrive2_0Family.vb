@@ -257,7 +257,7 @@ Namespace EpromImage
             Me.ParameterSetCollection.Branding = Me.Branding
             Me.ParameterSetCollection.BuildNr = Me.ConfigBuild
             Me.ParameterSetCollection.clearParameterSetList()
-            oPS = Me.oController.createParameterSet(Me.ParameterSetCollection, iFk_F_PSGroupID, IChangeLogInterface.enChangeLog.eNoChangeLog) 'template = >no logging
+            oPS = Me.oController.createParameterSet(Me.ParameterSetCollection, iFk_F_PSGroupID, IChangeLogInterface.enChangeLog.NotChanged) 'template = >no logging
             'set the parameterset group number and the user stick mask number from the hardwareInfo
             oPS.PSGroupNumber = iPSGroupNumber
             oPS.UserStickMask = iUserStickMask
@@ -276,7 +276,7 @@ Namespace EpromImage
 
             ' Only the ID of this set is used, in the local branch, to pick the data element
             ' merged into an existing payload.
-            Dim parameterset As clsParameterSet = Me.oController.createParameterSet(Me.ParameterSetCollection, 0, IChangeLogInterface.enChangeLog.eNoChangeLog)
+            Dim parameterset As clsParameterSet = Me.oController.createParameterSet(Me.ParameterSetCollection, 0, IChangeLogInterface.enChangeLog.NotChanged)
             Select Case oImageType
                 Case HardwareInfo.EFWParameterGroupType.global
                     ' This loop runs in ascending Order, accumulating GroupLength from the payload
@@ -341,7 +341,7 @@ Namespace EpromImage
             ' The range starts right after the two MFT CRC bytes, at the metadata start, and is
             ' bounded by the overall CRC pointer. Both pointers come from transferMFTElements, so
             ' it must run first.
-            Dim lngCRC As Long = calculateCRC16CCITT_0x29B1(Me.EEPROMImage, iPointerToMftCRC + 2, iPointerToOverAllCRC)
+            Dim lngCRC As Long = Tools.Utilities.clsCRC.calcCrc16(Me.EEPROMImage, iPointerToMftCRC + 2, iPointerToOverAllCRC)
             If Not Me.IgnoreCRCErrors Then
                 If lngCRC <> Me.OverallCRC Then
                     Throw New exGeneralException("Error: Overall CRC of the global parameter image is not correct", enCommunicationErrors.eOverAllCRCInvalid)
@@ -350,7 +350,7 @@ Namespace EpromImage
         End Sub
 
         Private Sub checkMftCRC()
-            Dim lngCRC As Long = calculateCRC16CCITT_0x29B1(Me.EEPROMImage, 0, Me.iPointerToMftCRC)
+            Dim lngCRC As Long = Tools.Utilities.clsCRC.calcCrc16(Me.EEPROMImage, 0, Me.iPointerToMftCRC)
             If Not Me.IgnoreCRCErrors Then
                 If lngCRC <> Me.MFTCRC Then
                     Throw New exGeneralException("Error: Mft CRC of the global parameter image is not correct", enCommunicationErrors.eMftCRCInvalid)
@@ -367,7 +367,7 @@ Namespace EpromImage
             If lngMetaDataLastByte >= lngMetaDataFirstByte And lngMetaDataFirstByte >= 28 Then 'metadata available
                 Dim lngMetaDataLength As Integer = 0
                 Dim bMetaData As Byte() = clsControlboxImage.getByteBlockFromByteArray(Me.EEPROMImage, lngMetaDataFirstByte, lngMetaDataLastByte)
-                Me.lstMetaDataForPSC = clsControlboxImage.parseMetadata(enParameterStructureType.ePsc, enMetadataScope.eGlobal, bMetaData)
+                Me.lstMetaDataForPSC = clsControlboxImage.parseMetdata(ObjectData.enParameterStructureType.MultiPS, ObjectData.enMetadataScope.PARAMETERSETCOLLECTION, bMetaData)
                 lngMetaDataLength = bMetaData.Length
                 Me.iPointerToFreeSpaceDataStart = Me.iPointerToMetadataStart + lngMetaDataLength
                 Me.FreeBytes = Me.iPointerToPayloadDataStart - Me.iPointerToFreeSpaceDataStart

@@ -236,6 +236,81 @@ Namespace EpromImage
             End Set
         End Property
 
+        ''' <summary>
+        ''' Low byte first, then the next byte, of the number (on a little-endian machine).
+        ''' </summary>
+        Public Shared Function getLastTwoBytesFromInt(ByVal lngNumber As Long) As Byte()
+            Dim bNumber(1) As Byte
+            Dim bTMP As Byte() = BitConverter.GetBytes(lngNumber)
+            bNumber(0) = bTMP(0)
+            bNumber(1) = bTMP(1)
+            Return bNumber
+        End Function
+
+        ''' <summary>
+        ''' Returns the bytes from iStartAddress up to but not including iEndAddress. A start of 36
+        ''' and an end of 40 give the 4 bytes 36 to 39. An empty range or an end past the array
+        ''' throws.
+        ''' </summary>
+        Public Shared Function getByteBlockFromByteArray(ByRef bDataArray As Byte(), ByVal iStartAddress As Integer, ByVal iEndAddress As Integer) As Byte()
+            Dim iNumberOfBytes As Integer = iEndAddress - iStartAddress
+            If iNumberOfBytes < 1 Then
+                Throw New ArgumentException("Error: Endaddress is lower then Startaddress")
+            End If
+            If bDataArray.Length < iEndAddress Then
+                Throw New ArgumentException("Error: Eprom image sizes is smaller then Address")
+            End If
+            Dim bByteBlock(iNumberOfBytes - 1) As Byte
+            Array.Copy(bDataArray, iStartAddress, bByteBlock, 0, iNumberOfBytes)
+            Return bByteBlock
+        End Function
+
+        Public ReadOnly Property ImageSize() As Integer
+            Get
+                If EEPROMImage IsNot Nothing Then
+                    Return EEPROMImage.Length
+                Else
+                    Return 0
+                End If
+            End Get
+        End Property
+
+        Public Property ConfigBuild() As Byte
+            Get
+                Return CByte(iConfigBuild)
+            End Get
+            Set(value As Byte)
+                iConfigBuild = value
+            End Set
+        End Property
+
+        Public Property MFTCRC() As Integer
+            Get
+                Return iMftCrc
+            End Get
+            Protected Set(value As Integer)
+                iMftCrc = value
+            End Set
+        End Property
+
+        Public Property OverallCRC() As Integer
+            Get
+                Return iOverallCrc
+            End Get
+            Protected Set(value As Integer)
+                iOverallCrc = value
+            End Set
+        End Property
+
+        Public Property FreeBytes() As Integer
+            Get
+                Return iFreeBytes
+            End Get
+            Protected Set(value As Integer)
+                iFreeBytes = value
+            End Set
+        End Property
+
         Protected oController As ObjectData.IPSCreator
         Protected oFirmware As ObjectData.clsFirmware
         Protected oHardwareInfo As Communication.Base.DataTypes.HardwareInfo
@@ -245,6 +320,15 @@ Namespace EpromImage
         Protected iPassword As Integer
         Protected iCustomerIDBranding As Integer
         Protected iCountPstEntries As Integer
+        Protected iConfigBuild As Integer
+        Protected iEpromImageSize As Integer
+        Protected iNumberOfParamGroups As Integer
+        Protected iPointerToMftCRC As Integer
+        Protected iPointerToOverAllCRC As Integer
+        Protected iMftCrc As Integer
+        Protected iOverallCrc As Integer
+        Protected iFreeBytes As Integer
+        Protected lstMetaDataForPSC As New List(Of ObjectData.clsMetadataElement)
 
 
     End Class
