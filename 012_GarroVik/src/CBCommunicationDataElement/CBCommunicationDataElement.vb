@@ -55,7 +55,7 @@ Namespace CBCommunicationDataElement
     Public Interface IIDElement
         Inherits IDataElement
 
-        ReadOnly Property CBID() As enCBIDData
+        ReadOnly Property CBID() As Global.GarroVik.Communication.Base.DataTypes.ECBIDData
     End Interface
 
     Public Interface IFaultElement

@@ -697,7 +697,7 @@ Namespace CBCommunicationDataElement
     Public MustInherit Class clsCBIDDataAbstract
 
         ''' <summary>Contains the entries for the Controlbox ID Data Elements.</summary>
-        Protected dicControlboxIDDataElement As Dictionary(Of enCBIDData, clsCBIDDataElement)
+        Protected dicControlboxIDDataElement As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.ECBIDData, clsCBIDDataElement)
 
 #Region " Definitions "
 
@@ -740,13 +740,13 @@ Namespace CBCommunicationDataElement
         ''' Returns the internally stored data elements as hashtable.
         ''' </summary>
         ''' <returns>internally stored data elements as hashtable.</returns>
-        Public Function getControlboxIDDataElementHT() As Dictionary(Of enCBIDData, clsCBIDDataElement)
+        Public Function getControlboxIDDataElementHT() As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.ECBIDData, clsCBIDDataElement)
             ' Never returns Nothing. The empty dictionary is new on each call and is not stored,
             ' so adding to it has no effect on this object.
             If Not dicControlboxIDDataElement Is Nothing Then
                 Return dicControlboxIDDataElement
             Else
-                Return New Dictionary(Of enCBIDData, clsCBIDDataElement)
+                Return New Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.ECBIDData, clsCBIDDataElement)
             End If
         End Function
 
@@ -755,7 +755,7 @@ Namespace CBCommunicationDataElement
         ''' </summary>
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <returns>the CBID Data Element object.</returns>
-        Public Function getControlboxIDDataElement(ByVal oCBID As enCBIDData) As clsCBIDDataElement
+        Public Function getControlboxIDDataElement(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData) As clsCBIDDataElement
 
             ' Returns a clone so callers can set RawData without changing the registered template.
             ' The clone is shallow, so the arrays and delegates are shared until they are
@@ -772,7 +772,7 @@ Namespace CBCommunicationDataElement
         ''' </summary>
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <returns>the address of the CBID Data Element.</returns>
-        Public Function getAddress(ByVal oCBID As enCBIDData) As Integer
+        Public Function getAddress(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData) As Integer
             ' The address is the enum value itself, so enCBIDData values must equal the device
             ' offsets.
             Return CInt(oCBID)
@@ -784,14 +784,14 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the length of the CBID Data Element.</returns>
-        Public Function getLength(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByRef bDynamicLength As Boolean = False) As Integer
+        Public Function getLength(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice, Optional ByRef bDynamicLength As Boolean = False) As Integer
             Dim Length As Integer = 0
             Dim DynamicLengthFieldAttributeArray As Object()
 
-            ' GetField returns Nothing for a value that is not a named member of enCBIDData, so
+            ' GetField returns Nothing for a value that is not a named member of ECBIDData, so
             ' oCBID must be a defined member. bDynamicLength is set through ByRef before any
             ' return, so callers can always read it.
-            DynamicLengthFieldAttributeArray = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False)
+            DynamicLengthFieldAttributeArray = GetType(Global.GarroVik.Communication.Base.DataTypes.ECBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False)
             Length = DynamicLengthFieldAttributeArray.Length
             bDynamicLength = (Length > 0)
 
@@ -800,7 +800,7 @@ Namespace CBCommunicationDataElement
             ElseIf ((oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_LP) Or _
                     (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_BD) Or _
                     (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_39_BD)) _
-                   AndAlso (oCBID = enCBIDData.HWIdentNr) Then
+                   AndAlso (oCBID = Global.GarroVik.Communication.Base.DataTypes.ECBIDData.HWIdentNr) Then
                 Return 32
             Else
                 ' Throws KeyNotFoundException when the derived class has not registered oCBID.
@@ -814,7 +814,7 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the result length of the CBID Data Element.</returns>
-        Public Function getResultCodeLengthOfControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Integer
+        Public Function getResultCodeLengthOfControlboxID(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Integer
             Return getLength(oCBID, oDeviceType)
         End Function
 
@@ -824,7 +824,7 @@ Namespace CBCommunicationDataElement
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <param name="oDeviceType">the Device Type (Used to workaround the new changed cu byte count of 32 in case of cu a5200)</param>
         ''' <returns>the raw byte array of the CBID Data Element.</returns>
-        Public Function createByteArrayForControlboxID(ByVal oCBID As enCBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Byte()
+        Public Function createByteArrayForControlboxID(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData, ByVal oDeviceType As Global.GarroVik.Communication.Base.DataTypes.EDevice) As Byte()
             ' The array size follows getLength, including the fixed 32-byte HWIdentNr case.
             Return New Byte(Me.getLength(oCBID, oDeviceType) - 1) {}
         End Function
@@ -834,7 +834,7 @@ Namespace CBCommunicationDataElement
         ''' </summary>
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <returns>True if the requested dataelement is ReadOnly.</returns>
-        Public Function getIsReadOnly(ByVal oCBID As enCBIDData) As Boolean
+        Public Function getIsReadOnly(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData) As Boolean
             ' Throws KeyNotFoundException for an element that is not registered.
             Return dicControlboxIDDataElement(oCBID).IsReadOnly
         End Function
@@ -844,7 +844,7 @@ Namespace CBCommunicationDataElement
         ''' </summary>
         ''' <param name="oCBID">ID enumeration of the requested data element.</param>
         ''' <returns>the replace delegate.</returns>
-        Public Function getValueReplaceDelegate(ByVal oCBID As enCBIDData) As Func(Of Long, String)
+        Public Function getValueReplaceDelegate(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData) As Func(Of Long, String)
             Return dicControlboxIDDataElement(oCBID).ValueReplaceDelegate
         End Function
 
@@ -856,13 +856,13 @@ Namespace CBCommunicationDataElement
         ''' <param name="bIgnoreSecurity">Flag to ignore security.</param>
         ''' <param name="bIsLDMemberLoggedOn">Flag to parse the CBID elements for LD user.</param>
         ''' <returns>List of IDataElements.</returns>
-        Public Shared Function parseCBIDData(ByVal dicControlboxID As Dictionary(Of enCBIDData, Byte()), ByVal oControlBoxIDData As clsCBIDDataAbstract, ByVal bIgnoreSecurity As Boolean, ByVal bIsLDMemberLoggedOn As Boolean) As List(Of IDataElement)
+        Public Shared Function parseCBIDData(ByVal dicControlboxID As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.ECBIDData, Byte()), ByVal oControlBoxIDData As clsCBIDDataAbstract, ByVal bIgnoreSecurity As Boolean, ByVal bIsLDMemberLoggedOn As Boolean) As List(Of IDataElement)
             Dim oIDataElementList As New List(Of IDataElement)
             Dim oCBIDDataElement As clsCBIDDataElement
 
             ' Enum.GetValues returns values sorted by value, so the result list is ordered by
             ' address.
-            For Each eCBIDDataEnum As enCBIDData In System.Enum.GetValues(GetType(enCBIDData))
+            For Each eCBIDDataEnum As Global.GarroVik.Communication.Base.DataTypes.ECBIDData In System.Enum.GetValues(GetType(Global.GarroVik.Communication.Base.DataTypes.ECBIDData))
                 oCBIDDataElement = oControlBoxIDData.getControlboxIDDataElement(eCBIDDataEnum)
                 ' An element is included when security is ignored, when an LD member is logged on,
                 ' or when it is marked visible to customers. In every case the readout must
@@ -894,7 +894,7 @@ Namespace CBCommunicationDataElement
         Inherits clsControlboxDataElement
         Implements IIDElement
 
-        Private oCBIDEnum As enCBIDData
+        Private oCBIDEnum As Global.GarroVik.Communication.Base.DataTypes.ECBIDData
         Private bIsDynamicLength As Boolean = False
 
         ''' <summary>
@@ -931,7 +931,7 @@ Namespace CBCommunicationDataElement
 
         ''' <summary>Returns the CBID configured.</summary>
         ''' <returns>value of the CBID configured.</returns>
-        Public ReadOnly Property CBID() As Communication.enCBIDData Implements IIDElement.CBID
+        Public ReadOnly Property CBID() As Global.GarroVik.Communication.Base.DataTypes.ECBIDData Implements IIDElement.CBID
             Get
                 Return Me.oCBIDEnum
             End Get
@@ -950,7 +950,7 @@ Namespace CBCommunicationDataElement
         ''' <param name="sFormatPattern">string value for the format pattern of the data element, includind default spaces</param>
         ''' <param name="sComparePattern">string value for the format pattern of the data element for comparing purposes (only the values are used), includind default spaces</param>
         ''' <param name="bConvertShowHex">Flag for displaying value as hex or decimal value</param>
-        Public Sub New(ByVal oCBID As enCBIDData _
+        Public Sub New(ByVal oCBID As Global.GarroVik.Communication.Base.DataTypes.ECBIDData _
                        , ByVal iCBIDLength As Integer _
                        , ByVal bSigned As Boolean _
                        , ByVal isReadOnly As Boolean _
@@ -965,7 +965,7 @@ Namespace CBCommunicationDataElement
             Me.oCBIDEnum = oCBID
             Me.iLength = iCBIDLength
             ' The check matches getLength and needs oCBID to be a named enum member.
-            bIsDynamicLength = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False).Length > 0
+            bIsDynamicLength = GetType(Global.GarroVik.Communication.Base.DataTypes.ECBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute), False).Length > 0
             Me.bSignedDataValue = bSigned
             Me.bReadOnly = isReadOnly
             Me.dFullReplaceDelegate = dFullReplacementDelegate

@@ -374,5 +374,7 @@ namespace GarroVik.Communication.Base.DataTypes
     [IDDefaultIgnore] policy_Dongle_Revision = 16777404,
     [IDDefaultIgnore] policy_Supported_Dongle_Revision = 16777405,
     [IDDefaultIgnore] policy_Version_Code = 16777406,
+    // Hardware ident number of the A5200 boxes (32 bytes there); the ID parser of GarroVik.Core names it.
+    [IDDefaultIgnore] HWIdentNr = 9115,
     }
   }
