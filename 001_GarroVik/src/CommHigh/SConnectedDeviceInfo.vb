@@ -22,6 +22,11 @@ Public Structure SConnectedDeviceInfo
     Public DeviceID As String
 
     ''' <summary>
+    ''' Set by the connection-check thread when a box of a branding this program may not talk to was found.
+    ''' </summary>
+    Public InvalidBranding As Boolean
+
+    ''' <summary>
     ''' Type and version data of one device. It also serves as its own comparer and accepts either
     ''' an SDeviceInfo or an SConnectedDeviceInfo on each side.
     ''' </summary>

@@ -280,7 +280,7 @@ Namespace CommHigh
                         ' While paused the loop wakes every 600 ms and sends an empty CLEAR
                         ' update.
                         Thread.Sleep(C_CBCONNECTIONTHREAD_SLEEP)
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
+                        Communication.Communication.CommInfoUpdateDelegate?.BeginInvoke(Communication.Communication.ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
                     Else
                         If Not IsCBCommunicationDeepSleep Then
                             IsCBCheckThreadCommunicationActive = True
@@ -317,7 +317,7 @@ Namespace CommHigh
                     c.CommHandler.CreateNewConnectedControlboxInfo()
                     updateCommStatusInfo(New SConnectedDeviceInfo(False, EDeviceConnectionType.NONE, "") With {.InvalidBranding = bInvalidBranding})
                     If bInvalidBranding Then
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
+                        Communication.Communication.CommInfoUpdateDelegate?.BeginInvoke(Communication.Communication.ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
                         bInvalidBranding = False
                     End If
                     ' Written directly, so GotoDisconnect always moves on to Disconnected, even
@@ -484,7 +484,7 @@ Namespace CommHigh
             End If
         End Function
         Private Function IsSerialPortDeviceConnected(c As CommGUI) As Boolean
-            If c.CommHandler.PortType = EPortType.SERIAL AndAlso c.CommHandler.InitControlboxOpenPort(False, EDeviceClasses.SerialSingle, False) Then
+            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.CommHandler.InitControlboxOpenPort(False, EDeviceClasses.SerialSingle, False) Then
                 'Banding muss auch mit Dummy-Controlbox checken!!!!
                 If IsCBCommunicationPaused Then Exit Function
                 Dim bBrandingInvalid As Boolean = False
@@ -617,7 +617,7 @@ Namespace CommHigh
             End If
         End Function
         Private Function IsSerialPortBootloaderConnected(c As CommGUI) As Boolean
-            If c.CommHandler.PortType = EPortType.SERIAL AndAlso c.CommHandler.InitBootloader(EBootloaderClasses.LIN_XCP_CLASSIC + EBootloaderClasses.CanBUS_CAN_ONLY + EBootloaderClasses.LIN_UART_DROPBOXCABLE, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
+            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.CommHandler.InitBootloader(EBootloaderClasses.LIN_XCP_CLASSIC + EBootloaderClasses.CanBUS_CAN_ONLY + EBootloaderClasses.LIN_UART_DROPBOXCABLE, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
                 oConnectedDeviceType = EDeviceConnectionType.CANBOOTLOADER
                 If IsCBCommunicationPaused Then Exit Function
                 SetCBConnectionState(enConnectionState.Check4Alive)
@@ -629,7 +629,7 @@ Namespace CommHigh
         End Function
 
         Private Function IsSerialPortTestDeviceConnected(c As CommGUI) As Boolean
-            If c.CommHandler.PortType = EPortType.SERIAL AndAlso c.CommHandler.InitControlboxOpenPort(False, EDeviceClasses.SerialTestdevice, False) Then
+            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.CommHandler.InitControlboxOpenPort(False, EDeviceClasses.SerialTestdevice, False) Then
 
                 'banding in testdevice sollte so minimal nicht funktionieren
                 '***********************************************************
@@ -743,7 +743,7 @@ Namespace CommHigh
                     For Each co In oValidCBs
                         If co.Item2 Then oDriveOnly.Add(co.Item1.getConnectedDeviceInfo(EDeviceConnectionType.LOGICLINK))
                     Next
-                    If TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                    If TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                         Dim oConnectedDevices As New List(Of clsConnectedControlboxInfo)
                         ' Slaves found in bootloader mode join the same list as CANBOOTLOADER
                         ' entries, but only those whose bootloader answers.
@@ -756,9 +756,9 @@ Namespace CommHigh
                         Next
                     End If
                     updateCommStatusInfo(oDriveOnly)
-                    If c.CommHandler.PortType = EPortType.CAN_Net AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                    If c.CommHandler.PortType = EPortType.CAN_Net AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                         Dim oSource As New EMultiDeviceErrors
-                        Dim oCB As IMultiDeviceControlBox = c.CommHandler.FirstConnectedControlboxInfo.Controlbox
+                        Dim oCB As Communication.Base.CB.IMultiDeviceControlBox = c.CommHandler.FirstConnectedControlboxInfo.Controlbox
                         Dim i_Reports_slaves As Integer
                         Dim oReports As New List(Of Byte())
                         i_Reports_slaves = oCB.Search4Slaves(oReports, oSource).AffectedDataBytesOrElements
@@ -808,7 +808,7 @@ Namespace CommHigh
                     Next
                     If IsCBCommunicationPaused Then Exit Function
 
-                    If TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                    If TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                         Dim oConnectedDevices As New List(Of clsConnectedControlboxInfo)
                         ' LIN uses the current DeviceClassification here, whereas CAN searches
                         ' ALL.
@@ -827,9 +827,9 @@ Namespace CommHigh
                     If (c.CommHandler.PortType = EPortType.LIN_SCI Or
                         c.CommHandler.PortType = EPortType.LIN_ADC Or
                         c.CommHandler.PortType = EPortType.LIN_PRT Or
-                        c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                        c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                         Dim oSource As New EMultiDeviceErrors
-                        Dim oCB As IMultiDeviceControlBox = c.CommHandler.FirstConnectedControlboxInfo.Controlbox
+                        Dim oCB As Communication.Base.CB.IMultiDeviceControlBox = c.CommHandler.FirstConnectedControlboxInfo.Controlbox
                         Dim i_Reports_slaves As Integer
                         Dim oReports As New List(Of Byte())
                         i_Reports_slaves = oCB.Search4Slaves(oReports, oSource).AffectedDataBytesOrElements
@@ -860,7 +860,7 @@ Namespace CommHigh
         End Function
 
         Private Function IsSerialPortDeviceAlive(c As CommGUI) As Boolean
-            If (c.CommHandler.IsMultiDeviceSystemConnected = False) And c.CommHandler.PortType = EPortType.SERIAL AndAlso c.SetFirst.CheckCBIsAlive(False, EDeviceClasses.SerialSingle, False, Nothing).OverallResult.Item2.IsError = False Then
+            If (c.CommHandler.IsMultiDeviceSystemConnected = False) And c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.SetFirst.CheckCBIsAlive(False, EDeviceClasses.SerialSingle, False, Nothing).OverallResult.Item2.IsError = False Then
 
                 Dim bBrandingInvalid As Boolean = False
                 If c.SetFirst.IsCBCommunicationAllowedOfBranding(bBrandingInvalid, Nothing, Nothing).OverallResult.Item2.IsError = False Then
@@ -948,7 +948,7 @@ Namespace CommHigh
         Private Function IsSerialPortOrSingleBootloaderAlive(c As CommGUI) As Boolean
             ' On non-serial ports only an initialized single-device bootloader is checked. Serial
             ' ports are always tried.
-            If c.CommHandler.PortType <> EPortType.SERIAL AndAlso (c.CommHandler.FirstConnectedControlboxInfo.IsBootloaderInitialized = False OrElse c.CommHandler.FirstConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.MultiDeviceSupport = True) Then Return False
+            If c.CommHandler.PortType <> EPortType.SERIALPORT AndAlso (c.CommHandler.FirstConnectedControlboxInfo.IsBootloaderInitialized = False OrElse c.CommHandler.FirstConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.MultiDeviceSupport = True) Then Return False
             If c.SetFirst.IsBootloaderAlive(Nothing).OverallResult.Item2.IsError = False Then
                 If IsCBCommunicationPaused Then Return False
                 updateCommStatusInfo(c.CommHandler.FirstConnectedControlboxInfo.getConnectedDeviceInfo(EDeviceConnectionType.CANBOOTLOADER))
@@ -959,7 +959,7 @@ Namespace CommHigh
         End Function
 
         Private Function IsTestDeviceAlive(c As CommGUI) As Boolean
-            If c.CommHandler.PortType = EPortType.SERIAL AndAlso c.SetFirst.CheckCBIsAlive(False, EDeviceClasses.SerialTestdevice, False, Nothing).OverallResult.Item2.IsError = False Then
+            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.SetFirst.CheckCBIsAlive(False, EDeviceClasses.SerialTestdevice, False, Nothing).OverallResult.Item2.IsError = False Then
                 If IsCBCommunicationPaused Then Return False
                 updateCommStatusInfo(c.CommHandler.FirstConnectedControlboxInfo.getConnectedDeviceInfo(EDeviceConnectionType.TESTDEVICE))
                 Return True

@@ -220,7 +220,7 @@ Namespace CommHigh
                         Case EPortType.WiFi To EPortType.BLE : oDetectedDeviceEnumClass = EDeviceClasses.eWiFi
                         ' On serial ports, fast mode selects eUSBMasterCAN and normal mode the
                         ' adaptive variant.
-                        Case EPortType.SERIAL : If bFastMode Then oDetectedDeviceEnumClass = EDeviceClasses.eUSBMasterCAN Else oDetectedDeviceEnumClass = EDeviceClasses.eUSBMasterCANAdaptive
+                        Case EPortType.SERIALPORT : If bFastMode Then oDetectedDeviceEnumClass = EDeviceClasses.eUSBMasterCAN Else oDetectedDeviceEnumClass = EDeviceClasses.eUSBMasterCANAdaptive
                         ' Any port type not listed above falls back to the adaptive USB master
                         ' class.
                         Case Else : oDetectedDeviceEnumClass = EDeviceClasses.eUSBMasterCANAdaptive

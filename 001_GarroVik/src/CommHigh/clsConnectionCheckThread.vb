@@ -915,7 +915,7 @@ Public Class clsConnectionCheckThread
                                                 ' in the bootloader. Those that answer are appended
                                                 ' to the same list as CAN_Bootloader entries, so one
                                                 ' update carries both kinds.
-                                                If TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                                                If TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                                                     Dim lstBootloaderList As New List(Of clsConnectedControlboxInfo)
                                                     ' The return value is not used; only the list filled
                                                     ' by the call is read.
@@ -946,11 +946,11 @@ Public Class clsConnectionCheckThread
                                                 ' then marks the connection lost.
                                                 Me.updateCommStatusInfo(oInfoDirectBus)
 
-                                                If Me.CommunicationGUIHandler.PortType = EPortType.PEAKCAN AndAlso TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                                                If Me.CommunicationGUIHandler.PortType = EPortType.PEAKCAN AndAlso TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                                                     'Für den Slavebetrieb die Slaves suchen, sofern nicht alle geöffnet
                                                     'sind bei nächsten Auffrischung des Panels nach neuen Slaves suchen
                                                     Dim etMDStatus As EMultiDeviceErrors = EMultiDeviceErrors.NONE
-                                                    Dim oMDS As IMultiDeviceControlBox = CType(Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox, IMultiDeviceControlBox)
+                                                    Dim oMDS As Communication.Base.CB.IMultiDeviceControlBox = CType(Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox, Communication.Base.CB.IMultiDeviceControlBox)
                                                     Dim oError As SCommunicationError
                                                     Dim lstSlaveIDs As List(Of Byte()) = New List(Of Byte())
                                                     oError = oMDS.Search4Slaves(lstSlaveIDs, etMDStatus)
@@ -1045,7 +1045,7 @@ Public Class clsConnectionCheckThread
                                                 If Me.IsCBCommunicationPaused Then
                                                     Exit Select
                                                 End If
-                                                If TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                                                If TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                                                     Dim lstBootloaderList As New List(Of clsConnectedControlboxInfo)
                                                     Me.CommunicationGUIHandler.initBootloader(enCCThreadHandling.NONE,
                                                                                               EBootloaderClasses.XCP_ON_LIN,
@@ -1082,11 +1082,11 @@ Public Class clsConnectionCheckThread
                                                     Me.CommunicationGUIHandler.PortType = EPortType.LINCAN_SP Or
                                                     Me.CommunicationGUIHandler.PortType = EPortType.LINCAN_DP_1Kb Or
                                                     Me.CommunicationGUIHandler.PortType = EPortType.LINCAN_DP_9Kb) AndAlso
-                                                    TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is IMultiDeviceControlBox Then
+                                                    TypeOf Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                                                     'Für den Slavebetrieb die Slaves suchen, sofern nicht alle geöffnet
                                                     'sind bei nächsten Auffrischung des Panels nach neuen Slaves suchen
                                                     Dim etMDStatus As EMultiDeviceErrors = EMultiDeviceErrors.NONE
-                                                    Dim oMDS As IMultiDeviceControlBox = CType(Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox, IMultiDeviceControlBox)
+                                                    Dim oMDS As Communication.Base.CB.IMultiDeviceControlBox = CType(Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.Controlbox, Communication.Base.CB.IMultiDeviceControlBox)
                                                     Dim oError As SCommunicationError
                                                     Dim lstSlaveIDs As List(Of Byte()) = New List(Of Byte())
                                                     oError = oMDS.Search4Slaves(lstSlaveIDs, etMDStatus)

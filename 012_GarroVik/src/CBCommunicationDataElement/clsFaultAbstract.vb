@@ -956,7 +956,7 @@ Namespace CBCommunicationDataElement
                        , ByVal isReadOnly As Boolean _
                        , ByVal dFullReplacementDelegate As Func(Of Byte(), String) _
                        , ByVal dSingleValueReplacementDelegate As Func(Of Long, String) _
-                       , ByVal sFormatPattern As String _
+                       , Optional ByVal sFormatPattern As String = "" _
                        , Optional ByVal sComparePattern As String = "" _
                        , Optional ByVal sCompareResultText As String = "" _
                        , Optional ByVal bComparePatternForInnerRepeat As Boolean = False _
