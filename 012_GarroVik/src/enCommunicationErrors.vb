@@ -1,5 +1,5 @@
 ''' <summary>
-''' Every member except OK is negative. All values fit in Integer (the lowest is -3000289), so a
+''' Every member except OK is negative. All values fit in Integer (the lowest is -3000304), so a
 ''' cast to Integer cannot overflow. Values are explicit, so inserting a member shifts nothing,
 ''' but changing a value changes what callers compare against.
 ''' </summary>
@@ -837,6 +837,21 @@ Public Enum enCommunicationErrors As Long
     wrong_dev_id = -3000287
     _AddFirmwareImageFileSaveFailed = -3000288
     _UpdateFirmwareNoFirmwareHexFileLoaded = -3000289
+    enCommErr_ControlBoxCheckSquareSizeFailed = -3000290
+    enCommErr_ControlBoxReadFailed = -3000291
+    enCommErr_ControlBoxWriteFailed = -3000292
+    enCommErr_EpromImageByteCompareFailed = -3000293
+    enCommErr_GetChecksumFailed = -3000294
+    enCommErr_IdentifyDataFailed = -3000295
+    enCommErr_IsrCommNotActivated = -3000296
+    enCommErr_ReadLCLDataLengthFailed = -3000297
+    enCommErr_UploadLCLDataFailed = -3000298
+    enCommErr_UploadLCLDataLengthMissmatch = -3000299
+    enCommErr_UsbDongleEpromImageByteCompareFailed = -3000300
+    enCommErr_UsbDongleNotPresent = -3000301
+    E_LOAD_IMAGE_FILE = -3000302
+    E_WRITE_IMAGE_FILE = -3000303
+    E_EMBEDDED_DONGLE_DOWNLOAD_IMAGE_FAILED = -3000304
     '***************************************************************************************************
 
 End Enum

@@ -94,7 +94,7 @@ Namespace CommHigh
                                     iErrorCodeData = 0
                                 End Try
 
-                                If SessionData.IsCMDLineMode Then
+                                If IsCMDLineMode Then
                                     If iErrorCodeData > 0 Then
                                         ' In command line mode the whole flag word is folded into
                                         ' the code without checking the enum, so several flags

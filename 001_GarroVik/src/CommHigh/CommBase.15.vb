@@ -300,7 +300,7 @@ Namespace CommHigh
 					Else
 						oBrandingEn = -1
 						If setToCB = True Then    'The register is only set on the cb if not loadBranding was tried
-							oConnectedControlboxInfo.Branding = enBranding.Unbranded
+							oConnectedControlboxInfo.Branding = enBranding.Unknown
 						End If
 						' Both failure exits report ERR_FW_VERSION_READ, and the inner error tells
 						' a failed retry (NOT_ALIVE) from a failed alive check (DETECTION_FAILED).
@@ -310,7 +310,7 @@ Namespace CommHigh
 				Else
 					oBrandingEn = -1
 					If setToCB = True Then    'The register is only set on the cb if not loadBranding was tried
-						oConnectedControlboxInfo.Branding = enBranding.Unbranded
+						oConnectedControlboxInfo.Branding = enBranding.Unknown
 					End If
 					Return (enCommunicationErrors.ERR_FW_VERSION_READ, New SCommunicationError(ECommunicationError.ERR_CONTROLBOX_DETECTION_FAILED, oError))
 				End If

@@ -66,7 +66,7 @@ Partial Public Class CommBase
         Dim abNumberOfBytesToRead As Integer = 0
 
         If (oConnectedControlboxInfo.IsControlboxInitialized = False) Then
-            Return New SCommunicationError(CTError.ERR_CB_NOT_INITIALIZED)
+            Return New SCommunicationError(ECommunicationError.ERR_DEVICE_NOT_INITIALIZED)
         End If
 
         ' The LOGIClink branch reads a fixed-size buffer and does not check the byte count. The
@@ -93,7 +93,7 @@ Partial Public Class CommBase
             ' A short read counts as a failure even without a communication error. The string may
             ' already hold the partly read text.
             If commError.IsError OrElse (iBytesRead <> abNumberOfBytesToRead) Then
-                Return New SCommunicationError(CTError.ERR_READ_CB_ID, commError)
+                Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
             End If
         End If
 
@@ -116,7 +116,7 @@ Partial Public Class CommBase
         strParametrizationDateTimeInfo = ""
 
         If (oConnectedControlboxInfo.IsControlboxInitialized = False) Then
-            Return New SCommunicationError(CTError.ERR_CB_NOT_INITIALIZED)
+            Return New SCommunicationError(ECommunicationError.ERR_DEVICE_NOT_INITIALIZED)
         End If
 
         If ((oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.LOGICLINK_USB) AndAlso (TypeOf (oConnectedControlboxInfo.Controlbox) Is LOGIClink)) Then
@@ -133,7 +133,7 @@ Partial Public Class CommBase
                 strParametrizationDateTimeInfo = System.Text.Encoding.ASCII.GetString(abIDData, 0, abNumberOfBytesToRead).Trim(CChar(vbNullChar))
             End If
             If commError.IsError OrElse (iBytesRead <> abNumberOfBytesToRead) Then
-                Return New SCommunicationError(CTError.ERR_READ_CB_ID, commError)
+                Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
             End If
         End If
 
@@ -207,7 +207,7 @@ Partial Public Class CommBase
         End If
 
         If (oConnectedControlboxInfo.IsControlboxInitialized = False) Then
-            Return New SCommunicationError(CTError.ERR_CB_NOT_INITIALIZED)
+            Return New SCommunicationError(ECommunicationError.ERR_DEVICE_NOT_INITIALIZED)
         End If
 
         ' Bytes after the text keep whatever createByteArrayForControlboxID put there; the read
@@ -219,7 +219,7 @@ Partial Public Class CommBase
         commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_USERPC, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
         ' The write only counts as successful when exactly the field length was transferred.
         If commError.IsError OrElse (iBytesRead <> iNumberOfBytesToWrite) Then
-            Return New SCommunicationError(CTError.ERR_READ_CB_ID, commError)
+            Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
         End If
 
         Return commError
@@ -244,7 +244,7 @@ Partial Public Class CommBase
         End If
 
         If (oConnectedControlboxInfo.IsControlboxInitialized = False) Then
-            Return New SCommunicationError(CTError.ERR_CB_NOT_INITIALIZED)
+            Return New SCommunicationError(ECommunicationError.ERR_DEVICE_NOT_INITIALIZED)
         End If
 
         abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATIONINFO_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
@@ -254,7 +254,7 @@ Partial Public Class CommBase
         commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_DATETIME, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
         ' The write only counts as successful when exactly the field length was transferred.
         If commError.IsError OrElse (iBytesRead <> iNumberOfBytesToWrite) Then
-            Return New SCommunicationError(CTError.ERR_READ_CB_ID, commError)
+            Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
         End If
 
         Return commError

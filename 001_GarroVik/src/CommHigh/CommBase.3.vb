@@ -68,7 +68,7 @@ Namespace CommHigh
         Public Function UploadHSTouchParameter(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
             Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             Dim iMaxTouchParameterSize As Integer = 256
-            Dim enParameterFamily As SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouch
+            Dim enParameterFamily As SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH
             Dim sDeviceParameter As String = ""
             Dim sParameterStructureVersion As String = ""
 
@@ -77,11 +77,11 @@ Namespace CommHigh
             oTouchParameter = New SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter(True)
 
             If oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchS Then
-                enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouch
+                enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH
                 iMaxTouchParameterSize = 256
             ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchM OrElse
                    oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchL Then
-                enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouchLM
+                enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI
                 iMaxTouchParameterSize = 512
             End If
 
@@ -203,11 +203,11 @@ Namespace CommHigh
             Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
 
             If (oConnectedControlboxInfo.Controlbox IsNot Nothing) Then
-                If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouchLM Then
+                If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI Then
                     If oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchM Then
                         Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eWrongDeviceType))
                     Else
-                        If (deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouchLM) Then
+                        If (deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI) Then
                             If (oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL OrElse oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchM) Then
                                 ' Version.CompareTo is exact, so 1.2 and 1.2.0 differ because an
                                 ' unset build number counts as lower. A Nothing structureVersion
@@ -220,7 +220,7 @@ Namespace CommHigh
                     End If
                 End If
 
-                If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.eHSTouch Then
+                If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH Then
                     If (oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchS) Then
                         Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eWrongDeviceType))
                     End If

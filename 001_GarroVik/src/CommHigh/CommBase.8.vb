@@ -159,7 +159,7 @@ Partial Public Class CommBase
                     ' Command-line mode skips bit decoding and debug output. It offsets both error
                     ' codes by the whole pattern value, e.g. a pattern of 4 gives
                     ' V850CommitError_NoConfig + 4.
-                    If SessionData.IsCMDLineMode Then
+                    If IsCMDLineMode Then
                         If nCommitIssues > 0 Then
                             Return (CType(enCommunicationErrors.V850CommitError_NoConfig + nCommitIssues, enCommunicationErrors), New SCommunicationError(CType(ECommunicationError.V850_CommitErrorNoCfg + nCommitIssues, ECommunicationError)))
                         Else

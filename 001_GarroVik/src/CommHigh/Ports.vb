@@ -299,7 +299,7 @@ Public Class Ports
         End SyncLock
 
         ' Runs outside the SyncLock. Sessions were deduplicated, so each one refreshes once.
-        listofSessions.ForEach(Sub(o) o.updateGUIDisplayUpdate(New clsDisplayUpdateInfo(clsDisplayUpdateInfo.enDisplayUpdateScope.Refresh_Affected_COMPort_All_Others)))
+        listofSessions.ForEach(Sub(o) o.updateGUIDisplayUpdate(New clsDisplayUpdateInfo(clsDisplayUpdateInfo.enDisplayUpdateScope.COMINTERFACES_UPDATE)))
 
     End Sub
 

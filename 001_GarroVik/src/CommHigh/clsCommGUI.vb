@@ -155,7 +155,7 @@ Namespace CommHigh
             oParameterSetCollection.DisplayedControlboxName = strCustomControlboxName
             ' Values are calculated in the FWtoPC direction before limits are checked and before
             ' rule observers are registered on each set.
-            oController.calculateAllParameters(out_oFirmware, enNotifyDirection.FWtoPC, oParameterSetCollection, False, True)
+            oController.calculateAllParameters(out_oFirmware, enNotifyDirection.FW_VALUE_CHANGED, oParameterSetCollection, False, True)
             oController.checkAllLimits(out_oFirmware, oParameterSetCollection, False, False, Nothing)
 
             For Each oParameterSet In oParameterSetCollection.ParameterSetList
@@ -172,7 +172,7 @@ Namespace CommHigh
             oParameterSetCollection.ToolTip = "PSC uploaded @ " & oCurrDate
             ' Nothing is passed here instead of the parsed collection. For LOGICdrive 2.0 the parsed
             ' collection already is the firmware's active one.
-            oController.calculateAllParameters(out_oFirmware, enNotifyDirection.FWtoPC, Nothing, False, True)
+            oController.calculateAllParameters(out_oFirmware, enNotifyDirection.FW_VALUE_CHANGED, Nothing, False, True)
             oController.checkAllLimits(out_oFirmware, Nothing, False, False, Nothing)
           End If
         End If

@@ -422,7 +422,7 @@ Namespace CommHigh
 
 				Return bResult
 			Else
-				oConnectedControlboxInfo.Branding = enBranding.brUnknown
+				oConnectedControlboxInfo.Branding = enBranding.Unknown
 				Return bResult
 			End If
 		End Function

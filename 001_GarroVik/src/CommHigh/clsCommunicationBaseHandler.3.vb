@@ -415,17 +415,17 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' Any device type other than the three named below keeps these defaults. It is then read
         ' as 256 bytes in the HS family.
         Dim iReadLength As Int32 = 256
-        Dim eDeviceFamily As EnDeviceFamily = EnDeviceFamily.HS
+        Dim eDeviceFamily As EnDeviceFamily = EnDeviceFamily.TOUCH
         Dim strCommParameter As String = ""
         Dim strVersion As String = ""
 
         oTouchParameter = New STouchParameter(True)
 
         If oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_TOUCH Then
-            eDeviceFamily = EnDeviceFamily.HS
+            eDeviceFamily = EnDeviceFamily.TOUCH
             iReadLength = 256
         ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_B01 OrElse oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_B02 Then
-            eDeviceFamily = EnDeviceFamily.HSB0
+            eDeviceFamily = EnDeviceFamily.TOUCH_UI
             ' B01 and B02 share the HSB0 family and need a 512-byte read buffer.
             iReadLength = 512
         End If
@@ -526,7 +526,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         If Not oConnectedControlboxInfo.Controlbox Is Nothing Then
             ' HSB0 parameters may only go to a B01 or B02 controlbox. Any other type is rejected
             ' before the revision check.
-            If deviceType = EnDeviceFamily.HSB0 Then
+            If deviceType = EnDeviceFamily.TOUCH_UI Then
                 ' check if device type is correct
                 If (oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B01 AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
                     eComError = enCommunicationErrors.ERR_INCOMPATIBLE_FILE_DEVICE
@@ -536,7 +536,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             End If
 
-            If deviceType = EnDeviceFamily.HSB0 AndAlso (oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.IXDALIN_HS_B01 OrElse oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
+            If deviceType = EnDeviceFamily.TOUCH_UI AndAlso (oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.IXDALIN_HS_B01 OrElse oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
                 ' check if structure version is correct for B0
                 If (oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.ConfigVersion.CompareTo(structureVersion) <> 0) Then
                     eComError = enCommunicationErrors.ERR_DIFFERENT_REVISION
@@ -545,7 +545,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             End If
 
             ' For the HS family only the device type is checked; no version comparison is made.
-            If deviceType = EnDeviceFamily.HS AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_TOUCH Then
+            If deviceType = EnDeviceFamily.TOUCH AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_TOUCH Then
                 ' check if device type is correct
                 eComError = enCommunicationErrors.ERR_INCOMPATIBLE_FILE_DEVICE
             End If

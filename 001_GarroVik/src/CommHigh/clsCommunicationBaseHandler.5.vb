@@ -11,6 +11,10 @@ Namespace CommHigh
 Partial Public MustInherit Class clsCommunicationBaseHandler
     Implements IDisposable
 
+    ' Offset and length constants the ID-data reads below use.
+    Private Const LENGTH_ZERO As Integer = 0
+    Private Const ONEBYTE As Integer = 1
+
     Private _BootloaderFullRangeScan As Boolean
 
 

@@ -106,11 +106,11 @@ Namespace CommHigh
 
 #Region "GUI Upload Cycle"
 
-        Public Function buildImage(oController As IPSCreator, oFirmwarePlatform As EFirmwareFamily, oFirmware As clsFirmware) As enCommunicationErrors
+        Public Overloads Function buildImage(oController As IPSCreator, oFirmwarePlatform As EFirmwareFamily, oFirmware As clsFirmware) As enCommunicationErrors
             Return buildImage(oController, oFirmwarePlatform, oFirmware, False, Nothing)
         End Function
 
-        Public Function buildImage(oController As IPSCreator, oFirmwarePlatform As EFirmwareFamily, oFirmware As clsFirmware, Optional bCheckSizeToCB As Boolean = False, Optional oConnectedControlboxInfo As clsConnectedControlboxInfo = Nothing) As enCommunicationErrors
+        Public Overloads Function buildImage(oController As IPSCreator, oFirmwarePlatform As EFirmwareFamily, oFirmware As clsFirmware, Optional bCheckSizeToCB As Boolean = False, Optional oConnectedControlboxInfo As clsConnectedControlboxInfo = Nothing) As enCommunicationErrors
 
             'In case of missing checksum possitions a negative number will be given back containing the missing index
             Dim iChecksumsMissing As Integer = 0
@@ -542,7 +542,7 @@ quickEnd:
                 If oFWPlatform = EFirmwareFamily.BasicSFamily Or oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
                     oParameterSetCollection.ToolTip = "PSC uploaded @ " + strDateTime
                     oParameterSetCollection.DisplayedControlboxName = strCustomControlboxName
-                    oController.calculateAllParameters(oFirmware, enNotifyDirection.FromGUIToController, oParameterSetCollection)
+                    oController.calculateAllParameters(oFirmware, enNotifyDirection.PC_VALUE_CHANGED, oParameterSetCollection)
                     oController.checkAllLimits(oFirmware, oParameterSetCollection)
                     For Each oParameterSet As clsParameterSet In oParameterSetCollection.ParameterSetList
                         oParameterSet.ToolTip = "PS uploaded @ " + strDateTime
@@ -552,7 +552,7 @@ quickEnd:
                     oFirmware.setParameterSetCollection()
                 ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
                     oParameterSetCollection.ToolTip = "PSC uploaded @ " + strDateTime
-                    oController.calculateAllParameters(oFirmware, enNotifyDirection.FromGUIToController)
+                    oController.calculateAllParameters(oFirmware, enNotifyDirection.PC_VALUE_CHANGED)
                     oController.checkAllLimits(oFirmware)
                 End If
             End If

@@ -11,31 +11,6 @@ Namespace CommHigh
 
 #Region "FACTORY IMAGE"
 
-        ''' <summary>
-        ''' Uploads the factory image of the given controlbox
-        ''' </summary>
-        Private Function uploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef aDataRead As Byte(), intEPROMImageSize As Integer) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
-
-            ' Rejects 0 and negative sizes, so the ReDim below never produces an empty or invalid
-            ' buffer.
-            If intEPROMImageSize <= 0 Then
-                Return enCommunicationErrors.E_INVALID_PARAMETER
-            End If
-
-            clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "START", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
-            ' ReDim without Preserve replaces the caller's array, so any array passed in is
-            ' discarded. The result holds exactly intEPROMImageSize bytes, indices 0 to size - 1.
-            ReDim aDataRead(intEPROMImageSize - 1)
-            ecErrorCode = readFactoryDataFromCB(oConnectedControlboxInfo, aDataRead)
-
-            If ecErrorCode <> enCommunicationErrors.S_OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "STOP", "CT-CMD", enLogType.CRITICAL, enLogStatus.NOT_OK)
-                Return ecErrorCode
-            End If
-
-            Return enCommunicationErrors.S_OK
-        End Function
 
         ''' <summary>
         ''' Reads the factory data
@@ -87,7 +62,7 @@ Namespace CommHigh
                 ' A failed box keeps its original array in dictDataRead. Its entry then still
                 ' holds the prototype content, so callers must check
                 ' dictConnectedControlboxInfoWithErrors before using the data.
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(kvpDataRead.Key, ecErrorReturn)
                 ElseIf dictDataRead.ContainsKey(kvpDataRead.Key) Then
@@ -98,27 +73,7 @@ Namespace CommHigh
             Return enErrorCode
         End Function
 
-        Private Function readFactoryDataFromCB(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef aDataRead As Byte()) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
-            Dim sErrorPacket As ControlBox.SErrorPacket
 
-            ' The buffer length decides how many bytes are read from offset 0 of the factory data.
-            ' Only a negative return counts as failure, and the error packet is not inspected.
-            If oConnectedControlboxInfo.Controlbox.Read(IControlBox.EnumDataLocation.FACTORY_DATA, aDataRead, 0, aDataRead.Length, sErrorPacket) < 0 Then
-                ecErrorCode = enCommunicationErrors.E_READ_IMAGE_FILE
-            End If
-
-            Return ecErrorCode
-        End Function
-
-        ''' <summary>
-        ''' Verifies the factory image
-        ''' Wraps the overloaded verifyFactoryImage-Routine
-        ''' </summary>
-        Protected Function verifyFactoryImage(aDataVerify As Byte(), Optional bCommit As Boolean = False) As enCommunicationErrors
-            ' Only the first connected box is verified, and no connect is sent beforehand.
-            Return verifyFactoryImage(FirstConnectedControlboxInfo, aDataVerify, bCommit)
-        End Function
 
         ''' <summary>
         ''' Verifies the factory image
@@ -147,7 +102,7 @@ Namespace CommHigh
                     connectControlbox(oConnectedControlboxInfo)
                 End If
                 ecErrorReturn = verifyFactoryImage(oConnectedControlboxInfo, aDataVerify, bCommit)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     ' A box listed twice that fails both times makes Add throw ArgumentException.
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
@@ -158,13 +113,13 @@ Namespace CommHigh
         End Function
 
         Private Function verifyFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, aDataVerify As Byte(), Optional bCommit As Boolean = False) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
+            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
+            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.OTHER)
             ecErrorCode = verifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo, aDataVerify)
 
-            If ecErrorCode = enCommunicationErrors.S_OK Then
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
+            If ecErrorCode = enCommunicationErrors.OK Then
+                clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.OTHER)
                 ' Commit runs only after a byte-exact match, so a mismatching factory image is
                 ' never committed. A commit error replaces S_OK as the result.
                 If bCommit Then
@@ -177,52 +132,6 @@ Namespace CommHigh
             Return ecErrorCode
         End Function
 
-        ''' <summary>
-        ''' Uploads the factory image and compares it byte by byte with the given data
-        ''' </summary>
-        Private Function verifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo As clsConnectedControlboxInfo, aDataVerify As Byte()) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
-
-            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "START", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
-            Dim intFactoryParameterSize As Integer = readFactoryParameterSize(oConnectedControlboxInfo)
-
-            ' A size of 0 passes this check but is rejected by uploadFactoryImage, so the result
-            ' is then E_INVALID_PARAMETER rather than E_VERIFY_IMAGE_FILE.
-            If intFactoryParameterSize >= 0 Then
-                ' The size + 1 buffer allocated here is replaced by the ReDim in
-                ' uploadFactoryImage, so the compared array has exactly intFactoryParameterSize
-                ' bytes. If the box reports 128, aDataVerify must also be 128 bytes long,
-                ' otherwise the length check fails.
-                Dim aDataRead(intFactoryParameterSize) As Byte
-                ecErrorCode = uploadFactoryImage(oConnectedControlboxInfo, aDataRead, intFactoryParameterSize)
-
-                If ecErrorCode = enCommunicationErrors.S_OK Then
-                    ' Checked before the loop so the byte comparison never indexes past the end of
-                    ' aDataVerify. aDataVerify must not be Nothing.
-                    If aDataVerify.Length <> aDataRead.Length Then
-                        Return enCommunicationErrors.E_VERIFY_IMAGE_FILE
-                    End If
-
-                    For intIndex As Integer = 0 To aDataRead.Length - 1
-                        ' Stops at the first differing byte. The position of the mismatch is not
-                        ' reported.
-                        If aDataRead(intIndex) <> aDataVerify(intIndex) Then
-                            clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.CRITICAL, enLogStatus.NOT_OK)
-                            Return enCommunicationErrors.E_VERIFY_IMAGE_FILE
-                        End If
-                    Next
-
-                    clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck", "STOP", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
-                Else
-                    clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.CRITICAL, enLogStatus.NOT_OK)
-                End If
-            Else
-                ecErrorCode = enCommunicationErrors.E_VERIFY_IMAGE_FILE
-                clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.CRITICAL, enLogStatus.NOT_OK)
-            End If
-
-            Return ecErrorCode
-        End Function
 
 #End Region
 
@@ -251,7 +160,7 @@ Namespace CommHigh
             ' Every box is attempted, and the last failure code is returned.
             For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
                 ecErrorReturn = sendS0ResetCMD(oConnectedControlboxInfo)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -260,16 +169,6 @@ Namespace CommHigh
             Return enErrorCode
         End Function
 
-        Private Function sendS0ResetCMD(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
-
-            ' Any negative return from the box is reported as E_SEND_S0_COMMAND.
-            If oConnectedControlboxInfo.Controlbox.SendS0ResetCommand() < 0 Then
-                ecErrorCode = enCommunicationErrors.E_SEND_S0_COMMAND
-            End If
-
-            Return ecErrorCode
-        End Function
 
         ''' <summary>
         ''' Sends the S0 reload default command
@@ -290,7 +189,7 @@ Namespace CommHigh
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
                 ecErrorReturn = sendS0DefaultAdaptive(oConnectedControlboxInfo)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -299,17 +198,6 @@ Namespace CommHigh
             Return enErrorCode
         End Function
 
-        Private Function sendS0DefaultAdaptive(oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
-
-            ' Reload default uses the same error code as reset, so the code alone does not tell
-            ' the two commands apart.
-            If oConnectedControlboxInfo.Controlbox.SendS0ReloadDefault() < 0 Then
-                ecErrorCode = enCommunicationErrors.E_SEND_S0_COMMAND
-            End If
-
-            Return ecErrorCode
-        End Function
 
 #End Region
 
@@ -317,18 +205,6 @@ Namespace CommHigh
 
 #Region "RESTART BROADCAST"
 
-        ''' <summary>
-        ''' Sends the restart broadcast over the serial port
-        ''' </summary>
-        Protected Function sendRestartBroadcast() As enCommunicationErrors
-            ' Sent once over the serial port of CBCommunicationObject rather than addressed to
-            ' each connected box. A zero or positive return counts as success.
-            If USB2LogicDrive.SendRestartBroadcast(CBCommunicationObject.SerialPort, USB2LogicDrive.EnumUSB2LogicDriveBroadcastRestartCMD.RESTART) >= 0 Then
-                Return enCommunicationErrors.S_OK
-            End If
-
-            Return enCommunicationErrors.E_SEND_RESTART_BROADCAST
-        End Function
 
 #End Region
 
@@ -384,7 +260,7 @@ Namespace CommHigh
                                               bUseImageFileInfo, _
                                               False)
 
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -395,35 +271,8 @@ Namespace CommHigh
         End Function
 
 
-        ''' <summary>
-        ''' Short form used by downloadImage(bUseImageFileInfo, bDongle) and by the matching list
-        ''' loop. It always sets bCommit, bBeginParameterDownload and bWriteDisplayedControlboxName
-        ''' to True. A three-argument call resolves to this overload. Adding a fourth Boolean
-        ''' switches to the overload whose second parameter is bCommit, which shifts the meaning of
-        ''' every argument.
-        ''' </summary>
-        Private Function downloadImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, bUseImageFileInfo As Boolean, _
-                                       Optional ByVal bDongle As Boolean = False) As enCommunicationErrors
-            Return downloadImage(oConnectedControlboxInfo, True, True, _
-                                 bUseImageFileInfo, bDongle, True)
-
-        End Function
 
 
-        ''' <summary>
-        ''' Downloads Image
-        ''' Wraps the overloaded Downloadimage-Routine
-        ''' </summary>
-        Protected Function downloadImage(bCommit As Boolean, bBeginParameterDownload As Boolean, bUseImageFileInfo As Boolean, _
-                                         Optional ByVal bDongle As Boolean = False, Optional bWriteDisplayedControlboxName As Boolean = True) As enCommunicationErrors
-            ' Only the first connected box is written, and no connect is sent beforehand.
-            Return downloadImage(FirstConnectedControlboxInfo, _
-                                    bCommit, _
-                                    bBeginParameterDownload, _
-                                    bUseImageFileInfo, _
-                                    bDongle, _
-                                    bWriteDisplayedControlboxName)
-        End Function
 
         ''' <summary>
         ''' Downloads Image
@@ -457,7 +306,7 @@ Namespace CommHigh
                                               bUseImageFileInfo, _
                                               False, _
                                               bWriteDisplayedControlboxName)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -472,7 +321,7 @@ Namespace CommHigh
                                            Optional ByVal bDongle As Boolean = False, Optional bWriteDisplayedControlboxName As Boolean = True) As enCommunicationErrors
             Dim intResult As Integer = 0
 
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", enLogType.INFO, enLogStatus.ONLY_MESSAGEBOXTEXT)
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.OTHER)
             ' Checked before writeDataToCB, so nothing is written without a loaded image.
             If EpromImage Is Nothing Then
                 Return enCommunicationErrors.E_LOAD_IMAGE_FILE
@@ -511,7 +360,7 @@ Namespace CommHigh
             If bCommit Then
                 Return commitWrittenDataToCB(oConnectedControlboxInfo, bDongle)
             End If
-            Return enCommunicationErrors.S_OK
+            Return enCommunicationErrors.OK
         End Function
 
 
@@ -576,7 +425,7 @@ Namespace CommHigh
                                                         bVersioncheck, _
                                                         bUseImageFileInfo, _
                                                         bDownwardCompatibilityOnly)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -592,14 +441,14 @@ Namespace CommHigh
                                                     bDownwardCompatibilityOnly As Boolean, _
                                                     Optional ByVal iVerifyImageSize As Integer = -1) As enCommunicationErrors
 
-            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.S_OK
+            Dim ecErrorCode As enCommunicationErrors = enCommunicationErrors.OK
 
             ' A failed version check returns before anything is written to the box.
             If bVersioncheck Then
                 ecErrorCode = checkImageVersion(oConnectedControlboxInfo, False, bUseImageFileInfo, bDownwardCompatibilityOnly)
             End If
 
-            If ecErrorCode = enCommunicationErrors.S_OK Then
+            If ecErrorCode = enCommunicationErrors.OK Then
                 ' With bVerify, writing and checking go through downloadImageAndVerify. Without
                 ' it, the image is written and committed in one step with no read-back.
                 If bVerify Then
@@ -662,7 +511,7 @@ Namespace CommHigh
                                                        False, _
                                                        bWriteDisplayedControlboxName, _
                                                        -1)
-                If ecErrorReturn <> enCommunicationErrors.S_OK Then
+                If ecErrorReturn <> enCommunicationErrors.OK Then
                     enErrorCode = ecErrorReturn
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, ecErrorReturn)
                 End If
@@ -689,7 +538,7 @@ Namespace CommHigh
             ' Every download failure is mapped here, so E_LOAD_IMAGE_FILE from a missing
             ' EpromImage reaches the caller as E_WRITE_IMAGE_FILE or as the dongle code.
             ' Verification is never attempted after a failed write.
-            If ecErrorCode <> enCommunicationErrors.S_OK Then
+            If ecErrorCode <> enCommunicationErrors.OK Then
                 If Not bDongle Then
                     Return enCommunicationErrors.E_WRITE_IMAGE_FILE
                 Else

@@ -1168,15 +1168,15 @@ Namespace CommHigh
             ' strings. If a type appears twice, the later element wins.
             For Each oMetadata As clsMetadataElement In lstMetadata
                 Select Case oMetadata.MetadataTypeEn
-                    Case enMetadataType.FILE_NAME
+                    Case enMetadataType.PARAMFILE
                         strFilename = oMetadata.Value
-                    Case enMetadataType.USER_CHANGED
+                    Case enMetadataType.[USER]
                         strUserChanged = oMetadata.Value
-                    Case enMetadataType.DATE_CHANGED
+                    Case enMetadataType.DATETIMEOFCHANGE
                         strDateChanged = oMetadata.Value
-                    Case enMetadataType.USER_CREATOR
+                    Case enMetadataType.ORIGINATOR
                         strUserCreator = oMetadata.Value
-                    Case enMetadataType.DATE_CREATOR
+                    Case enMetadataType.CREATIONDATE
                         strDateCreator = oMetadata.Value
                 End Select
             Next
@@ -1201,15 +1201,15 @@ Namespace CommHigh
             ' type overwrites an earlier one.
             For Each oMetadata As clsMetadataElement In lstMetadata
                 Select Case oMetadata.MetadataTypeEn
-                    Case enMetadataType.FILE_NAME
+                    Case enMetadataType.PARAMFILE
                         strFilename = oMetadata.Value
-                    Case enMetadataType.USER_CHANGED
+                    Case enMetadataType.[USER]
                         strUserChanged = oMetadata.Value
-                    Case enMetadataType.DATE_CHANGED
+                    Case enMetadataType.DATETIMEOFCHANGE
                         strDateChanged = oMetadata.Value
-                    Case enMetadataType.USER_CREATOR
+                    Case enMetadataType.ORIGINATOR
                         strUserCreator = oMetadata.Value
-                    Case enMetadataType.DATE_CREATOR
+                    Case enMetadataType.CREATIONDATE
                         strDateCreator = oMetadata.Value
                 End Select
             Next

@@ -181,11 +181,11 @@ Namespace CommHigh
             ' unchanged.
             For Each oMetadata As clsMetadataElement In lstMetadata
                 Select Case oMetadata.MetadataTypeEn
-                    Case enMetadataType.Filename : strFilename = oMetadata.Value
-                    Case enMetadataType.LastChangedname : strUserChanged = oMetadata.Value
-                    Case enMetadataType.DateChanged : strDateChanged = oMetadata.Value
-                    Case enMetadataType.CreatorName : strUserCreator = oMetadata.Value
-                    Case enMetadataType.DateCreation : strDateCreator = oMetadata.Value
+                    Case enMetadataType.PARAMFILE : strFilename = oMetadata.Value
+                    Case enMetadataType.[USER] : strUserChanged = oMetadata.Value
+                    Case enMetadataType.DATETIMEOFCHANGE : strDateChanged = oMetadata.Value
+                    Case enMetadataType.ORIGINATOR : strUserCreator = oMetadata.Value
+                    Case enMetadataType.CREATIONDATE : strDateCreator = oMetadata.Value
                 End Select
             Next
 
@@ -208,11 +208,11 @@ Namespace CommHigh
 
             For Each oMetadata As clsMetadataElement In lstMetadata
                 Select Case oMetadata.MetadataTypeEn
-                    Case enMetadataType.Filename : strFilename = oMetadata.Value
-                    Case enMetadataType.LastChangedname : strUserChanged = oMetadata.Value
-                    Case enMetadataType.DateChanged : strDateChanged = oMetadata.Value
-                    Case enMetadataType.CreatorName : strUserCreator = oMetadata.Value
-                    Case enMetadataType.DateCreation : strDateCreator = oMetadata.Value
+                    Case enMetadataType.PARAMFILE : strFilename = oMetadata.Value
+                    Case enMetadataType.[USER] : strUserChanged = oMetadata.Value
+                    Case enMetadataType.DATETIMEOFCHANGE : strDateChanged = oMetadata.Value
+                    Case enMetadataType.ORIGINATOR : strUserCreator = oMetadata.Value
+                    Case enMetadataType.CREATIONDATE : strDateCreator = oMetadata.Value
                 End Select
             Next
 

@@ -256,7 +256,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         If Not bAlreadyInLongTermCommunication Then
             releaseLongTermCommunication()
         End If
-        SessionData.updateGUIDisplayUpdate(New GUICommunication.clsDisplayUpdateInfo(GUICommunication.clsDisplayUpdateInfo.enDisplayUpdateScope.CONNECTED_CONTROLBOX))
+        SessionData.updateGUIDisplayUpdate(New GUICommunication.clsDisplayUpdateInfo(GUICommunication.clsDisplayUpdateInfo.enDisplayUpdateScope.CONNECTEDCONTROLBOXINFO_CHANGED))
     End Sub
 
 
@@ -346,7 +346,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         disconnectControlbox(enCCThreadHandling.PAUSE, True)
         CommunicationHelper.CommHigh.ConnectionCheckThread.updateCommStatusInfo(New GarroVik.Communication.Base.DataTypes.SConnectedDeviceInfo(False, GarroVik.Communication.Base.DataTypes.EDeviceConnectionType.ACKERMANN, ""))
         COMPort = strCOMPort
-        Call SessionData.updateGUIDisplayUpdate(New GUICommunication.clsDisplayUpdateInfo(GUICommunication.clsDisplayUpdateInfo.enDisplayUpdateScope.CONNECTED_CONTROLBOX))
+        Call SessionData.updateGUIDisplayUpdate(New GUICommunication.clsDisplayUpdateInfo(GUICommunication.clsDisplayUpdateInfo.enDisplayUpdateScope.CONNECTEDCONTROLBOXINFO_CHANGED))
         ' CB Communication fortsetzen
         CommunicationHelper.CommHigh.ConnectionCheckThread.resume_CBCommunication(enConnectionState.GotoDisconnect)
     End Sub

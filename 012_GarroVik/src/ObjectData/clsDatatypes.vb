@@ -17,6 +17,18 @@ Namespace ObjectData
         Locked = 0
         LD = 255
         LD_FFFFF = 65535
+        ''' <summary>
+        ''' Names CommHigh (001) compares with: None (no control box object), ANY (a filter that
+        ''' takes every branding) and the service/debug brandings. Their IDs are not known here, so
+        ''' they lie outside the 16 bits a box reports and no box reads as one of them.
+        ''' </summary>
+        None = -2
+        ANY = -3
+        Admin = &H10001
+        Service = &H10002
+        DEBUG_BRANDING = &H10003
+        EXTENDED_DEBUG_BRANDING = &H10004
+        STANDARD_BRANDING_DEBUG_ADVANCED = &H10005
     End Enum
 
     ''' <summary>

@@ -8,6 +8,10 @@ Namespace ObjectData
         Adaptive = 1
         Factory = 2
         LD2_Factory = 3
+        ' Parameter files CommHigh (001) checks the connected box's class against.
+        LD = 4
+        FWInterlock = 5
+        FWInterlockBase = 6
     End Enum
 
     Public Enum EnumParameterMode
