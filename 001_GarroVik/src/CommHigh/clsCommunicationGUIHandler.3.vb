@@ -74,7 +74,7 @@ Namespace CommHigh
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     ' The fourth argument False is the only difference from the
                                     ' factory uploads, which pass True.
-                                    CommunicationError = uploadAdaptiveImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, Nothing, False, intEPROMImageSize, 0, True, bSendConnect)
+                                    CommunicationError = uploadAdaptiveImage(enCCThreadHandling.NONE, oKey, Nothing, False, intEPROMImageSize, 0, True, bSendConnect)
                                     ' Add throws ArgumentException if the same box appears twice
                                     ' in the list, which ends the run for all later boxes.
                                     dictErrorsReadTemp.Add(oKey, CommunicationError)
@@ -183,8 +183,7 @@ Namespace CommHigh
                                 Else
                                     ' The box list is taken once per run, so boxes that connect
                                     ' later are skipped.
-                                    Dim oControlBox = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -193,7 +192,7 @@ Namespace CommHigh
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     ' DontPauseResumeCCThread is passed because this method
                                     ' already paused the CC thread.
-                                    CommunicationError = verifyAdaptiveImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, Nothing, False, aDataVerify, 0, bSendConnect, bCommit)
+                                    CommunicationError = verifyAdaptiveImage(enCCThreadHandling.NONE, oKey, Nothing, False, aDataVerify, 0, bSendConnect, bCommit)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
@@ -238,7 +237,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                CommunicationError = downloadFactoryImage(enCCThreadHandling.DontPauseResumeCCThread, aDataWrite)
+                                CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, aDataWrite)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -275,7 +274,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                CommunicationError = downloadFactoryImage(enCCThreadHandling.DontPauseResumeCCThread, oConnectedControlboxInfo, aDataWrite, bCommit, bBeginParameterDownload)
+                                CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oConnectedControlboxInfo, aDataWrite, bCommit, bBeginParameterDownload)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -326,8 +325,7 @@ Namespace CommHigh
                                 Else
                                     ' The box list is read once at task start, so later
                                     ' connections are not included.
-                                    Dim oControlBox = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -337,7 +335,7 @@ Namespace CommHigh
                                     ' The fourth argument False is the only difference from
                                     ' downloadVerifyFactoryImageAllConnectedControlboxList, which
                                     ' passes True.
-                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, aDataWrite, False, bSendConnect)
+                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oKey, aDataWrite, False, bSendConnect)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
@@ -391,8 +389,7 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is taken once when the task starts.
-                                    Dim oControlBox = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -401,7 +398,7 @@ Namespace CommHigh
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     ' Passes True as the fourth argument, where the plain download
                                     ' for all boxes passes False.
-                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, aDataWrite, True, bSendConnect)
+                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oKey, aDataWrite, True, bSendConnect)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
@@ -445,7 +442,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                intOffset = writeFactoryDataToCB(enCCThreadHandling.DontPauseResumeCCThread, aDataWrite, bBeginParameterDownload)
+                                intOffset = writeFactoryDataToCB(enCCThreadHandling.NONE, aDataWrite, bBeginParameterDownload)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to intOffset
                 Else
@@ -515,7 +512,7 @@ Namespace CommHigh
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     'Set amount of bytes to write.
                                     ReDim aDataWriteTemp(483)
-                                    intOffset = writeFactoryDataToCB(enCCThreadHandling.DontPauseResumeCCThread, aDataWriteTemp, bBeginParameterDownload)
+                                    intOffset = writeFactoryDataToCB(enCCThreadHandling.NONE, aDataWriteTemp, bBeginParameterDownload)
                                     ' After this, the buffer is all zeros. Each box's pass starts
                                     ' from a fresh 484-byte array (indexes 0 to 483) created by
                                     ' the ReDim above.
@@ -601,7 +598,7 @@ Namespace CommHigh
                                 ' This is the same call as the adaptive upload, except the fourth
                                 ' argument is True. No box is given, so the overload picks its own
                                 ' target.
-                                CommunicationError = uploadAdaptiveImage(enCCThreadHandling.DontPauseResumeCCThread, Nothing, Nothing, True, intEPROMImageSize, 0, True)
+                                CommunicationError = uploadAdaptiveImage(enCCThreadHandling.NONE, Nothing, Nothing, True, intEPROMImageSize, 0, True)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -632,7 +629,7 @@ Namespace CommHigh
 
             SyncLock padlock
                 If Task.Run(Sub()
-                                CommunicationError = uploadAdaptiveImage(enCCThreadHandling.DontPauseResumeCCThread, oConnectedControlboxInfo, Nothing, True, intEPROMImageSize, 0, True)
+                                CommunicationError = uploadAdaptiveImage(enCCThreadHandling.NONE, oConnectedControlboxInfo, Nothing, True, intEPROMImageSize, 0, True)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -698,7 +695,7 @@ Namespace CommHigh
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     ' The fourth argument is True here and False in the adaptive
                                     ' upload for all boxes.
-                                    CommunicationError = uploadAdaptiveImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, Nothing, True, intEPROMImageSize, 0, True, bSendConnect)
+                                    CommunicationError = uploadAdaptiveImage(enCCThreadHandling.NONE, oKey, Nothing, True, intEPROMImageSize, 0, True, bSendConnect)
                                     dictErrorsReadTemp.Add(oKey, CommunicationError)
 
                                 Next
@@ -765,7 +762,7 @@ Namespace CommHigh
                                 End If
 
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
-                                    CommunicationError = uploadFactoryImageConfigVersionIndependend(enCCThreadHandling.DontPauseResumeCCThread, True, oKey, Nothing, Nothing, bSendConnect)
+                                    CommunicationError = uploadFactoryImageConfigVersionIndependend(enCCThreadHandling.NONE, True, oKey, Nothing, Nothing, bSendConnect)
                                     dictErrorsReadTemp.Add(oKey, CommunicationError)
 
                                 Next
@@ -815,7 +812,7 @@ Namespace CommHigh
                 If Task.Run(Sub()
                                 ' The captured locals are passed ByRef, which is allowed for
                                 ' locals but not for this method's own ByRef parameters.
-                                CommunicationError = uploadFactoryImageConfigVersionIndependend(enCCThreadHandling.DontPauseResumeCCThread, True, oConnectedControlboxInfo, oRealConfigVersionTemp, oParsedDataTemp, bSendConnect)
+                                CommunicationError = uploadFactoryImageConfigVersionIndependend(enCCThreadHandling.NONE, True, oConnectedControlboxInfo, oRealConfigVersionTemp, oParsedDataTemp, bSendConnect)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -856,7 +853,7 @@ Namespace CommHigh
                 Dim aData(-1) As Byte
 
                 If Task.Run(Sub()
-                                CommunicationError = readFactoryDataFromCB(enCCThreadHandling.DontPauseResumeCCThread, aData)
+                                CommunicationError = readFactoryDataFromCB(enCCThreadHandling.NONE, aData)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                 Else
                     ' The task is not cancelled, so the read may still complete after TimeoutError
@@ -912,8 +909,7 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is read once when the task starts.
-                                    Dim oControlBox = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -930,7 +926,7 @@ Namespace CommHigh
                                     'Set amount of bytes to read. We just read the first 2 write-banks of data over the RAM-addresses.
                                     'Adjust length of the ByteArray
                                     ReDim Preserve aData(483)
-                                    CommunicationError = readFactoryDataFromCB(enCCThreadHandling.DontPauseResumeCCThread, aData)
+                                    CommunicationError = readFactoryDataFromCB(enCCThreadHandling.NONE, aData)
                                     dictErrorsReadTemp.Add(oKey, CommunicationError)
                                     ' The data is stored even when the read failed, so check the
                                     ' matching entry in the error dictionary before using it.
@@ -1031,15 +1027,14 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is read once when the task starts.
-                                    Dim oControlBox = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
                                 End If
 
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
-                                    CommunicationError = verifyFactoryImage(enCCThreadHandling.DontPauseResumeCCThread, oKey, Nothing, False, aDataVerify, 0, bSendConnect, bCommit)
+                                    CommunicationError = verifyFactoryImage(enCCThreadHandling.NONE, oKey, Nothing, False, aDataVerify, 0, bSendConnect, bCommit)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
