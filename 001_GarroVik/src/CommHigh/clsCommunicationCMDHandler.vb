@@ -417,7 +417,7 @@ Namespace CommHigh
 
 #Region "Get Infos"
 
-        Public Function readAndGetConnectedControlboxVersionInfo() As String
+        Public Overloads Function readAndGetConnectedControlboxVersionInfo() As String
             ' An empty string is passed as the second argument of the base call.
             Return MyBase.readAndGetConnectedControlboxVersionInfo(FirstConnectedControlboxInfo, "")
         End Function
@@ -834,7 +834,7 @@ Namespace CommHigh
         ''' true : noBootloderKey Assembly / same APIs . Branding API in bootloader of deep discharge..
         ''' </summary>
         ''' <returns>True : CB communication allowed after initializing CAN bus / False : No CB communication allowed. Failed to init BL and no Branding API at L1 or L0 BL.</returns>
-        Public Function isCBCommunicationAllowedOfBranding() As Boolean
+        Public Overloads Function isCBCommunicationAllowedOfBranding() As Boolean
             ' Only the first connected box is checked. Use the list variant to find out which
             ' boxes are allowed.
             Return MyBase.isCBCommunicationAllowedOfBranding(FirstConnectedControlboxInfo)
@@ -912,11 +912,11 @@ Namespace CommHigh
 #End Region
 
 #Region "Parametrization Info"
-        Public Function readParametrizationInfos(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef strParametrizationUserDateTimeInfo As String) As Boolean
+        Public Overloads Function readParametrizationInfos(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef strParametrizationUserDateTimeInfo As String) As Boolean
             Return MyBase.readParametrizationInfos(oConnectedControlboxInfo, strParametrizationUserDateTimeInfo)
         End Function
 
-        Public Function readParametrizationInfos(ByRef strParametrizationUserDateTimeInfo As String) As Boolean
+        Public Overloads Function readParametrizationInfos(ByRef strParametrizationUserDateTimeInfo As String) As Boolean
             ' Failure is logged as a warning, not an error, unlike most wrappers in this class.
             clsFastDebugLogger.doFastLoggingDebugMode("readParametrizationInfos", "START", "CT-CMD")
             ' The ByRef string is filled by the base for the first connected box.

@@ -391,7 +391,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     ''' <param name="bDongle">Check the Dongle Image if True, the CB Image if False</param>
     ''' <param name="bUseImageFileInfo">Use this to the check the version from the currently loaded image file. Otherwise the Code is used to identify the version.</param>
     ''' <remarks>Needed Buffer length is dependent on the number of connected Devices!</remarks>
-    Public Function checkImageVersion(ByVal oCCThreadHandling As enCCThreadHandling, ByVal bDongle As Boolean, ByVal bUseImageFileInfo As Boolean,
+    Public Overloads Function checkImageVersion(ByVal oCCThreadHandling As enCCThreadHandling, ByVal bDongle As Boolean, ByVal bUseImageFileInfo As Boolean,
                                       ByVal bDownwardCompatibilityOnly As Boolean) As enCommunicationErrors
         ' 0 is the success value described in the returns documentation.
         Dim iRet As enCommunicationErrors = 0
@@ -448,7 +448,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     ''' </summary>
     ''' <param name="dictConnectedControlboxInfoWithErrors"> As a Result a List with the Errors that occured and their connected Controlbox will be returned</param>
     ''' <remarks>Needed Buffer length is dependent on the number of connected Devices!</remarks>
-    Public Function checkImageVersionAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+    Public Overloads Function checkImageVersionAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                 ByVal bDownwardCompatibilityOnly As Boolean,
                                                                 Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                                 Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors

@@ -22,7 +22,7 @@ Namespace CommHigh
         ''' <param name="dictDataRead">The dictionary with the data read from the control box</param>
         ''' <param name="intEPROMImageSize">size of the EPROM image to read</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function uploadAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                       ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                       ByVal intEPROMImageSize As Integer,
                                                                       Optional bSendConnect As Boolean = True,
@@ -112,7 +112,7 @@ Namespace CommHigh
         ''' <param name="aDataVerify">data verify</param>
         ''' <param name="bCommit">The verified data should be committed</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function verifyAdaptiveImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function verifyAdaptiveImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                             aDataVerify As Byte(),
                                             Optional bCommit As Boolean = False) As enCommunicationErrors
 
@@ -152,7 +152,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox infos that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list of connected controlbox info.</param>
         ''' <returns>The error during the verify to the connected controlboxes.</returns>
-        Public Function verifyAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function verifyAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                       aDataVerify As Byte(),
                                                                       Optional bCommit As Boolean = False,
                                                                       Optional bSendConnect As Boolean = True,
@@ -223,7 +223,7 @@ Namespace CommHigh
         ''' <param name="oCCThreadHandling">Pausing or resuming CC-thread sending and receiving</param>
         ''' <param name="aDataWrite">The data to write.</param>
         ''' <returns>CommunicationError: 0 = NoError</returns>
-        Public Function downloadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function downloadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                              aDataWrite As Byte()
                                             ) As enCommunicationErrors
 
@@ -259,7 +259,7 @@ Namespace CommHigh
         ''' <param name="oCCThreadHandling">Pausing or resuming CC-thread sending and receiving</param>
         ''' <param name="aDataWrite">The data to write.</param>
         ''' <returns>CommunicationError: 0 = NoError</returns>
-        Public Function downloadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function downloadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                              oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                              aDataWrite As Byte(),
                                              bCommit As Boolean,
@@ -299,7 +299,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>CommunicationError: the CommunicationError</returns>
-        Public Function downloadFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function downloadFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                        aDataWrite As Byte(),
                                                                        Optional bSendConnect As Boolean = True,
                                                                        Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -364,7 +364,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>CommunicationError: the CommunicationError</returns>
-        Public Function downloadVerifyFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function downloadVerifyFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                              aDataWrite As Byte(),
                                                                              Optional bSendConnect As Boolean = True,
                                                                              Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -427,7 +427,7 @@ Namespace CommHigh
         ''' a negative value or 0 represents unsuccessfull write operation
         ''' if everything is performed correctly CommunicationError.NoError will be returned
         ''' </returns>
-        Public Function writeFactoryDataToCB(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function writeFactoryDataToCB(ByVal oCCThreadHandling As enCCThreadHandling,
                                              aDataWrite As Byte(),
                                              Optional bBeginParameterDownload As Boolean = True) _
             As Integer
@@ -470,7 +470,7 @@ Namespace CommHigh
         ''' <param name="lstConnectedControlboxInfo">The list with the connected comport controlbox info.</param>
         ''' <returns>DataOffset: the first byte which can't be written into a physical memory, 
         ''' a negative value or 0 represents unsuccessfull write operation</returns>
-        Public Function writeFactoryDataToCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function writeFactoryDataToCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                        ByRef aDataWrite As Byte(),
                                                                        Optional bBeginParameterDownload As Boolean = True,
                                                                        Optional ByRef dictConnectedControlboxInfo As Dictionary(Of clsConnectedControlboxInfo, Integer) = Nothing,
@@ -546,7 +546,7 @@ Namespace CommHigh
         ''' is Nothing. It passes both optional parameters straight to the overload without a Task,
         ''' so no five-minute limit applies here.
         ''' </summary>
-        Public Function commitWrittenFactoryDataToCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function commitWrittenFactoryDataToCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                                Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
                                                                                Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing
                                                                               ) As enCommunicationErrors
@@ -583,7 +583,7 @@ Namespace CommHigh
         ''' <param name="oCCThreadHandling">Pausing or resuming CC-thread sending and receiving</param>
         ''' <param name="intEPROMImageSize">The size of the EPROM Image which should be read</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                            intEPROMImageSize As Integer) As enCommunicationErrors
 
             ' Stays NoError unless the upload or the time-out sets it.
@@ -618,7 +618,7 @@ Namespace CommHigh
         ''' <summary>
         ''' This is the same as the overload above, but the upload goes to the given box.
         ''' </summary>
-        Public Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                            oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                            intEPROMImageSize As Integer) As enCommunicationErrors
 
@@ -654,7 +654,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>CommunicationError: the CommunicationError</returns>
-        Public Function uploadFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                      ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                      intEPROMImageSize As Integer,
                                                                      Optional bSendConnect As Boolean = True,
@@ -727,7 +727,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>The errors during the upload for the connected controlboxes.</returns>
-        Public Function uploadFactoryImageAllConnectedControlboxListConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadFactoryImageAllConnectedControlboxListConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                                              ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Tuple(Of Version, Dictionary(Of Integer, [Decimal]))),
                                                                                              Optional bSendConnect As Boolean = True,
                                                                                              Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -791,7 +791,7 @@ Namespace CommHigh
         ''' <param name="oParsedData">The parsed data.</param>
         ''' <param name="bSendConnect">if set to <c>true</c> [b send connect].</param>
         ''' <returns>The communication error during the upload of the image data</returns>
-        Public Function uploadFactoryImageConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function uploadFactoryImageConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                    oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                                                    ByRef oRealConfigVersion As Version,
                                                                    ByRef oParsedData As Tuple(Of Version, Dictionary(Of Integer, [Decimal])),
@@ -839,7 +839,7 @@ Namespace CommHigh
         ''' <param name="oCCThreadHandling">Pausing or resuming CC-thread sending and receiving</param>
         ''' <param name="aDataRead">The data read</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function readFactoryDataFromCB(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function readFactoryDataFromCB(ByVal oCCThreadHandling As enCCThreadHandling,
                                               ByRef aDataRead As Byte()) As enCommunicationErrors
 
             ' Stays NoError unless the read or the time-out sets it.
@@ -880,7 +880,7 @@ Namespace CommHigh
         ''' <param name="lstConnectedControlboxInfo">The list of the connected controlboxes where the read should used 
         ''' if the list is null all controlboxes in the network will used</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function readFactoryDataFromCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function readFactoryDataFromCBAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                         aDataReadPrototype As Byte(),
                                                                         ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                         Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing,
@@ -960,7 +960,7 @@ Namespace CommHigh
         ''' <param name="aDataVerify">data verify</param>
         ''' <param name="bCommit">The verified data should be committed</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
-        Public Function verifyFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function verifyFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                            aDataVerify As Byte(),
                                            Optional bCommit As Boolean = False) As enCommunicationErrors
 
@@ -1000,7 +1000,7 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the conncetedcontrolboxinfo with an error code.</param>
         ''' <param name="lstConnectedControlboxInfo">The list of connected controlbox info.</param>
         ''' <returns>The error during the verify to the connected controlboxes.</returns>
-        Public Function verifyFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function verifyFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                      aDataVerify As Byte(),
                                                                      Optional bCommit As Boolean = False,
                                                                      Optional bSendConnect As Boolean = True,

@@ -20,7 +20,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="bCommit">Ob der Verify-Download commited werden soll, also Image in Serial Flash gespeichert wird (erst ab v2.56)</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function verifyImageAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional bCommit As Boolean = False, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function verifyImageAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional bCommit As Boolean = False, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			' Pattern shared by the long operations: pause the background check, take the lock,
 			' and run the base worker on a pool thread with a 300000 ms (5 minute) limit. Then
@@ -87,7 +87,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function downloadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean) As enCommunicationErrors
+		Public Overloads Function downloadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -108,7 +108,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function downloadSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function downloadSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, oParameterType As EParameterTypes, bVerify As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -134,7 +134,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function uploadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), ByRef ErrorPacketInfo As SPacketInfo) As enCommunicationErrors
+		Public Overloads Function uploadSingleParameter(oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), ByRef ErrorPacketInfo As SPacketInfo) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -166,7 +166,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function uploadSingleParameterAllConnectedControlboxList(ByRef ErrorPacketInfo As SPacketInfo, oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef dictSingleParameterList As Dictionary(Of clsConnectedControlboxInfo, List(Of KeyValuePair(Of Integer, Byte()))), Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function uploadSingleParameterAllConnectedControlboxList(ByRef ErrorPacketInfo As SPacketInfo, oCCThreadHandling As enCCThreadHandling, lstParameterList As List(Of Integer), oParameterType As EParameterTypes, ByRef dictSingleParameterList As Dictionary(Of clsConnectedControlboxInfo, List(Of KeyValuePair(Of Integer, Byte()))), Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -204,7 +204,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="lstSingleParameterList">Parameter in Plain; beim Upload werden einfach die lenCategory Categorys angefordert</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function verifySingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL) As enCommunicationErrors
+		Public Overloads Function verifySingleParameter(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL) As enCommunicationErrors
 
 			' oParameterType defaults to APP, and bFirstDeviceAccess defaults to True. Both are
 			' forwarded unchanged.
@@ -226,7 +226,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function verifySingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function verifySingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional bCommit As Boolean = False, Optional bFirstDeviceAccess As Boolean = True, Optional oParameterType As EParameterTypes = EParameterTypes.PARAMETER_GLOBAL, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -256,7 +256,7 @@ Namespace CommHigh
 		''' Commitet alle zuvor mit der COMCmd=3 (one-way) uploadedeten Parameter; nur noetig bei RAM-Modus, im EEPROM-Modus teilweise faelschlicherweise auch noetig bei Tasteneingabe bis zum ersten Edit
 		''' </summary>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function commitSingleParameter(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes) As enCommunicationErrors
+		Public Overloads Function commitSingleParameter(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -277,7 +277,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function commitSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function commitSingleParameterAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oParameterType As EParameterTypes, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -308,7 +308,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte) As enCommunicationErrors
+		Public Overloads Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -336,7 +336,7 @@ Namespace CommHigh
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
+		Public Overloads Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -363,7 +363,7 @@ Namespace CommHigh
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
+		Public Overloads Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -390,7 +390,7 @@ Namespace CommHigh
 		''' <param name="intLength">Anzahl der zu lesenden Bytes</param>
 		''' <param name="aDataRead">aDataRead-Array, das von dieser Funktion erzeugt und befuellt wird; enthält weniger Daten, falls Rest außerhalb der Block-Grenze liegt und einzeln gelesen werden muss</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
+		Public Overloads Function readDataFromCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, EDataLocation As EDataLocation, ByRef aDataRead() As Byte, lngAddress As Long, intLength As Integer) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -415,7 +415,7 @@ Namespace CommHigh
 		''' <param name="aDataWrite">aDataRead-Array, das die Daten in den ControlBox enthält</param>
 		''' <param name="bBeginParameterDownload">Offset des Downloads; v.a. wichtig, da der Download immer mit 0 beginnt; Normal immer mit 0 aufrufen; wenn trotzdem spaeter aufgerufen, dann muss nochmal mit 0 angefangen werden</param>
 		''' <returns>Geschriebene Anzahl an Bytes</returns>
-		Public Function writeDataToCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataWrite() As Byte, Optional bBeginParameterDownload As Boolean = True) As Integer
+		Public Overloads Function writeDataToCB(oCCThreadHandling As enCCThreadHandling, ByRef aDataWrite() As Byte, Optional bBeginParameterDownload As Boolean = True) As Integer
 
 			' 0 is only a starting value. The result is the byte count returned by the base write.
 			Dim intReturn As Integer = 0
@@ -436,7 +436,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function writeDataToCBAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, ByRef aDataWrite() As Byte, Optional bBeginParameterDownload As Boolean = True, Optional ByRef dictConnectedControlboxInfo As Dictionary(Of clsConnectedControlboxInfo, Integer) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Integer
+		Public Overloads Function writeDataToCBAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, ByRef aDataWrite() As Byte, Optional bBeginParameterDownload As Boolean = True, Optional ByRef dictConnectedControlboxInfo As Dictionary(Of clsConnectedControlboxInfo, Integer) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Integer
 
 			' The result is the base call's return value. Per-box counts come back through
 			' dictConnectedControlboxInfo.
@@ -462,7 +462,7 @@ Namespace CommHigh
 		''' Versucht, das ControlBox zu einem COMMIT zu bringen; siehe verifyImage
 		''' </summary>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByRef oCommitError As EXCPCommitErrors = EXCPCommitErrors.XCP_COMMIT_OK, Optional bDongle As Boolean = False) As enCommunicationErrors
+		Public Overloads Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, Optional ByRef oCommitError As EXCPCommitErrors = EXCPCommitErrors.XCP_COMMIT_OK, Optional bDongle As Boolean = False) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -482,7 +482,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function commitWrittenDataToCB(oCCThreadHandling As enCCThreadHandling, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -507,7 +507,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="btar">Verlangtes Byte()-Array</param>
 		''' <returns>enCommunicationErrors.OK oder Fehlergrund</returns>
-		Public Function readIDDataRaw(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef btar() As Byte) As enCommunicationErrors
+		Public Overloads Function readIDDataRaw(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef btar() As Byte) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -527,7 +527,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function readIDDataRawAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef dictIDRawData As Dictionary(Of clsConnectedControlboxInfo, Byte()), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+		Public Overloads Function readIDDataRawAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, ByRef dictIDRawData As Dictionary(Of clsConnectedControlboxInfo, Byte()), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
 
 			Dim oReturnError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -552,7 +552,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="oEnCBID">Gibt die, zu lesende Info des CB an</param>
 		''' <returns>Geparster CB-ID-Info string</returns>
-		Public Function readIDDataParsed(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData) As String
+		Public Overloads Function readIDDataParsed(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData) As String
 
 			' The empty string is only a starting value. The base call's result always replaces
 			' it.
@@ -572,7 +572,7 @@ Namespace CommHigh
 
 		End Function
 
-		Public Function readIDDataParsedAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
+		Public Overloads Function readIDDataParsedAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, oEnCBID As ECBIDData, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
 
 			' The dictionary created here is always replaced by the base call's result, so what
 			' the caller receives is whatever that call returns.

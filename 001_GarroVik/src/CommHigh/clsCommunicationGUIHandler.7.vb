@@ -23,7 +23,7 @@ Namespace CommHigh
 #Region "Control-Box Parameter..."
 
 #Region "Verify HS-touch parameters (Centronic)..."
-        Public Function verifyHSTouchParameterAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
+        Public Overloads Function verifyHSTouchParameterAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter _
                                                      , Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing _
                                                      , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                     ) As enCommunicationErrors
@@ -70,7 +70,7 @@ Namespace CommHigh
         ''' Clears parameter layers through the inherited overload. The layer flags are passed
         ''' through unchanged.
         ''' </summary>
-        Public Function clearLayers(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal bAllLayerAbove As Boolean, ByVal bClearActiveLayer As Boolean) As enCommunicationErrors
+        Public Overloads Function clearLayers(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal bAllLayerAbove As Boolean, ByVal bClearActiveLayer As Boolean) As enCommunicationErrors
 
             Dim eReturnError As enCommunicationErrors = CType(0, enCommunicationErrors)
 
@@ -90,7 +90,7 @@ Namespace CommHigh
         ''' Reads the listed parameter IDs from the first connected box only. lstSingleParameterList
         ''' and ErrorPacketInfo are ByRef outputs filled by the inner call.
         ''' </summary>
-        Public Function uploadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal lstParameterList As List(Of Integer) _
+        Public Overloads Function uploadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal lstParameterList As List(Of Integer) _
                                                           , ByRef lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())) _
                                                           , ByRef ErrorPacketInfo As SPacketInfo _
                                                            ) As enCommunicationErrors
@@ -110,7 +110,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Single-parameter variant. The raw bytes come back in aSingleParameter.
         ''' </summary>
-        Public Function uploadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal iParameterID As Integer _
+        Public Overloads Function uploadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal iParameterID As Integer _
                                                           , ByRef aSingleParameter As Byte() _
                                                           , ByRef ErrorPacketInfo As SPacketInfo _
                                                           , ByVal bFirstDeviceAccess As Boolean
@@ -134,7 +134,7 @@ Namespace CommHigh
         ''' Verifies against the first connected box only. By default it does not commit (bCommit
         ''' False) and treats the call as first device access (bFirstDeviceAccess True).
         ''' </summary>
-        Public Function verifyLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers _
+        Public Overloads Function verifyLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers _
                                                           , ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = False _
                                                           , Optional ByVal bFirstDeviceAccess As Boolean = True _
                                                            ) As enCommunicationErrors
@@ -159,7 +159,7 @@ Namespace CommHigh
         ''' Writes a whole parameter list to the first connected box. Committing and read-back
         ''' verification are both caller-chosen.
         ''' </summary>
-        Public Function downloadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers _
+        Public Overloads Function downloadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers _
                                                                   , ByVal lstSingleParameterParameterization As List(Of KeyValuePair(Of Integer, Byte())) _
                                                                   , ByVal bCommit As Boolean _
                                                                   , ByVal bVerify As Boolean _
@@ -179,7 +179,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Single-parameter write. Failure details come back through ErrorPacketInfo.
         ''' </summary>
-        Public Function downloadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal kvpSingleParameter As KeyValuePair(Of Integer, Byte()) _
+        Public Overloads Function downloadLOGIClinkParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal oParameterType As EParameterLayers, ByVal kvpSingleParameter As KeyValuePair(Of Integer, Byte()) _
                                                                 , ByRef ErrorPacketInfo As SPacketInfo _
                                                                 , ByVal bCommit As Boolean _
                                                                 , ByVal bFirstAccess As Boolean _
@@ -225,7 +225,7 @@ Namespace CommHigh
         ''' Power-supply parameters travel as a string. The read result is returned through the
         ''' ByRef argument.
         ''' </summary>
-        Public Function uploadPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByRef sPowerSupplyParameter As String) As enCommunicationErrors
+        Public Overloads Function uploadPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByRef sPowerSupplyParameter As String) As enCommunicationErrors
 
             Dim eReturnError As enCommunicationErrors = CType(0, enCommunicationErrors)
 
@@ -241,7 +241,7 @@ Namespace CommHigh
         ''' <summary>
         ''' The Version argument goes to the base along with the parameter string.
         ''' </summary>
-        Public Function downloadPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal sPowerSupplyParameter As String, ByVal oVersion As Version) As enCommunicationErrors
+        Public Overloads Function downloadPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal sPowerSupplyParameter As String, ByVal oVersion As Version) As enCommunicationErrors
 
             Dim eReturnError As enCommunicationErrors = CType(0, enCommunicationErrors)
 
@@ -254,7 +254,7 @@ Namespace CommHigh
             Return eReturnError
         End Function
 
-        Public Function verifyPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal sPowerSupplyParameter As String, ByVal oVersion As Version) As enCommunicationErrors
+        Public Overloads Function verifyPowerSupplyParameter(ByVal oCCThreadHandling As enCCThreadHandling, ByVal sPowerSupplyParameter As String, ByVal oVersion As Version) As enCommunicationErrors
 
             Dim eReturnError As enCommunicationErrors = CType(0, enCommunicationErrors)
 
@@ -274,7 +274,7 @@ Namespace CommHigh
         ''' Flashes using FlashImageDeviceAutoDetect. Monitoring is touched only for PAUSE or
         ''' PAUSEANDRESUME; for any other value the pause and resume calls are skipped entirely.
         ''' </summary>
-        Public Function flashFirmware(ByVal oCCThreadHandling As enCCThreadHandling _
+        Public Overloads Function flashFirmware(ByVal oCCThreadHandling As enCCThreadHandling _
                                       , Optional ByVal bReconnectAfterFlash As Boolean = False _
                                       , Optional ByVal bBootloaderFlashing As Boolean = False _
                                       ) As enCommunicationErrors
@@ -303,7 +303,7 @@ Namespace CommHigh
         ''' Returns the Long from the inner reconnect call, which the code names a PID. It uses the
         ''' same PAUSE/PAUSEANDRESUME gating as flashFirmware.
         ''' </summary>
-        Public Function reconnectAfterFlashing(ByVal oCCThreadHandling As enCCThreadHandling) As Long
+        Public Overloads Function reconnectAfterFlashing(ByVal oCCThreadHandling As enCCThreadHandling) As Long
 
             Dim lReturnPID As Long
 
@@ -327,7 +327,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Clears drive statistics on the first connected box only.
         ''' </summary>
-        Public Function clearDriveStatistics(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function clearDriveStatistics(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             Dim eReturnError As enCommunicationErrors
@@ -346,7 +346,7 @@ Namespace CommHigh
         ''' object the inner call leaves in it. The box list is handed over as given, including
         ''' Nothing.
         ''' </summary>
-        Public Function clearDriveStatisticsAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
+        Public Overloads Function clearDriveStatisticsAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
                                                                     , Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing _
                                                                     , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                     ) As enCommunicationErrors
@@ -366,7 +366,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Clears fault memory on the first connected box only, then resumes in GotoDisconnect.
         ''' </summary>
-        Public Function clearFaultMemory(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function clearFaultMemory(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             Dim eReturnError As enCommunicationErrors
@@ -381,7 +381,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Same pass-through pattern as the multi-box statistics clear.
         ''' </summary>
-        Public Function clearFaultMemoryAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
+        Public Overloads Function clearFaultMemoryAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
                                                                        , Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing _
                                                                        , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                        ) As enCommunicationErrors
@@ -402,7 +402,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Clears logged currents on the first connected box only, then resumes in GotoDisconnect.
         ''' </summary>
-        Public Function clearLoggedCurrents(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function clearLoggedCurrents(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             Dim eReturnError As enCommunicationErrors
@@ -417,7 +417,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Same pass-through pattern as the other multi-box clear operations.
         ''' </summary>
-        Public Function clearLoggedCurrentsAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
+        Public Overloads Function clearLoggedCurrentsAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
                                                                          , Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing _
                                                                          , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                          ) As enCommunicationErrors
@@ -438,7 +438,7 @@ Namespace CommHigh
         ''' The result starts as False and is replaced by the inherited check on the first connected
         ''' box.
         ''' </summary>
-        Public Function isCBCommunicationAllowedOfBranding(ByVal oCCThreadHandling As enCCThreadHandling) As Boolean
+        Public Overloads Function isCBCommunicationAllowedOfBranding(ByVal oCCThreadHandling As enCCThreadHandling) As Boolean
 
             isCBCommunicationAllowedOfBranding = False
 
@@ -454,7 +454,7 @@ Namespace CommHigh
         ''' The allowed and not-allowed lists are ByRef outputs. The Boolean result comes from the
         ''' inner call.
         ''' </summary>
-        Public Function isCBCommunicationAllowedOfBrandingAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
+        Public Overloads Function isCBCommunicationAllowedOfBrandingAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling _
                                                                                          , Optional ByRef lstAllowedConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                          , Optional ByRef lstNotAllowedConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                          , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
@@ -548,7 +548,7 @@ Namespace CommHigh
         ''' Nothing assigned to a Boolean is False. That is the value here until the inner call
         ''' returns. The name itself comes back through the ByRef string.
         ''' </summary>
-        Public Function readDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strCustomControlboxName As String) As Boolean
+        Public Overloads Function readDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strCustomControlboxName As String) As Boolean
             readDisplayedControlboxName = Nothing
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -561,7 +561,7 @@ Namespace CommHigh
         ''' Names come back per box in dictDisplayedControlboxName. Boxes that failed go to the
         ''' optional ByRef list.
         ''' </summary>
-        Public Function readDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictDisplayedControlboxName As Dictionary(Of clsConnectedControlboxInfo, String) _
+        Public Overloads Function readDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictDisplayedControlboxName As Dictionary(Of clsConnectedControlboxInfo, String) _
                                                                               , Optional ByRef lstConnectedControlboxInfoWithErrors As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                               , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                               ) As Boolean
@@ -577,7 +577,7 @@ Namespace CommHigh
         ''' Writes the name to the first connected box, then reads it back. The Boolean is the
         ''' inherited method's result.
         ''' </summary>
-        Public Function writeAndVerifyDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strCustomControlboxName As String) As Boolean
+        Public Overloads Function writeAndVerifyDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strCustomControlboxName As String) As Boolean
             writeAndVerifyDisplayedControlboxName = Nothing
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -589,7 +589,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Multi-box write-and-verify. Failing boxes are reported through the ByRef list.
         ''' </summary>
-        Public Function writeAndVerifyDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strDisplayedControlboxName As String _
+        Public Overloads Function writeAndVerifyDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strDisplayedControlboxName As String _
                                                                                         , Optional ByRef lstConnectedControlboxInfoWithErrors As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                         , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                         ) As Boolean
@@ -604,7 +604,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Write without read-back, on the first connected box only.
         ''' </summary>
-        Public Function writeDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strCustomControlboxName As String) As Boolean
+        Public Overloads Function writeDisplayedControlboxName(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strCustomControlboxName As String) As Boolean
             writeDisplayedControlboxName = Nothing
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -616,7 +616,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Multi-box write without read-back. Failing boxes are reported through the ByRef list.
         ''' </summary>
-        Public Function writeDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strDisplayedControlboxName As String _
+        Public Overloads Function writeDisplayedControlboxNameAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strDisplayedControlboxName As String _
                                                                                         , Optional ByRef lstConnectedControlboxInfoWithErrors As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                         , Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing _
                                                                                         ) As Boolean

@@ -314,7 +314,7 @@ Namespace CommHigh
             Return strResult
         End Function
 
-        Public Function readIDProductionDataParsedAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
+        Public Overloads Function readIDProductionDataParsedAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, Optional ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
             Dim Result As Dictionary(Of clsConnectedControlboxInfo, String) = Nothing
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock Me.padlock
@@ -555,7 +555,7 @@ Namespace CommHigh
             Return oCommunicationError
         End Function
 
-        Public Function readIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strIUCharacteristic As String, _
+        Public Overloads Function readIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strIUCharacteristic As String, _
                                            Optional ByVal bIncludeCRC As Boolean = False) As enCommunicationErrors
             Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -570,7 +570,7 @@ Namespace CommHigh
             Return oCommunicationError
         End Function
 
-        Public Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strIUCharacteristicString As String) As enCommunicationErrors
+        Public Overloads Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strIUCharacteristicString As String) As enCommunicationErrors
             Dim oCommunicationError As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)

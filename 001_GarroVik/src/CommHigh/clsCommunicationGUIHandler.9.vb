@@ -22,7 +22,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Writes the IU characteristic to the first connected control box.
         ''' </summary>
-        Public Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aIUCharacteristic() As Byte) As enCommunicationErrors
+        Public Overloads Function writeIUCharacteristic(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aIUCharacteristic() As Byte) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             ' The connection check is paused before the lock is taken and resumed with Check4Alive
@@ -41,7 +41,7 @@ Namespace CommHigh
         ''' Reads the HW calib data of the first connected control box into strHWCalibData.
         ''' bIncludeCRC is passed through unchanged.
         ''' </summary>
-        Public Function readHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strHWCalibData As String, Optional bIncludeCRC As Boolean = False) As enCommunicationErrors
+        Public Overloads Function readHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByRef strHWCalibData As String, Optional bIncludeCRC As Boolean = False) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -56,7 +56,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Writes HW calib data given as a string to the first connected control box.
         ''' </summary>
-        Public Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String) As enCommunicationErrors
+        Public Overloads Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -71,7 +71,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Writes HW calib data given as raw bytes to the first connected control box.
         ''' </summary>
-        Public Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aHWCalibData() As Byte) As enCommunicationErrors
+        Public Overloads Function writeHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal aHWCalibData() As Byte) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -87,7 +87,7 @@ Namespace CommHigh
         ''' Merges the given data with the pattern and writes the result to the first connected
         ''' control box.
         ''' </summary>
-        Public Function mergeAndWriteHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String, ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
+        Public Overloads Function mergeAndWriteHWCalibData(ByVal oCCThreadHandling As enCCThreadHandling, ByVal strHWCalibDataString As String, ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -105,7 +105,7 @@ Namespace CommHigh
         ''' No control box info is passed, and this method takes only the lock without pausing or
         ''' resuming the connection check.
         ''' </summary>
-        Public Function mergeHWCalibData(ByVal strHWCalibDataString As String, ByVal strUploadedHWCalibData As String, ByVal strHWCalibDataMergePattern As String, ByRef strMergedHWCalibDataString As String) As enCommunicationErrors
+        Public Overloads Function mergeHWCalibData(ByVal strHWCalibDataString As String, ByVal strUploadedHWCalibData As String, ByVal strHWCalibDataMergePattern As String, ByRef strMergedHWCalibDataString As String) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             SyncLock padlock
@@ -144,7 +144,7 @@ Namespace CommHigh
             Return eReturn
         End Function
 
-        Public Function mergeAndWriteHWCalibData(ByVal strHWCalibDataString As String, ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
+        Public Overloads Function mergeAndWriteHWCalibData(ByVal strHWCalibDataString As String, ByVal strHWCalibDataMergePattern As String) As enCommunicationErrors
             ' Always pauses and resumes the connection check, then plays the sound for the result.
             Dim oCommResult As enCommunicationErrors = mergeAndWriteHWCalibData(enCCThreadHandling.PauseAndResume, strHWCalibDataString, strHWCalibDataMergePattern)
             playSound(oCommResult)
@@ -167,7 +167,7 @@ Namespace CommHigh
         '! Reads the BuildNr of first Controlbox.
         '! \param Output variable.
         '! \return Return code indicating communication result.
-        Public Function readBuildNr(ByVal oCCThreadHandling As enCCThreadHandling, ByRef intBuildNr As Integer) As enCommunicationErrors
+        Public Overloads Function readBuildNr(ByVal oCCThreadHandling As enCCThreadHandling, ByRef intBuildNr As Integer) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -185,7 +185,7 @@ Namespace CommHigh
         '! \param Output dictionary with errors per CB.
         '! \param lstConnectedControlboxInfo connected control box List
         '! \return Return code indicating communication result.
-        Public Function readBuildNrAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictBuildNr As Dictionary(Of clsConnectedControlboxInfo, Integer), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+        Public Overloads Function readBuildNrAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByRef dictBuildNr As Dictionary(Of clsConnectedControlboxInfo, Integer), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -199,7 +199,7 @@ Namespace CommHigh
 
         '! Uploads DiagnosisFile and generates DiagnosisData.
         '! \return Return code indicating communication result.
-        Public Function uploadAndGenerateDiagnosisData(ByVal oCCThreadHandling As enCCThreadHandling, oController As ObjectData.IPSCreator, ByRef oDiagnosisData As clsDiagnosisDataFile) As enCommunicationErrors
+        Public Overloads Function uploadAndGenerateDiagnosisData(ByVal oCCThreadHandling As enCCThreadHandling, oController As ObjectData.IPSCreator, ByRef oDiagnosisData As clsDiagnosisDataFile) As enCommunicationErrors
             Dim oReturn As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
@@ -225,7 +225,7 @@ Namespace CommHigh
         End Function
 
         '! Sends \ref doUploadAndGenerateDiagnosisData command to every connected CB and reads the DiagnosisFile. Generate DiagnosisData directly for every CB and avoid storing the whole file in memory.
-        Public Function uploadAndGenerateDiagnosisDataAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, oController As IPSCreator, ByRef dictDiagnosisData As Dictionary(Of clsConnectedControlboxInfo, clsDiagnosisDataFile), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+        Public Overloads Function uploadAndGenerateDiagnosisDataAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, oController As IPSCreator, ByRef dictDiagnosisData As Dictionary(Of clsConnectedControlboxInfo, clsDiagnosisDataFile), Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim oReturn As enCommunicationErrors = enCommunicationErrors.OK
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
@@ -255,7 +255,7 @@ Namespace CommHigh
         ''' Reads ID data from the connected control boxes, optionally limited to
         ''' lstConnectedControlboxInfo, under the same 5 minute limit as the diagnosis upload.
         ''' </summary>
-        Public Function getCBIDData(ByVal oCCThreadHandling As enCCThreadHandling, bReadOut As Boolean, Optional bIgnoreSecurity As Boolean = False, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, List(Of IDataElement))
+        Public Overloads Function getCBIDData(ByVal oCCThreadHandling As enCCThreadHandling, bReadOut As Boolean, Optional bIgnoreSecurity As Boolean = False, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, List(Of IDataElement))
             Dim dictReturn As New Dictionary(Of clsConnectedControlboxInfo, List(Of IDataElement))
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -292,7 +292,7 @@ Namespace CommHigh
         End Function
 
         '! \return List of fault entries data from several connected Control boxes.
-        Public Function getFaultEntriesData(ByVal oCCThreadHandling As enCCThreadHandling, bReadOut As Boolean, Optional bIgnoreSecurity As Boolean = False, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As List(Of IDataElement)
+        Public Overloads Function getFaultEntriesData(ByVal oCCThreadHandling As enCCThreadHandling, bReadOut As Boolean, Optional bIgnoreSecurity As Boolean = False, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As List(Of IDataElement)
             Dim lstReturn As New List(Of IDataElement)
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -309,7 +309,7 @@ Namespace CommHigh
         End Function
 
         '! Sends EnterParametrizationTestMode to the first connected CB.
-        Public Function setParametrizationTestMode(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function setParametrizationTestMode(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -323,7 +323,7 @@ Namespace CommHigh
 
         '! Sends enable or disable CARB bridge.
         '! \return Return code indicating communication result.
-        Public Function sendBridgeCommand(ByVal oCCThreadHandling As enCCThreadHandling, ByVal enableDisable As ECMD_SUB_USER_COMMAND_MANAGE_ADAPTER_INTERFACE_SETTINGS) As enCommunicationErrors
+        Public Overloads Function sendBridgeCommand(ByVal oCCThreadHandling As enCCThreadHandling, ByVal enableDisable As ECMD_SUB_USER_COMMAND_MANAGE_ADAPTER_INTERFACE_SETTINGS) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -337,7 +337,7 @@ Namespace CommHigh
 
         '! Sends a keyset to the first connected CB.
         '! \return Return code indicating communication result.
-        Public Function DownloadKeySet(ByVal oCCThreadHandling As enCCThreadHandling, bArray() As Byte) As enCommunicationErrors
+        Public Overloads Function DownloadKeySet(ByVal oCCThreadHandling As enCCThreadHandling, bArray() As Byte) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -350,7 +350,7 @@ Namespace CommHigh
         End Function
 
         '! Sends \ref doDownloadKeySet command to every connected CB and write keyset.
-        Public Function DownloadKeySetAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal bArray() As Byte,
+        Public Overloads Function DownloadKeySetAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling, ByVal bArray() As Byte,
                                                                          Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -368,7 +368,7 @@ Namespace CommHigh
         ''' Sends the enter ROM bootloader command to the first connected control box, always with
         ''' True as the second argument.
         ''' </summary>
-        Public Function sendEnterROMBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function sendEnterROMBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -379,7 +379,7 @@ Namespace CommHigh
             Return result
         End Function
 
-        Public Function sendEnterROMBootloaderCommandtAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
+        Public Overloads Function sendEnterROMBootloaderCommandtAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                          Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
@@ -396,7 +396,7 @@ Namespace CommHigh
         ''' <summary>
         ''' Sends the go to bootloader command to the first connected control box.
         ''' </summary>
-        Public Function sendGotoBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+        Public Overloads Function sendGotoBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -410,7 +410,7 @@ Namespace CommHigh
         ''' <summary>
         ''' bReconnectAfterFlash defaults to False and is passed to the base unchanged.
         ''' </summary>
-        Public Function sendKillIDCodeBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling, Optional bReconnectAfterFlash As Boolean = False) As enCommunicationErrors
+        Public Overloads Function sendKillIDCodeBootloaderCommand(ByVal oCCThreadHandling As enCCThreadHandling, Optional bReconnectAfterFlash As Boolean = False) As enCommunicationErrors
             Dim result As enCommunicationErrors = enCommunicationErrors.OK
 
             pauseCCThreadIfNecessary(oCCThreadHandling)

@@ -95,7 +95,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         CommunicationHelper.CommHigh.ConnectionCheckThread.startCBCheckThread()
     End Sub
 
-    Public Function initControlbox(oCCThreadHandling As enCCThreadHandling,
+    Public Overloads Function initControlbox(oCCThreadHandling As enCCThreadHandling,
                                    bFastMode As Boolean,
                                    Optional oDetectedDeviceEnumClass As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional ByRef bBusCollisionDetected As Boolean = False) As Boolean
         Dim bSuccess As Boolean = True
@@ -110,7 +110,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return bSuccess
     End Function
 
-    Public Function initControlbox(oCCThreadHandling As enCCThreadHandling,
+    Public Overloads Function initControlbox(oCCThreadHandling As enCCThreadHandling,
                          Optional oDetectedDeviceEnumClass As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional ByRef bBusCollisionDetected As Boolean = False) As Boolean
         Dim bSuccess As Boolean = True
         pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -123,7 +123,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return bSuccess
     End Function
 
-    Public Sub reinitCB(oCCThreadHandling As enCCThreadHandling)
+    Public Overloads Sub reinitCB(oCCThreadHandling As enCCThreadHandling)
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
             MyBase.reinitCB()
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         resumeCCThreadIfNecessary(oCCThreadHandling)
     End Sub
 
-    Public Function initControlboxOpenPort(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean,
+    Public Overloads Function initControlboxOpenPort(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean,
                                            Optional oDetectedDeviceEnumClass As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE) As Boolean
         Dim bSuccess As Boolean = True
         pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -142,7 +142,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return bSuccess
     End Function
 
-    Public Function initControlboxOpenPort(oCCThreadHandling As enCCThreadHandling, Optional ByVal oDetectedDeviceEnumClass As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional ByRef bBusCollisionDetected As Boolean = False) As Boolean
+    Public Overloads Function initControlboxOpenPort(oCCThreadHandling As enCCThreadHandling, Optional ByVal oDetectedDeviceEnumClass As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional ByRef bBusCollisionDetected As Boolean = False) As Boolean
         Dim bSuccess As Boolean = True
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
@@ -383,7 +383,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
 #End Region
 
 #Region "ACBConnect"
-    Public Function readAndGetConnectedControlboxVersionInfo(oCCThreadHandling As enCCThreadHandling, Optional ByRef strConfigVersion As String = "") As String
+    Public Overloads Function readAndGetConnectedControlboxVersionInfo(oCCThreadHandling As enCCThreadHandling, Optional ByRef strConfigVersion As String = "") As String
         Dim strHardwareVersion = ""
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
@@ -404,7 +404,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return strHardwareVersion
     End Function
 
-    Public Function readAndGetConnectedControlboxVersionInfoAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional ByRef dictConfigVersion As Dictionary(Of clsConnectedControlboxInfo, String) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
+    Public Overloads Function readAndGetConnectedControlboxVersionInfoAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional ByRef dictConfigVersion As Dictionary(Of clsConnectedControlboxInfo, String) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Dictionary(Of clsConnectedControlboxInfo, String)
         Dim dictHardwareVersion As New Dictionary(Of clsConnectedControlboxInfo, String)
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
@@ -422,7 +422,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
 
 #Region "ACBDisConnect"
 
-    Public Function connectControlbox(oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
+    Public Overloads Function connectControlbox(oCCThreadHandling As enCCThreadHandling) As enCommunicationErrors
         pauseCCThreadIfNecessary(oCCThreadHandling)
         Dim eResult As enCommunicationErrors
         SyncLock padlock
@@ -432,7 +432,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return eResult
     End Function
 
-    Public Function connectControlboxAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+    Public Overloads Function connectControlboxAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
         pauseCCThreadIfNecessary(oCCThreadHandling)
         Dim eResult As enCommunicationErrors
         SyncLock padlock
@@ -442,7 +442,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return eResult
     End Function
 
-    Public Function connectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
+    Public Overloads Function connectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
         pauseCCThreadIfNecessary(oCCThreadHandling)
         Dim eResult As enCommunicationErrors
         SyncLock padlock
@@ -452,7 +452,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return eResult
     End Function
 
-    Public Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, bCloseCOMPort As Boolean) As enCommunicationErrors
+    Public Overloads Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, bCloseCOMPort As Boolean) As enCommunicationErrors
         Dim oStopwatch As Stopwatch = New Stopwatch()
         oStopwatch.Start()
         pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -468,7 +468,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
     ''' Neither the check thread nor the port is touched here. The handling and bCloseCOMPort
     ''' arguments are not passed on, so callers must pause or resume the thread themselves.
     ''' </summary>
-    Public Function disconnectControlboxAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bCloseCOMPort As Boolean, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+    Public Overloads Function disconnectControlboxAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bCloseCOMPort As Boolean, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
         Dim eResult As enCommunicationErrors
         SyncLock padlock
             eResult = MyBase.disconnectControlboxAllConnectedControlboxList(False, lstConnectedControlboxInfo)
@@ -476,7 +476,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return eResult
     End Function
 
-    Public Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, bCloseCOMPort As Boolean) As enCommunicationErrors
+    Public Overloads Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, bCloseCOMPort As Boolean) As enCommunicationErrors
         Dim eResult As enCommunicationErrors
         SyncLock padlock
             eResult = MyBase.disconnectControlbox(oConnectedControlboxInfo, False)
@@ -510,7 +510,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return bResult
     End Function
 
-    Public Function checkCBIsAliveAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional ByRef lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
+    Public Overloads Function checkCBIsAliveAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean, Optional oLimitCBClassesCheck As GarroVik.Communication.Base.DataTypes.EDeviceClasses = Communication.Base.DataTypes.EDeviceClasses.NONE, Optional bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional ByRef lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
         Dim bResult As Boolean = False
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
