@@ -465,8 +465,8 @@ Namespace CommHigh
                         ' WCB values are trimmed on both sides before comparing, so they can
                         ' differ in length.
                         If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = TypeHeaderDeviceClass.WCB Then
-                            Tempdata = clsConvert.TrimByteArray(Tempdata)
-                            cmpData = clsConvert.TrimByteArray(param.Value)
+                            Tempdata = clsConvert.TrimByteArray(Tempdata, True, True)
+                            cmpData = clsConvert.TrimByteArray(param.Value, True, True)
                         End If
 
                         ' bRead is True only for WCB devices and is passed through to the

@@ -577,13 +577,13 @@ Namespace CommHigh
                 oError = oConnectedControlboxInfo.Controlbox.Read(aImageMetadata, iEpromImageOffsetMetadata, aImageMetadata.Length)
 
                 If Not oError.IsError Then
-                    Dim eParameterStructureType As enParameterStructureType = enParameterStructureType.DONGLE_STRUCTURE1
+                    Dim eParameterStructureType As ObjectData.enParameterStructureType = ObjectData.enParameterStructureType.DONGLE_STRUCTURE1
 
                     ' The DONGLE class keeps the default DONGLE_STRUCTURE1 layout.
                     If oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.SLAVE_DONGLE_SM Then
-                        eParameterStructureType = enParameterStructureType.DONGLE_STRUCTURE1
+                        eParameterStructureType = ObjectData.enParameterStructureType.DONGLE_STRUCTURE1
                     ElseIf oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.MASTER_DONGLE_SM Then
-                        eParameterStructureType = enParameterStructureType.MASTER_DONGLE_STRUCTURE
+                        eParameterStructureType = ObjectData.enParameterStructureType.MASTER_DONGLE_STRUCTURE
                     End If
 
                     lstReadMetadata = clsEpromImageHandler.parseMetdata(eParameterStructureType, _

@@ -30,7 +30,7 @@ Namespace CommHigh
 #Region "Functions"
 
 		Public Function MergeHWCalibrationData(ByVal strHWCalibDataString As String, ByVal strUploadedHWCalibData As String, ByVal strHWCalibDataMergePattern As String, ByRef strMergedHWCalibDataString As String) As SCommunicationError
-			Dim oCommError As New SCommunicationError(0, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9304)
+			Dim oCommError As New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9304)
 
 			Dim bDigit2NumberStarted As Boolean = False
 			Dim iDataLength As Integer = 0
@@ -71,7 +71,7 @@ Namespace CommHigh
 						Else
 							' Any character other than a digit, "*" or "#" rejects the whole
 							' pattern.
-							oCommError = New SCommunicationError(-23591, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9338)
+							oCommError = New SCommunicationError(CType(-23591, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9338)
 							Exit For
 						End If
 						iDataLength = iDataLength + iDigitValue
@@ -83,11 +83,11 @@ Namespace CommHigh
 					' The counts are bytes, and together they must cover exactly 56. Both input
 					' strings hold two characters per byte, which is why they must be 112 long.
 					If iDataLength <> 56 Then
-						oCommError = New SCommunicationError(-23591, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9349)
+						oCommError = New SCommunicationError(CType(-23591, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9349)
 					ElseIf strHWCalibDataString.Length <> 112 Then
-						oCommError = New SCommunicationError(-23584, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9351)
+						oCommError = New SCommunicationError(CType(-23584, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9351)
 					ElseIf strUploadedHWCalibData.Length <> 112 Then
-						oCommError = New SCommunicationError(-23584, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9353)
+						oCommError = New SCommunicationError(CType(-23584, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9353)
 					End If
 				End If
 
@@ -108,7 +108,7 @@ Namespace CommHigh
 							'Take the data from the uploaded HW calibration string
 							strMergedHWCalibDataString &= strUploadedHWCalibData.Substring(iStringPosition, iPartLength * 2)
 						Else
-							oCommError = New SCommunicationError(-23591, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9371)
+							oCommError = New SCommunicationError(CType(-23591, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9371)
 							Exit For
 						End If
 
@@ -121,7 +121,7 @@ Namespace CommHigh
 				End If
 
 			Catch ex As Exception
-				oCommError = New SCommunicationError(-32514, ex, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9379)
+				oCommError = New SCommunicationError(CType(-32514, ECommunicationError), ex, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "MergeHWCalibrationData", 9379)
 			End Try
 
 			Return oCommError
@@ -130,7 +130,7 @@ Namespace CommHigh
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
 		Public Function ReadDisplayedControlboxName(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal setToCB As Boolean, ByRef strDisplayedControlboxName As String) As (enCommunicationErrors, SCommunicationError)
-			Dim oCommError As New SCommunicationError(0, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "ReadDisplayedControlboxName", 9400)
+			Dim oCommError As New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "ReadDisplayedControlboxName", 9400)
 
 			'=============================================================================================
 			Dim arDataBuffer() As Byte
@@ -141,7 +141,7 @@ Namespace CommHigh
 
 			'=============================================================================================
 			If Not oConnectedControlboxInfo.IsControlboxInitialized Then
-				Return (enCommunicationErrors.ErrorControlboxNotInitialized, New SCommunicationError(-23299, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "ReadDisplayedControlboxName", 9408))
+				Return (enCommunicationErrors.ErrorControlboxNotInitialized, New SCommunicationError(CType(-23299, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "ReadDisplayedControlboxName", 9408))
 			End If
 
 			'=============================================================================================
@@ -170,7 +170,7 @@ Namespace CommHigh
 					End If
 				End If
 			Else
-				Return (enCommunicationErrors.ErrorReadingDisplayedControlboxNameFromCB, New SCommunicationError(-23305, oCommError))
+				Return (enCommunicationErrors.ErrorReadingDisplayedControlboxNameFromCB, New SCommunicationError(CType(-23305, ECommunicationError), oCommError))
 			End If
 
 			'=============================================================================================
@@ -195,7 +195,7 @@ Namespace CommHigh
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
 		Public Function WriteDisplayedControlboxName(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal strDisplayedControlboxName As String, verify As Boolean) As (enCommunicationErrors, SCommunicationError)
-			Dim oCommError As New SCommunicationError(0, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9459)
+			Dim oCommError As New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9459)
 
 			'=============================================================================================
 			Dim iExpectedLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType)
@@ -211,7 +211,7 @@ Namespace CommHigh
 
 			'=============================================================================================
 			If Not oConnectedControlboxInfo.IsControlboxInitialized Then
-				Return (enCommunicationErrors.ErrorControlboxNotInitialized, New SCommunicationError(-23299, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9473))
+				Return (enCommunicationErrors.ErrorControlboxNotInitialized, New SCommunicationError(CType(-23299, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9473))
 			End If
 
 			'=============================================================================================
@@ -237,11 +237,11 @@ Namespace CommHigh
 						Return oCommResult
 					End If
 					If Not strDisplayedControlboxName.Equals(strDisplayedControlboxNameFromCB) Then
-						Return (enCommunicationErrors.ErrorVerificationFailed, New SCommunicationError(-23308, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9495))
+						Return (enCommunicationErrors.ErrorVerificationFailed, New SCommunicationError(CType(-23308, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9495))
 					End If
 				End If
 			Else
-				Return (enCommunicationErrors.ErrorWritingDisplayedControlboxNameInCB, New SCommunicationError(-23304, oCommError))
+				Return (enCommunicationErrors.ErrorWritingDisplayedControlboxNameInCB, New SCommunicationError(CType(-23304, ECommunicationError), oCommError))
 			End If
 
 			'=============================================================================================
@@ -251,7 +251,7 @@ Namespace CommHigh
 
 		<MethodImpl(MethodImplOptions.Synchronized)>
 		Public Function UploadAndGenerateDiagnosisData(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oDiagnosisData As ObjectData.clsDiagnosisDataFile) As (enCommunicationErrors, SCommunicationError)
-			Dim retVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(0, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9523))
+			Dim retVal As (enCommunicationErrors, SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9523))
 			' A new file object is created before any device access, so the caller gets an object
 			' even on an early return.
 			oDiagnosisData = New ObjectData.clsDiagnosisDataFile(SessionData)
@@ -274,15 +274,15 @@ Namespace CommHigh
 					   EDeviceClasses.UnknownXCPOnLinUartCan
 
 					Case EDeviceClasses.SUNChemicals
-						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9535))
+						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(CType(-23298, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9535))
 
 					Case EDeviceClasses.UARTStatic
-						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9537))
+						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(CType(-23298, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9537))
 
 					Case EDeviceClasses.LINSatellite, EDeviceClasses.LINTransceiver
-						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9539))
+						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(CType(-23298, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9539))
 					Case EDeviceClasses.None
-						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(-23298, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9541))
+						Return (enCommunicationErrors.ErrorDeviceClassNotImplemented, New SCommunicationError(CType(-23298, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9541))
 				End Select
 			End If
 			'--------------------------------------------------------------------------------------------------------------------------------------------------
@@ -291,7 +291,7 @@ Namespace CommHigh
 
 			'--------------------------------------------------------------------------------------------------------------------------------------------------
 			Dim iSize As Integer = 0
-			Dim oCommError As New SCommunicationError(0, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9552)
+			Dim oCommError As New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9552)
 
 			If oConnectedControlboxInfo.IsControlboxInitialized Then
 				' The size is read up to four times and accepted only once it is positive without
@@ -312,7 +312,7 @@ Namespace CommHigh
 			If iSize <= 0 Then
 				' Without a positive size no image buffer can be allocated, so the whole diagnosis
 				' fails here.
-				Return (enCommunicationErrors.ErrorReadingDisplayedControlboxNameFromCB, New SCommunicationError(-32768, retVal, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9566))
+				Return (enCommunicationErrors.ErrorReadingDisplayedControlboxNameFromCB, New SCommunicationError(CType(-32768, ECommunicationError), retVal, "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "UploadAndGenerateDiagnosisData", 9566))
 			End If
 
 			Dim arBinaryImage(iSize - 1) As Byte

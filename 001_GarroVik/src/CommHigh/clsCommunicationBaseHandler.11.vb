@@ -486,8 +486,8 @@ Namespace CommHigh
                             If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = clsCBVersionInfo.enCBDeviceClass.DIII Then
                                 ' Both sides are trimmed only for DIII. For other boxes the
                                 ' expected bytes are the caller's array as given.
-                                aSingleParameter = TrimByteArray(aSingleParameter)
-                                aParameterization = TrimByteArray(oParameterization.Value)
+                                aSingleParameter = TrimByteArray(aSingleParameter, True, True)
+                                aParameterization = TrimByteArray(oParameterization.Value, True, True)
                             End If
 
                             ' bIsSolarPack is passed on so the comparison can treat SolarPackCan

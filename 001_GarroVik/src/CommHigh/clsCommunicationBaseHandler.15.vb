@@ -103,11 +103,11 @@ Namespace CommHigh
 
 				If (Not oSCommError.IsError) Then
 					' STANDARD units keep this default structure type.
-					Dim enStructeType As enParameterStructureType = enParameterStructureType.GLOBAL_PARAMETER_DOMINANT
+					Dim enStructeType As ObjectData.enParameterStructureType = ObjectData.enParameterStructureType.GLOBAL_PARAMETER_DOMINANT
 					If oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.DONGLEDATA_DESIGN_INFO Then
-						enStructeType = enParameterStructureType.GLOBAL_PARAMETER_DOMINANT
+						enStructeType = ObjectData.enParameterStructureType.GLOBAL_PARAMETER_DOMINANT
 					ElseIf oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.PARAMETERIZATIONINFO Then
-						enStructeType = enParameterStructureType.GLOBAL_PARAMETER_GC500
+						enStructeType = ObjectData.enParameterStructureType.GLOBAL_PARAMETER_GC500
 					End If
 					lstMetadataTmp = clsEpromImageHandler.parseMetdata(enStructeType, enMetadataScope.GlobalParameterDominant, byMetadataArr)
 				Else

@@ -200,6 +200,10 @@ Namespace ObjectData
         NOTSPECIFIED = 0
         PARAMETERSETCOLLECTION = 1
         PARAMETERSET = 2
+        ' Scopes of the metadata CommHigh (001) reads from an EEPROM image header and from the
+        ' global parameter block.
+        EPROM_IMAGE = 3
+        GlobalParameterDominant = 4
     End Enum
 
     ''' <summary>
@@ -313,6 +317,14 @@ Namespace ObjectData
         ''' </summary>
         ''' <remarks></remarks>
         SinglePS = 3
+        ''' <summary>
+        ''' Structures of the metadata CommHigh (001) reads from dongles and from the global
+        ''' parameter/parametrization-info blocks of a box.
+        ''' </summary>
+        DONGLE_STRUCTURE1 = 4
+        MASTER_DONGLE_STRUCTURE = 5
+        GLOBAL_PARAMETER_DOMINANT = 6
+        GLOBAL_PARAMETER_GC500 = 7
     End Enum
 
     Public Enum enParameterarray
