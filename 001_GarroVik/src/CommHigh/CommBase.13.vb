@@ -24,7 +24,7 @@ Namespace CommHigh
 
             ' If CommData is Nothing, the null-conditional gives Nothing, the test is false, and
             ' the not-initialized error is returned.
-            If CommData?(iIndex) Then
+            If CommData?.IsFlashImageFileLoaded(iIndex) Then
 
                 CommData.Flasher(iIndex).BootloaderUpdater = settings.flashBootloaderImage
                 CommData.Flasher(iIndex).CBCommunicationObject = CBCommunicationObject
@@ -48,11 +48,11 @@ Namespace CommHigh
                     ' CBCommunicationObject.
                     Call InitControlboxOpenPort(False, 0, False)
                 End If
-                Call CheckCBIsAlive(oConnectedControlboxInfo)
+                Call CheckCBIsAlive(oConnectedControlboxInfo, False)
 
                 ' This replaces the flag on the flasher with the app setting. settings.Item1 only
                 ' picks which flash overload runs below.
-                CommData.Flasher(iIndex).CheckHexFileControlboxIdentifier = Utilities.clsSettings.getConfigBoolean(My.Settings, "AppSettings_FlashToolCBHexFileCheck", False, False)
+                CommData.Flasher(iIndex).CheckHexFileControlboxIdentifier = Tools.Utilities.clsSettings.getConfigBoolean(My.Settings, "AppSettings_FlashToolCBHexFileCheck", False, False)
 
                 Dim otError As ECommunicationError = ECommunicationError.EC_NOERROR
                 ' Item1 is CheckHexFileControlboxIdentifier. When true, the flash honours
@@ -157,7 +157,7 @@ Namespace CommHigh
             Dim iStartConnection As Long = Now.Ticks
             Dim iWaitAfterCB_isAliveFailed As Integer = 150
             ' The box is polled every 150 ms until the alive check reports no error.
-            While CheckCBIsAlive(oConnectedControlboxInfo).Item2.IsError
+            While CheckCBIsAlive(oConnectedControlboxInfo, False).Item2.IsError
                 If iWaitAfterCB_isAliveFailed >= 0 Then System.Threading.Thread.Sleep(iWaitAfterCB_isAliveFailed)
                 ' The minimum timeout is added to the elapsed time, so it counts against the
                 ' maximum as already spent. Example: Min 5000, Max 30000, 25000 ms elapsed gives
@@ -205,7 +205,7 @@ Namespace CommHigh
             If Not tError.IsError Then
                 ' Only the first iCBIDSize bytes form the size, so a longer buffer does not change
                 ' the value.
-                iImageSize = Utilities.clsConvert.convertByteArray2Int32(aImageSize, 0, iCBIDSize, False)
+                iImageSize = Tools.Utilities.clsConvert.convertByteArray2Int32(aImageSize, 0, iCBIDSize, False)
             Else
                 ' -2 tells a failed read apart from a real size of 0.
                 iImageSize = -2
@@ -239,7 +239,7 @@ Namespace CommHigh
                                        aImageSize, iMaxCommand, 1, otErrCode)
 
             If Not tError.IsError Then
-                iImageSize = Utilities.clsConvert.convertByteArray2Int32(aImageSize, 0, iCBIDSize, False)
+                iImageSize = Tools.Utilities.clsConvert.convertByteArray2Int32(aImageSize, 0, iCBIDSize, False)
                 ' On success a fresh no-error value is returned rather than the read's tError.
                 Return New SCommunicationError
             Else

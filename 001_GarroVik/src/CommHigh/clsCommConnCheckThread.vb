@@ -452,7 +452,7 @@ Namespace CommHigh
                     SessionData.updateGUIDisplayUpdate_BusCollisionError()
                     ' Only the LIN path tries to resolve a bus collision. The CAN path just shows
                     ' it.
-                    c.ResolveBusCollision(Nothing)
+                    c.CommHandler.ResolveBusCollision()
                 Else
                     Dim bBrandingInvalid As Boolean = False
                     Dim oValidCBs As New List(Of (clsConnectedControlboxInfo, Boolean))
@@ -494,7 +494,7 @@ Namespace CommHigh
                     If IsCBCommunicationPaused Then Exit Function
                     If c.CheckIsDongleConnected(True, Nothing).OverallResult.Item2.IsError = False Then
                         If IsCBCommunicationPaused Then Exit Function
-                        Dim [result] = c.ReadDongleDataImage(Nothing)
+                        Dim [result] = c.ReadDongleDataImage()
                         If [result].OverallResult.Item2.IsError = False Then
                             'dongle found
                             If IsCBCommunicationPaused Then Exit Function
@@ -617,7 +617,7 @@ Namespace CommHigh
             End If
         End Function
         Private Function IsSerialPortBootloaderConnected(c As CommGUI) As Boolean
-            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.CommHandler.InitBootloader(EBootloaderClasses.LIN_XCP_CLASSIC + EBootloaderClasses.CanBUS_CAN_ONLY + EBootloaderClasses.LIN_UART_DROPBOXCABLE, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
+            If c.CommHandler.PortType = EPortType.SERIALPORT AndAlso c.CommHandler.InitBootloader(EBootloaderClasses.LIN_XCP_CLASSIC Or EBootloaderClasses.CanBUS_CAN_ONLY Or EBootloaderClasses.LIN_UART_DROPBOXCABLE, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
                 oConnectedDeviceType = EDeviceConnectionType.CANBOOTLOADER
                 If IsCBCommunicationPaused Then Exit Function
                 SetCBConnectionState(enConnectionState.Check4Alive)
@@ -907,7 +907,7 @@ Namespace CommHigh
                     End If
                     If bDongle Then
                         ' wenn dongle ist noch nicht eingelesen oder dongle kann über lazy Loading geholt werden
-                        Dim oDongleFlow = c.ReadDongleDataImage(Nothing)
+                        Dim oDongleFlow = c.ReadDongleDataImage()
                         If oDongleFlow.OverallResult.Item2.IsError = False Then
                             'exists 
                             If IsCBCommunicationPaused Then Return False
