@@ -313,7 +313,7 @@ Namespace CommHigh
             ' although the exception still propagates.
             Dim result As (List(Of KeyValuePair(Of Integer, Byte())), DataTypes.SPacketInfo) = (New List(Of KeyValuePair(Of Integer, Byte())), Nothing)
             Try
-                Return UploadSingleParameter(oConnectedControlboxInfo, (lstParameterList, oParameterType), result)
+                Return UploadSingleParameter(oConnectedControlboxInfo, (lstParameterList, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes)), result)
             Finally
                 lstSingleParameterList = result.Item1
                 oErrorPacketInfo = result.Item2
@@ -335,7 +335,7 @@ Namespace CommHigh
             ' Nothing even if the upload throws.
             Dim result As (aData As Byte(), oErrorPacketInfo As DataTypes.SPacketInfo) = (New Byte() {}, Nothing)
             Try
-                Return UploadSingleParameter(oConnectedControlboxInfo, (iParameterID, oParameterType, bFirstDeviceAccess), result)
+                Return UploadSingleParameter(oConnectedControlboxInfo, (iParameterID, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), bFirstDeviceAccess), result)
             Finally
                 aSingleParameter = result.aData
                 oErrorPacketInfo = result.oErrorPacketInfo
@@ -351,7 +351,7 @@ Namespace CommHigh
         Public Function VerifyLOGIClinkParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As Accessory.LOGIClink.EParameterLayers, ByVal lstSingleParameterList As List(Of KeyValuePair(Of Integer, Byte())), Optional ByVal bCommit As Boolean = False, Optional ByVal bFirstDeviceAccess As Boolean = True) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
             ' The element order of this tuple selects the VerifySingleParameter overload, so
             ' reordering it changes which overload is called.
-            Return VerifySingleParameter(oConnectedControlboxInfo, (lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType))
+            Return VerifySingleParameter(oConnectedControlboxInfo, (lstSingleParameterList, bCommit, bFirstDeviceAccess, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes)))
         End Function
 
         ''' <summary>
@@ -367,7 +367,7 @@ Namespace CommHigh
                                                    ByRef oErrorPacketInfo As DataTypes.SPacketInfo) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
             ' The list overload always passes True as the fifth tuple element, so the caller
             ' cannot change it.
-            Return DownloadSingleParameter(oConnectedControlboxInfo, (lstSingleParameterParameterization, oParameterType, bCommit, bVerify, True), oErrorPacketInfo)
+            Return DownloadSingleParameter(oConnectedControlboxInfo, (lstSingleParameterParameterization, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), bCommit, bVerify, True), oErrorPacketInfo)
         End Function
 
 
@@ -384,7 +384,7 @@ Namespace CommHigh
                                                    ByRef oErrorPacketInfo As DataTypes.SPacketInfo) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
             ' The caller's bFirstAccess is passed through, so a sequence of single downloads must
             ' set it in call order.
-            Return DownloadSingleParameter(oConnectedControlboxInfo, (kvpSingleParameter, oParameterType, bCommit, bFirstAccess), oErrorPacketInfo)
+            Return DownloadSingleParameter(oConnectedControlboxInfo, (kvpSingleParameter, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), bCommit, bFirstAccess), oErrorPacketInfo)
         End Function
 
         ''' <summary>
@@ -393,7 +393,7 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">connected controlbox info object</param>
         <MethodImpl(MethodImplOptions.Synchronized)> _
         Public Function CommitLOGIClinkParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As Accessory.LOGIClink.EParameterLayers) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            Return CommitSingleParameter(oConnectedControlboxInfo, oParameterType)
+            Return CommitSingleParameter(oConnectedControlboxInfo, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes))
         End Function
 
 

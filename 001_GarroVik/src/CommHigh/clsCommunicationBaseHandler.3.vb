@@ -833,7 +833,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="lstSingleParameterList">output with all read parameter and the ID and the byte-array</param>
     ''' <returns>if communication has error</returns>
     Protected Function uploadLOGIClinkParameter(ByRef ErrorPacketInfo As SPacketInfo, ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal lstParameterList As List(Of Integer), ByRef lstSingleParameterList As List(Of KeyValuePair(Of Int32, Byte()))) As enCommunicationErrors
-        Return uploadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, lstParameterList, oParameterType, lstSingleParameterList)
+        Return uploadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, lstParameterList, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), lstSingleParameterList)
     End Function
 
     ''' <summary>
@@ -847,7 +847,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="bFirstDeviceAccess">will activate/de-activate the device access</param>
     ''' <returns>if communication has error</returns>
     Protected Function uploadLOGIClinkParameter(ByRef ErrorPacketInfo As SPacketInfo, ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal iParameterID As Integer, ByRef aSingleParameter() As Byte, ByVal bFirstDeviceAccess As Boolean) As enCommunicationErrors
-        Return uploadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, iParameterID, oParameterType, aSingleParameter, bFirstDeviceAccess)
+        Return uploadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, iParameterID, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), aSingleParameter, bFirstDeviceAccess)
     End Function
 
     ''' <summary>
@@ -862,7 +862,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function verifyLOGIClinkParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal lstSingleParameterList As List(Of KeyValuePair(Of Int32, Byte())), Optional ByVal bCommit As Boolean = False, Optional ByVal bFirstDeviceAccess As Boolean = True) As enCommunicationErrors
         ' verifySingleParameter takes the layer as its last argument, so the arguments are
         ' reordered here.
-        Return verifySingleParameter(oConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType)
+        Return verifySingleParameter(oConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes))
     End Function
 
     ''' <summary>
@@ -877,7 +877,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function downloadLOGIClinkParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal lstSingleParameterParameterization As List(Of KeyValuePair(Of Int32, Byte())), ByVal bCommit As Boolean, ByVal bVerify As Boolean) As enCommunicationErrors
         ' downloadSingleParameter takes the list before the layer, unlike this wrapper's own
         ' order.
-        Return downloadSingleParameter(oConnectedControlboxInfo, lstSingleParameterParameterization, oParameterType, bCommit, bVerify)
+        Return downloadSingleParameter(oConnectedControlboxInfo, lstSingleParameterParameterization, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), bCommit, bVerify)
     End Function
 
     ''' <summary>
@@ -901,7 +901,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function commitLOGIClinkParameter(ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers) As enCommunicationErrors
         ' The commit only goes to the first connected controlbox. Use the overload below for any
         ' other one.
-        Return commitSingleParameter(Me.FirstConnectedControlboxInfo, oParameterType)
+        Return commitSingleParameter(Me.FirstConnectedControlboxInfo, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes))
     End Function
 
     ''' <summary>
@@ -910,7 +910,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="oConnectedControlboxInfo">contains the information of the connected ControlBox</param>
     ''' <param name="oParameterType">DSR or TSR layer</param>
     Protected Function commitLOGIClinkParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers) As enCommunicationErrors
-        Return commitSingleParameter(oConnectedControlboxInfo, oParameterType)
+        Return commitSingleParameter(oConnectedControlboxInfo, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes))
     End Function
 
     ''' <summary>
