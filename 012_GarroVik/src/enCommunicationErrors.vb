@@ -1,5 +1,5 @@
 ''' <summary>
-''' Every member except OK is negative. All values fit in Integer (the lowest is -3000304), so a
+''' Every member except OK is negative. All values fit in Integer (the lowest is -3000307), so a
 ''' cast to Integer cannot overflow. Values are explicit, so inserting a member shifts nothing,
 ''' but changing a value changes what callers compare against.
 ''' </summary>
@@ -852,6 +852,9 @@ Public Enum enCommunicationErrors As Long
     E_LOAD_IMAGE_FILE = -3000302
     E_WRITE_IMAGE_FILE = -3000303
     E_EMBEDDED_DONGLE_DOWNLOAD_IMAGE_FAILED = -3000304
+    COMPortNotRecognized = -3000305
+    COMPortAccessDenied = -3000306
+    COMPortInUse = -3000307
     '***************************************************************************************************
 
 End Enum

@@ -401,7 +401,7 @@ Public Class clsConnectionCheckThread
             If Me.IsCBCommunicationPaused Then
                 Me.IsCBCheckThreadCommunicationActive = False
                 System.Threading.Thread.Sleep(C_CBCONNECTIONTHREAD_SLEEP)
-                CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
+                Communication.Communication.CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.CLEAR, "", "", Nothing, Nothing)
                 Continue While
             End If
 
@@ -432,7 +432,7 @@ Public Class clsConnectionCheckThread
                     If bBrandingIsInvalid Then
                         ' The invalid-branding notice is sent once and the flag is cleared, so it
                         ' does not repeat on later disconnects.
-                        CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
+                        Communication.Communication.CommInfoUpdateDelegate?.BeginInvoke(ECommInfoUpdate.DEVICE_DETECTION_INVALID, "", "", Nothing, Nothing)
                         bBrandingIsInvalid = False
                     End If
                     Me.oCBConnectionState = enConnectionState.Disconnected
@@ -630,7 +630,7 @@ Public Class clsConnectionCheckThread
                                                                                                      Me.CommunicationGUIHandler.FirstConnectedControlboxInfo.getConnectedDongleVersionInfo(""),
                                                                                                      ""))
                                                 End If
-                                            ElseIf etError = EPeakCANErrors.COMPortNotRecognized Or etError = EPeakCANErrors.COMPortAccessDenied Then
+                                            ElseIf etError = enCommunicationErrors.COMPortNotRecognized Or etError = enCommunicationErrors.COMPortAccessDenied Then
                                                 ' A port that was not recognized or refused access
                                                 ' still reports the dongle as connected.
                                                 eConnectedDeviceType = EDeviceConnectionType.USB_Dongle
@@ -978,7 +978,7 @@ Public Class clsConnectionCheckThread
                                                         ' still marks the connection lost.
                                                         If ctIndex > oError.AffectedDataBytesOrElements AndAlso (etMDStatus = EMultiDeviceErrors.CANErrorBusWarning Or etMDStatus = EMultiDeviceErrors.DirectBusCollision Or etMDStatus = EMultiDeviceErrors.STD_Error) Then
                                                             'Busko an die GUI melden
-                                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(etMDStatus)
+                                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(CType(etMDStatus, Global.GarroVik.Communication.IMultiDeviceControlbox.EnumMultiDeviceError))
                                                             bConnectionLost = True
                                                         Else
                                                             If iResult < 0 Then
@@ -1108,7 +1108,7 @@ Public Class clsConnectionCheckThread
                                                         ' the first search still marks the connection lost.
                                                         If ctIndex > oError.AffectedDataBytesOrElements AndAlso (etMDStatus = EMultiDeviceErrors.LINErrorBusWarning Or etMDStatus = EMultiDeviceErrors.STD_Error) Then
                                                             'Busko an die GUI melden
-                                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(etMDStatus)
+                                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(CType(etMDStatus, Global.GarroVik.Communication.IMultiDeviceControlbox.EnumMultiDeviceError))
                                                             bConnectionLost = True
                                                         Else
                                                             If iResult < 0 Then
@@ -1213,9 +1213,9 @@ Public Class clsConnectionCheckThread
                                                                                                                      ""))
                                                                 End If
                                                             End If
-                                                        ElseIf etError = EPeakCANErrors.COMPortNotRecognized Or
-                                                               etError = EPeakCANErrors.COMPortAccessDenied Or
-                                                               etError = EPeakCANErrors.COMPortInUse Then
+                                                        ElseIf etError = enCommunicationErrors.COMPortNotRecognized Or
+                                                               etError = enCommunicationErrors.COMPortAccessDenied Or
+                                                               etError = enCommunicationErrors.COMPortInUse Then
                                                             ' A port that was not recognized, refused access or
                                                             ' was in use still reports the dongle as connected,
                                                             ' unless paused.
@@ -1419,7 +1419,7 @@ Public Class clsConnectionCheckThread
                                             End If
                                         ElseIf etMDErrors = EMultiDeviceErrors.LINErrorBusWarning Or etMDErrors = EMultiDeviceErrors.STD_Error Then
                                             'Busko an die GUI melden
-                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(etMDErrors)
+                                            Me.CommHigh.SessionData.updateGUIDisplayUpdate_BusCollisionError(CType(etMDErrors, Global.GarroVik.Communication.IMultiDeviceControlbox.EnumMultiDeviceError))
                                             ' No slaves together with a LIN bus warning or
                                             ' STD_Error: a bus collision is shown and the
                                             ' connection is lost.
