@@ -29,7 +29,7 @@ Namespace CommHigh
             ''' the call to the member declared on clsCommunicationBaseHandler.
             ''' </summary>
             Friend Sub wa()
-                vu = DirectCast(vz, clsCommunicationBaseHandler).verifySingleParameter(vz.FirstConnectedControlboxInfo, vv, vw, vx, vy)
+                vu = vz.verifySingleParameter(vz.FirstConnectedControlboxInfo, vv, vw, vx, vy)
             End Sub
 
         End Class
@@ -66,7 +66,7 @@ Namespace CommHigh
             ''' Commits only on the first connected unit of wn, through the base-class member.
             ''' </summary>
             Friend Sub wo()
-                wl = DirectCast(wn, clsCommunicationBaseHandler).commitSingleParameter(wn.FirstConnectedControlboxInfo, wm)
+                wl = wn.commitSingleParameter(wn.FirstConnectedControlboxInfo, wm)
             End Sub
         End Class
         Friend NotInheritable Class dd
@@ -102,7 +102,7 @@ Namespace CommHigh
             ''' stored in xb.wx.
             ''' </summary>
             Friend Sub xc()
-                xb.wx = DirectCast(xb.wz, clsCommunicationBaseHandler).uploadAndGenerateDiagnosisData(xb.wy, xb.wz.FirstConnectedControlboxInfo, xa)
+                xb.wx = xb.wz.uploadAndGenerateDiagnosisData(xb.wy, xb.wz.FirstConnectedControlboxInfo, xa)
             End Sub
         End Class
         Friend NotInheritable Class dh

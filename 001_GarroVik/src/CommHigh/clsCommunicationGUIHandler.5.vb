@@ -96,7 +96,7 @@ Namespace CommHigh
 			SyncLock padlock
 
 				' This one-box download goes through the same 5 minute limit as the list variant.
-				If Not Task.Run(Sub() oReturnError = downloadSingleParameter(lstSingleParameterParameterization, bCommit, oParameterType, bVerify)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				If Not Task.Run(Sub() oReturnError = downloadSingleParameter(FirstConnectedControlboxInfo, lstSingleParameterParameterization, oParameterType, bCommit, bVerify)).Wait(TimeSpan.FromMilliseconds(300000)) Then
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -149,7 +149,7 @@ Namespace CommHigh
 				' rather than Nothing.
 				Dim tmpSingleParameterList As New List(Of KeyValuePair(Of Integer, Byte()))
 
-				If Not Task.Run(Sub() oReturnError = uploadSingleParameter(lstParameterList, oParameterType, tmpSingleParameterList, tmpErrorPacketInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				If Not Task.Run(Sub() oReturnError = uploadSingleParameter(tmpErrorPacketInfo, FirstConnectedControlboxInfo, lstParameterList, oParameterType, tmpSingleParameterList)).Wait(TimeSpan.FromMilliseconds(300000)) Then
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -182,7 +182,7 @@ Namespace CommHigh
 
 				' The worker takes the error packet as its last argument, unlike the first
 				' position in this method's signature.
-				If Not Task.Run(Sub() oReturnError = uploadSingleParameterAllConnectedControlboxList(lstParameterList, oParameterType, tmpSingleParameterList, bSendConnect, dictRunResults, lstConnectedControlboxInfo, tmpErrorPacketInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				If Not Task.Run(Sub() oReturnError = uploadSingleParameterAllConnectedControlboxList(tmpErrorPacketInfo, lstParameterList, oParameterType, tmpSingleParameterList, bSendConnect, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -214,7 +214,7 @@ Namespace CommHigh
 
 			SyncLock padlock
 
-				If Not Task.Run(Sub() oReturnError = verifySingleParameter(lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				If Not Task.Run(Sub() oReturnError = verifySingleParameter(FirstConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -265,7 +265,7 @@ Namespace CommHigh
 			SyncLock padlock
 
 				' The commit uses the same 5 minute limit as the long transfers.
-				If Not Task.Run(Sub() oReturnError = commitSingleParameter(oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				If Not Task.Run(Sub() oReturnError = commitSingleParameter(FirstConnectedControlboxInfo, oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
