@@ -596,7 +596,7 @@ Namespace CommHigh
                                 iSubErrorCode = 0
                             End Try
 
-                            If Me.SessionData.IsCMDLineMode Then
+                            If IsCMDLineMode Then
                                 'CMD Line, use full sub error code
                                 If iSubErrorCode > 0 Then
                                     ' The full 32-bit sub error code is folded into the return

@@ -39,7 +39,7 @@ Namespace CommHigh
         Public Function getFlashImageFWRev(iIndex As Integer) As Version
             ' AndAlso keeps the header from being touched when the indexed check is False. The
             ' fallback version is 0.0.0.
-            If Me(iIndex) AndAlso Not Me.CommunicationHelper.Flasher(iIndex).FlashImageParser.AppInfoHeader Is Nothing Then
+            If Me.IsFlashImageFileLoaded(iIndex) AndAlso Not Me.CommunicationHelper.Flasher(iIndex).FlashImageParser.AppInfoHeader Is Nothing Then
                 Return Me.CommunicationHelper.Flasher(iIndex).FlashImageParser.AppInfoHeader.AppVersion
             End If
             Return New Version(0, 0, 0)
@@ -55,7 +55,7 @@ Namespace CommHigh
                 For Each oFlasher As IFlasher In Me.CommunicationHelper.Flasher
                     ' iIndex advances for every flasher, loaded or not, so it stays aligned with
                     ' Flasher positions.
-                    If Me(iIndex) Then
+                    If Me.IsFlashImageFileLoaded(iIndex) Then
                         lstInfo.Add(oFlasher.FlashImageParser.ToString)
                     End If
                     iIndex += 1
@@ -68,7 +68,7 @@ Namespace CommHigh
 
             Dim sInfo As String = ""
 
-            If Me(iIndex) Then
+            If Me.IsFlashImageFileLoaded(iIndex) Then
                 sInfo = Me.CommunicationHelper.Flasher(iIndex).FlashImageParser.ToString
             End If
 

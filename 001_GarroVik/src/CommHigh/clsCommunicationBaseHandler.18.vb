@@ -309,7 +309,7 @@ Namespace CommHigh
             End If
 
             Dim iResultCode As Integer = 0
-            Dim bIsDongleConnected As Boolean = checkIsDongleConnected(oConnectedControlboxInfo)
+            Dim bIsDongleConnected As Boolean = checkIsDongleConnected(oConnectedControlboxInfo, False)
 
             For Each eVal As ECBIDData In [Enum].GetValues(GetType(ECBIDData))
                 Dim iReadOutErrorCode As EXCPErrorPacketCode

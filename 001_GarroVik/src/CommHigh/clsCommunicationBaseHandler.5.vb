@@ -224,7 +224,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         
         checkCBIsAlive(oConnectedControlboxInfo, False)
         ' 2.3.0 TD.5181.71
-        If Not (oConnectedControlboxInfo.IsControlboxAlive) AndAlso Not checkIsDongleConnected(oConnectedControlboxInfo) Then Return enCommunicationErrors.ControlBoxNotConnected
+        If Not (oConnectedControlboxInfo.IsControlboxAlive) AndAlso Not checkIsDongleConnected(oConnectedControlboxInfo, False) Then Return enCommunicationErrors.ControlBoxNotConnected
         '----------------------------------------------------------
         ' read dongle data
         '----------------------------------------------------------

@@ -335,7 +335,7 @@ Namespace CommHigh
                         ' command-line mode.
                         iErrorBitMask = 0
                     End Try
-                    If SessionData.IsCMDLineMode Then
+                    If IsCMDLineMode Then
                         If iErrorBitMask > 0 Then
                             ' In command-line mode the raw mask is added to CB_COMMIT_ERROR_BASE,
                             ' e.g. mask 12 gives BASE + 12. Unlike the interactive path, this

@@ -146,6 +146,11 @@ Namespace CommHigh
         Public Shared Property RecognizeRivalryCB As Boolean = False
 
         ''' <summary>
+        ''' True while the program runs as a command-line tool: commit results carry the full sub error code.
+        ''' </summary>
+        Public Shared Property IsCMDLineMode As Boolean = True
+
+        ''' <summary>
         ''' set to true if wanting to recognize deviating brandings
         ''' (allowed for XML tool i.a.)
         ''' </summary>

@@ -211,7 +211,7 @@ Namespace CommHigh
                 ' an AggregateException, and the connection check is then not resumed here.
                 If Not Task.Run(
                     Sub()
-                        oReturn = MyBase.uploadAndGenerateDiagnosisData(FirstConnectedControlboxInfo, oController, oDiagnosisDataTemp)
+                        oReturn = MyBase.uploadAndGenerateDiagnosisData(oController, FirstConnectedControlboxInfo, oDiagnosisDataTemp)
                     End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     oReturn = enCommunicationErrors.OperationTimeout
                 End If
