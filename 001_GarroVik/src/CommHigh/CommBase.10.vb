@@ -45,9 +45,9 @@ Namespace CommHigh
 					' bDongle only selects which pair of error codes is reported; the check itself
 					' is the same.
 					If Not bDongle Then
-						Return (enCommunicationErrors.enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_IsrCommNotActivated))
+						Return (enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommErr_IsrCommNotActivated))
 					Else
-						Return (enCommunicationErrors.enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_UsbDongleNotPresent))
+						Return (enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommErr_UsbDongleNotPresent))
 					End If
 
 				Else
@@ -59,9 +59,9 @@ Namespace CommHigh
 							CommData.EpromImage = aOldImage
 							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck-ByteCompare", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 							If Not bDongle Then
-								Return (enCommunicationErrors.enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_IsrCommNotActivated))
+								Return (enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommErr_IsrCommNotActivated))
 							Else
-								Return (enCommunicationErrors.enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_UsbDongleNotPresent))
+								Return (enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommErr_UsbDongleNotPresent))
 							End If
 						End If
 					Next
@@ -105,15 +105,15 @@ Namespace CommHigh
 						If iCalculatedChecksum <> CInt(lCRCChecksumCB) Then
 							clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-Checksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
 							If Not bDongle Then
-								Return (enCommunicationErrors.enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_IsrCommNotActivated))
+								Return (enCommErr_EpromImageByteCompareFailed, New SCommunicationError(enCommErr_IsrCommNotActivated))
 							Else
-								Return (enCommunicationErrors.enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommunicationErrors.enCommErr_UsbDongleNotPresent))
+								Return (enCommErr_UsbDongleEpromImageByteCompareFailed, New SCommunicationError(enCommErr_UsbDongleNotPresent))
 							End If
 						End If
 
 					Catch ex As Exception
 						clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-ChecksumException", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
-						Return (enCommunicationErrors.enCommErr_GetChecksumFailed, New SCommunicationError(enCommunicationErrors.enCommErr_ControlBoxCheckSquareSizeFailed, ex))
+						Return (enCommErr_GetChecksumFailed, New SCommunicationError(enCommErr_ControlBoxCheckSquareSizeFailed, ex))
 
 					End Try
 
@@ -121,7 +121,7 @@ Namespace CommHigh
 
 				Else
 					clsFastDebugLogger.doFastLoggingDebugMode("verifyImageCRC-GetChecksum", "STOP", "CT-CMD", enLogType.Error, enLogStatus.FAILURE)
-					Return (enCommunicationErrors.enCommErr_GetChecksumFailed, serr)
+					Return (enCommErr_GetChecksumFailed, serr)
 				End If
 
 			Else
@@ -178,10 +178,10 @@ Namespace CommHigh
 					' Cleared on a read failure so no image from an earlier box survives; a length
 					' failure below leaves LCLImage as it was.
 					oCommData.LCLImage = Nothing
-					Return (enCommunicationErrors.enCommErr_UploadLCLDataFailed, New SCommunicationError(enCommunicationErrors.enCommErr_IdentifyDataFailed))
+					Return (enCommErr_UploadLCLDataFailed, New SCommunicationError(enCommErr_IdentifyDataFailed))
 				End If
 			Else
-				Return (enCommunicationErrors.enCommErr_ReadLCLDataLengthFailed, New SCommunicationError(enCommunicationErrors.enCommErr_UploadLCLDataLengthMissmatch))
+				Return (enCommErr_ReadLCLDataLengthFailed, New SCommunicationError(enCommErr_UploadLCLDataLengthMissmatch))
 			End If
 		End Function
 
@@ -192,7 +192,7 @@ Namespace CommHigh
 			' sets how much is read, and a Nothing buffer throws before any transfer.
 			Dim serr As SCommunicationError = oConnectedControlboxInfo.Controlbox.Read(aDataRead, 0, aDataRead.Length)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxReadFailed, serr)
+				Return (enCommErr_ControlBoxReadFailed, serr)
 
 			End If
 
@@ -204,7 +204,7 @@ Namespace CommHigh
 			' No data location is passed, so the control box's default location is read.
 			Dim serr As SCommunicationError = oConnectedControlboxInfo.Controlbox.Read(aDataRead, parameter.lStartAddress, parameter.iLength)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxReadFailed, serr)
+				Return (enCommErr_ControlBoxReadFailed, serr)
 
 			End If
 
@@ -215,7 +215,7 @@ Namespace CommHigh
 		Public Function ReadData(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (eDataLocalation As EDataLocation, lStartAddress As Long, iLength As Integer), ByRef aDataRead As Byte()) As (enCommunicationErrors, SCommunicationError)
 			Dim serr As SCommunicationError = oConnectedControlboxInfo.Controlbox.Read(parameter.eDataLocalation, aDataRead, parameter.lStartAddress, parameter.iLength)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxReadFailed, serr)
+				Return (enCommErr_ControlBoxReadFailed, serr)
 
 			End If
 
@@ -230,7 +230,7 @@ Namespace CommHigh
 			aByteToWrite(0) = parameter.singleDataToWrite
 			serr = oConnectedControlboxInfo.Controlbox.Write(parameter.eDataLocalation, aByteToWrite, parameter.lStartAddress, 1)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxWriteFailed, serr)
+				Return (enCommErr_ControlBoxWriteFailed, serr)
 
 			End If
 
@@ -242,7 +242,7 @@ Namespace CommHigh
 			Dim serr As New SCommunicationError
 			serr = oConnectedControlboxInfo.Controlbox.Write(parameter.eDataLocalation, parameter.dataArrayToWrite, parameter.lStartAddress, parameter.dataArrayToWrite.Length)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxWriteFailed, serr)
+				Return (enCommErr_ControlBoxWriteFailed, serr)
 
 			End If
 
@@ -256,7 +256,7 @@ Namespace CommHigh
 			aByteToWrite(0) = parameter.singleDataToWrite
 			serr = oConnectedControlboxInfo.Controlbox.Write(aByteToWrite, parameter.lStartAddress, 1)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxWriteFailed, serr)
+				Return (enCommErr_ControlBoxWriteFailed, serr)
 
 			End If
 
@@ -268,7 +268,7 @@ Namespace CommHigh
 			Dim serr As New SCommunicationError
 			serr = oConnectedControlboxInfo.Controlbox.Write(parameter.dataArrayToWrite, parameter.lStartAddress, parameter.dataArrayToWrite.Length)
 			If serr.IsError Then
-				Return (enCommunicationErrors.enCommErr_ControlBoxWriteFailed, serr)
+				Return (enCommErr_ControlBoxWriteFailed, serr)
 
 			End If
 
@@ -290,7 +290,7 @@ Namespace CommHigh
 			If serr.IsError Then
 				' -1 marks failure so it cannot be confused with a successful write of zero bytes.
 				iWrittenData = -1
-				Return (enCommunicationErrors.enCommErr_ControlBoxWriteFailed, serr)
+				Return (enCommErr_ControlBoxWriteFailed, serr)
 			Else
 				' The count is the number of bytes the control box reports as affected, which may
 				' differ from Data.Length.

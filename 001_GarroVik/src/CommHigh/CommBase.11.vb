@@ -173,7 +173,7 @@ Namespace CommHigh
 
                 ' The dialog opens only when more than one flag matched.
                 If iCount > 1 Then
-                    Dim sm As New MessageDialog(sWinTitle, sWinTitle & ":", strMessages.ToString, Windows.Forms.MessageBoxIcon.Exclamation)
+                    Dim sm As New MessageDialog(sWinTitle, sWinTitle & ":", strMessages.ToString, Windows.Forms.MessageBoxIcon.Exclamation, Windows.Forms.MessageBoxButtons.OK, MessageDialog.UserDefaultButtonEnum.Default)
                     sm.ShowDialog()
                 End If
 

@@ -291,7 +291,7 @@ Partial Public Class CommBase
                         Dim oFaultEntryBase As clsFaultEntryAbstract = oConnectedControlboxInfo(oConnectedControlboxInfo.Controlbox.FWPlatformType)
                         If oFaultEntryBase Is Nothing Then
                             ' Returns before FaultEntries is updated, so earlier entries stay.
-                            Return New SCommunicationError(communicationErrorType:=GarroVik.Communication.Base.DataTypes.ECommunicationError.ObjectNotFound)
+                            Return New SCommunicationError(GarroVik.Communication.Base.DataTypes.ECommunicationError.ObjectNotFound)
                         End If
                         Dim oMPLAttributeProgress As New System.Version(0, 0, 0)
                         Dim bIsVersionAvail As Boolean = False

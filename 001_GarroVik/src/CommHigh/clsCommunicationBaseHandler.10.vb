@@ -672,7 +672,7 @@ Namespace CommHigh
             ' The dialog appears only when two or more flags are set. A code with a single flag
             ' produces no dialog.
             If iCount > 1 Then
-                Dim oMessageDialog As New UserControls.MessageDialog(sTitle, sTitle & ":", sbdMsg.ToString(), System.Windows.Forms.MessageBoxIcon.Warning, System.Windows.Forms.MessageBoxButtons.OK)
+                Dim oMessageDialog As New UserControls.MessageDialog(sTitle, sTitle & ":", sbdMsg.ToString(), System.Windows.Forms.MessageBoxIcon.Warning, System.Windows.Forms.MessageBoxButtons.OK, UserControls.MessageDialog.UserDefaultButtonEnum.Default)
                 oMessageDialog.ShowDialog()
             End If
         End Sub

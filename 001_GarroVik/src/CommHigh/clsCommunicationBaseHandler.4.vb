@@ -58,7 +58,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function uploadPowerSupplyParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef sPowerSupplyParameter As String) As enCommunicationErrors
         Dim iReturnCode As enCommunicationErrors = 0
 
-        Dim oCommError As New SCommunicationError(Nothing)
+        Dim oCommError As New SCommunicationError(True)
 
         ' At most 256 bytes are read in this call.
         Dim ReadBuffer(255) As Byte
@@ -79,7 +79,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function verifyPowerSupplyParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal sPowerSupplyParameter As String, ByVal oVersion As System.Version) As enCommunicationErrors
         Dim iReturnCode As enCommunicationErrors
 
-        Dim oCommError As New SCommunicationError(Nothing)
+        Dim oCommError As New SCommunicationError(True)
 
         Dim VerifyBuffer() As Byte = clsConvert.convertHexStringToBytes(sPowerSupplyParameter)
 
@@ -100,7 +100,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function downloadPowerSupplyParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal sPowerSupplyParameter As String, ByVal oVersion As System.Version) As enCommunicationErrors
         Dim iReturnCode As enCommunicationErrors = 0
 
-        Dim oCommError As New SCommunicationError(Nothing)
+        Dim oCommError As New SCommunicationError(True)
 
         Dim WriteBuffer() As Byte = clsConvert.convertHexStringToBytes(sPowerSupplyParameter)
 

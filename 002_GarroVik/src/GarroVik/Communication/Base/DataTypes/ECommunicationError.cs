@@ -1032,4 +1032,17 @@ public enum ECommunicationError : short {
     wrong_mode = -32481,
     wrong_parameter = -17699,
     wrong_transfer_state = -32482,
+    // Codes the CommHigh (001) box tasks name through the imported ECommunicationError.
+    enCommErr_ControlBoxCheckSquareSizeFailed = -32483,
+    enCommErr_ControlBoxReadFailed = -32484,
+    enCommErr_ControlBoxWriteFailed = -32485,
+    enCommErr_EpromImageByteCompareFailed = -32486,
+    enCommErr_GetChecksumFailed = -32487,
+    enCommErr_IdentifyDataFailed = -32488,
+    enCommErr_IsrCommNotActivated = -32489,
+    enCommErr_ReadLCLDataLengthFailed = -32490,
+    enCommErr_UploadLCLDataFailed = -32491,
+    enCommErr_UploadLCLDataLengthMissmatch = -32492,
+    enCommErr_UsbDongleEpromImageByteCompareFailed = -32493,
+    enCommErr_UsbDongleNotPresent = -32494,
 }
