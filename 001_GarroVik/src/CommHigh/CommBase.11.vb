@@ -66,21 +66,21 @@ Namespace CommHigh
                     ' box type gets the generic commit error.
                     If TypeOf oConnectedControlboxInfo.Controlbox Is ControlBoxXCP Then
                         If oError.HasInternalPacketInfo Then
-                            If CByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_SERIAL_FLASH_NOT_PRESENT Then
+                            If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_SERIAL_FLASH_NOT_PRESENT Then
                                 iEnumErrorCode = enCommunicationErrors.ERR_CP_FLASH_STORAGE_CHIP_NOT_PRESENT
                                 Return (iEnumErrorCode, New SCommunicationError(ECommunicationError.Cb_FLASH_STORAGE_CHIP_NOT_PRESENT, oError))
                             End If
                         End If
 
                         If oError.HasInternalPacketInfo Then
-                            If CByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_SERIAL_FLASH_EXTERNAL_WRITE_PROTECT Then
+                            If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_SERIAL_FLASH_EXTERNAL_WRITE_PROTECT Then
                                 iEnumErrorCode = enCommunicationErrors.ERR_CP_FLASH_STORAGE_PROTECTED
                                 Return (iEnumErrorCode, New SCommunicationError(ECommunicationError.CB_FLASH_STORAGE_PROTECTED, oError))
                             End If
                         End If
 
                         If oError.HasInternalPacketInfo Then
-                            If CByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_ERR_CMD_SYNCH Then
+                            If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_ERR_CMD_SYNCH Then
                                 Dim iErrorCodeData As UInt32 = 0
                                 Try
                                     ' A missing data packet makes the comparison Nothing, which If

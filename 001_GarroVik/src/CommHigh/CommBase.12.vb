@@ -273,7 +273,7 @@ Partial Public Class CommBase
                 End If
                 Dim enCommError = FlashFirmware(Me.FirstConnectedControlboxInfo, CurrentFlasherIndex, (settings.updateXCP, deviceClassToFlash, settings.fullUpdate, settings.updateConfig))
                 ' The first failing flasher stops the loop, so later images are not flashed.
-                If enCommError.SCommunicationError.IsError() = True Then
+                If enCommError.Item2.IsError() = True Then
                     Return enCommError
                 End If
                 CurrentFlasherIndex += 1

@@ -141,7 +141,7 @@ Partial Public Class CommBase
         If oBusific.IsError Then
             If TypeOf (oConnectedControlboxInfo.Controlbox) Is ControlBoxXCP Then
                 If oBusific.HasInternalPacketInfo AndAlso
-                CByte(oBusific.InternalPacketInfo.ErrorCode) = CByte(&H47) Then
+                Convert.ToByte(oBusific.InternalPacketInfo.ErrorCode) = CByte(&H47) Then
                     'V850 custom commit error, for no configuration
                     Dim nCommitIssues As UInteger = 0
 

@@ -207,7 +207,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 ' The XCP error code is only available when the box answered with an error packet.
                 ' Otherwise oErrorCode keeps its incoming value, NOT_SET by default.
                 If oCommunicationError.ErrorCode = ECommunicationError.CB_XCP_ANSWER_ERROR AndAlso oPacketInfo.IsErrorPacket Then
-                    oErrorCode = CByte(oPacketInfo.ErrorCode)
+                    oErrorCode = Convert.ToByte(oPacketInfo.ErrorCode)
                 End If
 
             Catch ex As Exception
@@ -457,7 +457,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         Try
             If oCommunicationError.ErrorCode = ECommunicationError.CB_XCP_ANSWER_ERROR AndAlso oPacketInfo.IsErrorPacket Then
-                oErrorCode = CByte(oPacketInfo.ErrorCode)
+                oErrorCode = Convert.ToByte(oPacketInfo.ErrorCode)
             End If
 
         Catch ex As Exception

@@ -88,7 +88,7 @@ Namespace CommHigh
 									enControledDeviceClass = EDeviceClasses.LOGIClink
 
 								Case EPortType._USB, EPortType._Bluetooth, EPortType._Dongle, EPortType.Wireless_Dongle
-									enControledDeviceClass = CType(EDeviceClasses.CBRegelung + EDeviceClasses.LOGItrace + EDeviceClasses.LOGIWheel, EDeviceClasses)
+									enControledDeviceClass = CType(EDeviceClasses.CBRegelung Or EDeviceClasses.LOGItrace Or EDeviceClasses.LOGIWheel, EDeviceClasses)
 
 								Case EPortType._TCPClient
 									enControledDeviceClass = EDeviceClasses.Sensotec

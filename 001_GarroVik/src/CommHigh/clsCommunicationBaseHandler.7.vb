@@ -318,7 +318,7 @@ Namespace CommHigh
                 ' decoded. Every other commit failure becomes CB_COMMIT_ERROR.
                 If TypeOf (oConnectedControlboxInfo.Controlbox) Is ControlBoxXCP AndAlso
                     oError.HasInternalPacketInfo AndAlso
-                    CByte(oError.InternalPacketInfo.ErrorCode) = 71 Then
+                    Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = 71 Then
 
                     ' Commit failed. Calculating enCommunicationBase... See CB document
                     Dim iErrorBitMask As UInt32 = 0

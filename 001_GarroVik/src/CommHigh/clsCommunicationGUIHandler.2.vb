@@ -127,7 +127,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
             Dim bRet = False
             ' The state is read once, so the release below is skipped exactly when the set was
             ' skipped. This holds even if the deep-sleep state changes during the retries.
-            Dim bCCThreadSleeping = ConnectionCheckThread.IsCBCommunicationDeepSleep
+            Dim bCCThreadSleeping = CommunicationHelper.CommHigh.ConnectionCheckThread.IsCBCommunicationDeepSleep
             If bCCThreadSleeping = False Then
                 ' First set long term communication to speed up the process
                 setLongTermCommunication()

@@ -424,7 +424,7 @@ Namespace CommHigh
         Public Async Function stopCBCheckThread() As Task
             ' The empty ContinueWith finishes whether the stop call succeeds or throws, so
             ' awaiting it never surfaces an exception from stopCBCheckThread.
-            Await Task.Run(Sub() Global.CommunicationHelper.CommHigh.ConnectionCheckThread.stopCBCheckThread()).ContinueWith(Sub()
+            Await Task.Run(Sub() Me.CommunicationHelper.CommHigh.ConnectionCheckThread.stopCBCheckThread()).ContinueWith(Sub()
                                                                                                                               End Sub)
             ' Task.Delay(0) returns an already completed task, so this await adds no wait.
             Await Task.Delay(0)

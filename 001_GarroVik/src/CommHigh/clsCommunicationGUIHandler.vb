@@ -344,7 +344,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         ' The disconnect leaves the check thread paused, which is why it is resumed explicitly at
         ' the end with GotoDisconnect. The status is cleared before the port name changes.
         disconnectControlbox(enCCThreadHandling.PAUSE, True)
-        CommunicationHelper.CommHigh.ConnectionCheckThread.updateCommStatusInfo(New GarroVik.Communication.Base.DataTypes.SConnectedDeviceInfo(False, GarroVik.Communication.Base.DataTypes.EDeviceConnectionType.ACKERMANN, ""))
+        CommunicationHelper.CommHigh.ConnectionCheckThread.updateCommStatusInfo(New SConnectedDeviceInfo(False, GarroVik.Communication.Base.DataTypes.EDeviceConnectionType.ACKERMANN, ""))
         COMPort = strCOMPort
         Call SessionData.updateGUIDisplayUpdate(New GUICommunication.clsDisplayUpdateInfo(GUICommunication.clsDisplayUpdateInfo.enDisplayUpdateScope.CONNECTEDCONTROLBOXINFO_CHANGED))
         ' CB Communication fortsetzen
