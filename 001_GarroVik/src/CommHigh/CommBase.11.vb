@@ -80,7 +80,7 @@ Namespace CommHigh
                         End If
 
                         If oError.HasInternalPacketInfo Then
-                            If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_ERR_CMD_SYNCH Then
+                            If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = ControlBoxXCP.EXCPErrorPacketCode.ERR_CMD_SYNCH Then
                                 Dim iErrorCodeData As UInt32 = 0
                                 Try
                                     ' A missing data packet makes the comparison Nothing, which If

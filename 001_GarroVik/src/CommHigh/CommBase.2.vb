@@ -254,6 +254,17 @@ Namespace CommHigh
         End Sub
 
         ''' <summary>
+        ''' Connects every box of this port's list, then starts the port's connection-check thread
+        ''' when asked to.
+        ''' </summary>
+        Private Sub ConnectAndThreadStart(ByVal bStartConnectionCheckThread As Boolean)
+            For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In ConnectedControlboxInfoList.ToList()
+                ConnectControlbox(oConnectedControlboxInfo)
+            Next
+            If bStartConnectionCheckThread Then StartCBCheckThread()
+        End Sub
+
+        ''' <summary>
         ''' CB - init serialportCB
         ''' </summary>
         <MethodImpl(MethodImplOptions.Synchronized)>

@@ -571,14 +571,14 @@ Namespace CommHigh
 			Dim strAppHeader As String = "No Flash image file Loaded or Flash image doesn't contain an AppHeader"
 
 			' Only the first image in the list is consulted.
-			If Me.IsFlashImageFileLoaded AndAlso Not CType(Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader, IAppHeaderStructure) Is Nothing Then
+			If Me.IsFlashImageFileLoaded AndAlso Not CType(Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader, Global.GarroVik.FlashTool.IAppInfoHeader) Is Nothing Then
 				strAppHeader = Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader.ToString
 			End If
 
 			Return strAppHeader
 		End Function
 		Public Function isFlashImageNotReFlashableWithCT() As Boolean
-			If Me.IsFlashImageFileLoaded AndAlso Not CType(Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader, IAppHeaderStructure) Is Nothing Then
+			If Me.IsFlashImageFileLoaded AndAlso Not CType(Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader, Global.GarroVik.FlashTool.IAppInfoHeader) Is Nothing Then
 				Return Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader.MCUType = EMCUFamilyType._0040_ARM_Kinetis Or Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader.MCUType = EMCUFamilyType._0002_ARM_Kinetis AndAlso Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader.BuildType = CType(1, EBuildType)
 			Else
 				Return False

@@ -264,7 +264,7 @@ Namespace CommHigh
             Dim strDateTime As String = ""
             ' This overload is called without a device type, unlike the write path, which limits
             ' by the box's device type.
-            Dim iMaxLength As Integer = oCBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME)
+            Dim iMaxLength As Integer = oCBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, EDevice.DONT_CARE)
 
             Try
                 ' Uses German formatting. If the conversion throws, it falls back to short date

@@ -284,6 +284,17 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     End Sub
 
     ''' <summary>
+    ''' Connects the boxes of the connected-box list, then starts the connection-check thread when
+    ''' asked to.
+    ''' </summary>
+    Private Sub connect(bStartConnectionCheckThread As Boolean)
+        connectControlboxAllConnectedControlboxList()
+        If bStartConnectionCheckThread Then
+            CommunicationHelper.CommHigh.ConnectionCheckThread.startCBCheckThread()
+        End If
+    End Sub
+
+    ''' <summary>
     ''' initializes the control box (changes status from "detected" to "initialized")
     ''' </summary>
     ''' <param name="bFastMode">flag which lets to inquire only the cylinder info counters</param>

@@ -549,7 +549,7 @@ quickEnd:
                         oController.registerRuleObserverParseRulesLimitation(oFirmware, oParameterSet)
                     Next
                     If Not oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then oFirmware.replaceParameterSetcollection(oParameterSetCollection)
-                    oFirmware.setParameterSetCollection()
+                    oFirmware.setParameterSetCollection(0)
                 ElseIf oFWPlatform = EFirmwareFamily.LOGICdrive2_0Family Then
                     oParameterSetCollection.ToolTip = "PSC uploaded @ " + strDateTime
                     oController.calculateAllParameters(oFirmware, enNotifyDirection.PC_VALUE_CHANGED)

@@ -121,9 +121,10 @@ Namespace CommHigh
             If ecErrorCode = enCommunicationErrors.OK Then
                 clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.OTHER)
                 ' Commit runs only after a byte-exact match, so a mismatching factory image is
-                ' never committed. A commit error replaces S_OK as the result.
+                ' never committed. A commit error replaces OK as the result.
                 If bCommit Then
-                    ecErrorCode = commitWrittenFactoryDataToCB(oConnectedControlboxInfo)
+                    Dim oCommitError As Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
+                    ecErrorCode = commitWrittenFactoryDataToCB(oConnectedControlboxInfo, oCommitError)
                 End If
             Else
                 clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.CRITICAL, enLogStatus.NOT_OK)

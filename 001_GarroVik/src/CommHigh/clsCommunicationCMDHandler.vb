@@ -302,7 +302,7 @@ Namespace CommHigh
 
         Public Overloads Function connectControlboxAllConnectedControlboxList(ByVal bFastMode As Boolean) As enCommunicationErrors
             ' eUnknown is used as the device class for every box in the list.
-            Return connectControlboxAllConnectedControlboxList(EDeviceClasses.None, bFastMode)
+            Return connectControlbox(EDeviceClasses.None, bFastMode)
         End Function
 
         Public Overloads Function disconnectControlbox(Optional ByVal bCloseCOMPort As Boolean = False) As enCommunicationErrors
