@@ -1,5 +1,5 @@
 ''' <summary>
-''' Every member except OK is negative. All values fit in Integer (the lowest is -3000307), so a
+''' Every member except OK is negative. All values fit in Integer (the lowest is -3000308), so a
 ''' cast to Integer cannot overflow. Values are explicit, so inserting a member shifts nothing,
 ''' but changing a value changes what callers compare against.
 ''' </summary>
@@ -843,6 +843,7 @@ Public Enum enCommunicationErrors As Long
     COMPortNotRecognized = -3000305
     COMPortAccessDenied = -3000306
     COMPortInUse = -3000307
+    COMM_ERR_CANCELLED = -3000308
     '***************************************************************************************************
 
 End Enum

@@ -213,7 +213,7 @@ Partial Public Class CommBase
         ' failing returns before the dongle is queried.
         If LegacyDeviceDetection = False Then
             Return (enCommunicationErrors.E_COMM_CB_VERSION_NOT_SUPPORTED_ERR, New SCommunicationError(ECommunicationError.E_COMM_CB_VERSION_NOT_SUPPORTED))
-        ElseIf GarroVik.CommHigh.CBCommunicationObject.ControlBox.ControlboxVersionInfo.DongleSupport = False Then
+        ElseIf Me.CBCommunicationObject.ControlBox.ControlboxVersionInfo.DongleSupport = False Then
             Return (enCommunicationErrors.E_COMM_CB_VERSION_NOT_SUPPORTED_ERR, New SCommunicationError(ECommunicationError.E_COMM_CB_VERSION_NOT_SUPPORTED))
         ElseIf Me.IsMultiDeviceSystemConnected OrElse
             oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.MultiDeviceSupport Then

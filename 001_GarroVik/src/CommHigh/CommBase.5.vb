@@ -207,7 +207,7 @@ Namespace CommHigh
                         End If
                     End If
 
-                    filename = clsFileSystem.getElipsisReduceFile(filepath, C_DONGLEDATA_FILENAME_SIZE, True)
+                    filename = Tools.Utilities.PathHandler.shortenToElipsisString(filepath, C_DONGLEDATA_FILENAME_SIZE)
                     If filepath <> "" Then
                         Try
                             ' On .NET Framework, GetFileName throws for characters that are

@@ -222,6 +222,21 @@ Namespace CommHigh
       End If
     End Function
 
+    ''' <summary>
+    ''' The size check the P-module build of CommAbstract holds, for the plain build: the box's
+    ''' global parameter image size against the size of the image just built.
+    ''' </summary>
+    Private Function CheckEPROMSize(ByVal bReadEpromSizeFromCB As Boolean,
+                                    ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
+      Dim iEpromSize As Integer = 0
+      oCommBase.GetGlobalParameterImageSize(oConnectedControlboxInfo, bReadEpromSizeFromCB, iEpromSize)
+      If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize <> iEpromSize Then
+        Return (enCommunicationErrors.OK, New SCommunicationError(0))
+      Else
+        Return (enCommunicationErrors.COMM_ERR_CANCELLED, New SCommunicationError(ECommunicationError.ERR_EPROM_SIZE))
+      End If
+    End Function
+
   End Class
 
   Public Class CommTaskControl

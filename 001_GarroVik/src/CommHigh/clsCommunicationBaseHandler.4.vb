@@ -495,7 +495,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                     strPath = ""
                 End If
             End If
-            strFileName = clsFileSystem.getElipsisReduceFile(strPath, C_DONGLEDATA_FILENAME_SIZE, True)
+            strFileName = Tools.Utilities.PathHandler.shortenToElipsisString(strPath, C_DONGLEDATA_FILENAME_SIZE)
             ' An empty path is stored as "N/A". If GetFileName rejects the path, the last
             ' backslash-separated part is used instead.
             If Not strPath = "" Then
