@@ -292,7 +292,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     End Function
 
     Public Function SetFrom(ByVal deviceClassType As EDeviceClasses) As X
-        Return SetList(Function(controlboxInfoItem) controlboxInfoItem.Controlbox.DeviceType.GetDevClass = deviceClassType)
+        Return SetList(Function(controlboxInfoItem) controlboxInfoItem.Controlbox.DeviceClassType = deviceClassType)
     End Function
     Public Function SetAll() As X
         ' This shares the connected list itself, so later changes to ConnectedControlboxInfoList

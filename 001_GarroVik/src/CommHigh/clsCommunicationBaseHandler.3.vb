@@ -891,7 +891,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     ''' <param name="bFirstAccess">if device access is the first of the device</param>
     ''' <returns>if parameter verification is successful then show no error else give error</returns>
     Protected Function downloadLOGIClinkParameter(ByRef ErrorPacketInfo As SPacketInfo, ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As GarroVik.Communication.Accessory.LOGIClink.EParameterLayers, ByVal kvpSingleParameter As KeyValuePair(Of Int32, Byte()), ByVal bCommit As Boolean, ByVal bFirstAccess As Boolean) As enCommunicationErrors
-        Return downloadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, kvpSingleParameter, oParameterType, bCommit, bFirstAccess)
+        Return downloadSingleParameter(ErrorPacketInfo, oConnectedControlboxInfo, kvpSingleParameter, CType(oParameterType, Communication.Base.CB.DataTypes.EParameterTypes), bCommit, bFirstAccess)
     End Function
 
     ''' <summary>
