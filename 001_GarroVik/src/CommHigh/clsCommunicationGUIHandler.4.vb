@@ -494,7 +494,7 @@ Namespace CommHigh
             SyncLock padlock
                 ' This uses the base overload that takes only bDongle; no control box info or
                 ' image size is passed.
-                If Not Task.Run(Sub() iError = MyBase.uploadImage(bDongle)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                If Not Task.Run(Sub() iError = MyBase.uploadImage(FirstConnectedControlboxInfo, bDongle)).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -570,7 +570,7 @@ Namespace CommHigh
             SyncLock padlock
                 ' The base uploadLCL receives only the controller here. The uploadAndParseLCL
                 ' overload also passes a control box info.
-                If Not Task.Run(Sub() iError = MyBase.uploadLCL(oController)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                If Not Task.Run(Sub() iError = MyBase.uploadLCL(oController, FirstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -665,7 +665,8 @@ Namespace CommHigh
             SyncLock padlock
                 ' bCommit defaults to False and iVerifyImageSize to -1; both are passed on
                 ' unchanged.
-                If Not Task.Run(Sub() iError = MyBase.verifyImage(bCommit, iVerifyImageSize)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oCommitError As Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
+                If Not Task.Run(Sub() iError = MyBase.verifyImage(FirstConnectedControlboxInfo, oCommitError, bCommit, False, iVerifyImageSize)).Wait(TimeSpan.FromMilliseconds(300000)) Then
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
