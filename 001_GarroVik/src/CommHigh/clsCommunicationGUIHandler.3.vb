@@ -62,8 +62,7 @@ Namespace CommHigh
                                     ' Without a caller list, the box list is read once when the
                                     ' task starts, so boxes that connect during the run are not
                                     ' included.
-                                    Dim oControlBox As clsControlBoxBaseModule = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -124,9 +123,9 @@ Namespace CommHigh
 
             SyncLock padlock
                 If Task.Run(Sub()
-                                ' Delegates to the overload whose first argument is a Boolean. The
+                                ' Delegates to the base task for the first connected box. The
                                 ' thread handling is done only in this method.
-                                oCommErr = verifyAdaptiveImage(False, aDataVerify, bCommit)
+                                oCommErr = verifyAdaptiveImage(FirstConnectedControlboxInfo, aDataVerify, bCommit)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -502,8 +501,7 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is read once when the task starts.
-                                    Dim oControlBox As clsControlBoxBaseModule = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -685,8 +683,7 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is read once when the task starts.
-                                    Dim oControlBox As clsControlBoxBaseModule = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -754,8 +751,7 @@ Namespace CommHigh
                                     oKeyList = lstConnectedControlboxInfo
                                 Else
                                     ' The box list is read once when the task starts.
-                                    Dim oControlBox As clsControlBoxBaseModule = getClonedControlboxObject()
-                                    Dim lstConnectedControlboxes = oControlBox.Connections.ConnectedControlBoxList
+                                    Dim lstConnectedControlboxes As New List(Of clsConnectedControlboxInfo)(Me.ConnectedControlboxInfoList)
                                     For Each oConnectedControlBox As clsConnectedControlboxInfo In lstConnectedControlboxes
                                         oKeyList.Add(oConnectedControlBox)
                                     Next
@@ -921,7 +917,7 @@ Namespace CommHigh
                                     ' the length at 484 bytes. For example, a 600-byte prototype
                                     ' keeps only its first 484 bytes, and a 100-byte one is padded
                                     ' with 384 zero bytes.
-                                    Dim aData As Byte() = cloneByteData(aDataReadPrototype)
+                                    Dim aData As Byte() = If(aDataReadPrototype Is Nothing, Nothing, CType(aDataReadPrototype.Clone(), Byte()))
 
                                     'Set amount of bytes to read. We just read the first 2 write-banks of data over the RAM-addresses.
                                     'Adjust length of the ByteArray
@@ -975,7 +971,7 @@ Namespace CommHigh
                 If Task.Run(Sub()
                                 ' Delegates to the overload whose first argument is a Boolean. The
                                 ' thread handling is done only in this method.
-                                oCommErr = verifyFactoryImage(False, aDataVerify, bCommit)
+                                oCommErr = verifyFactoryImage(aDataVerify, bCommit)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
