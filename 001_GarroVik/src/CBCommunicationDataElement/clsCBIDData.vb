@@ -51,6 +51,14 @@ Namespace CBCommunicationDataElement
         ''' <remarks>Enthält die Session-Daten.</remarks>
         Private Property SessionData() As GarroVik.ObjectData.ISessionData
 
+        ''' <summary>
+        ''' The name of the member of enum T whose value is iValue, or the number itself when T names
+        ''' no such member (value-replace delegates of the ID elements).
+        ''' </summary>
+        Private Shared Function TranslateEnum(Of T As Structure)(ByVal iValue As UInteger) As String
+            Return [Enum].ToObject(GetType(T), iValue).ToString()
+        End Function
+
 
     End Class
 End Namespace

@@ -969,7 +969,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                ' Delegates to the overload whose first argument is a Boolean. The
+                                ' Delegates to the base task for the first connected box. The
                                 ' thread handling is done only in this method.
                                 oCommErr = verifyFactoryImage(aDataVerify, bCommit)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
