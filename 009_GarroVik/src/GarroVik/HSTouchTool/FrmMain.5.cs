@@ -1072,7 +1072,7 @@ namespace GarroVik.HSTouchTool {
             // from a real failure.
             if (sTCPFilePath == string.Empty) {
                 ShowResults ("User Cancel");
-                return enCommunicationErrors.UNKNOWN_ERROR;
+                return enCommunicationErrors.Unknown_Error;
             }
 
             return LoadParameterFile (sTCPFilePath);
