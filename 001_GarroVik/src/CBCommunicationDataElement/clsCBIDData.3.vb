@@ -407,6 +407,7 @@ Partial Public Class clsCBIDData
 			Return result
 		End If
 
+#If PRODUCTION_DATA_LAYOUT Then
 		Dim iVersion As enProductionDataStructureVersion = CType(btar(15), enProductionDataStructureVersion)
 
 		Select Case iVersion
@@ -474,6 +475,14 @@ Partial Public Class clsCBIDData
 				End If
 				Return result
 		End Select
+#Else
+		' The codes of the structure versions (byte 15) and EMS numbers are held by no file of the repo,
+		' so every block takes the path of an unknown version.
+		If bHexFallback Then
+			result = strHex
+		End If
+		Return result
+#End If
 #End Region
 
 		Return result

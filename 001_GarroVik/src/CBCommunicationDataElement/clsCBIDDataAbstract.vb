@@ -48,7 +48,12 @@ Partial Public Class clsCBIDData
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxActuatorConfigurationDataStructure, New clsCBIDDataElement(ECBIDData.ControlboxActuatorConfigurationDataStructure, 4, False, True, Nothing, Nothing, "Vers. {0}.{1}.{2+1}"))
         ' The 16 production-data bytes are handed to parseProductionData, and no template is
         ' given, so the length here must fit what that method reads.
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxProductionData, New clsCBIDDataElement(ECBIDData.ControlboxProductionData, 16, False, False, AddressOf parseProductionData, Nothing, "", "", "", False, True))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ControlboxProductionData, New clsCBIDDataElement(ECBIDData.ControlboxProductionData, 16, False, False, Nothing, Nothing, "", "", "", False, True))
+#End If
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxCANTerminationEnabled, New clsCBIDDataElement(ECBIDData.ControlboxCANTerminationEnabled, 2, False, True, Nothing, Nothing, "{0+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxDaisyChainTerminationEnabled, New clsCBIDDataElement(ECBIDData.ControlboxDaisyChainTerminationEnabled, 2, False, True, Nothing, Nothing, "{0+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxBootloaderVersion, New clsCBIDDataElement(ECBIDData.ControlboxBootloaderVersion, 4, False, True, Nothing, Nothing, "{0+1} / {2+1}"))
@@ -61,7 +66,12 @@ Partial Public Class clsCBIDData
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxArticlePartNumber, New clsCBIDDataElement(ECBIDData.ControlboxArticlePartNumber, 30, False, False, Nothing, Nothing, "{0+0R30}[[CHAR(??)]]", , "N/A (not set)"))
         ' CUInt raises an OverflowException for a negative value or one above UInt32 range, so
         ' this translator depends on the value being read unsigned.
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxSerialNumber, New clsCBIDDataElement(ECBIDData.ControlboxSerialNumber, 2, False, True, Nothing, Function(value) TranslateEnum(Of SerialNumber)(CUInt(value)), "{0+1}"))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ControlboxSerialNumber, New clsCBIDDataElement(ECBIDData.ControlboxSerialNumber, 2, False, True, Nothing, Nothing, "{0+1}"))
+#End If
 
         ' 16 table bytes plus 2 checksum bytes make the length of 18. The checksum line is
         ' separated by vbCr only, where several other templates use vbCrLf.
@@ -97,7 +107,7 @@ Partial Public Class clsCBIDData
         dicControlboxIDDataElement.Add(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeExt, New clsCBIDDataElement(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeExt, 40, True, True, Nothing, Nothing, "{0+3R40}[[""Chan ***: lifetime_down_avg = "" & Text(Round(??{0+1}*2^(-10);2);""0.00"") & "" [A]; lifetime_up_avg = "" & Text(Round(??{2+1}*2^(-10);2);""0.00"") & "" [A]"" & CHAR(13) & CHAR(10)]]", "Chan ***: lifetime_down_avg = 64,00 [A]; lifetime_up_avg = 64,00 [A]" & vbCrLf, "Chan ***: -" & vbCrLf, True, True)) 'OAS-69, OAS-60
         ' TranslateEnum is given the byte through CUInt, which raises an OverflowException on a
         ' negative value.
-        dicControlboxIDDataElement.Add(ECBIDData.ControlboxHandsetType, New clsCBIDDataElement(ECBIDData.ControlboxHandsetType, 1, False, True, Nothing, Function(value) TranslateEnum(Of HandsetType)(CUInt(value)), "{0}"))
+        dicControlboxIDDataElement.Add(ECBIDData.ControlboxHandsetType, New clsCBIDDataElement(ECBIDData.ControlboxHandsetType, 1, False, True, Nothing, Function(value) TranslateEnum(Of Global.GarroVik.Communication.UART.Accessory.DataTypes.EHandsetType)(CUInt(value)), "{0}"))
         dicControlboxIDDataElement.Add(ECBIDData.HandsetInstalledSoftwareVersion, New clsCBIDDataElement(ECBIDData.HandsetInstalledSoftwareVersion, 2, False, True, Nothing, Nothing, "{0+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.HandsetCompiledSoftwareVersion1, New clsCBIDDataElement(ECBIDData.HandsetCompiledSoftwareVersion1, 1, False, True, Nothing, Nothing))
         dicControlboxIDDataElement.Add(ECBIDData.Actuator1CompiledSoftwareVersion1, New clsCBIDDataElement(ECBIDData.Actuator1CompiledSoftwareVersion1, 1, False, True, Nothing, Nothing))
@@ -125,7 +135,12 @@ Partial Public Class clsCBIDData
         ' ({1+3}), shown with the same days and hh:mm:ss split.
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxResetRecord_MEU, New clsCBIDDataElement(ECBIDData.ControlboxResetRecord_MEU, 5, False, True, Nothing, Nothing, "Power-ons at low-temp={0+0}" & vbCrLf & "Last time={1+3}[[Int(??/86400) & "" days "" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"))
 
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.Actuator1ConfiguratorType, New clsCBIDDataElement(ECBIDData.Actuator1ConfiguratorType, 1, False, True, Nothing, Function(value) TranslateEnum(Of SpindleConfiguratorType)(CUInt(value)), "{0}"))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.Actuator1ConfiguratorType, New clsCBIDDataElement(ECBIDData.Actuator1ConfiguratorType, 1, False, True, Nothing, Nothing, "{0}"))
+#End If
 
         ' The sample is the four-byte maximum: 4294967295 s = 49710 days plus 23295 s, which is
         ' 06:28:15. 40 bytes in four-byte records ({0+3}) gives ten channel lines.
@@ -166,7 +181,12 @@ Partial Public Class clsCBIDData
         ' All 32 bytes are shown as bit strings, four per line, so the Byte labels 1-32 map to
         ' indices 0-31.
         dicControlboxIDDataElement.Add(ECBIDData.OvercurrentFlags, New clsCBIDDataElement(ECBIDData.OvercurrentFlags, 32, False, True, Nothing, Nothing, "Byte   1: 0b{0+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   2: 0b{1+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   3: 0b{2+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   4: 0b{3+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte   5: 0b{4+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   6: 0b{5+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   7: 0b{6+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte   8: 0b{7+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte   9: 0b{8+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 10: 0b{9+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 11: 0b{10+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 12: 0b{11+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte 13: 0b{12+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 14: 0b{13+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 15: 0b{14+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 16: 0b{15+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte 17: 0b{16+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 18: 0b{17+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 19: 0b{18+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 20: 0b{19+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte 21: 0b{20+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 22: 0b{21+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 23: 0b{22+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 24: 0b{23+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte 25: 0b{24+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 26: 0b{25+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 27: 0b{26+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 28: 0b{27+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "Byte 29: 0b{28+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 30: 0b{29+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 31: 0b{30+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]] Byte 32: 0b{31+0}[[If(Mod(??;256)>=128;""1"";""0"")&If(Mod(??;128)>=64;""1"";""0"")&If(Mod(??;64)>=32;""1"";""0"")&If(Mod(??;32)>=16;""1"";""0"")&If(Mod(??;16)>=8;""1"";""0"")&If(Mod(??;8)>=4;""1"";""0"")&If(Mod(??;4)>=2;""1"";""0"")&If(Mod(??;2)>=1;""1"";""0"")]]" & vbCrLf & "", , , False, False))
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ActuatorCableType, New clsCBIDDataElement(ECBIDData.ActuatorCableType, 1, False, True, Nothing, Function(value) TranslateEnum(Of ActuatorCableType)(CUInt(value)), "{0+0}"))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ActuatorCableType, New clsCBIDDataElement(ECBIDData.ActuatorCableType, 1, False, True, Nothing, Nothing, "{0+0}"))
+#End If
 
         dicControlboxIDDataElement.Add(ECBIDData.DAQEventList3Time, New clsCBIDDataElement(ECBIDData.DAQEventList3Time, 1, False, False, Nothing, Nothing, "DAQ Event List 3 time: {0+0} ms"))
 
@@ -209,7 +229,12 @@ Partial Public Class clsCBIDData
 
         ' The one-byte value goes through CUInt before TranslateEnum; a negative value would raise
         ' an OverflowException instead of being translated.
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeSinceReset, New clsCBIDDataElement(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeSinceReset, 1, False, True, Nothing, Function(value) TranslateEnum(Of LastOCReason)(CUInt(value)), "{0}"))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeSinceReset, New clsCBIDDataElement(ECBIDData.HandsetCircuitMeasureStatisticsLifeTimeSinceReset, 1, False, True, Nothing, Nothing, "{0}"))
+#End If
         ' Each 8-byte record holds four two-byte values. The two display values are divided by 10,
         ' so the all-ones sample 65535 appears as 6553,5. 40 bytes give five group lines.
         dicControlboxIDDataElement.Add(ECBIDData.Actuator1GroupPositionType, New clsCBIDDataElement(ECBIDData.Actuator1GroupPositionType, 40, False, True, Nothing, Nothing, "{0+7R40}[[""Group ***: PosLo="" & ??{0+1} & ""; PosHi="" & ??{2+1} & ""; DspLo="" & ??{4+1}/10 & ""; DspHi="" & ??{6+1}/10 & CHAR(13) & CHAR(10)]]", "Group ***: PosLo=65535; PosHi=65535; DspLo=6553,5; DspHi=6553,5" & vbCrLf, "Group ***: -" & vbCrLf, True))
@@ -234,7 +259,12 @@ Partial Public Class clsCBIDData
         ' 56 data bytes (indices 0-55) plus two checksum bytes give the length of 58. The vbCr
         ' inside the list only breaks the line and does not start a new field.
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxFieldbusSlaveDiagnosisData, New clsCBIDDataElement(ECBIDData.ControlboxFieldbusSlaveDiagnosisData, 58, False, True, Nothing, Nothing, "{0+0},{1+0},{2+0},{3+0},{4+0},{5+0},{6+0},{7+0},{8+0},{9+0},{10+0},{11+0},{12+0},{13+0},{14+0},{15+0},{16+0},{17+0},{18+0},{19+0},{20+0},{21+0},{22+0},{23+0},{24+0},{25+0},{26+0},{27+0}," & vbCr & "{28+0},{29+0},{30+0},{31+0},{32+0},{33+0},{34+0},{35+0},{36+0},{37+0},{38+0},{39+0},{40+0},{41+0},{42+0},{43+0},{44+0},{45+0},{46+0},{47+0},{48+0},{49+0},{50+0},{51+0},{52+0},{53+0},{54+0},{55+0}" & vbCr & "Checksum={56+0},{57+0}", , , False, False, True))
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxConnectionState, New clsCBIDDataElement(ECBIDData.ControlboxConnectionState, 1, False, True, Nothing, Function(value) TranslateEnum(Of ControlboxConnectionState)(CUInt(value)), "{0}"))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ControlboxConnectionState, New clsCBIDDataElement(ECBIDData.ControlboxConnectionState, 1, False, True, Nothing, Nothing, "{0}"))
+#End If
         ' Fifteen two-byte values at even offsets 0-28 fill the 30 bytes exactly.
         dicControlboxIDDataElement.Add(ECBIDData.ActuatorTuningConfigurationUpDirection, New clsCBIDDataElement(ECBIDData.ActuatorTuningConfigurationUpDirection, 30, False, True, Nothing, Nothing, "Current Chan 1-4 = {0+1}, {2+1}, {4+1}, {6+1}" & vbCrLf & "Power = {8+1}" & vbCrLf & "Battery = {10+1}" & vbCrLf & "Charge Pump = {12+1}" & vbCrLf & "NTC Chan 1-4 = {14+1}, {16+1}, {18+1}, {20+1}" & vbCrLf & "ES2 Chan 1-4 = {22+1}, {24+1}, {26+1}, {28+1}"))
         ' Bytes 1-6 carry signal-name hints after the bit string, which must stay in step with the
@@ -259,13 +289,48 @@ Partial Public Class clsCBIDData
         dicControlboxIDDataElement.Add(ECBIDData.PanelSettings, New clsCBIDDataElement(ECBIDData.PanelSettings, 3, False, True, AddressOf parseHandsetMenuConfiguration, Nothing))
         dicControlboxIDDataElement.Add(ECBIDData.ConnectedDeviceList, New clsCBIDDataElement(ECBIDData.ConnectedDeviceList, 2, False, True, AddressOf parseExternalDeviceList, Nothing))
         dicControlboxIDDataElement.Add(ECBIDData.ActuatorParameterInfo, New clsCBIDDataElement(ECBIDData.ActuatorParameterInfo, 4, False, True, AddressOf parseBLEParameterInfo, Nothing))
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ActuatorTuningHMS, New clsCBIDDataElement(ECBIDData.ActuatorTuningHMS, 2, False, True, AddressOf parseActuatorDiagTuning, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ActuatorTuningHMS, New clsCBIDDataElement(ECBIDData.ActuatorTuningHMS, 2, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ProtectionStatus, New clsCBIDDataElement(ECBIDData.ProtectionStatus, 4, False, True, AddressOf parseProtectionStatus, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ProtectionStatus, New clsCBIDDataElement(ECBIDData.ProtectionStatus, 4, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ExtendedBootloaderInfo, New clsCBIDDataElement(ECBIDData.ExtendedBootloaderInfo, 4, False, True, AddressOf parseExtendedBootloaderInfo, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ExtendedBootloaderInfo, New clsCBIDDataElement(ECBIDData.ExtendedBootloaderInfo, 4, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ISPCollisionStatistics, New clsCBIDDataElement(ECBIDData.ISPCollisionStatistics, 4, False, True, AddressOf parseISPCollisionStatistics, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ISPCollisionStatistics, New clsCBIDDataElement(ECBIDData.ISPCollisionStatistics, 4, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ISPCollisionDetectionChannelState, New clsCBIDDataElement(ECBIDData.ISPCollisionDetectionChannelState, 3, False, True, AddressOf parseISPCollisionDetectionChannelState, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ISPCollisionDetectionChannelState, New clsCBIDDataElement(ECBIDData.ISPCollisionDetectionChannelState, 3, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.ActiveHoldingInfo, New clsCBIDDataElement(ECBIDData.ActiveHoldingInfo, 3, False, True, AddressOf parseActiveHoldingInfo, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.ActiveHoldingInfo, New clsCBIDDataElement(ECBIDData.ActiveHoldingInfo, 3, False, True, Nothing, Nothing))
+#End If
+#If ID_DATA_LAYOUTS Then
         dicControlboxIDDataElement.Add(ECBIDData.HallDataStatistics, New clsCBIDDataElement(ECBIDData.HallDataStatistics, 3, False, True, AddressOf parseHallDataStatistics, Nothing))
+#Else
+        ' the parser/enum of this item is held by no file of the repo: shown unparsed
+        dicControlboxIDDataElement.Add(ECBIDData.HallDataStatistics, New clsCBIDDataElement(ECBIDData.HallDataStatistics, 3, False, True, Nothing, Nothing))
+#End If
         ' The 4 bytes split as a one-byte length ({0+0}), a two-byte first address ({1+1}) and a
         ' one-byte offset ({3+0}). All eleven NVM block entries below use this same layout.
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxNVMBlock1_Cust_Boot, New clsCBIDDataElement(ECBIDData.ControlboxNVMBlock1_Cust_Boot, 4, False, True, Nothing, Nothing, "length= 0x{0+0}" & vbCrLf & "first address= 0x{1+1}" & vbCrLf & "offset= 0x{3+0}", , , False, False, True)) 'OAS-1751

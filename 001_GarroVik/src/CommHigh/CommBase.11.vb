@@ -65,6 +65,8 @@ Namespace CommHigh
                     ' Only XCP boxes are decoded down to flash and commit flag codes. Every other
                     ' box type gets the generic commit error.
                     If TypeOf oConnectedControlboxInfo.Controlbox Is ControlBoxXCP Then
+#If XCP_SERIAL_FLASH_CODES Then
+                        ' the box's serial-flash error codes are held by no file of the repo
                         If oError.HasInternalPacketInfo Then
                             If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = InternalXCPErrorCodes.XCP_SERIAL_FLASH_NOT_PRESENT Then
                                 iEnumErrorCode = enCommunicationErrors.ERR_CP_FLASH_STORAGE_CHIP_NOT_PRESENT
@@ -78,6 +80,7 @@ Namespace CommHigh
                                 Return (iEnumErrorCode, New SCommunicationError(ECommunicationError.CB_FLASH_STORAGE_PROTECTED, oError))
                             End If
                         End If
+#End If
 
                         If oError.HasInternalPacketInfo Then
                             If Convert.ToByte(oError.InternalPacketInfo.ErrorCode) = ControlBoxXCP.EXCPErrorPacketCode.ERR_CMD_SYNCH Then
@@ -443,7 +446,12 @@ Namespace CommHigh
             End If
             For Each param In parameter.paramList
                 ' On WCB devices the ECUVersion entry is never read or compared.
+#If XCP_ID_DATA_TYPES Then
                 If oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.WCB OrElse param.Key <> CInt(EXCPIDDataTypes.ECUVersion) Then
+#Else
+                ' the ID number of the ECU version entry is held by no file of the repo: every entry is read
+                If True Then
+#End If
                     Dim Tempdata() As Byte = New Byte(3) {}
                     Dim cmpData() As Byte = param.Value
 
@@ -452,7 +460,7 @@ Namespace CommHigh
                     oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, Tempdata, CInt(iLen), bBreak)
                     ' On WCB-class boxes a field-not-set error skips the check for that parameter.
                     ' On every other class the result is always checked.
-                    If oConnectedControlboxInfo.CBVersionInfo.DeviceClass <> TypeHeaderDeviceClass.WCB OrElse Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oError) Then
+                    If oConnectedControlboxInfo.CBVersionInfo.DeviceClass <> EDeviceClasses.WCB OrElse Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oError) Then
 
                         If oError.IsError Then
                             Return (enCommunicationErrors.ERR_COMM_COMMUNICATION_VERIFY_SINGLE_PARAMETER, New SCommunicationError(ECommunicationError.AppHL_READ_VERIFY_ERROR_COM_SINGLE_PARAM, oError))
@@ -464,7 +472,7 @@ Namespace CommHigh
 
                         ' WCB values are trimmed on both sides before comparing, so they can
                         ' differ in length.
-                        If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = TypeHeaderDeviceClass.WCB Then
+                        If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = EDeviceClasses.WCB Then
                             Tempdata = clsConvert.TrimByteArray(Tempdata, True, True)
                             cmpData = clsConvert.TrimByteArray(param.Value, True, True)
                         End If

@@ -108,7 +108,10 @@ Namespace CommHigh
 						Catch ex As Exception
 
 						End Try
+#If PRODUCTION_DATA_LAYOUT Then
+						' the LIN XCP production-data layout is held by no file of the repo
 						serienNummerLINXCP = clsCBIDData.parseProductionDataToSerialNumberLINXCP(bProductionData, False, True)
+#End If
 					Else
 						If bReadFromDMImage = True Then
 							Dim sAppProductionDataString As String = ""
@@ -119,7 +122,10 @@ Namespace CommHigh
 							If result.Item2.IsError = False Then
 								bProductionData = clsConvert.convertHexStringToBytes(sAppProductionDataString)
 								sProductionDataString = sAppProductionDataString
+#If PRODUCTION_DATA_LAYOUT Then
+								' the LIN XCP production-data layout is held by no file of the repo
 								serienNummerLINXCP = clsCBIDData.parseProductionDataToSerialNumberLINXCP(bProductionData, False, True)
+#End If
 							End If
 
 						End If
@@ -133,7 +139,10 @@ Namespace CommHigh
 						If result.Item2.IsError = False Then
 							bProductionData = clsConvert.convertHexStringToBytes(sAppProductionDataString)
 							sProductionDataString = sAppProductionDataString
+#If PRODUCTION_DATA_LAYOUT Then
+							' the LIN XCP production-data layout is held by no file of the repo
 							serienNummerLINXCP = clsCBIDData.parseProductionDataToSerialNumberLINXCP(bProductionData, False, True)
+#End If
 						End If
 					End If
 				End If

@@ -433,7 +433,10 @@ Namespace CommHigh
 				' uses the LIN parser. Every other class parses the production data in the UART
 				' layout.
 				If oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.LINRaspberryPi AndAlso TypeOf (oConnectedControlboxInfo.Controlbox) Is UnknownXCPOnLINControlbox Then
+#If PRODUCTION_DATA_LAYOUT Then
+					' the LIN XCP production-data layout is held by no file of the repo
 					strProductionDataSerialNumber = clsCBIDData.parseProductionDataToSerialNumberLINXCP(oDataElement.RawData, False, False)
+#End If
 				Else
 					strProductionDataSerialNumber = clsCBIDData.parseProductionDataToSerialNumberUARTXCP(oDataElement.RawData, False)
 				End If

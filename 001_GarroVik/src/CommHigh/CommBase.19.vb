@@ -312,7 +312,7 @@ Partial Public Class CommBase
                         Else
                             oMPLAttributeProgress = New System.Version(0, 0, 0)
                         End If
-                        iFaultEntryLength = oFaultEntryBase.getDataElementLength(clsFaultEntryAbstract.EFaultEntryElementType.MeasurementValue, oMPLAttributeProgress, 0)
+                        iFaultEntryLength = oFaultEntryBase.getDataElementLength(Fault.FaultEntryAbstractBase.EFaultEntryElementType.MeasurementValue, oMPLAttributeProgress, 0)
 
                         iReadDataLength = 0
                         aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DiagnosticFaultLength, oConnectedControlboxInfo.Controlbox.DeviceType)

@@ -470,7 +470,7 @@ Namespace CommHigh
                     ' For boxes other than DIII every result is checked. For DIII, a field-not-set
                     ' error skips the check for that id, which then counts as passing. Because of
                     ' OrElse, the field-not-set test runs only for DIII.
-                    If Not oConnectedControlboxInfo.CBVersionInfo.DeviceClass = clsCBVersionInfo.enCBDeviceClass.DIII OrElse
+                    If Not oConnectedControlboxInfo.CBVersionInfo.DeviceClass = EDeviceClasses.DIII OrElse
                        Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oSingleParameterResult) Then
 
                         If oSingleParameterResult.IsError Then
@@ -483,7 +483,7 @@ Namespace CommHigh
                                 Array.Reverse(aSingleParameter)
                             End If
                             ' we have to trim single parameter and parameterization only for Solar Pack Overview
-                            If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = clsCBVersionInfo.enCBDeviceClass.DIII Then
+                            If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = EDeviceClasses.DIII Then
                                 ' Both sides are trimmed only for DIII. For other boxes the
                                 ' expected bytes are the caller's array as given.
                                 aSingleParameter = TrimByteArray(aSingleParameter, True, True)

@@ -279,7 +279,10 @@ Namespace CommHigh
 						Catch ex As Exception
 						End Try
 
+#If PRODUCTION_DATA_LAYOUT Then
+						' the LIN XCP production-data layout is held by no file of the repo
 						sProductionData = clsCBIDData.parseProductionDataToSerialNumberLINXCP(byArrProductionData, False, True)
+#End If
 					Else
 						If (bReadProductionDataFromImage) Then
 							Dim sProdDataFromImage As String = ""
@@ -290,7 +293,10 @@ Namespace CommHigh
 							If (iErr = enCommunicationErrors.OK) Then
 								byArrProductionData = clsConvert.convertHexStringToBytes(sProdDataFromImage)
 								sProductionDataHexString = sProdDataFromImage
+#If PRODUCTION_DATA_LAYOUT Then
+								' the LIN XCP production-data layout is held by no file of the repo
 								sProductionData = clsCBIDData.parseProductionDataToSerialNumberLINXCP(byArrProductionData, False, True)
+#End If
 							End If
 						End If
 					End If
@@ -301,7 +307,10 @@ Namespace CommHigh
 						If (iErr = enCommunicationErrors.OK) Then
 							byArrProductionData = clsConvert.convertHexStringToBytes(sProdDataFromImage)
 							sProductionDataHexString = sProdDataFromImage
+#If PRODUCTION_DATA_LAYOUT Then
+							' the LIN XCP production-data layout is held by no file of the repo
 							sProductionData = clsCBIDData.parseProductionDataToSerialNumberLINXCP(byArrProductionData, False, True)
+#End If
 						End If
 					End If
 				End If

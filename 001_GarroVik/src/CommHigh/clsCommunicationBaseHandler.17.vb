@@ -517,7 +517,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 ' UnknownXCPOnLINControlbox runtime type. Every other box is parsed as 6 bytes.
                 If oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.CB_LIN_XCP AndAlso TypeOf oConnectedControlboxInfo.Controlbox Is UnknownXCPOnLINControlbox Then
                     'serial number has 10 bytes
+#If PRODUCTION_DATA_LAYOUT Then
+                    ' the LIN XCP production-data layout is held by no file of the repo
                     strSerialNumber = clsCBIDData.parseProductionDataToSerialNumberLINXCP(oDiagnosisCBInfoDataSerialNumber.RawData, False, False)
+#End If
                 Else
                     'Serial number has 6 bytes
                     strSerialNumber = clsCBIDData.parseProductionDataToSerialNumberUARTXCP(oDiagnosisCBInfoDataSerialNumber.RawData, False)

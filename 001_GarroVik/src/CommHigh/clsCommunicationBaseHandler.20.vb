@@ -803,7 +803,7 @@ Namespace CommHigh
             ' ERR_FIELD_IS_NOT_SET. Every other case returns False.
             If oCB.ControlboxVersionInfo.DeviceClass = Base.DataTypes.EDevice.DEVICE_MAGIC_BOX_GSI Then
                 If iRetVal.IsError = True Then
-                    If iRetVal.ErrorCode = Communication.Base.CB.ECBErrors.ERR_FIELD_IS_NOT_SET Then
+                    If iRetVal.ErrorCode = ECommunicationError.COMLIB_LL_FIELD_NOT_SET_ERR_CMD_PKT_RECV Then
                         'LL switch is open
                         bRetVal = True
                     End If

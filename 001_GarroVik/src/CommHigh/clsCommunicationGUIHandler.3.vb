@@ -22,6 +22,8 @@ Namespace CommHigh
         ''' <param name="dictDataRead">The dictionary with the data read from the control box</param>
         ''' <param name="intEPROMImageSize">size of the EPROM image to read</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                       ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                       ByVal intEPROMImageSize As Integer,
@@ -96,6 +98,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
 #End Region
 
@@ -151,6 +154,8 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox infos that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list of connected controlbox info.</param>
         ''' <returns>The error during the verify to the connected controlboxes.</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function verifyAdaptiveImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                       aDataVerify As Byte(),
                                                                       Optional bCommit As Boolean = False,
@@ -211,6 +216,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
 #End Region
 
@@ -581,6 +587,8 @@ Namespace CommHigh
         ''' <param name="oCCThreadHandling">Pausing or resuming CC-thread sending and receiving</param>
         ''' <param name="intEPROMImageSize">The size of the EPROM Image which should be read</param>
         ''' <returns>CommunicationErrors: 0 = NoError</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                            intEPROMImageSize As Integer) As enCommunicationErrors
 
@@ -612,10 +620,13 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
         ''' <summary>
         ''' This is the same as the overload above, but the upload goes to the given box.
         ''' </summary>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadFactoryImage(ByVal oCCThreadHandling As enCCThreadHandling,
                                            oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                            intEPROMImageSize As Integer) As enCommunicationErrors
@@ -641,6 +652,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
         ''' <summary>
         ''' Uploads the factory image all connected controlbox list.
@@ -652,6 +664,8 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>CommunicationError: the CommunicationError</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                      ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()),
                                                                      intEPROMImageSize As Integer,
@@ -714,6 +728,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
         ''' <summary>
         ''' Uploads the factory image all connected controlbox list config version independend.
@@ -724,6 +739,8 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the connected controlbox info that has errors.</param>
         ''' <param name="lstConnectedControlboxInfo">The list with the connected controlbox infos.</param>
         ''' <returns>The errors during the upload for the connected controlboxes.</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadFactoryImageAllConnectedControlboxListConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                                              ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Tuple(Of Version, Dictionary(Of Integer, [Decimal]))),
                                                                                              Optional bSendConnect As Boolean = True,
@@ -778,6 +795,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
         ''' <summary>
         ''' Uploads the factory image to a connected controlbox in a version independend mode.
@@ -787,6 +805,8 @@ Namespace CommHigh
         ''' <param name="oParsedData">The parsed data.</param>
         ''' <param name="bSendConnect">if set to <c>true</c> [b send connect].</param>
         ''' <returns>The communication error during the upload of the image data</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function uploadFactoryImageConfigVersionIndependend(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                    oConnectedControlboxInfo As clsConnectedControlboxInfo,
                                                                    ByRef oRealConfigVersion As Version,
@@ -827,6 +847,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
         ''' <summary>
         ''' Reads the factory image 
@@ -996,6 +1017,8 @@ Namespace CommHigh
         ''' <param name="dictConnectedControlboxInfoWithErrors">The dictionary with the conncetedcontrolboxinfo with an error code.</param>
         ''' <param name="lstConnectedControlboxInfo">The list of connected controlbox info.</param>
         ''' <returns>The error during the verify to the connected controlboxes.</returns>
+#If GUI_PER_BOX_OVERLOADS Then
+        ' left out of the build: the per-box overload this calls is held by no file of the repo
         Public Overloads Function verifyFactoryImageAllConnectedControlboxList(ByVal oCCThreadHandling As enCCThreadHandling,
                                                                      aDataVerify As Byte(),
                                                                      Optional bCommit As Boolean = False,
@@ -1048,6 +1071,7 @@ Namespace CommHigh
             Return CommunicationError
 
         End Function
+#End If
 
 #End Region
 

@@ -210,6 +210,8 @@ Namespace CommHigh
         ''' </param>
         ''' <param name="bCommit">Indicates if Commit shall be sent.</param>
         ''' <param name="bBeginParameterDownload">Indicates if Parameter Download finished</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadImage(oCCThreadHandling As enCCThreadHandling, bCommit As Boolean, bBeginParameterDownload As Boolean, bUseImageFileInfo As Boolean) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -233,6 +235,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Downloads a FW Update Message Block to all Controlboxes in the dictionary
@@ -247,6 +250,8 @@ Namespace CommHigh
         ''' Dictionary with keys as failed Controlbox info and values as ErrorCode. Can be Empty if no error occurred. 
         ''' </param>
         ''' <param name="lstConnectedControlboxInfo">If not Nothing then use only the given ConnectedControlboxInfos</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadImageAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bCommit As Boolean, bBeginParameterDownload As Boolean, Optional bWriteDisplayedControlboxName As Boolean = True, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -272,6 +277,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Downloads a FW Update Message Block.
@@ -282,6 +288,8 @@ Namespace CommHigh
         ''' </param>
         ''' <param name="bCommit">Indicates if Commit shall be sent.</param>
         ''' <param name="bBeginParameterDownload">If file shoudl be downloaded directyl after SendBeginParamDL (if False,BEginParamDL will not be sent)</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadImage(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, bCommit As Boolean, bBeginParameterDownload As Boolean, bUseImageFileInfo As Boolean, Optional bWriteDisplayedControlboxName As Boolean = True) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -304,6 +312,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Downloads a FW Update Message Block from the RAM to the FLASH and verifies it.
@@ -312,6 +321,8 @@ Namespace CommHigh
         ''' paused, the Flag that sending was paused will be set inside here.
         ''' </param>
         ''' </summary>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadImageAndVerify(oCCThreadHandling As enCCThreadHandling, bUseImageFile As Boolean, Optional iVerifyImageSize As Integer = -1) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -334,6 +345,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Downloads a FW Update Message Block in the RAM.
@@ -349,6 +361,8 @@ Namespace CommHigh
         ''' Dictionary with keys as failed Controlbox info and values as ErrorCode. Can be Empty if no error occurred. 
         ''' </param>
         ''' <param name="lstConnectedControlboxInfo">If not Nothing then use only the given ConnectedControlboxInfos</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadImageAndVerifyAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bUseImageFile As Boolean, Optional bSendConnect As Boolean = True, Optional ByRef dictConnectedControlboxInfoWithErrors As Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -372,6 +386,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Uses the selected Firmware File for Downloading.
@@ -384,6 +399,8 @@ Namespace CommHigh
         ''' <param name="bVerify">Set if verification is to be performed</param>
         ''' <param name="bVersioncheck">Set if version check is to be performed (downgrading blocked)</param>
         ''' <param name="bDownwardCompatibilityOnly">currently only used for control box firmware</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadVerifyVersionCheckOfImage(oCCThreadHandling As enCCThreadHandling, bVerify As Boolean, bVersioncheck As Boolean, bUseImageFileInfo As Boolean, bDownwardCompatibilityOnly As Boolean, Optional iVerifyImageSize As Integer = -1) As enCommunicationErrors
             Dim iError As enCommunicationErrors = 0
             pauseCCThreadIfNecessary(oCCThreadHandling)
@@ -403,6 +420,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
         ''' <summary>
         ''' Uses the selected Firmware File for Downloading for ALL FW Instances in a loop
@@ -419,6 +437,8 @@ Namespace CommHigh
         ''' Dictionary with keys as failed Controlbox info and values as ErrorCode. Can be Empty if no error occurred.
         ''' </param>
         ''' <param name="lstConnectedControlboxInfo">If not Nothing then use only the given ConnectedControlboxInfos</param>
+#If GUI_FLASH_PROGRESS Then
+        ' left out of the build: CalcFlashProgress and the response message it reads are held by no file of the repo
         Public Overloads Function downloadVerifyVersionCheckOfImageAllConnectedControlboxList(
             oCCThreadHandling As enCCThreadHandling,
             bVerify As Boolean,
@@ -451,6 +471,7 @@ Namespace CommHigh
 
             Return iError
         End Function
+#End If
 
 #End Region ' "Download"
 

@@ -54,6 +54,39 @@ Public Class clsTools
         Threading.Thread.Sleep(intMilliseconds)
     End Sub
 
+    ''' <summary>
+    ''' Disables (bStop) or enables again all devices of the Windows class "Ports" (COM/LPT) through
+    ''' devcon.exe in the startup folder, so their drivers are re-enumerated. False when devcon.exe is
+    ''' not there, cannot be started or reports an error.
+    ''' </summary>
+    Public Shared Function startDevConAllPorts(ByVal bStop As Boolean) As Boolean
+        Return runDevCon(If(bStop, "disable", "enable") & " =Ports")
+    End Function
+
+    ''' <summary>
+    ''' As startDevConAllPorts for the one device with the PNP device ID strDeviceID.
+    ''' </summary>
+    Public Shared Function startDevConSingleDevice(ByVal bStop As Boolean, ByVal strDeviceID As String) As Boolean
+        If String.IsNullOrEmpty(strDeviceID) Then Return False
+        Return runDevCon(If(bStop, "disable", "enable") & " """ & strDeviceID & """")
+    End Function
+
+    Private Shared Function runDevCon(ByVal strArguments As String) As Boolean
+        Dim strDevCon As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "devcon.exe")
+        If Not File.Exists(strDevCon) Then Return False
+        Try
+            Dim oStart As New ProcessStartInfo(strDevCon, strArguments)
+            oStart.UseShellExecute = False
+            oStart.CreateNoWindow = True
+            Using oProcess As Process = Process.Start(oStart)
+                If Not oProcess.WaitForExit(30000) Then Return False
+                Return oProcess.ExitCode = 0
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
 End Class
 
 End Namespace

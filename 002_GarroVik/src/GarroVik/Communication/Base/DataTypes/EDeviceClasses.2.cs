@@ -124,6 +124,9 @@ public enum EDeviceClasses
     eUSBMasterCAN = 0x40590000,
     eUSBMasterCANAdaptive = 0x405A0000,
     eWiFi = 0x405B0000,
+    // Box classes 001 compares a box's version-info class with; values chosen in the 0x40xx0000 range.
+    WCB = 0x405C0000,
+    DIII = 0x405D0000,
 }
 
 [EditorBrowsable(EditorBrowsableState.Always)]
