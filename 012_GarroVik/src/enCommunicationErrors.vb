@@ -1,5 +1,5 @@
 ''' <summary>
-''' Every member except OK is negative. All values fit in Integer (the lowest is -3000308), so a
+''' Every member except OK is negative. All values fit in Integer (the lowest is -3000327), so a
 ''' cast to Integer cannot overflow. Values are explicit, so inserting a member shifts nothing,
 ''' but changing a value changes what callers compare against.
 ''' </summary>
@@ -844,6 +844,26 @@ Public Enum enCommunicationErrors As Long
     COMPortAccessDenied = -3000306
     COMPortInUse = -3000307
     COMM_ERR_CANCELLED = -3000308
+    ' HSTouchTool (009)
+    COM_CB_COMMAND_DATA_ERROR = -3000309
+    COM_CB_CONFIG_VERSION_ERROR = -3000310
+    COM_CB_DEVICE_ID_ERROR = -3000311
+    COM_CB_DEVICE_TYPE_ERROR = -3000312
+    COM_CB_UNKNOWN_DEVICE = -3000313
+    COM_CB_WRONG_CB_DEVICE = -3000314
+    COM_ERROR_EXCEPTION = -3000315
+    COM_ERROR_READ_ERROR = -3000316
+    COM_ERROR_WRITE_ERROR = -3000317
+    ERROR_ON_EXPORT_PARAMETER_FILE = -3000318
+    ERROR_ON_IMPORT_HS_TOUCH_PARAMETER = -3000319
+    ERROR_ON_NO_BUTTON_ELEMENT_SELECTED = -3000320
+    ERROR_ON_WRONG_PARAMETER = -3000321
+    ERR_NO_OR_UNKNOWN_DEVICE = -3000322
+    ERR_PARAMETERFILE_NOT_COMPLETE = -3000323
+    INTERNAL_ERROR = -3000324
+    NO_FILE_SELECTED = -3000325
+    TOOL_ERROR_CHECK_PARAMETER = -3000326
+    TOOL_NO_PARAMETER = -3000327
     '***************************************************************************************************
 
 End Enum

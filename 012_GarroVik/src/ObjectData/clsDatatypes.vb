@@ -129,6 +129,7 @@ Namespace ObjectData
         XML_INFOFILE = 21
         ZIP_FILE = 22
         LL_PARAMETERFILE = 23
+        IMAGE_TAR_POINTER_FILE = 24
     End Enum
 
     ''' <summary>

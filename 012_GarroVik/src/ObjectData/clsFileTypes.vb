@@ -94,6 +94,14 @@ Namespace ObjectData
             Return clsZipFileHandler.ExtractThisFile(strZipPath, strInnerFileName, btData)
         End Function
 
+        ''' <summary>
+        ''' A zip path is replaced by a temp copy of its inner file (chosen by the user where there are
+        ''' several) and strInnerFileName gets the entry's name; any other path stays as it is.
+        ''' </summary>
+        Public Shared Function getInnerFileFromZIPFile(ByRef strPath As String, ByRef strInnerFileName As String, ByVal eFileType As enFileType) As enCommunicationErrors
+            Return toCommError(clsZipFileHandler.GetInnerFileFromZIPFile(strPath, strInnerFileName, New String() {""}))
+        End Function
+
         Public Shared Function isFileInZipFile(ByVal strZipPath As String, ByVal strInnerFileName As String) As Boolean
             If Not File.Exists(strZipPath) Then Return False
             Return clsZipFileHandler.IsFileInZipFile(strZipPath, strInnerFileName)

@@ -1084,7 +1084,7 @@ namespace GarroVik.HSTouchTool {
         /// <param name="sFilePath">filepath of the parameter file</param>
         /// <returns>communication error</returns>
         private enCommunicationErrors LoadParameterFile (string sFilePath) {
-            enCommunicationErrors enReturn = enCommunicationErrors.NONE_ERROR;
+            enCommunicationErrors enReturn = enCommunicationErrors.OK;
 
             lblResults.Text = "";
 
@@ -1097,14 +1097,14 @@ namespace GarroVik.HSTouchTool {
                 string sZIPFilePath = sFilePath;
                 enReturn = GarroVik.ObjectData.clsFileTypes.getInnerFileFromZIPFile (ref sFilePath, ref sInnerFileName,
                                                          GarroVik.ObjectData.enFileType.IMAGE_TAR_POINTER_FILE);
-                if (enReturn != enCommunicationErrors.NONE_ERROR) {
+                if (enReturn != enCommunicationErrors.OK) {
                     ShowResults ("Error Loading Parameter File: " + enReturn.ToString (), true);
                     return enReturn;
                 }
 
                 enReturn = ReadParameterFile (sFilePath);
 
-                if (enReturn == enCommunicationErrors.NONE_ERROR) {
+                if (enReturn == enCommunicationErrors.OK) {
                     // The path is stored and added to the recent file list only after a successful
                     // read.
                     FilePath = new GarroVik.Tools.Utilities.SFilePath (sFilePath, sZIPFilePath, sInnerFileName);
@@ -1115,7 +1115,7 @@ namespace GarroVik.HSTouchTool {
                 }
 
                 // The firmware info menu is only enabled after a successful load.
-                if (enReturn == enCommunicationErrors.NONE_ERROR) {
+                if (enReturn == enCommunicationErrors.OK) {
                     FlashImageFileInfoToolStripMenuItem.Enabled = true;
                 } else {
                     FlashImageFileInfoToolStripMenuItem.Enabled = false;
@@ -1124,7 +1124,7 @@ namespace GarroVik.HSTouchTool {
             } else {
                 FlashImageFileInfoToolStripMenuItem.Enabled = false;
                 ShowResults ("File Not Found", true);
-                enReturn = enCommunicationErrors.TCP_FILE_NOT_EXIST;
+                enReturn = enCommunicationErrors.FILE_NOT_FOUND_ERROR;
             }
             
             return enReturn;

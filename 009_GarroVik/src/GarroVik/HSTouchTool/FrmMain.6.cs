@@ -28,7 +28,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors ReadParameterFile( string sFilePath )
         {
-            enCommunicationErrors ec = enCommunicationErrors.NO_ERROR;
+            enCommunicationErrors ec = enCommunicationErrors.OK;
             ShowResults( "Loading Parameter File" );
             // Lets the status text paint before the load, which may take a while, blocks the UI
             // thread.
@@ -46,7 +46,7 @@ namespace GarroVik.HSTouchTool
                     String stringData = string.Empty;
                     ec = LoadLPTParameterFile( sFilePath, ref stringData );
 
-                    if ( ec == enCommunicationErrors.NO_ERROR )
+                    if ( ec == enCommunicationErrors.OK )
                     {
                         // Blank lines are dropped, so a trailing newline or empty lines between
                         // tags do not change the line count that decides between the single-line
@@ -121,7 +121,7 @@ namespace GarroVik.HSTouchTool
                             }
                         }
 
-                        if ( ec == enCommunicationErrors.NO_ERROR )
+                        if ( ec == enCommunicationErrors.OK )
                         {
                             // A device family other than TOUCH or TOUCH_UI matches neither branch
                             // and still returns NO_ERROR, with the form left as NewParameter reset
@@ -502,11 +502,11 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors SaveParameterFile(string sFilePath )
         {
-            enCommunicationErrors ec = enCommunicationErrors.NO_ERROR;
+            enCommunicationErrors ec = enCommunicationErrors.OK;
 
             ec = WriteParameterFile( sFilePath );
 
-            if ( ec == enCommunicationErrors.NO_ERROR )
+            if ( ec == enCommunicationErrors.OK )
             {
                 FilePath = new SFilePath( sFilePath );
                 ShowResults( "Success" );
@@ -870,7 +870,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors WriteParameterFile(string sFilePath )
         {
-            enCommunicationErrors ec = enCommunicationErrors.NO_ERROR;
+            enCommunicationErrors ec = enCommunicationErrors.OK;
             StringBuilder stringBuilder = new StringBuilder();
             String stringparameter;
 

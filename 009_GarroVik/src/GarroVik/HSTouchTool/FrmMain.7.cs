@@ -104,7 +104,7 @@ namespace GarroVik.HSTouchTool
         private enCommunicationErrors LoadLPTParameterFile(string sPath, ref string sHSTouchParameter)
         {
             //* holds Parameterfile status informations
-            enCommunicationErrors iErrorCode = enCommunicationErrors.ERR_NO_ERROR;
+            enCommunicationErrors iErrorCode = enCommunicationErrors.OK;
 
             //* string containing HSTouch parameter data read from lpt file
             sHSTouchParameter = String.Empty;
@@ -130,7 +130,7 @@ namespace GarroVik.HSTouchTool
             enCommunicationErrors error = clsFileTypes.saveStringToZipFile(sHSTouchParameter, sFileName, "parameter.txt");
 
             // Only a successfully written file goes into the recently used list.
-            if (error == enCommunicationErrors.ERR_NO_ERROR)
+            if (error == enCommunicationErrors.OK)
                 oMRU.AddMRUFilePath(sFileName);
 
             return error;
@@ -298,7 +298,7 @@ namespace GarroVik.HSTouchTool
         /// <returns>device settings verified in device successfully</returns>
         private enCommunicationErrors VerifyParameter()
         {
-            enCommunicationErrors error = enCommunicationErrors.ERR_NO_ERROR;
+            enCommunicationErrors error = enCommunicationErrors.OK;
             // Controls stay disabled for the whole run. The finally block enables them again on
             // every exit, including the early returns below.
             this.LockUnlockControls(false);
@@ -310,7 +310,7 @@ namespace GarroVik.HSTouchTool
                 if (IsCOMPortOpen == false)
                 {
                     this.ShowResults("Error: COM port closed", true);
-                    return enCommunicationErrors.ERR_COM_PORT_NOT_OPEN;
+                    return enCommunicationErrors.E_COMM_CHANNEL_IS_NOT_OPEN_ERR;
                 }
 
                 // The button list has to match the device family shown in the GUI. TOUCH uses
@@ -340,11 +340,11 @@ namespace GarroVik.HSTouchTool
                     buttonList = oButtonList_DMUIC;
                 }
 
-                if (error == enCommunicationErrors.ERR_USER_CANCELED_OPENFILE_DIALOG)
+                if (error == enCommunicationErrors.USER_CANCEL)
                 {
                     return error;
                 }
-                else if (error != enCommunicationErrors.ERR_NO_ERROR)
+                else if (error != enCommunicationErrors.OK)
                 {
                     this.ShowResults("Error: " + error.ToString(), true);
                     return error;
@@ -407,7 +407,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors UploadParameter()
         {
-            enCommunicationErrors error = enCommunicationErrors.ERR_NO_ERROR;
+            enCommunicationErrors error = enCommunicationErrors.OK;
             // Same lock and finally pattern as verify; controls are enabled again on every exit.
             this.LockUnlockControls(false);
 
@@ -418,7 +418,7 @@ namespace GarroVik.HSTouchTool
                 if (IsCOMPortOpen == false)
                 {
                     this.ShowResults("Error: COM port closed", true);
-                    return enCommunicationErrors.ERR_COM_PORT_NOT_OPEN;
+                    return enCommunicationErrors.E_COMM_CHANNEL_IS_NOT_OPEN_ERR;
                 }
 
                 #endregion
@@ -921,7 +921,7 @@ namespace GarroVik.HSTouchTool
         {
             // Polls every 10 ms, pumping messages, until the callback thread reports
             // CONNECTED_ISALIVE. If the deadline passes first, it returns ERR_CONNECTION_TIMEOUT.
-            enCommunicationErrors error = enCommunicationErrors.ERR_NO_ERROR;
+            enCommunicationErrors error = enCommunicationErrors.OK;
 
             //* wait for finishing thread
             DateTime d = DateTime.Now.AddMilliseconds(iTimeout);
@@ -932,7 +932,7 @@ namespace GarroVik.HSTouchTool
                 Thread.Sleep(10);
                 if (DateTime.Now.CompareTo(d) == 1)
                 {
-                    error = enCommunicationErrors.ERR_CONNECTION_TIMEOUT;
+                    error = enCommunicationErrors.timeout;
                     break;
                 }
             }

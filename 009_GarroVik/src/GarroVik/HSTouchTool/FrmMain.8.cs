@@ -42,7 +42,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors DownloadParameter()
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
 
             LockUnlockControls(false);
 
@@ -115,7 +115,7 @@ namespace GarroVik.HSTouchTool
                 {
                     ShowResults("Error: COM port closed", true);
 
-                    return enCommunicationErrors.COM_ERROR_NOT_OPENED;
+                    return enCommunicationErrors.E_COMM_CHANNEL_IS_NOT_OPEN_ERR;
                 }
 
                 if (!oButtonImage.IsValid)
@@ -126,12 +126,12 @@ namespace GarroVik.HSTouchTool
                 }
 
                 // A cancelled file load ends quietly, with no error message.
-                if (enError == enCommunicationErrors.TOOL_CANCELED)
+                if (enError == enCommunicationErrors.USER_CANCEL)
                 {
                     return enError;
                 }
 
-                if (enError != enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError != enCommunicationErrors.OK)
                 {
                     ShowResults("Error: " + enError.ToString(), true);
 
@@ -314,11 +314,11 @@ namespace GarroVik.HSTouchTool
             // Reads the image and parses it into oButtonList or oButtonList_DMUIC, according to
             // the connected device type. On success the matching tab is selected and the GUI
             // fields are filled.
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             byte[] abyImageData = new byte[0];
 
             enError = CommUploadParameter(ref abyImageData);
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
                 // Both lists are replaced by fresh ones, so the family that was not read comes out
                 // empty.
@@ -327,7 +327,7 @@ namespace GarroVik.HSTouchTool
 
                 if (Controlbox.GetDeviceTypeEnum() == EDevice.HSTOUCH)
                 {
-                    if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                    if (enError == enCommunicationErrors.OK)
                     {
                         SButtonImage oButtonListTemp;
 
@@ -357,7 +357,7 @@ namespace GarroVik.HSTouchTool
                 else if (Controlbox.GetDeviceTypeEnum() == EDevice.HSTOUCH_UI ||
                          Controlbox.GetDeviceTypeEnum() == EDevice.STOUCHUI_QSPI_FLASH)
                 {
-                    if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                    if (enError == enCommunicationErrors.OK)
                     {
                         SButtonImageDMUI oButtonListTemp;
 
@@ -381,7 +381,7 @@ namespace GarroVik.HSTouchTool
                         }
                     }
                 }
-                else if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                else if (enError == enCommunicationErrors.OK)
                 {
                     // A successful read from a device that is neither HSTOUCH nor an STOUCHUI type
                     // still counts as an error here.
@@ -391,7 +391,7 @@ namespace GarroVik.HSTouchTool
 
             // On any failure both lists are cleared, so the panel never shows a partly parsed
             // image.
-            if (enError != enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError != enCommunicationErrors.OK)
             {
                 oButtonList.ClearButtons();
                 oButtonList_DMUIC?.ClearButtons();
@@ -405,11 +405,11 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommUploadParameter(ref string sHSTouchParameter)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             byte[] abyImageData = new byte[0];
 
             enError = CommUploadParameter(ref abyImageData);
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
                 sHSTouchParameter = clsConvert.convertBytesToHexString(abyImageData);
 
@@ -507,15 +507,15 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommUploadParameter(out SButtonImageAbstract oButtonImage)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             byte[] abyImageData = new byte[0];
 
             oButtonImage = null;
 
             enError = CommUploadParameter(ref abyImageData);
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
-                if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError == enCommunicationErrors.OK)
                 {
                     if (Controlbox.GetDeviceTypeEnum() == EDevice.HSTOUCH)
                     {
@@ -554,7 +554,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommUploadParameter(ref byte[] aDataRead)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             SCommunicationError oCommError;
             int iImageMemorySize = iMaxDisplayPixel;
 
@@ -574,7 +574,7 @@ namespace GarroVik.HSTouchTool
                     break;
             }
 
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
                 aDataRead = new byte[iImageMemorySize];
 
@@ -622,7 +622,7 @@ namespace GarroVik.HSTouchTool
                 }
                 else
                 {
-                    enError = enCommunicationErrors.COM_CB_CANT_CONNECT;
+                    enError = enCommunicationErrors.CONTROLBOX_CONNECT_ERROR;
                 }
             }
 
@@ -636,7 +636,7 @@ namespace GarroVik.HSTouchTool
 
         private enCommunicationErrors CommDownloadParameter(byte[] aDataWrite)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             SCommunicationError oCommError;
 
             if (CommConnect() == true)
@@ -649,7 +649,7 @@ namespace GarroVik.HSTouchTool
             }
             else
             {
-                enError = enCommunicationErrors.COM_CB_CANT_CONNECT;
+                enError = enCommunicationErrors.CONTROLBOX_CONNECT_ERROR;
             }
 
             return enError;
@@ -667,20 +667,20 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommVerifyParameter(string sHSTouchParameter)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
             string sTempParameter = "";
 
             enError = CommUploadParameter(ref sTempParameter);
 
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
                 if (String.Compare(sHSTouchParameter, sTempParameter) == 0)
                 {
-                    enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+                    enError = enCommunicationErrors.OK;
                 }
                 else
                 {
-                    enError = enCommunicationErrors.COM_CB_VERIFY_FAILED;
+                    enError = enCommunicationErrors.CONTROLBOX_VERIFY_ERROR;
                 }
             }
             return enError;
@@ -697,11 +697,11 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommDownloadAndVerifyParameter(byte[] aDataWrite)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
 
             enError = CommDownloadParameter(aDataWrite);
 
-            if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+            if (enError == enCommunicationErrors.OK)
             {
                 enError = CommVerifyParameter(aDataWrite);
             }
@@ -717,7 +717,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private enCommunicationErrors CommDeviceCheck(EnDeviceFamily deviceType, Version structureVersion)
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
 
             if (Controlbox != null)
             {
@@ -769,7 +769,7 @@ namespace GarroVik.HSTouchTool
         /// </summary>
         private void Downloading()
         {
-            enCommunicationErrors enError = enCommunicationErrors.COM_CB_NO_ERRROR;
+            enCommunicationErrors enError = enCommunicationErrors.OK;
 
             try
             {
@@ -799,7 +799,7 @@ namespace GarroVik.HSTouchTool
                     // The device is checked before writing, so an image is never sent to a box of
                     // the wrong family or config version.
                     enError = CommDeviceCheck(enDeviceType, oButtonImage.StructureVersion);
-                    if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                    if (enError == enCommunicationErrors.OK)
                     {
                         enError = CommDownloadAndVerifyParameter(oButtonImage.Export());
                     }
@@ -811,7 +811,7 @@ namespace GarroVik.HSTouchTool
 
                 this.epbProgress._AutoProgress = false;
 
-                if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError == enCommunicationErrors.OK)
                 {
                     ShowResults("Finished Downloading Parameter Successfully!", false);
                 }
@@ -860,18 +860,18 @@ namespace GarroVik.HSTouchTool
                 enCommunicationErrors enError
                     = CommDeviceCheck(enDeviceType, oButtonImage.StructureVersion);
 
-                if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError == enCommunicationErrors.OK)
                 {
                     enError = CommUploadParameter(out SButtonImageAbstract oButtonImageOnCB);
 
                     this.epbProgress._AutoProgress = false;
 
-                    if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                    if (enError == enCommunicationErrors.OK)
                     {
                         enError
                             = CommDeviceCheck(enDeviceType, oButtonImage.StructureVersion);
 
-                        if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                        if (enError == enCommunicationErrors.OK)
                         {
                             if (oButtonImageOnCB != null)
                             {
@@ -879,7 +879,7 @@ namespace GarroVik.HSTouchTool
                                 // a mismatch.
                                 if (oButtonImage.CompareTo(oButtonImageOnCB) != 0)
                                 {
-                                    enError = enCommunicationErrors.COM_CB_VERIFY_FAILED;
+                                    enError = enCommunicationErrors.CONTROLBOX_VERIFY_ERROR;
                                 }
                             }
                             else
@@ -888,7 +888,7 @@ namespace GarroVik.HSTouchTool
                             }
                         }
 
-                        if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                        if (enError == enCommunicationErrors.OK)
                         {
                             ShowResults("Finished Verifying Parameter Successfully!", false);
                         }
@@ -942,7 +942,7 @@ namespace GarroVik.HSTouchTool
 
                 enCommunicationErrors enError = CommUploadParameter();
 
-                if (enError != enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError != enCommunicationErrors.OK)
                 {
                     // A failed upload has already cleared the lists, so the drawn panel is cleared
                     // as well to match them.
@@ -950,7 +950,7 @@ namespace GarroVik.HSTouchTool
                 }
                 this.epbProgress._AutoProgress = false;
 
-                if (enError == enCommunicationErrors.COM_CB_NO_ERRROR)
+                if (enError == enCommunicationErrors.OK)
                 {
                     SwitchGUIThreadSafe(deviceType);
                     SetParameterToGUIThreadSafe(deviceType);

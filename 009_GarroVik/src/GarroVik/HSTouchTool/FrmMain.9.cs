@@ -339,7 +339,7 @@ namespace GarroVik.HSTouchTool
                 // The save stores the hex text of the current byte image, and the round trip is
                 // judged on that text, not on the bytes.
                 string sCode = GarroVik.Tools.Utilities.clsConvert.convertBytesToHexString(oButtonList.GetByteStream());
-                if (this.SaveLPTParameterFile(sFilename, sCode) == enCommunicationErrors.NONE)
+                if (this.SaveLPTParameterFile(sFilename, sCode) == enCommunicationErrors.OK)
                 {
                     string sHexCode = String.Empty;
                     // Now load file again to check if data is the same
