@@ -616,7 +616,8 @@ Partial Public Class ClickThroughPicturebox
 				clipRegion.Exclude(innerRegion)
 			End If
 			
-			Me.Region = clipRegion
+			' A copy, because clipRegion is disposed at the end of this paint.
+			Me.Region = clipRegion.Clone()
 		End If
 		
 		' The fill path is inset by 1 pixel from the client edge.

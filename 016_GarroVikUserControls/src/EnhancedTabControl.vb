@@ -549,7 +549,8 @@ Public Class EnhancedTabControl
                     ' Spaces are appended until the width passes the target. For example, a text
                     ' measuring 40 px in the selected font and 34 px in the normal font gets
                     ' spaces until it measures more than 40 px.
-                    While TextRenderer.MeasureText(strWorking, oUsedFont).Width <= cubSelWidth
+                    ' Mono measures without trailing spaces: padding stops once a space adds no width.
+                    While TextRenderer.MeasureText(strWorking, oUsedFont).Width <= cubSelWidth AndAlso TextRenderer.MeasureText(strWorking & " ", oUsedFont).Width > TextRenderer.MeasureText(strWorking, oUsedFont).Width
                         strWorking = strWorking.PadRight(strWorking.Length + 1, " "c) 'add a space at the end
                     End While
 

@@ -886,7 +886,9 @@ namespace GarroVik.UserControls2
                         }
                         string updateText = sText;
                         //  Till the tab header has the same size as with the selected tab...
-                        while (System.Windows.Forms.TextRenderer.MeasureText(updateText, font).Width <= textWidth)
+                        // Mono measures without trailing spaces: padding stops once a space adds no width.
+                        while (System.Windows.Forms.TextRenderer.MeasureText(updateText, font).Width <= textWidth
+                               && System.Windows.Forms.TextRenderer.MeasureText(updateText + " ", font).Width > System.Windows.Forms.TextRenderer.MeasureText(updateText, font).Width)
                         {
                             //  Append more spaces.
                             updateText = updateText.PadRight(updateText.Length + 1, ' ');
