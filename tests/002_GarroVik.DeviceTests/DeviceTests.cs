@@ -23,11 +23,6 @@ namespace GarroVik.Communication.DeviceTests
     /// </summary>
     public class LinDeviceTests : IDisposable
     {
-        // CheckSuccessMessage/CheckDataErrorMessage (ControlBoxXCP, 002) look for the packet
-        // identifier at index 1 of a LIN packet, whose 8 bytes start with it, so every answer
-        // shorter than 8 bytes (SET_MTA, DOWNLOAD, user commands) is taken as a malformed packet.
-        private const string C_XCP_ON_LIN_GAP = "002: LIN packets are checked for 0xFF/0xFE at index 1 instead of 0";
-
         private readonly SimControlBox box0 = new SimControlBox(0, 0x11223344);
         private readonly SimControlBox box1 = new SimControlBox(1, 0x55667788);
         private readonly Communication comm = new Communication();
@@ -166,7 +161,7 @@ namespace GarroVik.Communication.DeviceTests
             return cb;
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void DetectsConnectsAndDisconnectsTheBoxes()
         {
             ControlBox cb = Detect();
@@ -184,7 +179,7 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Equal(ECommunicationError.RECEIVE_TIMEOUT, cb.Connect().ErrorCode);
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void ReadsVersionAndIdData()
         {
             ControlBox cb = Detect();
@@ -196,7 +191,7 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Equal("SIM-DMS", System.Text.Encoding.ASCII.GetString(name));
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void CommittedParameterReadsBackAndOutOfRangeIsRefused()
         {
             ControlBox cb = Detect();
@@ -212,7 +207,7 @@ namespace GarroVik.Communication.DeviceTests
             }
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void ReadsProductionDataAndResets()
         {
             ControlBox cb = Detect();
@@ -223,7 +218,7 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Equal((1, 2), (box0.S0Resets, box0.Resets));
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void ReadsDecodesAndClearsTheFaultLog()
         {
             ControlBox cb = Detect();
@@ -233,7 +228,7 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Empty(box0.FaultLog);
         }
 
-        [Fact(Skip = C_XCP_ON_LIN_GAP)]
+        [Fact]
         public void UnknownCommandGetsAnErrorPacket()
         {
             ControlBox cb = Detect();
