@@ -21,13 +21,8 @@ Public Enum enFirmwareFamily
    'true value is  'LOGICdrive 2.x or higher'
    LOGICdrive2_0Family = 3
 
-   ''' <summary>Families 012 (GarroVik.Core) names for diagnosis files and fault decoding; not in any
-   ''' 002 source, so the values are chosen and distinct from the families above.</summary>
-   CBOS = 9104
-   CO = 9105
+   ''' <summary>A family 012 (GarroVik.Core) names; not in any
+   ''' 002 source, so the value is chosen and distinct from the families above.</summary>
    ControlBox_HiAl_2 = 9106
-   DiagLogicDrive = 9110
-   DiagLogicDrive1_6 = 9111
-   DiagLogicDrive2_0 = 9112
 End Enum
 End Namespace

@@ -89,7 +89,6 @@ Public Enum enInternalProductType As Integer
   SMART_NEO_V2 = SMART_NEO_2G
   SMART_NEO_PRO_V2 = SMART_NEO_PRO_2G
   ''' <summary>Product types 012 (GarroVik.Core) names; not in any 002 source, values chosen.</summary>
-  LOGIC = 9120
   BL = 9102
   AF = 9101
 End Enum

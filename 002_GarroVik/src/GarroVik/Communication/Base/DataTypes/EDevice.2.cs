@@ -82,7 +82,6 @@ public enum EDevice
     UnknownLogicK = 0x12F,
     UnknownLogicS = 0x130,
     // Devices 012 (GarroVik.Core) names; not in any 002 source, values chosen above the ranges here.
-    CB = 9103,
     ONEPCD_1 = 9124,
     lngTCControlBoxA5200_35_BD = 9136,
     lngTCControlBoxA5200_35_LP = 9137,
