@@ -144,4 +144,25 @@ Public Class ConfigAndRevisionTests
         Assert.Equal(11, oSourcePS.PC_FWParameterGenericsRemove.Single().PCParameterCommonID)
     End Sub
 
+    <Fact>
+    Public Sub ParameterFileRoundTrip()
+        Dim oSession As New clsSessionData()
+        Dim oFW = MakeFirmware(oSession, 7, "2.1.0", New Dictionary(Of clsPCParamCommon, Decimal) From {{New clsPCParamCommon(10, "Speed") With {.SessionData = oSession}, 5}})
+        Dim oContainer As New clsLPFContainerFileForExport With {.ParameterData = oHandler.getXmlFromParameterSetCollection(oFW, oFW.ParameterSetCollectionList(0)),
+            .EpromImage = New Byte() {1, 2, 3, 250}, .Short_FW_Revision = "2.1", .ConfigRevision = "2.1.0", .BuildNumber = 17, .ControlBoxDeviceType = 5}
+        Dim strPath = Path.Combine(Path.GetTempPath(), "garrovik012_" & Guid.NewGuid().ToString("N") & ".lpf")
+        Assert.True(clsFileTypes.createZip(New List(Of clsFileTypes.SZipFileData) From {New clsFileTypes.SZipFileData("parameterData.xml", Text.Encoding.UTF8.GetBytes(oContainer.toXml()))}, strPath, 9))
+
+        Dim btImage As Byte() = Nothing
+        Assert.Equal(enCommunicationErrors.OK, oHandler.loadEEPROMImageLPFFile(strPath, False, False, btImage))
+        Assert.Equal(New Byte() {1, 2, 3, 250}, btImage)
+        Assert.Equal(7, oHandler.ParameterFile.FirmwareID)
+        Assert.Equal("2.1.0", oHandler.ParameterFile.ConfigRevision)
+        Assert.Equal(17, oHandler.ParameterFile.BuildNr)
+        ' A zip without parameter data is no parameter file.
+        Dim strOther = Path.Combine(Path.GetTempPath(), "garrovik012_" & Guid.NewGuid().ToString("N") & ".lpf")
+        oHandler.saveHWCalibDataTable(strOther, "Offset=12")
+        Assert.Equal(enCommunicationErrors.IMAGEFILE_READ_ERROR, oHandler.loadEEPROMImageLPFFile(strOther, False, False, btImage))
+    End Sub
+
 End Class

@@ -11,7 +11,7 @@ Namespace SQLDBXMLStore
         Public Shared Function isSingleExportedSet(oXmlDoc As XmlDocument) As Boolean
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return False
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("singleset")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("singleset")
             If oAttrNode Is Nothing Then Return False
             Return CBool(oAttrNode.Value)
         End Function
@@ -26,7 +26,7 @@ Namespace SQLDBXMLStore
             ' CInt throw instead of returning -1.
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return -1
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("platform")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("platform")
             If oAttrNode Is Nothing Then Return -1
             Return CInt(oAttrNode.Value)
         End Function
@@ -42,7 +42,7 @@ Namespace SQLDBXMLStore
             ' text throws in CInt.
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return -1
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("structure")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("structure")
             If oAttrNode Is Nothing Then Return -1
             Return CInt(oAttrNode.Value)
         End Function
@@ -54,7 +54,7 @@ Namespace SQLDBXMLStore
         Public Shared Function getControlboxID(oXmlDoc As XmlDocument) As Integer
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return -1
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("controlboxid")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("controlboxid")
             If oAttrNode Is Nothing Then Return -1
             Return CInt(oAttrNode.Value)
         End Function
@@ -66,7 +66,7 @@ Namespace SQLDBXMLStore
         Public Shared Function getFWInterlockActive(oXmlDoc As XmlDocument) As String
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return String.Empty
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("active")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("active")
             If oAttrNode Is Nothing Then Return String.Empty
             Return oAttrNode.Value
         End Function
@@ -74,7 +74,7 @@ Namespace SQLDBXMLStore
         Public Shared Function getFWInterlockBase(oXmlDoc As XmlDocument) As String
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return String.Empty
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("base")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("base")
             If oAttrNode Is Nothing Then Return String.Empty
             Return oAttrNode.Value
         End Function
@@ -82,7 +82,7 @@ Namespace SQLDBXMLStore
         Public Shared Function getFWInterlockEndpoint(oXmlDoc As XmlDocument) As String
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return String.Empty
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("endpoint")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("endpoint")
             If oAttrNode Is Nothing Then Return String.Empty
             Return oAttrNode.Value
         End Function
@@ -90,7 +90,7 @@ Namespace SQLDBXMLStore
         Public Shared Function getFWInterlockExtendedParameterBlockEndpoint(oXmlDoc As XmlDocument) As String
             Dim oPSCNode As XmlNode = getHeaderXMLNode(oXmlDoc)
             If oPSCNode Is Nothing Then Return String.Empty
-            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes.Item("extendpoint")
+            Dim oAttrNode As XmlAttribute = oPSCNode.Attributes("extendpoint")
             If oAttrNode Is Nothing Then Return String.Empty
             Return oAttrNode.Value
         End Function
@@ -132,7 +132,7 @@ Namespace SQLDBXMLStore
             If oList Is Nothing Then Return ret
             Dim oFirmwareNode As XmlNode = oList.Item(0)
             If oFirmwareNode Is Nothing Then Return ret
-            Dim oAttr As XmlAttribute = oFirmwareNode.Attributes.Item("FK_ControlboxID")
+            Dim oAttr As XmlAttribute = oFirmwareNode.Attributes("FK_ControlboxID")
             If oAttr Is Nothing Then Return ret
             ret = CInt(oAttr.Value)
             Return ret
@@ -144,7 +144,7 @@ Namespace SQLDBXMLStore
             If oList Is Nothing Then Return ret
             Dim oFirmwareNode As XmlNode = oList.Item(0)
             If oFirmwareNode Is Nothing Then Return ret
-            Dim oAttr As XmlAttribute = oFirmwareNode.Attributes.Item("ID")
+            Dim oAttr As XmlAttribute = oFirmwareNode.Attributes("ID")
             If oAttr Is Nothing Then Return ret
             ret = CInt(oAttr.Value)
             Return ret
