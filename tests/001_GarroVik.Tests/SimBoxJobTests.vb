@@ -1,0 +1,52 @@
+Imports ControlBoxSim
+Imports GarroVik.CommHigh
+Imports GarroVik.Communication.Base.DataTypes
+
+' the simulated LIN bus and the BabyLIN adapter are one per process
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' CommHigh's command handler (CommCMD over the port's CommBase from LockManager) against a
+''' simulated control box on the BabyLIN stand-in's LIN bus (port LIN1), created with a session.
+''' </summary>
+Public Class SimBoxJobTests : Implements IDisposable
+
+    Private ReadOnly oBox As New SimControlBox(0, &H11223344UI)
+
+    Public Sub New()
+        SimLinBus.Attach(oBox)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SimLinBus.Attach()
+    End Sub
+
+    <Fact>
+    Public Sub ConnectsReadsProductionDataAndDisconnects()
+        Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)
+        Try
+            Assert.True(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+            Assert.True(oBox.Connected)
+            Dim lstData As List(Of (clsConnectedControlboxInfo, String)) = Nothing
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.ReadProductionData(lstData).OverallResult.Item1)
+            Assert.Equal(String.Concat(oBox.IdData(&H10).Select(Function(b) b.ToString("X2"))), lstData.Single().Item2)
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.DisconnectControlboxCloseCOMPort().OverallResult.Item1)
+            Assert.False(oBox.Connected)
+        Finally
+            oCmd.SetAll().DisconnectControlboxCloseCOMPort()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoBoxOnTheBusIsNotDetected()
+        SimLinBus.Attach()
+        Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)
+        Try
+            Assert.False(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
+        Finally
+            oCmd.SetAll().DisconnectControlboxCloseCOMPort()
+        End Try
+    End Sub
+
+End Class
