@@ -39,6 +39,21 @@ Public Class SimBoxJobTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub FactoryImageIsCommittedToTheParameterMemory()
+        Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)
+        Try
+            Assert.True(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
+            Dim aImage As Byte() = CType(oBox.Eeprom.Clone(), Byte())
+            aImage(&H10) = 42
+            Dim lstCommit As List(Of (clsConnectedControlboxInfo, GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)) = Nothing
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.SetFirst().DownloadFactoryImage(aImage, lstCommit).OverallResult.Item1)
+            Assert.Equal(42, oBox.Eeprom(&H10))
+        Finally
+            oCmd.SetAll().DisconnectControlboxCloseCOMPort()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NoBoxOnTheBusIsNotDetected()
         SimLinBus.Attach()
         Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)

@@ -272,6 +272,8 @@ namespace GarroVik.Communication.Base.CB
                 case EDataLocation.PARAMETER_LOCAL:
                 case EDataLocation.EEPROM:
                 case EDataLocation.FACTORY_PARAMETER:
+                case EDataLocation.FACTORY:
+                case EDataLocation.FactoryImage:
                 case EDataLocation.LOGICDRIVE_ADAPTIVE:
                 case EDataLocation.NVDATA:
                     return EAddressExtension.EEPROM;
