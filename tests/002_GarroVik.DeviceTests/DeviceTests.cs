@@ -305,7 +305,7 @@ namespace GarroVik.Communication.DeviceTests
             var (code, output) = Example("COM7", "image");
             Assert.Equal(0, code);
             Assert.Contains("built: 256 bytes, MFT header valid True", output);
-            Assert.Contains("read back: MFT header valid True, mode DUMMY, voltage 0.5 V", output);
+            Assert.Contains("read back: MFT header valid True, mode DUMMY, voltage 0.7 V", output);
         }
 
         [Fact]

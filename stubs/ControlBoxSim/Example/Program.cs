@@ -329,7 +329,7 @@ namespace CommExample
         private static bool Image(ControlBox cb)
         {
             const int C_IMAGE_AREA = 0x100;
-            var pc = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100 { Mode = GarroVik.Communication.UART.Parameter.EDeviceMode.DUMMY, Voltage = 0.5 };
+            var pc = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100 { Mode = GarroVik.Communication.UART.Parameter.EDeviceMode.DUMMY, Voltage = 0.7 };
             var image = (GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryFWImage_V100)GarroVik.Communication.UART.Parameter.FactoryPCtoFWConverter<GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100>.ToFwImage(pc);
             Console.WriteLine("  built: " + image.RawData.Length + " bytes, MFT header valid " + image.ValidMFTHeader);
             SCommunicationError error;

@@ -65,9 +65,9 @@ namespace GarroVik.Communication.UART.Parameter
                             img.SetBitField("ControlRegister", "ModeBits", (byte)pc.Mode);
                             break;
                         case nameof(COMAPCTneo_FactoryPCParameter_V100.Voltage):
-                            // Voltage is stored as 0.1 V steps, so 0.5 V gives 5; the
-                            // double-to-byte cast truncates, and only 3 bits fit the field.
-                            byte gain = (byte)(pc.Voltage / 0.1);
+                            // Voltage is stored as 0.1 V steps, so 0.5 V gives 5 (rounded, as
+                            // 0.7 / 0.1 is just below 7); only 3 bits fit the field.
+                            byte gain = (byte)Math.Round(pc.Voltage / 0.1);
                             // Casting to uint drops the fraction, so 0.5 V stores 0.
                             img.Voltage = (uint)pc.Voltage; // Update the Voltage field in the Factory FW Image
                             img.UpdateField(nameof(img.Voltage));
