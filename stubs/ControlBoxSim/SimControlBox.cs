@@ -10,7 +10,7 @@ using System.Linq;
 
 namespace ControlBoxSim
 {
-    public class SimControlBox
+    public partial class SimControlBox
     {
         // XCP command codes and packet identifiers
         private const byte CONNECT = 0xFF, DISCONNECT = 0xFE, GET_STATUS = 0xFD, SYNCH = 0xFC, GET_COMM_MODE_INFO = 0xFB,
