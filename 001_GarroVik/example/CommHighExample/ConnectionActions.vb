@@ -1,0 +1,59 @@
+' Actions of the example: ports, open/close, detect, connect, alive check, production data.
+Imports GarroVik.CommHigh
+Imports GarroVik.Communication.Base.DataTypes
+Imports GarroVik.Communication.Wrapper.DataTypes
+
+Public Module ConnectionActions
+
+    ''' <summary>ports [method]: the ports CommHigh's port list finds with the detection method
+    ''' (WMI_PnPEntity as set by the start; SerialPort_PortNames lists only the OS's serial ports).</summary>
+    Public Sub PortsAction()
+        If ActionArgs.Length > 0 Then Ports.PortDetectionMethod = CType([Enum].Parse(GetType(EPortDetectionMethod), ActionArgs(0)), EPortDetectionMethod)
+        Ports.AcquireAvailableCOMPorts()
+        Console.WriteLine("detection method: " & Ports.PortDetectionMethod.ToString())
+        Console.WriteLine("ports: " & String.Join(", ", Ports.COMPorts.ToPortNameList()))
+        Show("port " & Port & " listed", Ports.COMPorts.ToPortNameList().Contains(Port))
+    End Sub
+
+    ''' <summary>open: opens and closes the port through CommBase.</summary>
+    Public Sub OpenCloseAction()
+        Dim iOpen As Integer = Cmd.OpenCOMPort()
+        Console.WriteLine("OpenCOMPort: " & iOpen)
+        Show("open " & Port, Cmd.CommHandler.IsCOMPortOpen)
+        Cmd.CloseCOMPort()
+        Show("closed " & Port, Not Cmd.CommHandler.IsCOMPortOpen)
+    End Sub
+
+    ''' <summary>detect: opens the port and looks for XCP boxes.</summary>
+    Public Sub DetectAction()
+        If Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then
+            Console.WriteLine("  " & Cmd.CommHandler.FirstConnectedControlboxInfo.CBShortInfoDisplayString)
+        End If
+    End Sub
+
+    ''' <summary>connect: detect, connect, alive check, disconnect.</summary>
+    Public Sub ConnectAction()
+        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
+        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        Show("alive", Cmd.SetFirst().CheckCBIsAlive(False).OverallResult.Item1)
+        Show("disconnect", Cmd.SetFirst().DisconnectControlbox().OverallResult.Item1)
+    End Sub
+
+    ''' <summary>production: detect, connect, read the production data.</summary>
+    Public Sub ProductionAction()
+        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
+        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        Dim lstData As List(Of (clsConnectedControlboxInfo, String)) = Nothing
+        If Show("production data", Cmd.ReadProductionData(lstData).OverallResult.Item1) Then
+            For Each oItem In lstData
+                Console.WriteLine("  " & oItem.Item2)
+            Next
+        End If
+    End Sub
+
+    ''' <summary>The box classes of the port: XCP on LIN for LIN ports, XCP on UART else.</summary>
+    Public Function DeviceClasses() As EDeviceClasses
+        Return If(Port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase), EDeviceClasses.XCPOnLINDevices, EDeviceClasses.XCPDevices)
+    End Function
+
+End Module
