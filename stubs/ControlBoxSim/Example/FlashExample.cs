@@ -9,7 +9,8 @@
 // Usage: mono CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]
 //        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]       (MISADEX on the BabyLIN bus)
 //        mono CommExample.exe CAN-COMn flash <file.hex>                  (LD bootloader on CAN)
-//   noise: the line corrupts one block of program data; silent: the bootloader does not answer.
+//   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
+//   running: the box runs its application until the flasher has it enter its bootloader.
 using System;
 using System.IO;
 using ControlBoxSim;
@@ -36,7 +37,7 @@ namespace CommExample
         {
             if (args.Length < 3)
             {
-                Console.WriteLine("usage: CommExample.exe COMn|LIN1 flash <file.hex|file.cyacd|file.jos> [noise|silent]");
+                Console.WriteLine("usage: CommExample.exe COMn|LIN1 flash <file.hex|file.cyacd|file.jos> [noise|silent|running]");
                 return 1;
             }
             string port = args[0], file = args[2], mode = args.Length > 3 ? args[3] : "";
@@ -52,7 +53,8 @@ namespace CommExample
             if (can) port = port.Substring(4);
             SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
                 : can ? new SimLDBootloader(0x1017, 6, 1024) : (SimBootloader)new SimLDBootloader();
-            bootloader.Active = true;
+            // running: the box runs its application, the flasher has it enter its bootloader (XCP PROGRAM_START)
+            bootloader.Active = mode != "running";
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
             var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : can ? SimControlBox.EFamily.Can : SimControlBox.EFamily.Uart) { Bootloader = bootloader };

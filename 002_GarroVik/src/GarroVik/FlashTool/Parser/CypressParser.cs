@@ -13,7 +13,7 @@ namespace GarroVik.FlashTool.Parser
     {
         public IAppInfoHeader AppInfoHeader
         {
-            get { return FlashData.AppHeaderInfoParser.AppInfoHeader; }
+            get { return FlashData?.AppHeaderInfoParser?.AppInfoHeader; }
         }
 
         public FlashDataAbstract FlashData { get; set; } = new FlashDataJos(EBootloader.Cypress);

@@ -466,6 +466,26 @@ namespace GarroVik.Communication.Base.CB
             return UnlockProtectedRessource(ERESOURCE.CalibrationAndPaging);
         }
 
+        /// <summary>
+        /// Unlocks programming and sends PROGRAM_START: the box leaves its application for its
+        /// bootloader (the answer may take up to EnterBootloaderTimeout).
+        /// </summary>
+        public override SCommunicationError EnterBootloader()
+        {
+            SCommunicationError oError = UnlockProtectedRessource(ERESOURCE.Programming);
+            if (oError.IsError) return oError;
+            int iOldTimeout = this.ReadTimeout;
+            try
+            {
+                this.ReadTimeout = this.EnterBootloaderTimeout;
+                return XCPCommand(CC_PROGRAM_START, null, out _, 7);
+            }
+            finally
+            {
+                this.ReadTimeout = iOldTimeout;
+            }
+        }
+
         protected virtual SCommunicationError BeginParameterDownloadFactory()
         {
             return BeginParameterDownloadInternal(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION);

@@ -1,0 +1,37 @@
+using System.IO;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.FlashTool;
+using GarroVik.FlashTool.Parser;
+using Xunit;
+
+namespace GarroVik.Communication.FlashTests
+{
+    /// <summary>The flash job as the programs run it (clsFlasher and the flasher of the port type).</summary>
+    public class FlashJobTests
+    {
+        private static readonly string Firmware = Path.Combine(Path.GetDirectoryName(typeof(FlashJobTests).Assembly.Location), "firmware");
+
+        [Fact]
+        public void CypressImageWithoutAppHeaderGoesThroughTheComFlasher()
+        {
+            // a .cyacd file carries no app header: the COM flasher takes that as "no header" and
+            // looks for the device, which a port that is not open does not have
+            var flasher = new clsFlasher(new CypressParser());
+            Assert.Equal(ECommunicationError.OK, flasher.ReadFlashImageFile(Path.Combine(Firmware, "app.cyacd"), true));
+            var comm = new Communication { PortName = "COM99" };
+            flasher.CBCommunicationObject = comm;
+            Assert.Equal(ECommunicationError.UNKNOWN_DEVICE_TYPE, flasher.FlashFirmware());
+        }
+
+        [Fact]
+        public void RunningBoxIsSwitchedToItsBootloaderAndFlashed()
+        {
+            // the box answers XCP until the flasher unlocks programming and sends PROGRAM_START
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("COM8", "firmware/app.hex", "running");
+            Assert.Contains("bootloader: LDBootloader, version 1.4.0", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, pages programmed 5", output);
+            Assert.Equal(0, code);
+        }
+    }
+}
