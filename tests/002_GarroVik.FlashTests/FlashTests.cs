@@ -78,6 +78,9 @@ namespace GarroVik.Communication.FlashTests
             var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.cyacd");
             Assert.Contains("bootloader: CypressBootloaderOnUART, version 1.30.0, Cypress (CY8C4126AZI_455), rows 32..255", output);
             Assert.Contains("device: left its bootloader, runs the application, rows programmed 4, checksum errors 0", output);
+            // the exit command is not answered: the run ends with the rows programmed
+            Assert.Contains("flash: ok", output);
+            Assert.Equal(0, code);
         }
 
         [Fact]

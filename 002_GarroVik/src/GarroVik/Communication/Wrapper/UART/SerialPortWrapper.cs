@@ -796,8 +796,9 @@ namespace GarroVik.Communication.Wrapper.UART
               try
               {
                   // The log in the finally block records the whole buffer, even if fewer bytes
-                  // were read or the read threw.
-                  return oSerialNet.Read(buffer, offset, count);
+                  // were read or the read threw. A read of no bytes returns at once, as
+                  // System.IO.Ports does on .NET (Mono's waits for data and throws a timeout).
+                  return count == 0 ? 0 : oSerialNet.Read(buffer, offset, count);
               }
               finally
               {
