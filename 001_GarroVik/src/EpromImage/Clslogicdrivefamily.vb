@@ -702,10 +702,10 @@ Namespace EpromImage
         Private Function parseLengthOfPayloadDataBase() As UInt16
             Dim uiLengthPayloadDtaBase As UInt16
 
-            ' Offset 18 holds the base payload length.
+            ' Offset 18 holds the two-byte base payload length (then the unused byte and the entry count).
             Dim iStartByte As Integer = 14 + C_CONFIG_MAJOR_VERSION_BYTES + C_CONFIG_MINOR_VERSION_BYTES + C_CONFIG_BUILD_VERSION_BYTES + C_CONFIG_BUILD_BYTES
             If checkByteLimits(EEPROMImage, iStartByte, C_LENGTH_PARAMETER_BLOCK_BYTES + C_LENGTH_UNUSED_BYTES + C_COUNT_EXTENDED_PARAMETER_BLOCK_TABLE_ENTRIES_BYTES) Then
-                uiLengthPayloadDtaBase = convertByteArray2UInt16(EEPROMImage, iStartByte, C_LENGTH_PARAMETER_BLOCK_BYTES + C_LENGTH_UNUSED_BYTES + C_COUNT_EXTENDED_PARAMETER_BLOCK_TABLE_ENTRIES_BYTES)
+                uiLengthPayloadDtaBase = convertByteArray2UInt16(EEPROMImage, iStartByte, C_LENGTH_PARAMETER_BLOCK_BYTES)
             Else
                 uiLengthPayloadDtaBase = 0
             End If
@@ -823,6 +823,79 @@ Namespace EpromImage
             Else
                 Return False
             End If
+        End Function
+
+        ''' <summary>
+        ''' MFT, metadata, payload of every firmware of the interlock chain, stored extended blocks,
+        ''' padding to an even length and the overall CRC.
+        ''' </summary>
+        Public Overrides Function build(oImageType As HardwareInfo.EFWParameterGroupType, oPSC As OD.clsParameterSetCollection,
+                                        oParameterSet As OD.clsParameterSet, ByRef btImage As Byte(), ByRef intFreeSpace As Integer) As Boolean
+            Dim bResult As Boolean = False
+            Try
+                oParamSc = oPSC
+                EEPROMImage = New Byte(HardwareInfo.MaxEpromImageSize - 1) {}
+                slFwParametergroup = New Dictionary(Of clsFirmware, SortedList(Of Integer, clsFWParametergroup))
+                ExtendedParameterBlockList = New List(Of clsExtendedParameterBlock)
+
+                Select Case oImageType
+                    Case HardwareInfo.EFWParameterGroupType.Global
+                        iMagicNumber = HardwareInfo.MagicNumber
+                        iEpromImageSize = HardwareInfo.MaxEpromImageSize
+                        ' Provisional, only for the first MFT build; the real value is known once all blocks are sized.
+                        iPointerToOverAllCRC = iEpromImageSize - 2
+                        iPassword = 0
+                        iCustomerIDBranding = ParameterSetCollection.Branding
+                        ConfigRevisionVersionBase = Firmware.FWInterlockBase.ConfigRevisionVersion
+                        iConfigBuild = ParameterSetCollection.BuildNr
+                        iCountPstEntries = 1
+                        iNumberOfParamGroups = Firmware.FWParameterGroupListGlobal(False).Count
+                    Case HardwareInfo.EFWParameterGroupType.LCL
+                        iNumberOfParamGroups = Firmware.FWParameterGroupListLCL.Count
+                    Case Else
+                        Throw New exGeneralException("Wrong type of FWParametergroup", "clsLogicDriveFamily", "build")
+                End Select
+
+                Dim dictGroupLengths As Dictionary(Of clsFirmware, Integer) = initFwGroupHelper(Firmware.FWParameterGroupListsGlobal(False))
+                initFwGroupHelperLCL()
+
+                Dim lstbyteBlocks As New List(Of Byte())
+                Dim metaDataByteArray As Byte() = buildMetadata()
+                Dim mftByteArrayTMP As Byte() = buildMFT(dictGroupLengths, metaDataByteArray.Length)
+                Dim parameterPayloadDataByteArray As Byte() = buildParameterPayloadData()
+                Dim extDtaEntryRawBinaryBlock As Byte() = buildExtDtaEntryRawBinaryBlock()
+
+                iPointerToExtendedParameterBlock = mftByteArrayTMP.Length() + metaDataByteArray.Length() + CUShort(dictGroupLengths.First.Value)
+                iPointerToNonParsablePartOfExtendedParameterBlock = mftByteArrayTMP.Length() + metaDataByteArray.Length() + parameterPayloadDataByteArray.Length()
+                Dim iTmpFreeSpaceOffset As Integer = iPointerToNonParsablePartOfExtendedParameterBlock + extDtaEntryRawBinaryBlock.Length()
+                iPointerToFreeSpaceDataStart = iTmpFreeSpaceOffset
+
+                lstbyteBlocks.Add(mftByteArrayTMP)
+                lstbyteBlocks.Add(metaDataByteArray)
+                lstbyteBlocks.Add(parameterPayloadDataByteArray)
+                lstbyteBlocks.Add(extDtaEntryRawBinaryBlock)
+                ' Pads to an even length so the overall CRC starts on a 2-byte boundary.
+                lstbyteBlocks.Add(New Byte(clsConvert.getAlignedOffsetForByte(iTmpFreeSpaceOffset, 2) - iTmpFreeSpaceOffset - 1) {})
+                lstbyteBlocks.Add(buildFreeSpace(lstbyteBlocks.Sum(Function(b) b.Length)))
+
+                iEpromImageSize = lstbyteBlocks.Sum(Function(b) b.Length) + 2
+                iPointerToOverAllCRC = iEpromImageSize - 2
+
+                ' The MFT is built again now that the image size (the CRC pointer) is known.
+                lstbyteBlocks(0) = buildMFT(dictGroupLengths, metaDataByteArray.Length)
+                OverallCRC = calcCRC(lstbyteBlocks)
+                lstbyteBlocks.Add(getLastTwoBytesFromInt(OverallCRC))
+
+                EEPROMImage = clsConvert.convertListOfByteArraysToByteArray(lstbyteBlocks)
+                btImage = EEPROMImage
+                intFreeSpace = FreeBytes
+                bResult = True
+            Catch oException As Exception
+                intFreeSpace = 0
+                bResult = False
+            End Try
+
+            Return bResult
         End Function
 
         ''' <summary>
