@@ -51,6 +51,40 @@ Public Module ConnectionActions
         End If
     End Sub
 
+    ''' <summary>
+    ''' watch [seconds] [all]: a CommGUI made with its connection-check thread (as a GUI start makes it);
+    ''' the thread reports each state change to the callback; halfway the box stops answering
+    ''' (unplugged), then answers again. Without a database the session knows no box type, so a box
+    ''' found is reported with InvalidBranding; "all" sets the start's setting
+    ''' CommBase.IsRecognitionOfAllCBAllowed, with which every box is taken.
+    ''' </summary>
+    Public Sub WatchAction()
+        Dim iSeconds As Integer = If(ActionArgs.Length > 0, Integer.Parse(ActionArgs(0)), 4)
+        CommBase.IsRecognitionOfAllCBAllowed = ActionArgs.Contains("all")
+        Dim oGui As New CommGUI(Session, Port, True)
+        oGui.CommHandler.ConnectionCheckThread.addInfoCOMStatusDelegate(AddressOf ShowCOMStatus)
+        Threading.Thread.Sleep(iSeconds * 1000)
+        If Box IsNot Nothing Then
+            Console.WriteLine("-- box unplugged")
+            Box.Answering = False
+            Threading.Thread.Sleep(iSeconds * 1000)
+            Console.WriteLine("-- box plugged in")
+            Box.Answering = True
+            Threading.Thread.Sleep(iSeconds * 1000)
+        End If
+        oGui.CommHandler.ConnectionCheckThread.StopCBCheckThread()
+        Show("box reported at the end", LastStatus.Any(Function(o) o.DeviceInfo.ConnectionType <> EDeviceConnectionType.NONE OrElse o.InvalidBranding))
+    End Sub
+
+    ''' <summary>The last list of devices the connection-check thread reported.</summary>
+    Private LastStatus As New List(Of GarroVik.CommHigh.SConnectedDeviceInfo)
+
+    ''' <summary>The callback given to addInfoCOMStatusDelegate: prints each report.</summary>
+    Private Sub ShowCOMStatus(lstInfo As List(Of GarroVik.CommHigh.SConnectedDeviceInfo))
+        LastStatus = lstInfo
+        Console.WriteLine("status: " & String.Join("; ", lstInfo.Select(Function(o) If(o.Connection, "connected ", "not connected ") & o.DeviceInfo.ConnectionType.ToString() & " " & o.DisplayNameAndVersion & If(o.InvalidBranding, " (invalid branding)", ""))))
+    End Sub
+
     ''' <summary>The box classes of the port: XCP on LIN for LIN ports, XCP on UART else.</summary>
     Public Function DeviceClasses() As EDeviceClasses
         Return If(Port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase), EDeviceClasses.XCPOnLINDevices, EDeviceClasses.XCPDevices)

@@ -55,6 +55,8 @@ Public Module Program
                 Case "detect" : DetectAction()
                 Case "connect" : ConnectAction()
                 Case "production" : ProductionAction()
+                Case "watch" : WatchAction()
+                Case "id" : IdAction()
                 Case "image" : ImageAction()
                 Case "files" : FilesAction()
                 Case Else

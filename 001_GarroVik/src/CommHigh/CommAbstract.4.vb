@@ -221,7 +221,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function IsCBCommunicationAllowedOfBranding(ByRef allowed As Boolean, Optional data As List(Of (clsConnectedControlboxInfo, Boolean)) = Nothing, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
+    Public Function IsCBCommunicationAllowedOfBranding(ByRef allowed As Boolean, Optional ByRef data As List(Of (clsConnectedControlboxInfo, Boolean)) = Nothing, Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
         data = New List(Of (clsConnectedControlboxInfo, Boolean))
         Try
             ' CONNECT is used only by the two communication-allowed checks. Every other call here

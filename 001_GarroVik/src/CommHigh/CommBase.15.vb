@@ -237,11 +237,11 @@ Namespace CommHigh
 			Dim oError As New SCommunicationError
 			Dim iResultCodeLen As Integer = 0
 			Dim bVersion() As Byte
-			bVersion = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FWVersion, oConnectedControlboxInfo.Controlbox.DeviceType)
+			bVersion = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.APP_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
 			' Cleared so that bytes not filled by the answer read as zero.
 			Array.Clear(bVersion, 0, bVersion.Length)
 
-			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FWVersion, bVersion, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.APP_VERSION, bVersion, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 			Try
 				If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 					' Build is little-endian over bytes 2 and 3, so bytes {2, 5, 0x34, 0x12} give
@@ -277,11 +277,11 @@ Namespace CommHigh
 				Return (enCommunicationErrors.ERR_UNSPECIFIED_ERROR, New SCommunicationError(ECommunicationError.ERR_CONTROLBOX_NOT_CORRECTLY_DETECTED))
 			End If
 
-			bReadByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.branding, oConnectedControlboxInfo.Controlbox.DeviceType)
+			bReadByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EE_IMAGE_CUSTOMER_ID, oConnectedControlboxInfo.Controlbox.DeviceType)
 			Array.Clear(bReadByteArray, 0, bReadByteArray.Length)
 
 
-			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.branding, bReadByteArray, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EE_IMAGE_CUSTOMER_ID, bReadByteArray, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 
 			If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 				oBrandingEn = clsConvert.convertByteArray2Int32(bReadByteArray, 0, bReadByteArray.Length, False)
@@ -295,7 +295,7 @@ Namespace CommHigh
 				If oError2.Item2.IsError = False Then
 					For i As Integer = 0 To 2
 						iResultCodeLen = 0
-						oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.branding, bReadByteArray, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+						oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EE_IMAGE_CUSTOMER_ID, bReadByteArray, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 						If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 							Exit For
 						Else

@@ -135,7 +135,7 @@ Namespace CommHigh
 			'=============================================================================================
 			Dim arDataBuffer() As Byte
 			Dim iDataBuffer As Integer
-			Dim iExpectedLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType)
+			Dim iExpectedLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
 
 			strDisplayedControlboxName = ""
 
@@ -145,11 +145,11 @@ Namespace CommHigh
 			End If
 
 			'=============================================================================================
-			arDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType)
+			arDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
 			' The buffer is zeroed so that bytes not written by the read cannot leak into the
 			' name.
 			Array.Clear(arDataBuffer, 0, arDataBuffer.Length)
-			oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DeviceTypeCustomerFacing, arDataBuffer, iDataBuffer, 1, EXCPErrorPacketCode.Undefined)
+			oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DISPLAYED_PRODUCT_NAME, arDataBuffer, iDataBuffer, 1, EXCPErrorPacketCode.Undefined)
 
 
 			' A reply of any other length counts as a failed read, and strDisplayedControlboxName
@@ -198,7 +198,7 @@ Namespace CommHigh
 			Dim oCommError As New SCommunicationError(CType(0, ECommunicationError), "CommHigh\SRC\CoreClassesHelper\clsCommBase.vb", "WriteDisplayedControlboxName", 9459)
 
 			'=============================================================================================
-			Dim iExpectedLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType)
+			Dim iExpectedLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
 			' The name is cut to the ID field length before writing, and the verify step compares
 			' against this cut value.
 			If strDisplayedControlboxName.Length > iExpectedLength Then
@@ -215,16 +215,16 @@ Namespace CommHigh
 			End If
 
 			'=============================================================================================
-			arDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType)
+			arDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
 
 			For i = 0 To strDisplayedControlboxName.Length - 1
 				arDataBuffer(i) = CByte(Asc(strDisplayedControlboxName(i)))
 			Next
-			oCommError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DeviceTypeCustomerFacing, arDataBuffer, iDataBuffer, 1, EXCPErrorPacketCode.Undefined)
+			oCommError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DISPLAYED_PRODUCT_NAME, arDataBuffer, iDataBuffer, 1, EXCPErrorPacketCode.Undefined)
 
 			' Success requires the device to report exactly the ID length without its length and
 			' DoublePress bytes.
-			If Not oCommError.IsError AndAlso iDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.DeviceTypeCustomerFacing, oConnectedControlboxInfo.Controlbox.DeviceType, False) Then
+			If Not oCommError.IsError AndAlso iDataBuffer = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType, False) Then
 				' No read-back is done for LINRaspberryPi devices.
 				If verify AndAlso oConnectedControlboxInfo.Controlbox?.DeviceClassType <> EDeviceClasses.LINRaspberryPi Then
 					'Verification of written value (value will be trimmed, no length check because ReadIDData has already checked it

@@ -442,10 +442,10 @@ Namespace CommHigh
             Dim bBusCollision As Boolean = False
             ' The LIN device class comes from DeviceClassification, so that property selects which
             ' LIN devices are searched.
-            If (((c.CommHandler.PortType = EPortType.LIN_SCI Or
-                c.CommHandler.PortType = EPortType.LIN_ADC Or
-                c.CommHandler.PortType = EPortType.LIN_PRT Or
-                c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso
+            If (((c.CommHandler.PortType = EPortType.BABYLIN_II_DIRECTMODE_WRAPPER Or
+                c.CommHandler.PortType = EPortType.LOGICLINK_TUNNELING_LIN_WRAPPER Or
+                c.CommHandler.PortType = EPortType.CHANTAL Or
+                c.CommHandler.PortType = EPortType.USNIFF) AndAlso
                 c.CommHandler.InitControlboxOpenPort(False, getLINDeviceClassification(), bBusCollision)) Or bBusCollision) Then
                 If IsCBCommunicationPaused Then Exit Function
                 If bBusCollision Then
@@ -583,10 +583,10 @@ Namespace CommHigh
             End If
         End Function
         Private Function IsLINBootloaderConnected(c As CommGUI) As Boolean
-            If (c.CommHandler.PortType = EPortType.LIN_SCI Or
-                c.CommHandler.PortType = EPortType.LIN_ADC Or
-                c.CommHandler.PortType = EPortType.LIN_PRT Or
-                c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso
+            If (c.CommHandler.PortType = EPortType.BABYLIN_II_DIRECTMODE_WRAPPER Or
+                c.CommHandler.PortType = EPortType.LOGICLINK_TUNNELING_LIN_WRAPPER Or
+                c.CommHandler.PortType = EPortType.CHANTAL Or
+                c.CommHandler.PortType = EPortType.USNIFF) AndAlso
                 c.CommHandler.InitBootloader(EBootloaderClasses.LIN_ALL, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
                 oConnectedDeviceType = EDeviceConnectionType.CANBOOTLOADER
                 If IsCBCommunicationPaused Then Exit Function
@@ -602,10 +602,10 @@ Namespace CommHigh
             End If
         End Function
         Private Function IsUARTonLINBootloaderConnected(c As CommGUI) As Boolean
-            If (c.CommHandler.PortType = EPortType.LIN_SCI Or
-                c.CommHandler.PortType = EPortType.LIN_ADC Or
-                c.CommHandler.PortType = EPortType.LIN_PRT Or
-                c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso
+            If (c.CommHandler.PortType = EPortType.BABYLIN_II_DIRECTMODE_WRAPPER Or
+                c.CommHandler.PortType = EPortType.LOGICLINK_TUNNELING_LIN_WRAPPER Or
+                c.CommHandler.PortType = EPortType.CHANTAL Or
+                c.CommHandler.PortType = EPortType.USNIFF) AndAlso
                 c.CommHandler.InitBootloader(EBootloaderClasses.LIN_UART, True, New List(Of clsConnectedControlboxInfo), EDeviceClassifications.ALL) Then
                 oConnectedDeviceType = EDeviceConnectionType.CANBOOTLOADER
                 If IsCBCommunicationPaused Then Exit Function
@@ -793,10 +793,10 @@ Namespace CommHigh
         End Function
 
         Private Function IsLINDeviceAlive(c As CommGUI) As Boolean
-            If (c.CommHandler.PortType = EPortType.LIN_SCI Or
-                c.CommHandler.PortType = EPortType.LIN_ADC Or
-                c.CommHandler.PortType = EPortType.LIN_PRT Or
-                c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso c.SetAll.CheckCBIsAlive(False, getLINDeviceClassification(), False, Nothing).OverallResult.Item2.IsError = False Then
+            If (c.CommHandler.PortType = EPortType.BABYLIN_II_DIRECTMODE_WRAPPER Or
+                c.CommHandler.PortType = EPortType.LOGICLINK_TUNNELING_LIN_WRAPPER Or
+                c.CommHandler.PortType = EPortType.CHANTAL Or
+                c.CommHandler.PortType = EPortType.USNIFF) AndAlso c.SetAll.CheckCBIsAlive(False, getLINDeviceClassification(), False, Nothing).OverallResult.Item2.IsError = False Then
                 If IsCBCommunicationPaused Then Exit Function
                 Dim bBrandingInvalid As Boolean = False
                 Dim oValidCBs As New List(Of (clsConnectedControlboxInfo, Boolean))
@@ -824,10 +824,10 @@ Namespace CommHigh
 
                     updateCommStatusInfo(oLinOnly)
                     If IsCBCommunicationPaused Then Return False
-                    If (c.CommHandler.PortType = EPortType.LIN_SCI Or
-                        c.CommHandler.PortType = EPortType.LIN_ADC Or
-                        c.CommHandler.PortType = EPortType.LIN_PRT Or
-                        c.CommHandler.PortType = EPortType.LIN_CAP) AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
+                    If (c.CommHandler.PortType = EPortType.BABYLIN_II_DIRECTMODE_WRAPPER Or
+                        c.CommHandler.PortType = EPortType.LOGICLINK_TUNNELING_LIN_WRAPPER Or
+                        c.CommHandler.PortType = EPortType.CHANTAL Or
+                        c.CommHandler.PortType = EPortType.USNIFF) AndAlso TypeOf c.CommHandler.FirstConnectedControlboxInfo.Controlbox Is Communication.Base.CB.IMultiDeviceControlBox Then
                         Dim oSource As New EMultiDeviceErrors
                         Dim oCB As Communication.Base.CB.IMultiDeviceControlBox = c.CommHandler.FirstConnectedControlboxInfo.Controlbox
                         Dim i_Reports_slaves As Integer

@@ -120,8 +120,8 @@ Namespace CommHigh
                         Dim sFirmwareVersion As System.Version = New Global.System.Version(0, 0, 0)
                         Dim firmwareVersionFound = False
                         iStartPosition = 0
-                        resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FWVersion, oConnectedControlboxInfo.Controlbox.DeviceType)
-                        If readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.FWVersion, resultCode, iStartPosition, 1, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE) Then
+                        resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.APP_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
+                        If readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.APP_VERSION, resultCode, iStartPosition, 1, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE) Then
                             Try
                                 ' Major and minor come from the first two bytes, so {3, 12} gives
                                 ' 3.12.0. Any exception, such as one from a buffer shorter than
