@@ -642,7 +642,9 @@ namespace GarroVik.HSTouchTool
 
                 // CAN ports search for control boxes and LIN ports for SW control boxes. Any other
                 // port type leaves the result at 0 and falls through to the bootloader search.
-                if (CBCommunicationObject.SerialPort.PortType == EPortType.CAN || CBCommunicationObject.SerialPort.PortType == EPortType.SocketCAN)
+                // The CAN port of 002 is the USB2LOGICdrive adapter (CAN boxes and the HS bus of
+                // the handsets); its port type shows once USB2LOGICdrive.Connect found the adapter.
+                if (CBCommunicationObject.SerialPort.PortType == EPortType.USB2LOGICDRIVE || CBCommunicationObject.SerialPort.PortType == EPortType.SocketCAN)
                 {
                   retValInitControlbox = InitControlbox(EDeviceClasses.CONTROLBOX, true, ref bBusCollisionDetected);
                 }
