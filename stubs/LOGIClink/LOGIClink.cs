@@ -144,7 +144,7 @@ namespace LOGIClinkAPINet
 
         public ll_status_t GetFwVersion(ll_device_t enDevice, out uint iMajor, out uint iMinor, out uint iPatch, out uint iInternalVersion, out byte localChanges)
         {
-            iMajor = 1; iMinor = 0; iPatch = 0; iInternalVersion = 0; localChanges = 0;
+            iMajor = 1; iMinor = 2; iPatch = 0; iInternalVersion = 0; localChanges = 0;
             return connected ? ll_status_t.ll_status_success : ll_status_t.ll_status_not_connected;
         }
 
@@ -423,7 +423,8 @@ namespace LOGIClinkAPINet
 
         /// <summary>
         /// As master the packet is sent (direction out) or requested (direction in) at once and
-        /// reported by the LIN response event; as slave it is kept as the answer to its PID.
+        /// reported by the LIN response event, under the frame identifier it was given (0..63, as
+        /// the callers compare it); as slave it is kept as the answer to its PID.
         /// </summary>
         public ll_status_t LINAddResponseToPacket(byte bAddress, ll_lin_msg_direction ll_Direction, byte[] aSendBuffer, byte bPersistent)
         {
@@ -444,7 +445,7 @@ namespace LOGIClinkAPINet
             if (ll_Direction == ll_lin_msg_direction.LIN_MSG_DIR_OUT)
             {
                 SendHeaderAndData(bAddress, aSendBuffer);
-                Raise(LINResponseCBEvent, nameof(LINResponseCBEvent), new LINResponse { pid = pid, data = (byte[])aSendBuffer.Clone(), length = (byte)aSendBuffer.Length });
+                Raise(LINResponseCBEvent, nameof(LINResponseCBEvent), new LINResponse { pid = bAddress, data = (byte[])aSendBuffer.Clone(), length = (byte)aSendBuffer.Length });
                 return ll_status_t.ll_status_success;
             }
             // header only, then whatever a slave answers: up to 8 data bytes and the checksum
@@ -458,7 +459,7 @@ namespace LOGIClinkAPINet
                 }
                 else
                 {
-                    Raise(LINResponseCBEvent, nameof(LINResponseCBEvent), new LINResponse { pid = pid, data = data, length = (byte)data.Length });
+                    Raise(LINResponseCBEvent, nameof(LINResponseCBEvent), new LINResponse { pid = bAddress, data = data, length = (byte)data.Length });
                 }
             }
             return ll_status_t.ll_status_success;

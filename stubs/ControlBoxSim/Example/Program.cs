@@ -76,7 +76,8 @@ namespace CommExample
 
         private static void Show(string what, SCommunicationError error)
         {
-            Console.WriteLine(what + ": " + (error.IsError ? "error " + error.ErrorCode : "ok"));
+            // an error packet of the box: the XCP error code it sent
+            Console.WriteLine(what + ": " + (error.IsError ? "error " + error.ErrorCode + (error.HasInternalPacketInfo && error.InternalPacketInfo.IsErrorPacket ? " " + error.InternalPacketInfo.ErrorCode : "") : "ok"));
         }
 
         private static bool Run(string port, string action, string argument, List<SimControlBox> boxes, bool can, SimSerialPort line)

@@ -274,8 +274,8 @@ namespace GarroVik.Communication.Base.CB
         /// <summary>
         /// Raw packet exchange on the port below TransferData: writes iBytesToSend bytes and reads
         /// iBytesToReceive bytes within the read timeout (the count read is AffectedDataBytesOrElements).
-        /// An XCP error frame of a serial box ([2][0xFE][code][sum]) ends the read early and is reported
-        /// as ERROR_MESSAGE packet info with its code. The LIN classes put their own bus below.
+        /// An XCP error frame ([2][0xFE][code][sum]; on CAN behind 0x42 and the two address bytes) is read
+        /// whole, whatever length was asked for, and is reported as ERROR_MESSAGE packet info with its code. The LIN classes put their own bus below.
         /// </summary>
         internal virtual SCommunicationError TransferRawPacket(byte[] aPacketToSend, int iBytesToSend, out byte[] aPacketToReceive, int iBytesToReceive)
         {
@@ -296,6 +296,9 @@ namespace GarroVik.Communication.Base.CB
                 }
                 int iNeed = iBytesToReceive;
                 int iGot = 0;
+                // where an error packet's length byte stands: first on UART, after 0x42 and the two address bytes on CAN
+                int iErr = (this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) ? 3 : 0;
+                bool bErrorPacket = false;
                 DateTime dtDeadline = DateTime.Now.AddMilliseconds(this.iTimeoutRead);
                 while (iGot < iNeed && DateTime.Now < dtDeadline)
                 {
@@ -308,14 +311,17 @@ namespace GarroVik.Communication.Base.CB
                     int iRead = Serial.Read(out byte[] aChunk, 0, Math.Min(iAvailable, iNeed - iGot));
                     Array.Copy(aChunk, 0, aPacketToReceive, iGot, iRead);
                     iGot += iRead;
-                    if (iGot >= 2 && aPacketToReceive[0] == 2 && aPacketToReceive[1] == PID_ERR && iNeed > 4)
+                    if (!bErrorPacket && iGot >= iErr + 2 && aPacketToReceive[iErr] == 2 && aPacketToReceive[iErr + 1] == PID_ERR)
                     {
-                        iNeed = 4;
+                        // the error packet, shorter or longer than the answer asked for, is read whole
+                        bErrorPacket = true;
+                        iNeed = iErr + 4;
+                        Array.Resize(ref aPacketToReceive, iNeed);
                     }
                 }
-                if (iNeed == 4 && iBytesToReceive > 4 && iGot >= 3)
+                if (bErrorPacket && iGot >= iErr + 3)
                 {
-                    SPacketInfo oInfo = new SPacketInfo(this.DeviceClassType, EPacketType.ERROR_MESSAGE, (EXCPErrorPacketCode)aPacketToReceive[2], new byte[] { aPacketToReceive[2] });
+                    SPacketInfo oInfo = new SPacketInfo(this.DeviceClassType, EPacketType.ERROR_MESSAGE, (EXCPErrorPacketCode)aPacketToReceive[iErr + 2], new byte[] { aPacketToReceive[iErr + 2] });
                     return new SCommunicationError(ECommunicationError.RECEIVE_ERRORPACKET, iGot, oInfo);
                 }
                 if (iGot < iNeed)

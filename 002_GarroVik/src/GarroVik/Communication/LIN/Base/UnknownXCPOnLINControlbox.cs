@@ -1148,6 +1148,8 @@ namespace GarroVik.Communication.LIN.Base
                     {
                         ((BabyLINII_DirectMode_PortWrapper)oSerialLIN).CloseFast();
                         oSerialLIN.Open();
+                        // the reopened adapter is in no mode: back to LIN master, as the search began
+                        InitSerialInterface(new ControlBox(), oSerial);
                     }
                     if (recursive) return iRetVal;
                     return Search4SlavesInternal(out lbSlaveList, oSerial, out oDeviceDetectionError, out bSupportXCPBroadcast, true);
