@@ -415,7 +415,7 @@ namespace ControlBoxSim
         private byte[] GetSeed(byte resource)
         {
             seedResource = resource;
-            if ((protection & resource) == 0) return Ok(0);
+            if ((protection & resource) == 0) return Ok(0, 0, 0, 0, 0);   // seed length 0 (unprotected), the answer as long as one with a seed
             seed = new byte[4];
             random.NextBytes(seed);
             return Ok(new byte[] { (byte)seed.Length }.Concat(seed).ToArray());
@@ -438,7 +438,7 @@ namespace ControlBoxSim
         {
             switch (mtaSpace)
             {
-                case SPACE_RAM: return Ram;
+                case SPACE_RAM: return RamSpace();   // SimDongle.cs
                 case SPACE_EEPROM: return forWrite ? downloadBuffer : Eeprom;
                 case SPACE_FLASH: return Flash;
                 case SPACE_ID: return IdData.TryGetValue((int)mtaAddress, out byte[] id) ? id : null;

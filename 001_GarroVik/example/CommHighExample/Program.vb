@@ -59,6 +59,7 @@ Public Module Program
                 Case "id" : IdAction()
                 Case "image" : ImageAction()
                 Case "files" : FilesAction()
+                Case "dongle" : DongleAction()
                 Case Else
                     Console.WriteLine("unknown action: " & action)
                     Return 1

@@ -34,7 +34,8 @@ Namespace CommHigh
 
 			clsFastDebugLogger.doFastLoggingDebugMode("verifyImageUploadCompareCheck", "START", "CT-CMD", enLogType.Debug, enLogStatus.SUCCESS)
 			'compare  image in cb by reading
-			oCommErr = UploadGlobalImage(oConnectedControlboxInfo, (iVerifyImageSize, bDongle))
+			' no size given (-1): the box's image size, as the size-asking upload reads it
+			oCommErr = If(iVerifyImageSize > 0, UploadGlobalImage(oConnectedControlboxInfo, (iVerifyImageSize, bDongle)), UploadGlobalImage(oConnectedControlboxInfo, bDongle))
 			If Not oCommErr.Item2.IsError Then
 				' The comparison assumes UploadGlobalImage has replaced CommData.EpromImage with
 				' what the box holds, so the snapshot is the image that was written and the

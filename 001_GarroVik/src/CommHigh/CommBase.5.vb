@@ -438,13 +438,13 @@ Namespace CommHigh
                 Return New SCommunicationError(ECommunicationError.CE_CONTROLBOXDEVICE_NOT_INITIALIZED)
             End If
 
-            Dim iLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DTCGISTATISTICS, oConnectedControlboxInfo.Controlbox.DeviceType)
-            '*** Commands : DTC/GI Statistics
-            bInfoData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DTCGISTATISTICS, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.ControlboxDongleConnectionState, oConnectedControlboxInfo.Controlbox.DeviceType)
+            '*** ID: dongle connection state
+            bInfoData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.ControlboxDongleConnectionState, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' The buffer is cleared before the read, and the value is accepted only when exactly
             ' iLength bytes arrive.
             Array.Clear(bInfoData, 0, bInfoData.Length)
-            oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DTCGISTATISTICS, bInfoData, iBytesRead, 1, ControlBoxXCP.EXCPErrorPacketCode.UNKNOWN)
+            oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.ControlboxDongleConnectionState, bInfoData, iBytesRead, 1, ControlBoxXCP.EXCPErrorPacketCode.UNKNOWN)
             ' A value that is not an EDongleConnectionState member is reported as NotConnected
             ' without an error. A failed or short read leaves Unknown and wraps the inner error.
             If Not oCommError.IsError = True AndAlso iBytesRead = iLength Then

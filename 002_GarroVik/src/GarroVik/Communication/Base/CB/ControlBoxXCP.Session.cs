@@ -297,7 +297,13 @@ namespace GarroVik.Communication.Base.CB
                 Array.Copy(r, 1, aReadData, iDone, Math.Min(iNow, r.Length - 1));
                 iDone += iNow;
             }
-            return new SCommunicationError(ECommunicationError.OK) { };
+            return new SCommunicationError(ECommunicationError.OK, iDone);
+        }
+
+        /// <summary>The parameter image (address only): the global parameters.</summary>
+        public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
+        {
+            return Read(EDataLocation.PARAMETER_GLOBAL, out aReadData, lAddress, iBytesToRead);
         }
 
         public override SCommunicationError ReadID(out byte[] aReadData, Enum lAddress, int iBytesToRead)
@@ -328,7 +334,13 @@ namespace GarroVik.Communication.Base.CB
                     XCPSetDownloadTiming(true);
                 }
             }
-            return new SCommunicationError(ECommunicationError.OK);
+            return new SCommunicationError(ECommunicationError.OK, iDone);
+        }
+
+        /// <summary>The parameter image (address only): the global parameters.</summary>
+        public override SCommunicationError Write(byte[] aWriteData, long lAddress, int iBytesToWrite)
+        {
+            return Write(EDataLocation.PARAMETER_GLOBAL, aWriteData, lAddress, iBytesToWrite);
         }
 
         #endregion

@@ -1,0 +1,42 @@
+Imports System.Diagnostics
+Imports System.IO
+
+''' <summary>
+''' CommHigh's dongle, accessory and flashing jobs through the example program (CommHighExample),
+''' which puts the simulated box behind the port named. UART ports are pseudo-terminals that Mono's
+''' SerialPort opens only with the modem-line stand-in preloaded, so the example runs in its own process.
+''' </summary>
+Public Class DeviceJobTests
+
+    Private Shared Function RunExample(ParamArray args As String()) As (Code As Integer, Output As String)
+        Dim sFolder As String = Path.GetDirectoryName(GetType(DeviceJobTests).Assembly.Location)
+        Dim oStart As New ProcessStartInfo("mono", "CommHighExample.exe " & String.Join(" ", args)) With {
+            .WorkingDirectory = sFolder, .UseShellExecute = False, .RedirectStandardOutput = True}
+        oStart.EnvironmentVariables("LD_PRELOAD") = Path.Combine(sFolder, "libptyserial.so")
+        oStart.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(oStart)
+            Dim sOutput As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return (p.ExitCode, sOutput)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DongleIsParametrizedVerifiedAndReadBack()
+        Dim r = RunExample("COM21", "dongle")
+        Assert.Contains("dongle connected: OK", r.Output)
+        Assert.Contains("parametrize: OK", r.Output)
+        Assert.Contains("verify: OK", r.Output)
+        Assert.Contains("dongle revision 0, device COMPACTneo, config 1.2.3, format DF_Binary", r.Output)
+        ' the parameter image written with the dongle data is committed to the box
+        Assert.Contains("box parameter 0x10: 42", r.Output)
+        Assert.Equal(0, r.Code)
+
+        ' no dongle plugged in: the check stops the job
+        r = RunExample("COM21", "dongle", "nodongle")
+        Assert.Contains("dongle connected: E_COMM_DONGLE_IS_NOT_CONNECTED_ERR", r.Output)
+        Assert.DoesNotContain("parametrize", r.Output)
+        Assert.Equal(2, r.Code)
+    End Sub
+
+End Class
