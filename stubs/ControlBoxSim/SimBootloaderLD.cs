@@ -9,6 +9,7 @@
 //    0x00 (error) for a wrong CRC or a page outside its flash;
 //  - 0x40 0x00 ready: with reset vector (or header) programmed and every page good the application is
 //    valid: the bootloader answers 0x40 and leaves (the box runs its application); else 0x00.
+// On LIN (SimBootloaderOnLin: the adapter in UART mode, 2400 8N1) the same bytes, error answer 0x55.
 // The box enters the bootloader on XCP PROGRAM_START (which erases the application), or sits in it from
 // power-up while its flash holds no valid application.
 using System;
@@ -29,6 +30,8 @@ namespace ControlBoxSim
         }
 
         public Version Version { get; set; } = new Version(1, 4);
+        /// <summary>The error answer: 0x00 on UART and CAN, 0x55 for the LD bootloader on LIN.</summary>
+        public byte ErrorAnswer { get; set; } = ERROR;
         /// <summary>MCU model the bootloader reports (EMCUModel numbering; 0x103C STM32F103RB).</summary>
         public ushort McuModel { get; }
         public int PageShift { get; }
@@ -98,12 +101,12 @@ namespace ControlBoxSim
             {
                 CrcErrors++;
                 pageFailed = true;
-                return ERROR;
+                return ErrorAnswer;
             }
             if ((page + 1) * PageSize > Flash.Length)
             {
                 pageFailed = true;
-                return ERROR;
+                return ErrorAnswer;
             }
             Array.Copy(packet, 3, Flash, page * PageSize, PageSize);
             programmed.Add(page);
@@ -115,7 +118,7 @@ namespace ControlBoxSim
         private byte[] Ready()
         {
             ApplicationValid = (resetVectorWritten || headerWritten) && !pageFailed;
-            if (!ApplicationValid) return new[] { ERROR };
+            if (!ApplicationValid) return new[] { ErrorAnswer };
             Active = false;
             return new[] { CMD_READY };
         }

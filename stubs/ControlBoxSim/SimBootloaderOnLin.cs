@@ -2,6 +2,7 @@
 // a master frame on PID 0x0A (a MISADEX command, or an XModem block as one long frame) goes, its
 // checksum checked, to each box whose bootloader (SimMISADEXBootloader on LIN) runs; their answer is
 // the frame of the next PID 0x0B header (boxes that answer at once collide on the wired-AND bus).
+// Bytes without a break (the adapter switched to UART mode) go to a box's LD bootloader (SimLDBootloader).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -30,6 +31,27 @@ namespace ControlBoxSim
                 next[8] = SimLinBus.Checksum(SimLinBus.ProtectedId(PID_REQUEST), next.Take(8).ToList());
                 answer = answer == null ? next : answer.Zip(next, (a, b) => (byte)(a & b)).ToArray();
             }
+        }
+
+        private static readonly List<byte> uart = new List<byte>();
+
+        /// <summary>
+        /// Bytes outside a LIN frame (no break: the adapter in UART mode) go to a box whose LD
+        /// bootloader runs; its answers follow them on the bus (null: no such box).
+        /// </summary>
+        internal static byte[] Uart(IList<SimControlBox> boxes, IList<byte> bytes)
+        {
+            SimLDBootloader bootloader = boxes.Select(b => b.Bootloader).OfType<SimLDBootloader>().FirstOrDefault(b => b.Active);
+            if (bootloader == null) return null;
+            uart.AddRange(bytes);
+            var replies = new List<byte>();
+            int used;
+            while (uart.Count > 0 && (used = bootloader.Take(uart, out byte[] reply)) > 0)
+            {
+                uart.RemoveRange(0, used);
+                if (reply != null) replies.AddRange(reply);
+            }
+            return replies.ToArray();
         }
 
         /// <summary>The answer frame for a PID_REQUEST header (once), or null.</summary>

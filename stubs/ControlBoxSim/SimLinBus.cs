@@ -127,8 +127,8 @@ namespace ControlBoxSim
                     if (isBreak != 0) { state = 1; return 0; }
                     byte[] bytes = new byte[len];
                     Marshal.Copy(data, bytes, 0, len);
-                    byte[] answer = null;
-                    foreach (byte b in bytes)
+                    byte[] answer = state == 0 ? SimBootloaderOnLin.Uart(boxes, bytes) : null;   // UART mode: no break
+                    foreach (byte b in answer == null ? bytes : new byte[0])
                     {
                         switch (state)
                         {

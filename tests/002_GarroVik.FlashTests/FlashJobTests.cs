@@ -35,3 +35,44 @@ namespace GarroVik.Communication.FlashTests
         }
     }
 }
+
+namespace GarroVik.Communication.FlashTests
+{
+    /// <summary>
+    /// The LD bootloader on LIN: the BabyLIN adapter switched to UART mode, the bootloader found by
+    /// Communication's detection (FlasherLIN hands no LD bootloader on) and flashed by the LD flasher;
+    /// the image's app header names an STM8, whose header page lies above the LIN page base 0x8400.
+    /// </summary>
+    public class LdBootloaderOnLinTests
+    {
+        [Fact]
+        public void ImageWithAppHeaderIsFlashedOverLin()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_lin.hex");
+            Assert.Contains("bootloader: LDBootloaderOnLIN, version 1.4.0", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, pages programmed 9, checksum errors 0", output);
+            string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
+            Assert.Contains("flash CRC " + image, output);
+            Assert.Equal(0, code);
+        }
+
+        [Fact]
+        public void PageWithWrongCrcIsAnsweredWithTheLinErrorByte()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_lin.hex", "noise");
+            Assert.Contains("flash: REPLY_UNEXPECTED", output);
+            Assert.Contains("device: in its bootloader, pages programmed 0, checksum errors 1", output);
+            Assert.Equal(2, code);
+        }
+
+        [Fact]
+        public void SilentBootloaderIsAPortError()
+        {
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("LIN1", "firmware/app_lin.hex", "silent");
+            Assert.Contains("bootloader: none found", output);
+            Assert.Contains("bootloader info: error SERIAL_PORT_ERROR", output);
+            Assert.Equal(2, code);
+        }
+    }
+}

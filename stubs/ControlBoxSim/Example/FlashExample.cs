@@ -9,6 +9,7 @@
 // Usage: mono CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]
 //        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]       (MISADEX on the BabyLIN bus)
 //        mono CommExample.exe CAN-COMn flash <file.hex>                  (LD bootloader on CAN)
+//        mono CommExample.exe LIN1 flash <file.hex>                      (LD bootloader on LIN, the adapter in UART mode)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
 //   running: the box runs its application until the flasher has it enter its bootloader.
 using System;
@@ -52,7 +53,9 @@ namespace CommExample
             bool can = port.StartsWith("CAN-", StringComparison.OrdinalIgnoreCase);
             if (can) port = port.Substring(4);
             SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
-                : can ? new SimLDBootloader(0x1017, 6, 1024) : (SimBootloader)new SimLDBootloader();
+                : can ? new SimLDBootloader(0x1017, 6, 1024)
+                // LIN1 with a hex file: the LD bootloader on LIN (an STM8S005K6, pages of 128 bytes from 0x8400, error answer 0x55)
+                : lin ? new SimLDBootloader(0x0A10, 7, 248) { ErrorAnswer = 0x55 } : (SimBootloader)new SimLDBootloader();
             // running: the box runs its application, the flasher has it enter its bootloader (XCP PROGRAM_START)
             bootloader.Active = mode != "running";
             bootloader.CorruptNextPage = mode == "noise";
@@ -62,12 +65,13 @@ namespace CommExample
             using (lin ? null : can ? new SimUsb2LogicDrive(new[] { box }, port) : new SimSerialPort(box, port))
             {
                 ECommunicationError result = Flash(port, flasher, can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
-                    : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
+                    : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : lin ? EBootloaderClasses.LD_LIN__R8C_STM32_FM4_STM8 : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
                     // the image as it lies in the device's flash (erased bytes after its end)
                     byte[] image = new byte[bootloader.Flash.Length];
-                    for (int i = 0; i < image.Length; i++) image[i] = i < parser.FlashData.FlashImageData.Length ? parser.FlashData.FlashImageData[i] : (byte)0xFF;
+                    int start = bootloader is SimLDBootloader && lin ? 0x8400 : 0;   // page 0 of the LD bootloader on LIN
+                    for (int i = 0; i < image.Length; i++) image[i] = start + i < parser.FlashData.FlashImageData.Length ? parser.FlashData.FlashImageData[start + i] : (byte)0xFF;
                     Console.WriteLine("image CRC " + SimBootloader.Crc16(image, 0, image.Length, 0xFFFF).ToString("X4"));
                 }
                 Console.WriteLine("device: " + (bootloader.Active ? "in its bootloader" : "left its bootloader, runs the application")
@@ -96,8 +100,10 @@ namespace CommExample
                     error = flasher.ReadFlashImageString(File.ReadAllText(file), true);
                     break;
                 default:
+                    // with its app header (app_lin.hex names an STM8); a file without one is read without the check
                     flasher = new clsFlasher(new IntelHexFileParser());
-                    error = flasher.ReadFlashImageFile(file, true);
+                    error = flasher.ReadFlashImageFile(file, false);
+                    if (error != ECommunicationError.OK) error = flasher.ReadFlashImageFile(file, true);
                     break;
             }
             Console.WriteLine("read " + Path.GetFileName(file) + " (" + flasher.FlashImageParser.GetType().Name + "): " + Text(error));
@@ -145,6 +151,7 @@ namespace CommExample
                     {
                         // nothing answered the detection: the bootloader of that kind is asked once more for its info
                         bootloader = kind == EBootloaderClasses.LD_CYPRESS ? (comm.SerialPort is ISharedPortWrapperLIN ? new CypressBootloaderOnLIN(comm.SerialPort) : (IBootloader)new CypressBootloaderOnUART(comm.SerialPort))
+                            : kind == EBootloaderClasses.LD_LIN__R8C_STM32_FM4_STM8 ? new LDBootloaderOnLIN(comm.SerialPort)
                             : kind == EBootloaderClasses.MISADEX_LIN ? new UnknownMISADEXBootloaderOnLIN((ISharedPortWrapperLIN)comm.SerialPort, 0) : (IBootloader)new UnknownMISADEXBootloaderOnUART(comm.SerialPort, 0);
                         bootloader.InitSerialInterface();
                         info = bootloader.GetBootloaderInfo(out StructBootloaderInfo _);
@@ -154,7 +161,9 @@ namespace CommExample
                     else
                     {
                         bootloader.PercentageUpdate = p => { if (p == 100) Console.WriteLine("  100 %"); };
+                        // the LD bootloader on LIN: FlasherLIN hands no LD bootloader on, the flasher of the LD bootloaders takes it
                         IConcreteFlasher concrete = kind == EBootloaderClasses.LD_CYPRESS ? new LDCypressFlasher(bootloader, flasher.FlashImageParser.FlashData)
+                            : kind == EBootloaderClasses.LD_LIN__R8C_STM32_FM4_STM8 ? new LDFlasher(bootloader, flasher.FlashImageParser.FlashData)
                             : (IConcreteFlasher)new MISADEXFlasher(bootloader, flasher.FlashImageParser.FlashData);
                         error = concrete.FlashFirmware();
                     }

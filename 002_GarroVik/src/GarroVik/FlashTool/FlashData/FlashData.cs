@@ -12,7 +12,8 @@ namespace GarroVik.FlashTool.FlashData
     [EditorBrowsable(EditorBrowsableState.Always)]
     public class FlashData : FlashDataAbstract
     {
-        public FlashData() : base()
+        /// <summary>The bootloader is Unknown until the app header found in the image names it.</summary>
+        public FlashData() : base(EBootloader.Unknown)
         {
             this.AppHeaderInfoParser = new FlashAppHeaderInfoParser(this.FlashImageData, 0);
         }
