@@ -172,7 +172,7 @@ namespace CommExample
                         Show("disconnect", error = cb.Disconnect());
                         return !error.IsError;
                     case "id":
-                        return Id(cb);
+                        return Id(cb, argument);
                     case "memory":
                         return Memory(cb);
                     case "commit":
@@ -188,11 +188,11 @@ namespace CommExample
                         Console.WriteLine("  box resets: " + boxes.Sum(b => b.Resets) + ", S0: " + boxes.Sum(b => b.S0Resets));
                         return !error.IsError;
                     case "faults":
-                        return Faults(cb);
+                        return Faults(cb, argument);
                     case "daq":
-                        return Daq(cb);
+                        return Daq(cb, argument);
                     case "image":
-                        return Image(cb);
+                        return Image(cb, argument);
                     case "errors":
                         // an unknown user command (the box answers with an error packet), a write to
                         // its ID data (refused), then a read over a line that corrupts the box's frames
@@ -214,7 +214,8 @@ namespace CommExample
             }
         }
 
-        private static bool Id(ControlBox cb)
+        /// <summary>Version and ID data; item: the name of the ID item to read instead of the product name.</summary>
+        private static bool Id(ControlBox cb, string item)
         {
             SCommunicationError error = cb.GetVersion(out StructVersionInfo info);
             Show("version", error);
@@ -222,8 +223,9 @@ namespace CommExample
             Console.WriteLine("  firmware " + info.FirmwareVersion + ", bootloader " + info.BootloaderVersion + ", config " + info.ConfigVersion
                 + ", diag " + info.DiagVersion + ", user command protocol " + info.UserCMDProtocolVersion);
             Console.WriteLine("  product type " + info.InternalProductType + ", bus " + info.BusType + ", unique ID hash " + info.UniqueIDHash.ToString("X8"));
-            error = cb.ReadID(out byte[] name, ECBIDData.DISPLAYED_PRODUCT_NAME, 8);
-            Show("product name", error);
+            ECBIDData id = item == null ? ECBIDData.DISPLAYED_PRODUCT_NAME : (ECBIDData)Enum.Parse(typeof(ECBIDData), item);
+            error = cb.ReadID(out byte[] name, id, 8);
+            Show(item == null ? "product name" : "ID " + id, error);
             Console.WriteLine("  " + System.Text.Encoding.ASCII.GetString(name).TrimEnd('\0'));
             return !error.IsError;
         }
@@ -258,9 +260,18 @@ namespace CommExample
             return !error.IsError;
         }
 
-        private static bool Faults(ControlBox cb)
+        /// <summary>Fault log read, decoded and cleared; entry: one entry number to read first.</summary>
+        private static bool Faults(ControlBox cb, string entry)
         {
-            SCommunicationError error = cb.ReadFaultEntries(out List<StructFaultEntry> faults);
+            SCommunicationError error;
+            if (entry != null)
+            {
+                int length = 0;
+                Show("read fault entry " + entry, error = cb.ReadFaultEntry(out byte[] data, int.Parse(entry), ref length));
+                if (error.IsError) return false;
+                Console.WriteLine("  " + BitConverter.ToString(data));
+            }
+            error = cb.ReadFaultEntries(out List<StructFaultEntry> faults);
             Show("read fault log", error);
             if (error.IsError) return false;
             foreach (StructFaultEntry fault in faults)
@@ -283,7 +294,12 @@ namespace CommExample
         private static bool Pdp(Communication comm, string port, SimControlBox box)
         {
             comm.PortName = port;
-            var handset = new GarroVik.Communication.VirtualHandset.PDP.PDPVirtualHandsetLIN((GarroVik.Communication.Wrapper.LIN.ISharedPortWrapperLIN)comm.SerialPort)
+            if (!(comm.SerialPort is GarroVik.Communication.Wrapper.LIN.ISharedPortWrapperLIN lin))
+            {
+                Console.WriteLine("not a LIN port: " + port);
+                return false;
+            }
+            var handset = new GarroVik.Communication.VirtualHandset.PDP.PDPVirtualHandsetLIN(lin)
             {
                 SendPID = new byte[] { 34 },
                 ReceivePID = new byte[] { 35 },
@@ -327,10 +343,15 @@ namespace CommExample
         /// MFT header), written to the box's image area (EEPROM 0x100), committed, read back and parsed
         /// (FactoryFWtoPCConverter).
         /// </summary>
-        private static bool Image(ControlBox cb)
+        private static bool Image(ControlBox cb, string voltage)
         {
             const int C_IMAGE_AREA = 0x100;
-            var pc = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100 { Mode = GarroVik.Communication.UART.Parameter.EDeviceMode.DUMMY, Voltage = 0.7 };
+            var pc = new GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100 { Mode = GarroVik.Communication.UART.Parameter.EDeviceMode.DUMMY, Voltage = voltage == null ? 0.7 : double.Parse(voltage, System.Globalization.CultureInfo.InvariantCulture) };
+            if (!pc.Validate(out List<string> refused))
+            {
+                Console.WriteLine("  PC parameters refused: " + string.Join("; ", refused));
+                return false;
+            }
             var image = (GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryFWImage_V100)GarroVik.Communication.UART.Parameter.FactoryPCtoFWConverter<GarroVik.Communication.UART.Parameter.COMAPCTneo_FactoryPCParameter_V100>.ToFwImage(pc);
             Console.WriteLine("  built: " + image.RawData.Length + " bytes, MFT header valid " + image.ValidMFTHeader);
             SCommunicationError error;
@@ -372,7 +393,8 @@ namespace CommExample
             return BitConverter.ToUInt16(position, 0) > start;
         }
 
-        private static bool Daq(ControlBox cb)
+        /// <summary>A DAQ list of the box's position and time; address: where the position entry points instead.</summary>
+        private static bool Daq(ControlBox cb, string address)
         {
             if (!(cb is ControlBoxXCP xcp))
             {
@@ -388,7 +410,8 @@ namespace CommExample
             Show("alloc ODT", xcp.XCPAllocODT(0, 1));
             Show("alloc ODT entries", xcp.XCPAllocODTEntries(0, 0, 2));
             Show("set DAQ pointer", xcp.XCPSetDAQPtr(0, 0, 0));
-            Show("write DAQ position", xcp.XCPWriteDAQ(new ControlBoxXCP.StructReadWriteDAQODTEntry { Address = SimControlBox.RAM_POSITION, DAQElementSize = 2, BitOffset = 0xFF }));
+            Show("write DAQ position", error = xcp.XCPWriteDAQ(new ControlBoxXCP.StructReadWriteDAQODTEntry { Address = address == null ? SimControlBox.RAM_POSITION : Convert.ToInt32(address, 16), DAQElementSize = 2, BitOffset = 0xFF }));
+            if (error.IsError) return false;
             Show("write DAQ ticks", xcp.XCPWriteDAQ(new ControlBoxXCP.StructReadWriteDAQODTEntry { Address = SimControlBox.RAM_TICKS, DAQElementSize = 4, BitOffset = 0xFF }));
             Show("select list", xcp.XCPStartStopDAQList(ControlBoxXCP.EStartStopDAQList.SELECT, 0, out int firstPid));
             Show("start", error = xcp.XCPStartStopSynch(ControlBoxXCP.EStartStopSynchDAQList.START_SELECTED, true, false));
