@@ -76,3 +76,34 @@ namespace GarroVik.Communication.FlashTests
         }
     }
 }
+
+namespace GarroVik.Communication.FlashTests
+{
+    /// <summary>The other image formats through the bootloader they are for: a plain TEA file (MISADEX), a SolleDex container with Cypress rows.</summary>
+    public class ImageFormatFlashTests
+    {
+        [Fact]
+        public void TeaFileIsFlashedThroughTheMisadexBootloader()
+        {
+            // the parser hands the encrypted image whole; it is sent from its first byte, padded to whole pages
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.tea");
+            Assert.Contains("read app.tea (TeaHexFileParser): ok", output);
+            Assert.Contains("bootloader: UnknownMISADEXBootloaderOnUART, version 2.1.0", output);
+            Assert.Contains("flash: ok", output);
+            string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
+            Assert.Contains("left its bootloader, runs the application, blocks programmed 9, checksum errors 0, flash CRC " + image, output);
+            Assert.Equal(0, code);
+        }
+
+        [Fact]
+        public void ContainerWithCypressRowsIsFlashedThroughTheCypressBootloader()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.jos");
+            Assert.Contains("read app.jos (SolleDex): ok", output);
+            Assert.Contains("bootloader: CypressBootloaderOnUART, version 1.30.0", output);
+            Assert.Contains("flash: ok", output);
+            Assert.Contains("device: left its bootloader, runs the application, rows programmed 4, checksum errors 0", output);
+            Assert.Equal(0, code);
+        }
+    }
+}

@@ -6,7 +6,7 @@
 // the port flashers (FlasherCOM, FlasherCAN), the bootloader protocols (LDBootloader, LDCANBootloader,
 // CypressBootloaderOnUART, UnknownMISADEXBootloaderOnUART/OnLIN) and the flashers (LDFlasher,
 // LDCypressFlasher, MISADEXFlasher); the program prints what they report and what the device holds.
-// Usage: mono CommExample.exe COMn flash <file.hex|file.cyacd|file.jos> [noise|silent]
+// Usage: mono CommExample.exe COMn flash <file.hex|file.cyacd|file.jos|file.tea> [noise|silent]
 //        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]       (MISADEX on the BabyLIN bus)
 //        mono CommExample.exe CAN-COMn flash <file.hex>                  (LD bootloader on CAN)
 //        mono CommExample.exe LIN1 flash <file.hex>                      (LD bootloader on LIN, the adapter in UART mode)
@@ -47,7 +47,7 @@ namespace CommExample
             IHexFileParser parser = flasher.FlashImageParser;
             // the bootloader the image is for: Cypress rows, an encrypted (TEA) container image for MISADEX, else LD
             bool cypress = CypressRows(parser) != null;
-            bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64;
+            bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64 || parser is TeaHexFileParser;
             bool lin = port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase);
             // CAN-COMn: a USB2LOGICdrive adapter on COMn with a CAN box behind it (an FM3, MB9BF504N, pages of 64 bytes)
             bool can = port.StartsWith("CAN-", StringComparison.OrdinalIgnoreCase);
@@ -92,6 +92,11 @@ namespace CommExample
             {
                 case ".cyacd":
                     flasher = new clsFlasher(new CypressParser());
+                    error = flasher.ReadFlashImageFile(file, true);
+                    break;
+                case ".tea":
+                    // the encrypted image as it is (TeaHexFileParser)
+                    flasher = new clsFlasher(new TeaHexFileParser());
                     error = flasher.ReadFlashImageFile(file, true);
                     break;
                 case ".jos":

@@ -1,3 +1,4 @@
+using System;
 using System.ComponentModel;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.FlashTool.AppHeader;
@@ -21,6 +22,28 @@ namespace GarroVik.FlashTool.FlashData
         public FlashData(EBootloader oSupportedBootloaderType) : base(oSupportedBootloaderType)
         {
             this.AppHeaderInfoParser = new FlashAppHeaderInfoParser(this.FlashImageData, 0);
+        }
+
+        /// <summary>
+        /// An image handed in whole (a TEA or LOGIClink file) goes to the start of the block, erased
+        /// bytes after it: it is written from its first byte to its last.
+        /// </summary>
+        public override byte[] FlashImageData
+        {
+            get { return base.FlashImageData; }
+            set
+            {
+                if (value == null || value.Length >= C_FLASH_SIZE)
+                {
+                    base.FlashImageData = value;
+                    return;
+                }
+                byte[] aBlock = createEmptyFlashImage();
+                Array.Copy(value, aBlock, value.Length);
+                this.FirstStartAddress = 0;
+                this.LastAddress = value.Length - 1;
+                this.Empty = value.Length == 0;
+            }
         }
 
         /// <summary>First byte to write: the lowest address the file holds, as index into the block.</summary>
