@@ -39,4 +39,24 @@ Public Class DeviceJobTests
         Assert.Equal(2, r.Code)
     End Sub
 
+    <Fact>
+    Public Sub FirmwareIsFlashedThroughTheBootloader()
+        Dim r = RunExample("COM21", "flash", "firmware/app_stm32.hex")
+        Assert.Contains("load app_stm32.hex: OK", r.Output)
+        Assert.Contains("bootloader version: OK", r.Output)
+        Assert.Contains("Bootloader 1.4.0", r.Output)
+        Assert.Contains("flash: OK", r.Output)
+        ' the box left its bootloader holding the image
+        Assert.Contains("device: runs its application, pages programmed 7", r.Output)
+        Dim sImage As String = r.Output.Substring(r.Output.IndexOf("image CRC ") + 10, 4)
+        Assert.Contains("flash CRC " & sImage, r.Output)
+        Assert.Equal(0, r.Code)
+
+        ' a record whose checksum does not fit: the file is refused before the port is opened
+        r = RunExample("COM21", "flash", "firmware/app_stm32_corrupt.hex")
+        Assert.Contains("load app_stm32_corrupt.hex: Pilot_failed_timeout", r.Output)
+        Assert.DoesNotContain("open", r.Output)
+        Assert.Equal(2, r.Code)
+    End Sub
+
 End Class

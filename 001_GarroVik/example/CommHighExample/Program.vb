@@ -60,6 +60,7 @@ Public Module Program
                 Case "image" : ImageAction()
                 Case "files" : FilesAction()
                 Case "dongle" : DongleAction()
+                Case "flash" : FlashAction()
                 Case Else
                     Console.WriteLine("unknown action: " & action)
                     Return 1

@@ -763,8 +763,11 @@ namespace GarroVik.FlashTool.AppHeader
                         return EMCUFamilyType.RENESAS_RL78;
                     }
                     //STM32F10X family 
-                    else if ((int)MCUModel >= (int)EMCUModel.STM32F100CB &&
-                        (int)MCUModel <= (int)EMCUModel.STM32F103C8)
+                    else if (((int)MCUModel >= (int)EMCUModel.STM32F100CB &&
+                        (int)MCUModel <= (int)EMCUModel.STM32F103C8) ||
+                        // the STM32F10x models the header search takes (0x600..0x603)
+                        ((int)MCUModel >= (int)EMCUModel.STM32F100_LOW_VAL_OR_STM32F100RB &&
+                        (int)MCUModel <= (int)EMCUModel.STM32F103VC))
                     {
                         return EMCUFamilyType.STM32F10X;
                     }
