@@ -2,13 +2,16 @@
 // native LOGIClink API library, which cannot be had here. It simulates one dongle on USB: Scan
 // reports it, Connect takes its address, fields read back what was written per access level, and
 // LIN traffic (direct mode, packets, wake-up pulses) goes over the simulated LIN bus in the
-// BabyLIN stand-in library (libBabyLIN.so, stubs/BabyLIN), where a simulated slave can answer.
+// BabyLIN stand-in library (libBabyLIN.so, stubs/BabyLIN), where a simulated slave can answer;
+// in LIN slave mode the dongle listens to the bus, answers the headers of the IDs given a
+// response and reports the frames of the IDs it was asked to receive.
 // Only the members the communication library (002) calls. Compiled into LOGIClinkAPINet.dll.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
+using System.Threading;
 
 namespace LOGIClinkAPINet
 {
@@ -27,6 +30,9 @@ namespace LOGIClinkAPINet
 
         private readonly Dictionary<(ll_parameter_access_level_t, uint), byte[]> fields = new Dictionary<(ll_parameter_access_level_t, uint), byte[]>();
         private readonly Dictionary<byte, byte[]> linSlaveResponses = new Dictionary<byte, byte[]>();
+        private readonly HashSet<byte> linSlaveReceived = new HashSet<byte>();
+        private Thread linSlave;
+        private volatile bool linSlaveListening;
         private readonly HashSet<string> hookedCallbacks = new HashSet<string>();
         private bool connected;
         private DateTime connectedSince;
@@ -113,6 +119,7 @@ namespace LOGIClinkAPINet
                 return ll_status_t.ll_status_not_connected;
             }
             LINExitDirectMode();
+            StopSlave();
             connected = false;
             return ll_status_t.ll_status_success;
         }
@@ -124,7 +131,12 @@ namespace LOGIClinkAPINet
                 return ll_status_t.ll_status_not_connected;
             }
             LINExitDirectMode();
-            linSlaveResponses.Clear();
+            StopSlave();
+            lock (linSlaveResponses)
+            {
+                linSlaveResponses.Clear();
+                linSlaveReceived.Clear();
+            }
             linMode = ll_lin_mode.LIN_SLAVE_MODE;
             return ll_status_t.ll_status_success;
         }
@@ -356,6 +368,10 @@ namespace LOGIClinkAPINet
             {
                 return ll_status_t.ll_status_not_connected;
             }
+            if (ll_mode != ll_lin_mode.LIN_SLAVE_MODE)
+            {
+                StopSlave();
+            }
             linMode = ll_mode;
             linBaudRate = uBaudRate;
             return ll_status_t.ll_status_success;
@@ -367,6 +383,7 @@ namespace LOGIClinkAPINet
             {
                 return ll_status_t.ll_status_not_connected;
             }
+            StopSlave();
             linBaudRate = uBaudRate;
             directMode = true;
             SimLinBus_attach(C_BUS_LISTENER, 1);
@@ -424,7 +441,8 @@ namespace LOGIClinkAPINet
         /// <summary>
         /// As master the packet is sent (direction out) or requested (direction in) at once and
         /// reported by the LIN response event, under the frame identifier it was given (0..63, as
-        /// the callers compare it); as slave it is kept as the answer to its PID.
+        /// the callers compare it); as slave it is kept as the answer to its PID (direction out)
+        /// or its PID's frames are reported (direction in) until the packet is removed.
         /// </summary>
         public ll_status_t LINAddResponseToPacket(byte bAddress, ll_lin_msg_direction ll_Direction, byte[] aSendBuffer, byte bPersistent)
         {
@@ -438,7 +456,12 @@ namespace LOGIClinkAPINet
             }
             if (linMode == ll_lin_mode.LIN_SLAVE_MODE)
             {
-                linSlaveResponses[bAddress] = (byte[])aSendBuffer.Clone();
+                lock (linSlaveResponses)
+                {
+                    if (ll_Direction == ll_lin_msg_direction.LIN_MSG_DIR_IN) linSlaveReceived.Add(bAddress);
+                    else linSlaveResponses[bAddress] = (byte[])aSendBuffer.Clone();
+                }
+                StartSlave();
                 return ll_status_t.ll_status_success;
             }
             byte pid = ProtectedId(bAddress);
@@ -467,7 +490,11 @@ namespace LOGIClinkAPINet
 
         public ll_status_t LINRemoveResponseToPacket(byte bAddress)
         {
-            linSlaveResponses.Remove(bAddress);
+            lock (linSlaveResponses)
+            {
+                linSlaveResponses.Remove(bAddress);
+                linSlaveReceived.Remove(bAddress);
+            }
             return connected ? ll_status_t.ll_status_success : ll_status_t.ll_status_not_connected;
         }
 
@@ -480,6 +507,99 @@ namespace LOGIClinkAPINet
             SimLinBus_break();
             Raise(LINWakeUpCompleteCBEvent, nameof(LINWakeUpCompleteCBEvent), new LINWakeUp());
             return ll_status_t.ll_status_success;
+        }
+
+        private void StartSlave()
+        {
+            if (linSlaveListening || directMode)
+            {
+                return;
+            }
+            SimLinBus_attach(C_BUS_LISTENER, 1);
+            linSlaveListening = true;
+            linSlave = new Thread(SlaveListen) { IsBackground = true, Name = "LOGIClink LIN slave" };
+            linSlave.Start();
+        }
+
+        private void StopSlave()
+        {
+            if (!linSlaveListening)
+            {
+                return;
+            }
+            linSlaveListening = false;
+            linSlave.Join(1000);
+            SimLinBus_attach(C_BUS_LISTENER, 0);
+        }
+
+        /// <summary>
+        /// LIN slave mode: follows the bus byte by byte (sync, protected identifier, data and
+        /// checksum; a pause of 10 ms ends a frame), answers a header whose ID has a response with
+        /// that response and its checksum, and reports the frame of an ID to receive.
+        /// </summary>
+        private void SlaveListen()
+        {
+            byte[] b = new byte[1];
+            var frame = new List<byte>();
+            int state = 0, echo = 0;   // 0 idle, 1 sync seen, 2 receiving a frame, 3 our own answer coming back
+            byte pid = 0;
+            while (linSlaveListening)
+            {
+                if (SimLinBus_read(C_BUS_LISTENER, b, 1, 10) != 1)
+                {
+                    if (state == 2 && frame.Count > 1) SlaveReceived(pid, frame);
+                    state = 0;
+                    continue;
+                }
+                switch (state)
+                {
+                    case 0:
+                        state = b[0] == C_SYNC ? 1 : 0;
+                        break;
+                    case 1:
+                        pid = b[0];
+                        byte id = (byte)(pid & 0x3F);
+                        byte[] answer;
+                        bool receive;
+                        lock (linSlaveResponses)
+                        {
+                            linSlaveResponses.TryGetValue(id, out answer);
+                            receive = linSlaveReceived.Contains(id);
+                        }
+                        frame.Clear();
+                        state = ProtectedId(id) != pid ? (b[0] == C_SYNC ? 1 : 0) : answer != null ? 3 : receive ? 2 : 0;
+                        if (state == 3)
+                        {
+                            byte[] response = answer.Concat(new[] { Checksum(pid, answer) }).ToArray();
+                            echo = response.Length;
+                            SimLinBus_write(response, response.Length);
+                        }
+                        break;
+                    case 2:
+                        frame.Add(b[0]);
+                        if (frame.Count == 9)
+                        {
+                            SlaveReceived(pid, frame);
+                            state = 0;
+                        }
+                        break;
+                    case 3:
+                        state = --echo > 0 ? 3 : 0;
+                        break;
+                }
+            }
+        }
+
+        /// <summary>A frame of an ID to receive: data and checksum, reported by the LIN response or the checksum event.</summary>
+        private void SlaveReceived(byte pid, List<byte> frame)
+        {
+            byte[] data = frame.Take(frame.Count - 1).ToArray();
+            if (Checksum(pid, data) != frame[frame.Count - 1])
+            {
+                Raise(LINCrcMissmatchCBEvent, nameof(LINCrcMissmatchCBEvent), pid);
+                return;
+            }
+            Raise(LINResponseCBEvent, nameof(LINResponseCBEvent), new LINResponse { pid = (byte)(pid & 0x3F), data = data, length = (byte)data.Length });
         }
 
         private void SendHeaderAndData(byte bAddress, byte[] data)

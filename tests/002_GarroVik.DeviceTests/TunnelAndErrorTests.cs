@@ -52,6 +52,39 @@ namespace GarroVik.Communication.DeviceTests
             Assert.Equal(0x11223344u, info.UniqueIDHash);
             Assert.False(cb.Disconnect().IsError);
         }
+
+        [Fact]
+        public void PdpHandsetThroughTheTunnelDrivesTheBox()
+        {
+            // the dongle as LIN slave: it answers the box's key header (34) and reports its height frames (35)
+            comm.PortName = "LIN-LL0";
+            var handset = new VirtualHandset.PDP.PDPVirtualHandsetLIN((Wrapper.LIN.ISharedPortWrapperLIN)comm.SerialPort)
+            {
+                SendPID = new byte[] { 34 },
+                ReceivePID = new byte[] { 35 },
+            };
+            short shown = -1;
+            handset.ReceivedPackage += (sender, e) =>
+            {
+                if (handset.Parse(e.Data) is VirtualHandset.PDP.DataTypes.DisplayHeight height) shown = height.Height;
+            };
+            Assert.False(handset.Connect("LIN-LL0").IsError);
+            SimLinBus.StartHandsetMaster(box0, 34, 35);
+            try
+            {
+                Assert.False(handset.SendUp(100, VirtualHandset.DataTypes.EMotorGroups.MotorGroup1, false, false).IsError);
+                System.Threading.Thread.Sleep(600);
+                Assert.False(handset.StopCommandExecution().IsError);
+                System.Threading.Thread.Sleep(200);
+                Assert.True(box0.Position > 500);
+                Assert.Equal(box0.Position, shown);
+            }
+            finally
+            {
+                SimLinBus.StopHandsetMaster();
+                handset.Disconnect();
+            }
+        }
     }
 
     /// <summary>The slave search on the BabyLIN when two slaves share a node address.</summary>
