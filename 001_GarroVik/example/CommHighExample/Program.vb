@@ -59,6 +59,8 @@ Public Module Program
                 Case "id" : IdAction()
                 Case "image" : ImageAction()
                 Case "files" : FilesAction()
+                Case "faults" : FaultsAction()
+                Case "diagnosis" : DiagnosisAction()
                 Case "dongle" : DongleAction()
                 Case "flash" : FlashAction()
                 Case Else

@@ -192,8 +192,8 @@ Partial Public Class CommBase
                 Dim aReadArray As Byte()
                 Dim iReadDataLength As Integer = 0
 
-                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.NumberOfErrorEntriesCounter, oConnectedControlboxInfo.Controlbox.DeviceType)
-                scError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.NumberOfErrorEntriesCounter, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
+                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.TOTAL_FAULTS_SINCE_CLEAR, oConnectedControlboxInfo.Controlbox.DeviceType)
+                scError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.TOTAL_FAULTS_SINCE_CLEAR, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
 
                 If Not scError.IsError AndAlso iReadDataLength >= 0 Then
                     If aReadArray IsNot Nothing AndAlso aReadArray.Length >= 2 Then
@@ -206,10 +206,10 @@ Partial Public Class CommBase
                 End If
 
                 iReadDataLength = 0
-                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.WarningCounter, oConnectedControlboxInfo.Controlbox.DeviceType)
+                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.OPERATION_TIME, oConnectedControlboxInfo.Controlbox.DeviceType)
                 ' Overwrites scError from the error counter read, so the returned status reflects
-                ' only the warning counter read.
-                scError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.WarningCounter, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
+                ' only this read (the operation time the fault parser stores with each entry).
+                scError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.OPERATION_TIME, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
 
                 If Not scError.IsError AndAlso iReadDataLength >= 0 Then
                     If aReadArray IsNot Nothing AndAlso aReadArray.Length >= 4 Then
@@ -279,8 +279,8 @@ Partial Public Class CommBase
                 End If
 
 
-                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.NumberOfErrors, oConnectedControlboxInfo.Controlbox.DeviceType)
-                oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.NumberOfErrors, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
+                aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.CURRENT_NUMBER_OF_FAULTS, oConnectedControlboxInfo.Controlbox.DeviceType)
+                oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.CURRENT_NUMBER_OF_FAULTS, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
 
                 If Not oError.IsError AndAlso iReadDataLength >= 0 Then
                     ' Only the first byte is used, so the count is 0 to 255.
@@ -315,8 +315,8 @@ Partial Public Class CommBase
                         iFaultEntryLength = oFaultEntryBase.getDataElementLength(Fault.FaultEntryAbstractBase.EFaultEntryElementType.MeasurementValue, oMPLAttributeProgress, 0)
 
                         iReadDataLength = 0
-                        aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DiagnosticFaultLength, oConnectedControlboxInfo.Controlbox.DeviceType)
-                        oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DiagnosticFaultLength, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
+                        aReadArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FAULT_ENTRY_LENGTH, oConnectedControlboxInfo.Controlbox.DeviceType)
+                        oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FAULT_ENTRY_LENGTH, aReadArray, iReadDataLength, 1, CType(&HFF, EXCPErrorPacketCode))
 
                         ' A non-zero DiagnosticFaultLength from the box overrides the platform
                         ' default. Zero or a failed read keeps the default.

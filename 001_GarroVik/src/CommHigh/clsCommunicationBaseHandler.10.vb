@@ -98,12 +98,12 @@ Namespace CommHigh
             'Read CB device data to local image
             Dim iNumOfElementsRead As Integer = 0
             ' The buffer is sized for the LCL length entry of this box's device type.
-            Dim abtReadData() As Byte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LCLLengthControlbox, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim abtReadData() As Byte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
             Dim retError As EXCPErrorPacketCode = EXCPErrorPacketCode.UNDEFINED_E
 
             ' Success is judged only by the number of elements read. retError is not evaluated
             ' afterwards.
-            Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.LCLLengthControlbox, abtReadData, iNumOfElementsRead, 1, retError)
+            Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.LENGTH_OF_LOCAL_PARAM, abtReadData, iNumOfElementsRead, 1, retError)
 
             'Get the length and convert from little to big endian (Motorola to intel low to high)
             If iNumOfElementsRead > 0 Then

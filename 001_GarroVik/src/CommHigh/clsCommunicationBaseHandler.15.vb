@@ -454,9 +454,9 @@ Namespace CommHigh
 				Return False
 			End If
 
-			byArr = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BRANDING_DATA, oConnectedControlboxInfo.Controlbox.DeviceType)
+			byArr = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EE_IMAGE_CUSTOMER_ID, oConnectedControlboxInfo.Controlbox.DeviceType)
 			Array.Clear(byArr, 0, byArr.Length)
-			oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BRANDING_DATA, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
+			oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EE_IMAGE_CUSTOMER_ID, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
 
 			If ((Not oSCommError.IsError) AndAlso iBytesRead >= 0) Then
 				' The whole response buffer is converted into one integer and cast to enBranding.
@@ -470,7 +470,7 @@ Namespace CommHigh
 					' There is a 2 ms pause after each failed attempt, including the last one.
 					For iTries As Integer = 0 To iMaxTries
 						iBytesRead = 0
-						oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BRANDING_DATA, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
+						oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EE_IMAGE_CUSTOMER_ID, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
 						If (Not oSCommError.IsError) AndAlso iBytesRead >= 0 Then
 							Exit For
 						End If

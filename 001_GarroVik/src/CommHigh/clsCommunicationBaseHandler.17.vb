@@ -485,7 +485,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 oDiagnosisData.ParametrizationUserInfo = strUser
             End If
 
-            oDiagnosisData.ProductionData = readIDDataParsed(oConnectedControlboxInfo, ECBIDData.CID_PRODUCTION_DATA)
+            oDiagnosisData.ProductionData = readIDDataParsed(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION)
 
             Dim strProductionRawData As String = ""
             ' This result does not decide the outcome, because nResult is reassigned by the
@@ -511,7 +511,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Next
             Dim strSerialNumber As String = ""
             ' If there is no production data entry, SerialNumber is stored as "".
-            Dim oDiagnosisCBInfoDataSerialNumber As clsDiagnosisCBInfoData = lstDiagnosisCBInfoData.Find(Function(o As clsDiagnosisCBInfoData) o.CBInfoID = CInt(ECBIDData.CID_PRODUCTION_DATA))
+            Dim oDiagnosisCBInfoDataSerialNumber As clsDiagnosisCBInfoData = lstDiagnosisCBInfoData.Find(Function(o As clsDiagnosisCBInfoData) o.CBInfoID = CInt(ECBIDData.PRODUCTION_INFORMATION))
             If Not oDiagnosisCBInfoDataSerialNumber Is Nothing Then
                 ' The 10-byte parse needs both the CB_LIN_XCP class and the
                 ' UnknownXCPOnLINControlbox runtime type. Every other box is parsed as 6 bytes.

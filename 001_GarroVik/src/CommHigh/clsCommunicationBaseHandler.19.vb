@@ -36,9 +36,9 @@ Namespace CommHigh
                 readAllFaultEntries(oConnectedControlboxInfo)
 
                 'fault entry count
-                Dim bArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FaultEntryCountTotal, oConnectedControlboxInfo.Controlbox.DeviceType)
+                Dim bArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.TOTAL_FAULTS_SINCE_CLEAR, oConnectedControlboxInfo.Controlbox.DeviceType)
                 Dim argIstartPosition As Integer = 0
-                errCode = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FaultEntryCountTotal, bArray, argIstartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
+                errCode = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.TOTAL_FAULTS_SINCE_CLEAR, bArray, argIstartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
 
                 If (False = errCode.IsError AndAlso 0 <= argIstartPosition AndAlso (False = (bArray Is Nothing)) AndAlso 2 <= bArray.Length) Then
                     ' The total count is a 16-bit value with bArray(1) as the high byte. For
@@ -50,9 +50,9 @@ Namespace CommHigh
                 End If
 
                 'systime
-                bArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.RunTimeInfo, oConnectedControlboxInfo.Controlbox.DeviceType)
+                bArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.OPERATION_TIME, oConnectedControlboxInfo.Controlbox.DeviceType)
                 Dim argIstartPosition2 As Integer = 0
-                errCode = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.RunTimeInfo, bArray, argIstartPosition2, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
+                errCode = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.OPERATION_TIME, bArray, argIstartPosition2, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
                 If (False = errCode.IsError AndAlso 0 <= argIstartPosition2 AndAlso (False = (bArray Is Nothing)) AndAlso 4 <= bArray.Length) Then
                     ' The run time comes from the first four bytes as an unsigned 32-bit value. A
                     ' failed read or fewer than four bytes gives 0.
@@ -97,8 +97,8 @@ Namespace CommHigh
             End If
 
             'read fault entry count
-            resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FaultEntryCount, oConnectedControlboxInfo.Controlbox.DeviceType)
-            sCommunicationError = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FaultEntryCount, resultCode, iStartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
+            resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.CURRENT_NUMBER_OF_FAULTS, oConnectedControlboxInfo.Controlbox.DeviceType)
+            sCommunicationError = Me.readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.CURRENT_NUMBER_OF_FAULTS, resultCode, iStartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
             If False = sCommunicationError.IsError Then
 
                 If 0 <= iStartPosition Then
@@ -137,8 +137,8 @@ Namespace CommHigh
 
                         Dim statusLength As Integer = oFaultEntryInstance.getDataElementLength(Fault.FaultEntryAbstractBase.EFaultEntryElementType.Status, sFirmwareVersion, 0)
                         iStartPosition = 0
-                        resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FaultEntryFormat, oConnectedControlboxInfo.Controlbox.DeviceType)
-                        sCommunicationError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FaultEntryFormat, resultCode, iStartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
+                        resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FAULT_ENTRY_LENGTH, oConnectedControlboxInfo.Controlbox.DeviceType)
+                        sCommunicationError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.FAULT_ENTRY_LENGTH, resultCode, iStartPosition, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE)
                         If False = sCommunicationError.IsError Then
                             If 0 <= iStartPosition Then
                                 ' The FaultEntryFormat value overrides the per-version default

@@ -135,9 +135,20 @@ namespace CommExample
                 if (action == "connect" && argument != null)
                 {
                     // one node by its address (send PID, receive PID, node address), after the search
-                    // that puts the adapter into LIN master mode
-                    UnknownXCPOnLINControlbox.Search4Slaves(out _, comm.SerialPort, out _, out _);
-                    var box = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, byte.Parse(argument) });
+                    // that puts the adapter into LIN master mode; on CAN by its command and response
+                    // identifiers (0x600 + 2n, 0x601 + 2n) behind the recognised adapter
+                    byte node = byte.Parse(argument);
+                    ControlBox box;
+                    if (can)
+                    {
+                        GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.Connect(comm.SerialPort);
+                        box = new GarroVik.Communication.CAN.Base.UnknownXCPOnCANControlbox(comm.SerialPort, new byte[] { 0x06, (byte)(2 * node), 0x06, (byte)(2 * node + 1) });
+                    }
+                    else
+                    {
+                        UnknownXCPOnLINControlbox.Search4Slaves(out _, comm.SerialPort, out _, out _);
+                        box = new UnknownXCPOnLINControlbox(comm.SerialPort, new byte[] { 8, 9, node });
+                    }
                     error = box.Connect();
                     Show("connect node " + argument, error);
                     if (!error.IsError) Show("disconnect", box.Disconnect());
