@@ -59,4 +59,20 @@ Public Class DeviceJobTests
         Assert.Equal(2, r.Code)
     End Sub
 
+    <Fact>
+    Public Sub LogiclinkLayerParametersAreWrittenVerifiedAndCleared()
+        Dim r = RunExample("USB-LL0", "logiclink")
+        Assert.Contains("image version: OK", r.Output)
+        Assert.Contains("verify: OK", r.Output)
+        Assert.Contains("upload: OK, parameter 10 = 01-02, parameter 11 = 2A", r.Output)
+        ' the cleared runtime layer holds the parameters no more
+        Assert.Contains("clear layers: OK" & vbLf & "upload: ERR_COMM_COMMUNICATION_UPLOAD_SINGLE_PARAMETER", r.Output)
+        Assert.Equal(0, r.Code)
+
+        ' a parameter definition of another config version is refused before anything is written
+        r = RunExample("USB-LL0", "logiclink", "2.0")
+        Assert.Contains("image version: eWrongParameterStructureVersion", r.Output)
+        Assert.DoesNotContain("download", r.Output)
+    End Sub
+
 End Class

@@ -63,6 +63,7 @@ Public Module Program
                 Case "diagnosis" : DiagnosisAction()
                 Case "dongle" : DongleAction()
                 Case "flash" : FlashAction()
+                Case "logiclink" : LogiclinkAction()
                 Case Else
                     Console.WriteLine("unknown action: " & action)
                     Return 1

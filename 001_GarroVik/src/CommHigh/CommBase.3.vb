@@ -239,9 +239,9 @@ Namespace CommHigh
         ''' <param name="oConnectedControlboxInfo">connected controlbox info object</param>
         <MethodImpl(MethodImplOptions.Synchronized)> _
         Public Function ClearLayers(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal oParameterType As Accessory.LOGIClink.EParameterLayers, ByVal bAllLayerAbove As Boolean, ByVal bClearActiveLayer As Boolean) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
-            ' Only eLOGIClink2 is accepted. Other device types get eWrongDeviceType without any
+            ' Only a LOGIClink is accepted. Other device types get eWrongDeviceType without any
             ' device access.
-            If oConnectedControlboxInfo.Controlbox.DeviceType = DataTypes.EDevice.eLOGIClink2 Then
+            If oConnectedControlboxInfo.Controlbox.DeviceType = DataTypes.EDevice.LOGIClink Then
                 Dim info = CType(oConnectedControlboxInfo.Controlbox, Accessory.LOGIClink).ClearLayers(oParameterType, bAllLayerAbove, bClearActiveLayer)
                 If info.IsError Then
                     Return (enCommunicationErrors.eCommLOGIClinkError, info)
