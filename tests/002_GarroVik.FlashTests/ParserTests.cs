@@ -50,7 +50,9 @@ namespace GarroVik.Communication.FlashTests
         {
             var parser = new TeaHexFileParser();
             Assert.Equal(ECommunicationError.OK, parser.readHexData(Convert.ToBase64String(new byte[] { 0x5A, 0xA5, 0x10 })));
-            Assert.Equal(new byte[] { 0x5A, 0xA5, 0x10 }, parser.FlashData.FlashImageData);
+            // at the start of the flash block, written from its first byte to its last
+            Assert.Equal(new byte[] { 0x5A, 0xA5, 0x10, 0xFF }, new ArraySegment<byte>(parser.FlashData.FlashImageData, 0, 4));
+            Assert.Equal(3, parser.FlashData.FlashImageSize);
             Assert.Throws<FormatException>(() => parser.readHexData("not base64!"));
         }
     }

@@ -55,6 +55,8 @@ namespace GarroVik.FlashTool.FlashData
         {
             this.ImageFormat = flashImageFormat;
             FlashImageData = flashImage;
+            // the container element holds the whole image (none: Cypress rows only)
+            this.Empty = flashImage == null || flashImage.Length == 0;
             this.AppHeaderInfoParser = appHeaderParser;
             this.FirstStartAddress = iStartAddr;
             this.LastAddress = iEndAddr;
