@@ -2,7 +2,7 @@
 // a master frame on PID 0x0A (a MISADEX command, or an XModem block as one long frame) goes, its
 // checksum checked, to each box whose bootloader (SimMISADEXBootloader on LIN) runs; their answer is
 // the frame of the next PID 0x0B header (boxes that answer at once collide on the wired-AND bus).
-// Bytes without a break (the adapter switched to UART mode) go to a box's LD bootloader (SimLDBootloader).
+// Bytes without a break (the adapter switched to UART mode) go to a box's LD or Cypress bootloader.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -36,12 +36,12 @@ namespace ControlBoxSim
         private static readonly List<byte> uart = new List<byte>();
 
         /// <summary>
-        /// Bytes outside a LIN frame (no break: the adapter in UART mode) go to a box whose LD
-        /// bootloader runs; its answers follow them on the bus (null: no such box).
+        /// Bytes outside a LIN frame (no break: the adapter in UART mode) go to a box whose LD or
+        /// Cypress bootloader runs; its answers follow them on the bus (null: no such box).
         /// </summary>
         internal static byte[] Uart(IList<SimControlBox> boxes, IList<byte> bytes)
         {
-            SimLDBootloader bootloader = boxes.Select(b => b.Bootloader).OfType<SimLDBootloader>().FirstOrDefault(b => b.Active);
+            SimBootloader bootloader = boxes.Select(b => b.Bootloader).FirstOrDefault(b => (b is SimLDBootloader || b is SimCypressBootloader) && b.Active);
             if (bootloader == null) return null;
             uart.AddRange(bytes);
             var replies = new List<byte>();
