@@ -67,10 +67,14 @@ namespace ControlBoxSim
             byte[] production = new byte[32];
             for (int i = 0; i < production.Length; i++) production[i] = (byte)(uniqueIdHash >> (8 * (i % 4)) ^ i);
             IdData[0x10] = production;              // production information
-            IdData[0x18] = System.Text.Encoding.ASCII.GetBytes("SIM-DMS\0");
+            IdData[0x18] = System.Text.Encoding.ASCII.GetBytes("SIM-DMS".PadRight(30, '\0'));   // displayed product name, 30 bytes
             SetId(0x19, 0x21, 0x00);                 // internal product type
             SetId(0x33, 16, 0);                      // fault entry length
             SetId(0x34, 32, 0);                      // maximum fault list entries
+            InitProductionData();                    // IU characteristic, product info, HW calibration (SimProductionData.cs)
+            SetId(0x11, 0x00, 0x02);                 // room for the global parameters: the parameter image (EEPROM), 512 bytes
+            SetId(0x77, 0x00, 0x02);                 // room for the factory parameters (the same EEPROM)
+            SetId(0x78, 0x00, 0x02);                 // room for the adaptive parameters (the same EEPROM)
             for (int i = 0; i < Eeprom.Length; i++) Eeprom[i] = (byte)(i * 7);
             Eeprom[0x10] = 50;                       // two parameters with limits the firmware checks at commit
             Eeprom[0x11] = 120;
@@ -465,6 +469,8 @@ namespace ControlBoxSim
         {
             if (mtaSpace == SPACE_EEPROM && (protection & RESOURCE_CAL) != 0) return Error(ERR_ACCESS_LOCKED);
             if (mtaSpace == SPACE_FLASH && (protection & RESOURCE_PGM) != 0) return Error(ERR_ACCESS_LOCKED);
+            if (IsWritableId) return WriteId(data);   // SimParametrizationInfo.cs
+            if (IsProductionId) return WriteProductionId(data);   // SimProductionData.cs
             if (mtaSpace == SPACE_ID || mtaSpace == SPACE_FAULTS) return Error(ERR_ACCESS_DENIED);
             byte[] space = Space(true);
             if (space == null) return Error(ERR_SEQUENCE);      // parameters only after a begin of download

@@ -195,12 +195,12 @@ Namespace CommHigh
                 Return New SCommunicationError(ECommunicationError.EC_COMM_ERR_CB_NOT_INITIALIZED)
             End If
 
-            iCBIDSize = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.ECBFactoryParametersSize, oConnectedControlboxInfo.Controlbox.DeviceType)
-            aImageSize = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.ECBFactoryParametersSize, oConnectedControlboxInfo.Controlbox.DeviceType)
+            iCBIDSize = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
+            aImageSize = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' Zeroing the buffer makes any bytes the read does not fill convert as zero.
             Array.Clear(aImageSize, 0, aImageSize.Length)
 
-            tError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.ECBFactoryParametersSize,
+            tError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM,
                                        aImageSize, iMaxCommand, 1, otErrCode)
             If Not tError.IsError Then
                 ' Only the first iCBIDSize bytes form the size, so a longer buffer does not change
@@ -231,11 +231,11 @@ Namespace CommHigh
                 Return New SCommunicationError(ECommunicationError.EC_COMM_ERR_CB_NOT_INITIALIZED)
             End If
 
-            iCBIDSize = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.ECBAdaptiveParametersSize, oConnectedControlboxInfo.Controlbox.DeviceType)
-            aImageSize = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.ECBAdaptiveParametersSize, oConnectedControlboxInfo.Controlbox.DeviceType)
+            iCBIDSize = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
+            aImageSize = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
             Array.Clear(aImageSize, 0, aImageSize.Length)
 
-            tError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.ECBAdaptiveParametersSize,
+            tError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM,
                                        aImageSize, iMaxCommand, 1, otErrCode)
 
             If Not tError.IsError Then

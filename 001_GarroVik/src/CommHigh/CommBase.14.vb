@@ -44,15 +44,15 @@ Namespace CommHigh
                 Return New SCommunicationError(ECommunicationError.GET_IMAGE_SIZE_CONFIG_NOT_DEFINED)
             End If
 
-            Dim iSize As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.IMAGE_SIZE, _
+            Dim iSize As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, _
                                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
-            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.IMAGE_SIZE, _
+            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, _
                                                                                            oConnectedControlboxInfo.Controlbox.DeviceType)
             ' The buffer is zeroed so that any byte the read leaves unfilled decodes as 0.
             System.Array.Clear(aByte, 0, aByte.Length)
 
             oError = ReadIDDataLowLevel(oConnectedControlboxInfo, _
-                                        ECBIDData.IMAGE_SIZE, _
+                                        ECBIDData.LENGTH_OF_LOCAL_PARAM, _
                                         aByte, _
                                         iOffset, _
                                         1, ControlBoxXCP.EXCPErrorPacketCode.NONE)
@@ -85,14 +85,14 @@ Namespace CommHigh
                 Return New SCommunicationError(ECommunicationError.GET_IMAGE_SIZE_CONFIG_NOT_DEFINED)
             End If
 
-            Dim iSize As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.EEPROM_IMAGE_SIZE, _
+            Dim iSize As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, _
                                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
-            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EEPROM_IMAGE_SIZE, _
+            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, _
                                                                                            oConnectedControlboxInfo.Controlbox.DeviceType)
             System.Array.Clear(aByte, 0, aByte.Length)
 
             oError = ReadIDDataLowLevel(oConnectedControlboxInfo, _
-                                        ECBIDData.EEPROM_IMAGE_SIZE, _
+                                        ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, _
                                         aByte, _
                                         iOffset, _
                                         1, ControlBoxXCP.EXCPErrorPacketCode.NONE)
@@ -520,11 +520,11 @@ Namespace CommHigh
             Dim aByte() As Byte
             Dim iOffset As Integer = 0
 
-            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.METADATA_LOCATION, _
+            aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EE_IMAGE_METADATA_OFFSET_AND_LENGTH, _
                                                                                            oConnectedControlboxInfo.Controlbox.DeviceType)
 
             oError = ReadIDDataLowLevel(oConnectedControlboxInfo, _
-                                       ECBIDData.METADATA_LOCATION, _
+                                       ECBIDData.EE_IMAGE_METADATA_OFFSET_AND_LENGTH, _
                                        aByte, _
                                        iOffset, _
                                        1, ControlBoxXCP.EXCPErrorPacketCode.NONE)

@@ -447,9 +447,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             End If
         End If
 
-        ' The write always goes to EEPROM, at the parser's address for this ID and with the
-        ' parser's full length for this device type.
-        oCommunicationError = oConnectedControlboxInfo.Controlbox.Write(EDataLocation.EEPROM, aDataWrite, oConnectedControlboxInfo.CBIDInfoParser.getAddress(oCBID), oConnectedControlboxInfo.CBIDInfoParser.getLength(oCBID, oConnectedControlboxInfo.Controlbox.DeviceType, False))
+        ' The write goes to the ID data (as CommBase's WriteIDDataLowLevel writes it), at the
+        ' parser's address for this ID and with the parser's full length for this device type.
+        oCommunicationError = oConnectedControlboxInfo.Controlbox.Write(EDataLocation.ID, aDataWrite, oConnectedControlboxInfo.CBIDInfoParser.getAddress(oCBID), oConnectedControlboxInfo.CBIDInfoParser.getLength(oCBID, oConnectedControlboxInfo.Controlbox.DeviceType, False))
 
         If oCommunicationError.HasInternalPacketInfo Then
             oPacketInfo = oCommunicationError.InternalPacketInfo

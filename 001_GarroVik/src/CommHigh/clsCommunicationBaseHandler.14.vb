@@ -132,19 +132,19 @@ Namespace CommHigh
 
             Dim i As Integer = 0
             Dim arrIDData As Byte()
-            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.FACTORY_FLASH_AREA_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             ' -1 means the box is not initialized and -2 means the read failed. Both are below 1,
             ' which getGlobalParameterImageSize treats as no size.
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then
                 Return -1
             End If
-            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.FACTORY_FLASH_AREA_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             ' Clearing first means bytes the read does not fill stay zero before the conversion.
             Array.Clear(arrIDData, 0, arrIDData.Length)
 
-            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.FACTORY_FLASH_AREA_SIZE, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
+            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.MAX_AVAILABLE_LENGTH_OF_FACTORY_PARAM, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
                 ' Only the first iBytes bytes, the result length for this ID on this device type,
                 ' are converted.
                 i = clsConvert.convertByteArray2Int32(arrIDData, 0, iBytes, False)
@@ -159,16 +159,16 @@ Namespace CommHigh
 
             Dim i As Integer = 0
             Dim arrIDData As Byte()
-            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.NRAM_FLASH_AREA_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then
                 Return -1
             End If
-            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.NRAM_FLASH_AREA_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             Array.Clear(arrIDData, 0, arrIDData.Length)
 
-            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.NRAM_FLASH_AREA_SIZE, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
+            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.MAX_AVAILABLE_LENGTH_OF_ADAPTIVE_PARAM, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
                 i = clsConvert.convertByteArray2Int32(arrIDData, 0, iBytes, False)
             Else
                 Return -2
@@ -181,16 +181,16 @@ Namespace CommHigh
 
             Dim i As Integer = 0
             Dim arrIDData As Byte()
-            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_READ_LENGTH_LPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then
                 Return -1
             End If
-            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_READ_LENGTH_LPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             Array.Clear(arrIDData, 0, arrIDData.Length)
 
-            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.MAX_READ_LENGTH_LPC, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
+            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.LENGTH_OF_LOCAL_PARAM, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
                 i = clsConvert.convertByteArray2Int32(arrIDData, 0, iBytes, False)
             Else
                 Return -2
@@ -220,13 +220,13 @@ Namespace CommHigh
 
             Dim i As Integer = 0
             Dim arrIDData As Byte()
-            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.GLOBAL_DATAFLASH_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iBytes As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then
                 Return -1
             End If
-            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.GLOBAL_DATAFLASH_SIZE, oConnectedControlboxInfo.Controlbox.DeviceType)
+            arrIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
             Array.Clear(arrIDData, 0, arrIDData.Length)
-            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.GLOBAL_DATAFLASH_SIZE, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
+            If Me.readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.MAX_AVAILABLE_LENGTH_FOR_GLOBAL_PARAM, arrIDData, i, 1, ControlBoxXCP.EXCPErrorPacketCode.NO_ERROR) Then
                 i = clsConvert.convertByteArray2Int32(arrIDData, 0, iBytes, False)
             Else
                 Return -2

@@ -50,13 +50,13 @@ Namespace CommHigh
                     iReturnValue = -2
                 End If
             Else
-                iLengthOfID = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+                iLengthOfID = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
                 strParametrizationUserInfo = ""
-                bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_INFOS_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+                bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
                 ' The buffer is zeroed so that a short read leaves NULs behind, and the Trim
                 ' removes them.
                 Array.Clear(bufBinaryList, 0, bufBinaryList.Length)
-                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_INFOS_USERPC, bufBinaryList, iReturnValue, 1)) Then
+                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_USER_INFO, bufBinaryList, iReturnValue, 1)) Then
                     iReturnValue = -2
                 Else
                     ' Only the first iLengthOfID bytes are decoded, because the parser's buffer
@@ -80,7 +80,7 @@ Namespace CommHigh
             ' Here the parser is queried before the initialization check, and the out string is
             ' set to "" first. On -1 the caller therefore gets an empty string, whereas
             ' readParametrizationUserInfo leaves its string untouched on -1.
-            iLengthOfID = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+            iLengthOfID = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
             strParametrizationDateTimeInfo = ""
 
             If (Not oConnectedControlboxInfo.IsControlboxInitialized) Then
@@ -96,9 +96,9 @@ Namespace CommHigh
                     iReturnValue = -2
                 End If
             Else
-                bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+                bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
                 Array.Clear(bufBinaryList, 0, bufBinaryList.Length)
-                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_INFOS_DATETIME, bufBinaryList, iReturnValue, 1)) Then
+                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_DATE_INFO, bufBinaryList, iReturnValue, 1)) Then
                     iReturnValue = -2
                 Else
                     strParametrizationDateTimeInfo = System.Text.Encoding.ASCII.GetString(bufBinaryList, 0, iLengthOfID).Trim(ControlChars.NullChar)
@@ -174,7 +174,7 @@ Namespace CommHigh
             Dim iLength As Integer
             Dim i As Integer
             Dim iReturnValue As Integer = 0
-            Dim iMaximumLengthOfID As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iMaximumLengthOfID As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             ' The string is cut to the ID's result-code length before anything else, so longer
             ' input is silently shortened rather than rejected.
@@ -186,7 +186,7 @@ Namespace CommHigh
                 Return -1
             End If
 
-            bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_INFOS_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             ' The buffer must be at least as long as the result-code length, because the string
             ' was only cut to that length. Positions beyond the string keep whatever
@@ -195,9 +195,9 @@ Namespace CommHigh
                 bufBinaryList(i) = CByte(Asc(strParametrizationInfo.Chars(i)))
             Next
 
-            iReturnValue = writeIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_INFOS_USERPC, bufBinaryList)
+            iReturnValue = writeIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_USER_INFO, bufBinaryList)
 
-            iLength = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_INFOS_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            iLength = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' Success means the low-level write reported exactly getLength bytes for this ID. A
             ' short write or any other value becomes -2, and a success value is positive so
             ' callers can test with >= 0.
@@ -213,7 +213,7 @@ Namespace CommHigh
             Dim iLength As Integer
             Dim i As Integer
             Dim iReturnValue As Integer = 0
-            Dim iMaximumLengthOfID As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iMaximumLengthOfID As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             If (strParametrizationInfo.Length > iMaximumLengthOfID) Then
                 strParametrizationInfo = strParametrizationInfo.Substring(0, iMaximumLengthOfID)
@@ -223,15 +223,15 @@ Namespace CommHigh
                 Return -1
             End If
 
-            bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+            bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             For i = 0 To strParametrizationInfo.Length - 1
                 bufBinaryList(i) = CByte(Asc(strParametrizationInfo.Chars(i)))
             Next
 
-            iReturnValue = writeIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_INFOS_DATETIME, bufBinaryList)
+            iReturnValue = writeIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_DATE_INFO, bufBinaryList)
 
-            iLength = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+            iLength = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
             If (iReturnValue <> iLength) Then
                 Return -2
             Else
@@ -264,7 +264,7 @@ Namespace CommHigh
             Dim strDateTime As String = ""
             ' This overload is called without a device type, unlike the write path, which limits
             ' by the box's device type.
-            Dim iMaxLength As Integer = oCBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_INFOS_DATETIME, EDevice.DONT_CARE)
+            Dim iMaxLength As Integer = oCBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, EDevice.DONT_CARE)
 
             Try
                 ' Uses German formatting. If the conversion throws, it falls back to short date

@@ -1,0 +1,76 @@
+Imports ControlBoxSim
+Imports GarroVik.CommHigh
+
+''' <summary>
+''' Parameter images (global, adaptive, factory), S0 reset and restart through clsCommHigh's command
+''' handler, made with 012's session as a program start makes it, against a simulated box on LIN1.
+''' </summary>
+Public Class SimBoxImageTests : Implements IDisposable
+
+    Private ReadOnly oBox As New SimControlBox(0, &H11223344UI)
+    Private ReadOnly oHandler As clsCommunicationCMDHandler
+
+    Public Sub New()
+        SimLinBus.Attach(oBox)
+        oHandler = New clsCommHigh(New GarroVik.clsSessionData()).CommunicationCMDHandler
+        oHandler.COMPort = "LIN1"
+        Assert.True(oHandler.initControlboxOpenPort())
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.connectControlbox(False))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oHandler.disconnectControlbox(True)
+        SimLinBus.Attach()
+    End Sub
+
+    <Fact>
+    Public Sub GlobalImageIsDownloadedCommittedAndVerified()
+        ' the box's room for the global parameters is the image size
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.uploadImage())
+        Assert.Equal(oBox.Eeprom, oHandler.EpromImage)
+        oHandler.EpromImage(&H10) = 42
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.downloadImage(True, True, False))
+        Assert.Equal(42, oBox.Eeprom(&H10))
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.verifyImage())
+        ' who parametrized the box went to its ID data, not into the image
+        Assert.True(oBox.IdData.ContainsKey(&H1C) AndAlso oBox.IdData.ContainsKey(&H1D))
+        Assert.Equal(CByte((&H1C * 7) And &HFF), oBox.Eeprom(&H1C))
+    End Sub
+
+    <Fact>
+    Public Sub ValueOutsideTheBoxLimitsIsNotCommitted()
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.uploadImage())
+        oHandler.EpromImage(&H10) = 150
+        Assert.NotEqual(GarroVik.enCommunicationErrors.OK, oHandler.downloadImage(True, True, False))
+        Assert.Equal(50, oBox.Eeprom(&H10))
+        Assert.NotEqual(GarroVik.enCommunicationErrors.OK, oHandler.verifyImage())
+    End Sub
+
+    <Fact>
+    Public Sub AdaptiveAndFactoryImagesAreDownloadedAndVerified()
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.uploadAdaptiveImage(oBox.Eeprom.Length))
+        Dim aAdaptive As Byte() = CType(oHandler.EpromImage.Clone(), Byte())
+        aAdaptive(&H11) = 99
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.downloadAdaptiveImage(aAdaptive))
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.verifyAdaptiveImage(aAdaptive))
+        Assert.Equal(99, oBox.Eeprom(&H11))
+
+        Dim aFactory As Byte() = CType(aAdaptive.Clone(), Byte())
+        aFactory(&H11) = 33
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.downloadFactoryImage(aFactory))
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.verifyFactoryImage(aFactory))
+        Assert.Equal(33, oBox.Eeprom(&H11))
+        ' an image that differs from the box's does not verify
+        Assert.NotEqual(GarroVik.enCommunicationErrors.OK, oHandler.verifyFactoryImage(aAdaptive))
+    End Sub
+
+    <Fact>
+    Public Sub S0ResetAndRestartReachTheBox()
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.sendS0ResetCMDAllConnectedControlboxList())
+        Assert.Equal(1, oBox.S0Resets)
+        Dim iResets As Integer = oBox.Resets
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.sendRestartDeviceCMD())
+        Assert.Equal(iResets + 1, oBox.Resets)
+    End Sub
+
+End Class
