@@ -7,8 +7,7 @@
 // the XOR of all before it.
 //  - GET_ID 0x94 0x16 0x01 0x01: 0x96 0x01 0x01 major minor build (its firmware version);
 //  - READ 0x95 0x04 count address(2): 0x96 0x05 and four bytes from its memory (count of them used);
-//  - WRITE 0x99 0x03 count address(2) four bytes: stores count bytes, 0x93 0x06 0x00 (0xFF past its memory);
-//  - ENTER_BOOTLOADER 0x93 0x05 0x01: 0x93 0x07 0x01.
+//  - WRITE 0x99 0x03 count address(2) four bytes: stores count bytes, 0x93 0x06 0x00 (0xFF past its memory).
 // Other telegrams (the identify command of newer units, the version channels of other handsets) go
 // unanswered, as by a handset that does not know them. A pause of more than 20 ms between bytes ends
 // a telegram that is not complete.
@@ -24,9 +23,7 @@ namespace ControlBoxSim
 
         /// <summary>The parameter memory (EEPROM) the handset keeps its layout in.</summary>
         public byte[] Memory { get; } = Enumerable.Repeat((byte)0xFF, MemorySize).ToArray();
-        public Version Firmware { get; set; } = new Version(1, 7, 2);
-        /// <summary>Set once the handset was asked to enter its bootloader.</summary>
-        public bool BootloaderRequested { get; private set; }
+        public Version Firmware { get; } = new Version(1, 7, 2);
 
         private readonly List<byte> telegram = new List<byte>();
         private DateTime lastByte = DateTime.MinValue;
@@ -74,11 +71,6 @@ namespace ControlBoxSim
                 if (count > 4 || address + count > MemorySize) return Answer(0x06, 0xFF);
                 Array.Copy(t, 5, Memory, address, count);
                 return Answer(0x06, 0x00);
-            }
-            if (t[0] == 0x93 && t[1] == 0x05 && t[2] == 0x01)
-            {
-                BootloaderRequested = true;
-                return Answer(0x07, 0x01);
             }
             return null;
         }

@@ -25,6 +25,10 @@ namespace ControlBoxSim
         };
 
         public List<SimControlBox> Boxes { get; }
+        /// <summary>Adapter mode (command 0x03).</summary>
+        private byte mode;
+        /// <summary>A handset on the HS bus (SimHsTouch): in the HS bus mode (2) all but the adapter's own commands go to it.</summary>
+        public SimHsTouch Handset { get; set; }
 
         public SimUsb2LogicDrive(IEnumerable<SimControlBox> boxes, string portName) : base(portName)
         {
@@ -46,6 +50,13 @@ namespace ControlBoxSim
         {
             while (received.Count > 0)
             {
+                if (mode == 2 && Handset != null && !AdapterCommand())
+                {
+                    byte[] answer = Handset.Receive(received[0]);
+                    received.RemoveAt(0);
+                    if (answer != null) Write(answer);
+                    continue;
+                }
                 int length;
                 if (received[0] == ADAPTER && received.Count >= 2)
                     length = commandLength.TryGetValue(received[1], out int n) ? n : 0;
@@ -65,8 +76,16 @@ namespace ControlBoxSim
             }
         }
 
+        /// <summary>A whole adapter command at the start of what was received, its checksum fitting (the adapter's commands arrive in one piece).</summary>
+        private bool AdapterCommand()
+        {
+            int length = received[0] == ADAPTER && received.Count >= 2 && commandLength.TryGetValue(received[1], out int n) ? n : 0;
+            return length > 0 && received.Count >= length && received[length - 1] == Checksum(received.Take(length).ToArray(), length - 1);
+        }
+
         private void Adapter(byte[] frame)
         {
+            if (frame[1] == 0x03) mode = frame[2];
             Write(frame[1] == 0x04 ? System.Text.Encoding.ASCII.GetBytes("usb2logicdrive") : OK);
         }
 
