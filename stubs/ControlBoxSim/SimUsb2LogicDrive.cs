@@ -29,6 +29,8 @@ namespace ControlBoxSim
         private byte mode;
         /// <summary>A handset on the HS bus (SimHsTouch): in the HS bus mode (2) all but the adapter's own commands go to it.</summary>
         public SimHsTouch Handset { get; set; }
+        /// <summary>A power supply on the HS bus (SimPowerSupply, SimAccessoryPowerSupply.cs), answering in the HS bus mode like a handset.</summary>
+        public SimPowerSupply PowerSupply { get; set; }
 
         public SimUsb2LogicDrive(IEnumerable<SimControlBox> boxes, string portName) : base(portName)
         {
@@ -53,6 +55,13 @@ namespace ControlBoxSim
                 if (mode == 2 && Handset != null && !AdapterCommand())
                 {
                     byte[] answer = Handset.Receive(received[0]);
+                    received.RemoveAt(0);
+                    if (answer != null) Write(answer);
+                    continue;
+                }
+                if (mode == 2 && PowerSupply != null && !AdapterCommand())
+                {
+                    byte[] answer = PowerSupply.Receive(received[0]);
                     received.RemoveAt(0);
                     if (answer != null) Write(answer);
                     continue;

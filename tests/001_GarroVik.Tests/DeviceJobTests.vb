@@ -75,4 +75,21 @@ Public Class DeviceJobTests
         Assert.DoesNotContain("download", r.Output)
     End Sub
 
+    <Fact>
+    Public Sub PowerSupplyParametersAreDownloadedAndVerified()
+        Dim r = RunExample("COM21", "powersupply")
+        Assert.Contains("LOGICpower 1.0.3", r.Output)
+        Assert.Contains("upload: OK", r.Output)
+        Assert.Contains("download: OK", r.Output)
+        Assert.Contains("verify: OK", r.Output)
+        Assert.Contains("power supply maximum current: 45", r.Output)
+        Assert.Equal(0, r.Code)
+
+        ' an EEPROM layout the power supply does not have: nothing is written
+        r = RunExample("COM21", "powersupply", "2.0")
+        Assert.Contains("download: E_COMM_POWER_SUPPLY_WRITE_ERR", r.Output)
+        Assert.Contains("power supply maximum current: 40", r.Output)
+        Assert.Equal(2, r.Code)
+    End Sub
+
 End Class

@@ -40,4 +40,29 @@ Public Module AccessoryActions
         Console.WriteLine("upload: " & eResult.ToString() & String.Concat(lstRead.Select(Function(kvp) ", parameter " & kvp.Key & " = " & BitConverter.ToString(kvp.Value))))
     End Sub
 
+    ''' <summary>powersupply [version]: a LOGICpower on the HS bus of a USB2LOGICdrive adapter on the
+    ''' port (COMn). Detects and connects it, reads its parameters, changes the maximum current,
+    ''' downloads and verifies them with the EEPROM layout version given (default 1.0.0), reads them
+    ''' back.</summary>
+    Public Sub PowerSupplyAction()
+        Dim oSupply As New ControlBoxSim.SimPowerSupply()
+        Using oAdapter As New ControlBoxSim.SimUsb2LogicDrive(New ControlBoxSim.SimControlBox() {}, Port) With {.PowerSupply = oSupply}
+            If Not Show("detect", Cmd.InitControlboxOpenPort(False, EDeviceClasses.PowerSupply)) Then Return
+            Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+            Console.WriteLine("  " & Cmd.CommHandler.FirstConnectedControlboxInfo.Controlbox.DeviceType.ToString() & " " & Cmd.CommHandler.FirstConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.FirmwareVersion.ToString())
+            Dim sParameter As String = Nothing
+            If Not Show("upload", Cmd.SetFirst().UploadPowerSupplyParameter(sParameter).OverallResult.Item1) Then Return
+            Console.WriteLine("  " & sParameter)
+            ' the maximum current (parameter 6, the seventh in the layout, two bytes at image offset 12) set to 45
+            Dim aParameter As Byte() = GarroVik.Tools.Utilities.clsConvert.convertHexStringToBytes(sParameter)
+            aParameter(12) = 45 : aParameter(13) = 0
+            sParameter = GarroVik.Tools.Utilities.clsConvert.convertBytesToHexString(aParameter)
+            Dim oLayout As Version = If(ActionArgs.Length > 0, New Version(ActionArgs(0)), New Version(1, 0, 0))
+            Show("download", Cmd.SetFirst().DownloadPowerSupplyParameter(sParameter, oLayout, True).OverallResult.Item1)
+            Show("verify", Cmd.SetFirst().VerifyPowerSupplyParameter(sParameter, oLayout).OverallResult.Item1)
+            Console.WriteLine("power supply maximum current: " & BitConverter.ToUInt16(oSupply.Eeprom(6), 0))
+            Cmd.SetAll().DisconnectControlboxCloseCOMPort()
+        End Using
+    End Sub
+
 End Module

@@ -64,6 +64,7 @@ Public Module Program
                 Case "dongle" : DongleAction()
                 Case "flash" : FlashAction()
                 Case "logiclink" : LogiclinkAction()
+                Case "powersupply" : PowerSupplyAction()
                 Case Else
                     Console.WriteLine("unknown action: " & action)
                     Return 1

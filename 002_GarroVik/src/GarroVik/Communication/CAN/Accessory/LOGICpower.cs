@@ -555,7 +555,12 @@ namespace GarroVik.Communication.CAN.Accessory
 
             aReadData = new byte[iBytesToRead];
 
-            oVersion = new Version(0, 0, 0);
+            // the layout of the unit's firmware (as GetVersion last read it)
+            EReturnValue = GetEEPROMParameterIDofVersion(ControlboxVersionInfo.FirmwareVersion.ToString(), out oVersion);
+            if (EReturnValue.IsError)
+            {
+                return EReturnValue;
+            }
             EReturnValue = Read(out aRW_ByteList, oVersion);
             if (EReturnValue.IsError)
             {
