@@ -68,9 +68,9 @@ Public Class SimBoxConnectionTests : Implements IDisposable
         Dim oGui As New CommGUI(New GarroVik.clsSessionData(), "LIN1", True)
         Try
             oGui.CommHandler.ConnectionCheckThread.addInfoCOMStatusDelegate(Sub(lst) lstReports.Enqueue(lst))
-            Assert.True(fnWaitFor(Function(o) o.DeviceInfo.ConnectionType <> EDeviceConnectionType.NONE AndAlso o.DisplayNameAndVersion.EndsWith("2.5.1") AndAlso Not o.InvalidBranding))
+            Assert.True(fnWaitFor(Function(o) o.Connection AndAlso o.DisplayNameAndVersion.EndsWith("2.5.1") AndAlso Not o.InvalidBranding))
             oBox.Answering = False
-            Assert.True(fnWaitFor(Function(o) o.DeviceInfo.ConnectionType = EDeviceConnectionType.NONE))
+            Assert.True(fnWaitFor(Function(o) Not o.Connection AndAlso o.DeviceInfo.ConnectionType = EDeviceConnectionType.NONE))
         Finally
             oGui.CommHandler.ConnectionCheckThread.StopCBCheckThread()
             CommBase.IsRecognitionOfAllCBAllowed = False

@@ -73,7 +73,7 @@ Public Module ConnectionActions
             Threading.Thread.Sleep(iSeconds * 1000)
         End If
         oGui.CommHandler.ConnectionCheckThread.StopCBCheckThread()
-        Show("box reported at the end", LastStatus.Any(Function(o) o.DeviceInfo.ConnectionType <> EDeviceConnectionType.NONE OrElse o.InvalidBranding))
+        Show("box reported at the end", LastStatus.Any(Function(o) o.Connection OrElse o.InvalidBranding))
     End Sub
 
     ''' <summary>The last list of devices the connection-check thread reported.</summary>

@@ -585,7 +585,7 @@ Namespace CommHigh
             Dim strConfigVersion As String = ""
 
             Select Case deviceType
-                Case EDeviceConnectionType.BOOTLOADER
+                Case EDeviceConnectionType.BOOTLOADER, EDeviceConnectionType.CANBOOTLOADER
                     ' The bootloader entry uses the constructor without a separate config version.
                     Return New SConnectedDeviceInfo(Me.IsControlboxAlive,
                                                     deviceType,
@@ -613,7 +613,8 @@ Namespace CommHigh
                                                    Me.ConnectedDongle.ConfigVersion,
                                                    getConnectedDongleVersionInfo(),
                                                    "")
-                Case EDeviceConnectionType.CONTROLBOX_RUNTIME
+                ' the connection-check threads report a box found on a LIN/LOGIClink or serial port so
+                Case EDeviceConnectionType.CONTROLBOX_RUNTIME, EDeviceConnectionType.LOGICLINK, EDeviceConnectionType.SERIAL
                     Return New SConnectedDeviceInfo(Me.IsControlboxAlive,
                                                     deviceType,
                                                     Me,
