@@ -61,6 +61,8 @@ Public Module Program
                 Case "files" : FilesAction()
                 Case "faults" : FaultsAction()
                 Case "diagnosis" : DiagnosisAction()
+                Case "calibration" : CalibrationAction()
+                Case "sound" : SoundAction()
                 Case "dongle" : DongleAction()
                 Case "flash" : FlashAction()
                 Case "logiclink" : LogiclinkAction()

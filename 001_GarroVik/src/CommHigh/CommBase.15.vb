@@ -354,17 +354,17 @@ Namespace CommHigh
 			Dim oError As New SCommunicationError
 			Dim bVersion() As Byte
 			Dim iResultCodeLen As Integer = 0
-			Dim iExpectedResultCodeLen As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.internalProductInfo, oConnectedControlboxInfo.Controlbox.DeviceType)
+			Dim iExpectedResultCodeLen As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.INTERNAL_PRODUCT_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 
 			strInternalProductInfo = ""
 			If Not oConnectedControlboxInfo.IsControlboxInitialized Then
 				Return (enCommunicationErrors.ERR_UNSPECIFIED_ERROR, New SCommunicationError(ECommunicationError.ERR_CONTROLBOX_NOT_CORRECTLY_DETECTED))
 			End If
 
-			bVersion = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.internalProductInfo, oConnectedControlboxInfo.Controlbox.DeviceType)
+			bVersion = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.INTERNAL_PRODUCT_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
 			Array.Clear(bVersion, 0, bVersion.Length)
 
-			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.internalProductInfo, bVersion, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+			oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.INTERNAL_PRODUCT_INFO, bVersion, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 			' The answer is used only if the result code length equals the one expected for this
 			' device type.
 			If oError.IsError = False AndAlso iResultCodeLen = iExpectedResultCodeLen Then

@@ -86,17 +86,17 @@ Namespace CommHigh
             Dim iResultCodeLenght As Integer = 0
             ' The expected result length depends on the device type. It is compared with the
             ' length that ReadIDDataLowLevel reports.
-            Dim iResultCodeLenghtExpected As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(Communication.Base.DataTypes.ECBIDData.IUCharacteristic, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iResultCodeLenghtExpected As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(Communication.Base.DataTypes.ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             strIUCharacteristic = ""
 
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return (enCommunicationErrors.CBNotSet, New Communication.Base.DataTypes.SCommunicationError(Communication.Base.DataTypes.ECommunicationError.NotConnectedToControlbox))
 
-            aIUCharacteristic = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(Communication.Base.DataTypes.ECBIDData.IUCharacteristic, oConnectedControlboxInfo.Controlbox.DeviceType)
+            aIUCharacteristic = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(Communication.Base.DataTypes.ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' Zeroing the buffer keeps bytes the read does not fill at 0.
             Array.Clear(aIUCharacteristic, 0, aIUCharacteristic.Length)
 
-            oError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, Communication.Base.DataTypes.ECBIDData.IUCharacteristic, aIUCharacteristic, iResultCodeLenght, 1, Communication.Base.CB.ControlBoxXCP.EXCPErrorPacketCode.Undefined)
+            oError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, Communication.Base.DataTypes.ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE, aIUCharacteristic, iResultCodeLenght, 1, Communication.Base.CB.ControlBoxXCP.EXCPErrorPacketCode.Undefined)
             ' A length mismatch without a read error leaves the string empty and still returns
             ' NoError, so callers must also check for an empty string.
             If Not oError.IsError AndAlso iResultCodeLenght = iResultCodeLenghtExpected Then
@@ -245,17 +245,17 @@ Namespace CommHigh
             Dim oError As New Communication.Base.DataTypes.SCommunicationError
             Dim aHWCalibDataData() As Byte = Nothing
             Dim iResultCodeLenght As Integer = 0
-            Dim iResultCodeLenghtExpected As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(Communication.Base.DataTypes.ECBIDData.HWCalibrationData, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim iResultCodeLenghtExpected As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(Communication.Base.DataTypes.ECBIDData.HW_CALIBRATION_DATA_TABLE, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             strHWCalibData = ""
 
             If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return (enCommunicationErrors.CBNotSet, New Communication.Base.DataTypes.SCommunicationError(Communication.Base.DataTypes.ECommunicationError.NotConnectedToControlbox))
 
-            aHWCalibDataData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(Communication.Base.DataTypes.ECBIDData.HWCalibrationData, oConnectedControlboxInfo.Controlbox.DeviceType)
+            aHWCalibDataData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(Communication.Base.DataTypes.ECBIDData.HW_CALIBRATION_DATA_TABLE, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' Zeroing keeps bytes the read does not fill at 0.
             Array.Clear(aHWCalibDataData, 0, aHWCalibDataData.Length)
 
-            oError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, Communication.Base.DataTypes.ECBIDData.HWCalibrationData, aHWCalibDataData, iResultCodeLenght, 1, Communication.Base.CB.ControlBoxXCP.EXCPErrorPacketCode.Undefined)
+            oError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, Communication.Base.DataTypes.ECBIDData.HW_CALIBRATION_DATA_TABLE, aHWCalibDataData, iResultCodeLenght, 1, Communication.Base.CB.ControlBoxXCP.EXCPErrorPacketCode.Undefined)
             ' A length mismatch without a read error leaves the string empty and still returns
             ' NoError.
             If Not oError.IsError AndAlso iResultCodeLenght = iResultCodeLenghtExpected Then
@@ -373,9 +373,9 @@ Namespace CommHigh
                 If oError.IsError Then
                     ' A merge error other than these two codes is reported as CBInitializeFailed.
                     Select Case oError.ErrorCode
-                        Case Communication.Base.DataTypes.ECommunicationError.MergeDataWithCurrentDataFailed
+                        Case Communication.Base.DataTypes.ECommunicationError.WRONG_HWCALIBDATA_MERGEPATTERN_ERROR
                             Return (enCommunicationErrors.MergeHWCalibrationDataWithCurrentDataFailed, oError)
-                        Case Communication.Base.DataTypes.ECommunicationError.HWCalibrationDataLength
+                        Case Communication.Base.DataTypes.ECommunicationError.WRONG_HWCALIBDATA_ERROR
                             Return (enCommunicationErrors.HWCalibrationDataLength, oError)
                         Case Else
                             Return (enCommunicationErrors.CBInitializeFailed, oError)

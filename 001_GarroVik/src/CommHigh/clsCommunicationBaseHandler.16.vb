@@ -27,7 +27,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     Dim iLength As Integer = 0
     Dim iMaxLength As Integer = 0
 
-    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.cb_InternalProductInfo_31,
+    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.INTERNAL_PRODUCT_INFO,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     ' Set before any return, so every failure path leaves an empty string.
     strInternalProductInfo = ""
@@ -36,12 +36,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Return enCommunicationErrors.No_controlbox_initialized
     End If
 
-    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.cb_InternalProductInfo_31,
+    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.INTERNAL_PRODUCT_INFO,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     ' Bytes the read does not fill stay zero.
     Array.Clear(aByte, 0, aByte.Length)
 
-    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.cb_InternalProductInfo_31, aByte, iLength)
+    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.INTERNAL_PRODUCT_INFO, aByte, iLength)
 
     ' Only a read whose length equals the expected result length from the parser is accepted. A
     ' shorter or longer answer gives InvalidResponseData and an empty string.
@@ -412,7 +412,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     Dim iLength As Integer = 0
     Dim iMaxLength As Integer = 0
 
-    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.cb_IUCharacteristic_26,
+    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     strIUCharacteristic = ""
 
@@ -420,11 +420,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Return enCommunicationErrors.No_controlbox_initialized
     End If
 
-    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.cb_IUCharacteristic_26,
+    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     Array.Clear(aByte, 0, aByte.Length)
 
-    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.cb_IUCharacteristic_26, aByte, iLength)
+    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE, aByte, iLength)
 
     ' Same layout as readInternalProductInfo, with the accepted length taken from the parser for
     ' cb_IUCharacteristic_26.
@@ -640,7 +640,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
     Dim iLength As Integer = 0
     Dim iMaxLength As Integer = 0
 
-    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.cb_HWCalibData_114,
+    iMaxLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.HW_CALIBRATION_DATA_TABLE,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     strHWCalibData = ""
 
@@ -648,11 +648,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler : Implements IDispo
       Return enCommunicationErrors.No_controlbox_initialized
     End If
 
-    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.cb_HWCalibData_114,
+    aByte = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.HW_CALIBRATION_DATA_TABLE,
                                                                       oConnectedControlboxInfo.Controlbox.DeviceType)
     Array.Clear(aByte, 0, aByte.Length)
 
-    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.cb_HWCalibData_114, aByte, iLength)
+    oErr = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.HW_CALIBRATION_DATA_TABLE, aByte, iLength)
 
     ' Same layout as readInternalProductInfo, with the accepted length taken from the parser for
     ' cb_HWCalibData_114.

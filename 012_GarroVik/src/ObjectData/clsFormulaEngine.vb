@@ -257,6 +257,14 @@ Namespace ObjectData
                     If toNumber(lstArgs(0)) < 0 Then Throw New clsFormulaError("#NUM!")
                     Return Math.Sqrt(toNumber(lstArgs(0)))
                 Case "TEXT" : checkCount(lstArgs, 2) : Return toNumber(lstArgs(0)).ToString(toText(lstArgs(1)), oCulture)
+                Case "REPLACE"
+                    ' REPLACE(text; start; count; new): the count characters from start (1-based) give way to new
+                    checkCount(lstArgs, 4)
+                    Dim strText As String = toText(lstArgs(0))
+                    Dim iStart As Integer = CInt(toNumber(lstArgs(1))) - 1
+                    If iStart < 0 OrElse toNumber(lstArgs(2)) < 0 Then Throw New clsFormulaError("#VALUE!")
+                    iStart = Math.Min(iStart, strText.Length)
+                    Return strText.Substring(0, iStart) & toText(lstArgs(3)) & strText.Substring(Math.Min(strText.Length, iStart + CInt(toNumber(lstArgs(2)))))
                 Case Else : Throw New clsFormulaError("#NAME?")
             End Select
         End Function

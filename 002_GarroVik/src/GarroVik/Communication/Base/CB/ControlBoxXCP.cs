@@ -203,6 +203,22 @@ namespace GarroVik.Communication.Base.CB
             return oError;
         }
 
+        /// <summary>The production data items a PC tool writes into the box's ID data (the box adds their CRC).</summary>
+        public override SCommunicationError WriteInternalProductInfo(byte[] aInternalProductInfo)
+        {
+            return Write(EDataLocation.ID, aInternalProductInfo, (long)ECBIDData.INTERNAL_PRODUCT_INFO, aInternalProductInfo.Length);
+        }
+
+        public override SCommunicationError WriteIUCharacteristic(byte[] aIUCharacteristic)
+        {
+            return Write(EDataLocation.ID, aIUCharacteristic, (long)ECBIDData.IU_CHARACTERISTIC_WORKING_TABLE, aIUCharacteristic.Length);
+        }
+
+        public override SCommunicationError WriteHWCalibrationData(byte[] aHWCalibrationData)
+        {
+            return Write(EDataLocation.ID, aHWCalibrationData, (long)ECBIDData.HW_CALIBRATION_DATA_TABLE, aHWCalibrationData.Length);
+        }
+
         #endregion
 
         #region "XCP constants"
