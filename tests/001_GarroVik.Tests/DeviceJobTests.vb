@@ -32,6 +32,13 @@ Public Class DeviceJobTests
         Assert.Contains("box parameter 0x10: 42", r.Output)
         Assert.Equal(0, r.Code)
 
+        ' the same job through clsCommHigh's command handler, the dongle data built from the parameter file
+        r = RunExample("COM21", "dongle", "handler")
+        Assert.Contains("dongle connected: ok", r.Output)
+        Assert.Contains("parametrize: OK", r.Output)
+        Assert.Contains("verify: OK", r.Output)
+        Assert.Contains("box parameter 0x10: 42", r.Output)
+
         ' no dongle plugged in: the check stops the job
         r = RunExample("COM21", "dongle", "nodongle")
         Assert.Contains("dongle connected: E_COMM_DONGLE_IS_NOT_CONNECTED_ERR", r.Output)

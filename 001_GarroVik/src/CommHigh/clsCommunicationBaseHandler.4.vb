@@ -612,11 +612,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 oParsedDongleData.DongleVersion = btData(0)
                 iCount += 1
 
-                ' Revision 0 stores a plain two-byte product type with no variant. Revision 1 and
+                ' Revision 0 stores a plain two-byte product type with no variant (read as the
+                ' standard variant, as CommBase reads it, so the device is found). Revision 1 and
                 ' later use the packed type/variant from buildDongleData, followed by a spare
                 ' byte.
                 If (oParsedDongleData.DongleVersion = 0) Then
-                    oParsedDongleData.InternalProductVariant = EInternalProductVariant.NOT_DEFINED
+                    oParsedDongleData.InternalProductVariant = EInternalProductVariant.STANDARD
                     oParsedDongleData.InternalProductType = CType(clsConvert.convertByteArray2Int32(btData, iCount, 2, False), EInternalProductType)
                     iCount += 2
                 ElseIf (oParsedDongleData.DongleVersion >= 1) Then

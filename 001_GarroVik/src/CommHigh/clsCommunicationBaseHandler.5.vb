@@ -61,15 +61,15 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         iDongleConnectionState = EDongleConnectionState.UNKNOWN
         If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return False
 
-        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.policy_Dongle_Connection_State, _
+        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.ControlboxDongleConnectionState, _
                                                                                                           oConnectedControlboxInfo.Controlbox.DeviceType)
 
-        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.policy_Dongle_Connection_State, _
+        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.ControlboxDongleConnectionState, _
                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
         Array.Clear(bytCBIDData, LENGTH_ZERO, bytCBIDData.Length)
 
 
-        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.policy_Dongle_Connection_State, bytCBIDData, iReceivedDataLength)
+        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.ControlboxDongleConnectionState, bytCBIDData, iReceivedDataLength)
         ' The reply must have exactly the length the parser gives for this ID and device type. Any
         ' other length returns False.
         If Not oCommError.IsError AndAlso iReceivedDataLength = bytControlboxIDLength Then
@@ -102,16 +102,16 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim iReceivedDataLength As Integer = 0
         Dim bytControlboxIDLength As Integer
 
-        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.policy_Supported_Dongle_Revision, _
+        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.SUPPORTED_DONGLE_VERSION, _
                                                                                                           oConnectedControlboxInfo.Controlbox.DeviceType)
 
         If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return False
 
-        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.policy_Supported_Dongle_Revision, _
+        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.SUPPORTED_DONGLE_VERSION, _
                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
         Array.Clear(bytCBIDData, LENGTH_ZERO, bytCBIDData.Length)
 
-        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.policy_Supported_Dongle_Revision, bytCBIDData, iReceivedDataLength)
+        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.SUPPORTED_DONGLE_VERSION, bytCBIDData, iReceivedDataLength)
         ' On any failure iDongleVersion is left as the caller passed it.
         If Not oCommError.IsError AndAlso iReceivedDataLength = bytControlboxIDLength Then
 
@@ -134,16 +134,16 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim iReceivedDataLength As Integer = 0
         Dim bytControlboxIDLength As Integer
 
-        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.policy_Dongle_Revision, _
+        bytControlboxIDLength = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DONGLEVERSION, _
                                                                                                           oConnectedControlboxInfo.Controlbox.DeviceType)
 
         If Not oConnectedControlboxInfo.IsControlboxInitialized Then Return False
 
-        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.policy_Dongle_Revision, _
+        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DONGLEVERSION, _
                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
         Array.Clear(bytCBIDData, LENGTH_ZERO, bytCBIDData.Length)
 
-        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.policy_Dongle_Revision, bytCBIDData, iReceivedDataLength)
+        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DONGLEVERSION, bytCBIDData, iReceivedDataLength)
         ' On any failure iDongleVersion is left as the caller passed it. uploadDongleData relies
         ' on the False return and never reads the value in that case.
         If Not oCommError.IsError AndAlso iReceivedDataLength = bytControlboxIDLength Then
