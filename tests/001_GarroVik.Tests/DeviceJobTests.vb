@@ -59,6 +59,12 @@ Public Class DeviceJobTests
         Assert.Contains("flash CRC " & sImage, r.Output)
         Assert.Equal(0, r.Code)
 
+        ' the same through clsCommHigh's command handler (initBootloader, getBootloaderVersionInfo, flashFirmwareProduction)
+        r = RunExample("COM21", "flash", "firmware/app_stm32.hex", "handler")
+        Assert.Contains("Bootloader 1.4.0", r.Output)
+        Assert.Contains("flash: OK", r.Output)
+        Assert.Contains("device: runs its application, pages programmed 7", r.Output)
+
         ' a record whose checksum does not fit: the file is refused before the port is opened
         r = RunExample("COM21", "flash", "firmware/app_stm32_corrupt.hex")
         Assert.Contains("load app_stm32_corrupt.hex: Pilot_failed_timeout", r.Output)

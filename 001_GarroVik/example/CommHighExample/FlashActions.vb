@@ -17,6 +17,10 @@ Public Module FlashActions
         ' a box whose flash holds no application yet: it sits in its LD bootloader
         Dim oBootloader As New SimLDBootloader() With {.Active = True}
         If Box IsNot Nothing Then Box.Bootloader = oBootloader
+        If ActionArgs.Contains("handler") Then
+            HandlerFlashAction(oBootloader)
+            Return
+        End If
         If Not Show("load " & IO.Path.GetFileName(ActionArgs(0)), Cmd.CommHandler.CommData.LoadAndParseFlashHexFile(ActionArgs(0)).Item1) Then Return
         Console.WriteLine("  image version " & Cmd.CommHandler.CommData.GetFlashImageFWRev().ToString())
         Show("open", Cmd.OpenCOMPort() = 0)
@@ -33,6 +37,18 @@ Public Module FlashActions
         Dim aExpected As Byte() = Enumerable.Range(0, oBootloader.Flash.Length).Select(Function(i) If(i < aImage.Length, aImage(i), CByte(&HFF))).ToArray()
         Console.WriteLine("device: " & If(oBootloader.Active, "in its bootloader", "runs its application") & ", pages programmed " & oBootloader.PagesProgrammed &
                           ", flash CRC " & oBootloader.FlashCrc.ToString("X4") & ", image CRC " & SimBootloader.Crc16(aExpected, 0, aExpected.Length, &HFFFFUS).ToString("X4"))
+    End Sub
+
+    Private Sub HandlerFlashAction(oBootloader As SimLDBootloader)
+        Dim oHandler As clsCommunicationCMDHandler = New clsCommHigh(Session).CommunicationCMDHandler
+        oHandler.COMPort = Port
+        If Not Show("load " & IO.Path.GetFileName(ActionArgs(0)), oHandler.loadAndParseFlashHexFile(ActionArgs(0))) Then Return
+        Show("open", oHandler.openCOMPort() = 0)
+        If Not Show("bootloader", oHandler.initBootloader()) Then Return
+        Dim sVersion As String = ""
+        Console.WriteLine("  " & oHandler.getBootloaderVersionInfo(sVersion) & " " & sVersion)
+        Show("flash", oHandler.flashFirmwareProduction(True))
+        Console.WriteLine("device: " & If(oBootloader.Active, "in its bootloader", "runs its application") & ", pages programmed " & oBootloader.PagesProgrammed)
     End Sub
 
 End Module
