@@ -119,3 +119,39 @@ namespace GarroVik.Communication.FlashTests
         }
     }
 }
+
+namespace GarroVik.Communication.FlashTests
+{
+    /// <summary>Timeouts and refusals of the bootloaders the other tests flash through.</summary>
+    public class BootloaderErrorPathTests
+    {
+        [Fact]
+        public void SilentCypressBootloaderTimesOut()
+        {
+            // the read of the answer times out; the Cypress transfer reports the exception as an unknown error
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app.cyacd", "silent");
+            Assert.Contains("bootloader: none found", output);
+            Assert.Contains("bootloader info: error UNKOWN_ERROR", output);
+            Assert.Equal(2, code);
+        }
+
+        [Fact]
+        public void SilentMisadexBootloaderOnUartTimesOut()
+        {
+            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_tea.jos", "silent");
+            Assert.Contains("bootloader info: error E_TIMEOUT", output);
+            Assert.Equal(2, code);
+        }
+
+        [Fact]
+        public void CanBoxWithARefusedPageIsNotCountedBack()
+        {
+            // the page's CRC does not fit; after the restart the box is still in its bootloader, so the
+            // CAN flasher counts fewer boxes than it flashed
+            var (code, output) = LdBootloaderOnUartTests.FlashOn("CAN-COM9", "firmware/app.hex", "noise");
+            Assert.Contains("flash: COMMUNICATION_OR_ADDRESS_CONFLICT_ERROR", output);
+            Assert.Contains("device: in its bootloader, pages programmed 0, checksum errors 1", output);
+            Assert.Equal(2, code);
+        }
+    }
+}
