@@ -203,6 +203,8 @@ int BLC_getBabyLinPortsTimout(BLC_PORTINFO *ports, int *count, int timeoutms)
 {
     (void)timeoutms;
     if (!ports || !count || *count < 1) return BLC_WRONG_PARAMETER;
+    /* SIM_NO_LIN_ADAPTERS set: a PC with no BabyLIN (and no LOGIClink dongle) plugged in */
+    if (getenv("SIM_NO_LIN_ADAPTERS")) { *count = 0; return 0; }
     fill_port(&ports[0], 0);
     *count = 1;
     return 1;

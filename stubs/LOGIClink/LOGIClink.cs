@@ -84,6 +84,8 @@ namespace LOGIClinkAPINet
         #region connection
         public ll_status_t Scan()
         {
+            // SIM_NO_LIN_ADAPTERS set: no dongle plugged in (and no BabyLIN), the scan finds nothing.
+            if (Environment.GetEnvironmentVariable("SIM_NO_LIN_ADAPTERS") != null) return ll_status_t.ll_status_success;
             Raise(ScanCBEvent, nameof(ScanCBEvent), new ll_scan_result { ID = (byte[])DongleAddress.Clone(), intf = ll_intf.ll_intf_flag_usb });
             return ll_status_t.ll_status_success;
         }

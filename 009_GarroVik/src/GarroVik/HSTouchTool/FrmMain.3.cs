@@ -710,6 +710,9 @@ namespace GarroVik.HSTouchTool
                     break;
                   case EDevice.CONTROLBOX:
                   case EDevice.SW_CONTROLBOX:
+                  // 002 reports the handset it found, not a box kind: the TOUCH and TOUCH_UI handsets.
+                  case EDevice.HSTOUCH:
+                  case EDevice.HSTOUCH_UI:
                     if (CheckCBIsAlive(true) || CheckCBIsAlive(true))
                     {
                       if (CBConnectionCheckState == EnThreadState.DISCONNECTED)
