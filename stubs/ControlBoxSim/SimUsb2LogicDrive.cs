@@ -25,7 +25,7 @@ namespace ControlBoxSim
         };
 
         public List<SimControlBox> Boxes { get; }
-        /// <summary>Adapter mode (command 0x03).</summary>
+        /// <summary>Adapter mode (command 0x03); in its HS bootloader mode (5) all but its own commands go to the HS bus.</summary>
         private byte mode;
         /// <summary>A handset on the HS bus (SimHsTouch): in the HS bus mode (2) all but the adapter's own commands go to it.</summary>
         public SimHsTouch Handset { get; set; }
@@ -52,6 +52,12 @@ namespace ControlBoxSim
         {
             while (received.Count > 0)
             {
+                if (mode == 5 && !AdapterCommand())
+                {
+                    SimPICBootloader.HsBus(Boxes, received[0], Write);
+                    received.RemoveAt(0);
+                    continue;
+                }
                 if (mode == 2 && Handset != null && !AdapterCommand())
                 {
                     byte[] answer = Handset.Receive(received[0]);

@@ -52,7 +52,9 @@ namespace CommExample
             // CAN-COMn: a USB2LOGICdrive adapter on COMn with a CAN box behind it (an FM3, MB9BF504N, pages of 64 bytes)
             bool can = port.StartsWith("CAN-", StringComparison.OrdinalIgnoreCase);
             if (can) port = port.Substring(4);
-            SimBootloader bootloader = cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
+            // app_pic*.hex: a handset's PIC bootloader (PIC18F46K22), on UART or (CAN-COMn) on the adapter's HS bus
+            bool pic = Path.GetFileName(file).StartsWith("app_pic", StringComparison.OrdinalIgnoreCase);
+            SimBootloader bootloader = pic ? new SimPICBootloader() : cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
                 : can ? new SimLDBootloader(0x1017, 6, 1024)
                 // LIN1 with a hex file: the LD bootloader on LIN (an STM8S005K6, pages of 128 bytes from 0x8400, error answer 0x55)
                 : lin ? new SimLDBootloader(0x0A10, 7, 248) { ErrorAnswer = 0x55 } : (SimBootloader)new SimLDBootloader();
@@ -64,7 +66,7 @@ namespace CommExample
             if (lin) SimLinBus.Attach(box);
             using (lin ? null : can ? new SimUsb2LogicDrive(new[] { box }, port) : new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, flasher, can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
+                ECommunicationError result = Flash(port, flasher, pic ? (can ? EBootloaderClasses.PIC_HSBUS : EBootloaderClasses.PIC) : can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
                     : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : lin ? EBootloaderClasses.LD_LIN__R8C_STM32_FM4_STM8 : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
@@ -136,13 +138,18 @@ namespace CommExample
             try
             {
                 // the Cypress probe is one of the legacy probes
-                Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS;
+                Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS || kind == EBootloaderClasses.PIC || kind == EBootloaderClasses.PIC_HSBUS;
                 ECommunicationError error;
-                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8 || kind == EBootloaderClasses.LD_CAN__FM3)
+                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8 || kind == EBootloaderClasses.LD_CAN__FM3
+                    || kind == EBootloaderClasses.PIC || kind == EBootloaderClasses.PIC_HSBUS)
                 {
+                    // on UART the PIC bootloader is found by the detection (the COM flasher picks it only for an HSTOUCH box)
+                    if (kind == EBootloaderClasses.PIC) { comm.GetConnectedBootloader(kind); ShowBootloader(comm.Bootloader); }
                     flasher.CBCommunicationObject = comm;
                     flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
                     // on the adapter's COM port the XCP-on-CAN device class chooses the CAN flasher
+                    // PIC-HSBUS: the adapter recognised, the port counts as USB2LOGICdrive and its flasher (FlasherCAN) searches all CAN classes
+                    if (kind == EBootloaderClasses.PIC_HSBUS) GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.Connect(comm.SerialPort);
                     error = kind == EBootloaderClasses.LD_CAN__FM3 ? flasher.FlashFirmware(EDeviceClasses.XCPOnCANDevices) : flasher.FlashFirmware();
                     ShowBootloader(comm.Bootloader);
                 }
@@ -191,6 +198,7 @@ namespace CommExample
 
         private static string Geometry(object specific)
         {
+            if (specific is PICBootloader.StructPICBootloaderInfo p) return ", " + p.DeviceDB.PartName + ", boot block " + p.StartBootAddress.ToString("X4") + ".." + (p.EndBootAddress - 1).ToString("X4");
             if (specific is UnknownLDBootloader.SLDBootloaderInfo ld) return ", page size " + ld.PageSize;
             if (specific is CypressBootloader.SCypressBootloaderInfo cy) return ", rows " + cy.PagesStartNum + ".." + cy.PagesEndNum;
             if (specific is UnknownMISADEXBootloader.SXModemBootloaderInfo x) return ", page size " + x.PageSize + ", " + x.PagesNum_App + " application pages, " + x.ProductLine;

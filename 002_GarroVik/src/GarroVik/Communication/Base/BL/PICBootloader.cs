@@ -525,6 +525,12 @@ namespace GarroVik.Communication.Base.BL
                     {
                         bTransferTryout = false;
                     }
+                    // answered: the packet is not sent again (the VB loop went on, so each command went out
+                    // TransferRetriesRawPacket + 1 times and a repeated run command found the started application silent)
+                    if (!oCommError.IsError && iBytesRead > 0)
+                    {
+                        break;
+                    }
                 }
                 if (oCommError.IsError)
                 {
