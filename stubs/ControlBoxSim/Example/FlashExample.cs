@@ -10,6 +10,8 @@
 //        mono CommExample.exe LIN1 flash <file.jos> [noise|silent]       (MISADEX on the BabyLIN bus)
 //        mono CommExample.exe CAN-COMn flash <file.hex>                  (LD bootloader on CAN)
 //        mono CommExample.exe LIN1 flash <file.hex>                      (LD bootloader on LIN, the adapter in UART mode)
+//        mono CommExample.exe CAN-COMn|COMn flash app_pic.hex          (a handset's PIC bootloader, SimPICBootloader: flashed
+//                                                                         on the adapter's HS bus, detected on UART)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
 //   running: the box runs its application until the flasher has it enter its bootloader.
 using System;
