@@ -96,15 +96,19 @@ namespace GarroVik.Communication.FlashTests
         }
 
         [Fact]
-        public void ContainerWithIntelHexImageIsFlashedThroughTheLdBootloader()
+        public void ContainersWithAppHeaderAreFlashedThroughTheLdBootloader()
         {
-            // the container's app header (revision 6, STM32) gives the application, reset vector and header blocks
-            var (code, output) = LdBootloaderOnUartTests.Flash("firmware/app_ld.jos");
-            Assert.Contains("bootloader: LDBootloader, version 1.4.0", output);
-            Assert.Contains("flash: ok", output);
-            string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
-            Assert.Contains("left its bootloader, runs the application, pages programmed 4, checksum errors 0, flash CRC " + image, output);
-            Assert.Equal(0, code);
+            // the container's app header (revision 6, STM32) gives the application, reset vector and header
+            // blocks; the image as Intel hex and as base64 binary
+            foreach (string file in new[] { "firmware/app_ld.jos", "firmware/app_bin.jos" })
+            {
+                var (code, output) = LdBootloaderOnUartTests.Flash(file);
+                Assert.Contains("bootloader: LDBootloader, version 1.4.0", output);
+                Assert.Contains("flash: ok", output);
+                string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
+                Assert.Contains("left its bootloader, runs the application, pages programmed 4, checksum errors 0, flash CRC " + image, output);
+                Assert.Equal(0, code);
+            }
         }
 
         [Fact]
