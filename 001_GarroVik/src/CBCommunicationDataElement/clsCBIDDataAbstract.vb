@@ -195,9 +195,6 @@ Partial Public Class clsCBIDData
         ' revision of the dongle plugged in and the highest revision the box supports (read by the dongle tasks)
         dicControlboxIDDataElement.Add(ECBIDData.DONGLEVERSION, New clsCBIDDataElement(ECBIDData.DONGLEVERSION, 1, False, True, Nothing, Nothing, "{0+0}"))
         dicControlboxIDDataElement.Add(ECBIDData.SUPPORTED_DONGLE_VERSION, New clsCBIDDataElement(ECBIDData.SUPPORTED_DONGLE_VERSION, 1, False, True, Nothing, Nothing, "{0+0}"))
-        ' who parametrized the box and when (text; written with the parameter image and into the dongle data)
-        dicControlboxIDDataElement.Add(ECBIDData.PARAMETRIZATIONINFO_USERPC, New clsCBIDDataElement(ECBIDData.PARAMETRIZATIONINFO_USERPC, 36, False, False, Nothing, Nothing, "{0+0R36}[[CHAR(??)]]"))
-        dicControlboxIDDataElement.Add(ECBIDData.PARAMETRIZATIONINFO_DATETIME, New clsCBIDDataElement(ECBIDData.PARAMETRIZATIONINFO_DATETIME, 16, False, False, Nothing, Nothing, "{0+0R16}[[CHAR(??)]]"))
 
         'STI-25, STI-31
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxHasSerialNumber,

@@ -78,13 +78,13 @@ Partial Public Class CommBase
                 strParametrizationUserInfo = System.Text.Encoding.ASCII.GetString(abIDData, 0, abIDData.Length).Trim(CChar(vbNullChar))
             End If
         Else
-            abNumberOfBytesToRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATIONINFO_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType, False)
+            abNumberOfBytesToRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType, False)
             ' Cleared first so the caller gets an empty string when this branch fails.
             strParametrizationUserInfo = ""
 
-            abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATIONINFO_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+            abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
             Array.Clear(abIDData, 0, abIDData.Length)
-            commError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_USERPC, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
+            commError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_USER_INFO, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
             If commError.IsError = False Then
                 ' Only the field length is decoded, even if the buffer is longer; trailing NUL
                 ' padding is trimmed.
@@ -112,7 +112,7 @@ Partial Public Class CommBase
 
         ' Unlike the user read, the output is cleared before the initialization check, so it is
         ' empty on every early return.
-        abNumberOfBytesToRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATIONINFO_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType, False)
+        abNumberOfBytesToRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType, False)
         strParametrizationDateTimeInfo = ""
 
         If (oConnectedControlboxInfo.IsControlboxInitialized = False) Then
@@ -126,9 +126,9 @@ Partial Public Class CommBase
                 strParametrizationDateTimeInfo = System.Text.Encoding.ASCII.GetString(abIDData, 0, abIDData.Length).Trim(CChar(vbNullChar))
             End If
         Else
-            abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATIONINFO_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+            abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
             Array.Clear(abIDData, 0, abIDData.Length)
-            commError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_DATETIME, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
+            commError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_DATE_INFO, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
             If commError.IsError = False Then
                 strParametrizationDateTimeInfo = System.Text.Encoding.ASCII.GetString(abIDData, 0, abNumberOfBytesToRead).Trim(CChar(vbNullChar))
             End If
@@ -198,7 +198,7 @@ Partial Public Class CommBase
         Dim iNumberOfBytesToWrite As Integer = 0
         Dim idx As Integer
 
-        iNumberOfBytesToWrite = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATIONINFO_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType, False)
+        iNumberOfBytesToWrite = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType, False)
 
         ' Each character becomes one byte, so text longer than the field is cut first to stay
         ' inside the buffer.
@@ -212,11 +212,11 @@ Partial Public Class CommBase
 
         ' Bytes after the text keep whatever createByteArrayForControlboxID put there; the read
         ' side trims NUL characters.
-        abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATIONINFO_USERPC, oConnectedControlboxInfo.Controlbox.DeviceType)
+        abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_USER_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
         For idx = 0 To strParametrizationInfo.Length - 1
             abIDData(idx) = CByte(Asc(strParametrizationInfo.Chars(idx)))
         Next idx
-        commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_USERPC, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
+        commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_USER_INFO, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
         ' The write only counts as successful when exactly the field length was transferred.
         If commError.IsError OrElse (iBytesRead <> iNumberOfBytesToWrite) Then
             Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
@@ -236,7 +236,7 @@ Partial Public Class CommBase
         Dim iNumberOfBytesToWrite As Integer = 0
         Dim idx As Integer
 
-        iNumberOfBytesToWrite = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATIONINFO_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType, False)
+        iNumberOfBytesToWrite = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType, False)
         ' Each character becomes one byte, so text longer than the field is cut first to stay
         ' inside the buffer.
         If strParametrizationInfo.Length > iNumberOfBytesToWrite Then
@@ -247,11 +247,11 @@ Partial Public Class CommBase
             Return New SCommunicationError(ECommunicationError.ERR_DEVICE_NOT_INITIALIZED)
         End If
 
-        abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATIONINFO_DATETIME, oConnectedControlboxInfo.Controlbox.DeviceType)
+        abIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PARAMETRIZATION_DATE_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
         For idx = 0 To strParametrizationInfo.Length - 1
             abIDData(idx) = CByte(Asc(strParametrizationInfo.Chars(idx)))
         Next idx
-        commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATIONINFO_DATETIME, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
+        commError = WriteIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PARAMETRIZATION_DATE_INFO, abIDData, iBytesRead, 1, EXCPErrorPacketCode.ERR_NONE)
         ' The write only counts as successful when exactly the field length was transferred.
         If commError.IsError OrElse (iBytesRead <> iNumberOfBytesToWrite) Then
             Return New SCommunicationError(ECommunicationError.COMLIB_CB_ERR_READ, commError)
@@ -290,7 +290,7 @@ Partial Public Class CommBase
         Dim strBufferReadFromCB As String = ""
         Dim iNumberOfBytes As Integer = 0
 
-        iNumberOfBytes = oCBIDInfoParser.getLength(ECBIDData.PARAMETRIZATIONINFO_DATETIME, EDevice.DONT_CARE, False)
+        iNumberOfBytes = oCBIDInfoParser.getLength(ECBIDData.PARAMETRIZATION_DATE_INFO, EDevice.DONT_CARE, False)
 
         Try
             strBufferReadFromCB = clsConvert.convertLocalDateTimeToGermanCulture(DateTime.Now.ToString(), True, True)
