@@ -21,6 +21,8 @@ Public Class FaultMemoryTests : Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
         SimLinBus.Attach()
+        ' later users of the port get a CommBase with their own session, not this test's (security role)
+        LockManager.RemoveLock("LIN1", Nothing)
     End Sub
 
     Private Shared Function Connected(oSession As GarroVik.clsSessionData) As CommCMD
