@@ -504,6 +504,10 @@ namespace ControlBoxSim
                 case UC_RESET:
                     Reset();
                     return Ok();
+                case UC_READ_SINGLE_PARAMETER:     // SimSingleParameter.cs
+                case UC_WRITE_SINGLE_PARAMETER:
+                case UC_COMMIT_SINGLE_PARAMETER:
+                    return SingleParameter(c);
                 case UC_CLEAR_FAULTS:
                     FaultLog.Clear();
                     TotalFaultsSinceClear = 0;

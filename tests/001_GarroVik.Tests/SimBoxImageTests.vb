@@ -73,4 +73,30 @@ Public Class SimBoxImageTests : Implements IDisposable
         Assert.Equal(iResets + 1, oBox.Resets)
     End Sub
 
+    ''' <summary>The example in its own process (a UART box on a pseudo-terminal needs the modem-line stand-in preloaded).</summary>
+    Private Shared Function Example(ParamArray args As String()) As String
+        Dim strFolder As String = IO.Path.GetDirectoryName(GetType(SimBoxImageTests).Assembly.Location)
+        Dim oStart As New ProcessStartInfo("xvfb-run", "-a mono CommHighExample.exe " & String.Join(" ", args)) With {
+            .WorkingDirectory = strFolder, .UseShellExecute = False, .RedirectStandardOutput = True}
+        oStart.EnvironmentVariables("LD_PRELOAD") = IO.Path.Combine(strFolder, "libptyserial.so")
+        oStart.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(oStart)
+            Dim strOutput As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strOutput
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub SingleParameterIsWrittenCommittedAndVerifiedOnAUartBox()
+        Dim strOutput As String = Example("COM12", "single", "32", "1234")
+        Assert.Contains("download and commit: OK", strOutput)
+        Assert.Contains("verify: OK", strOutput)
+        Assert.Contains("box at 32: D2 04 00 00", strOutput)
+        ' 150 at 0x10 is outside the box's limits: the commit is refused, the box keeps its value
+        strOutput = Example("COM12", "single", "16", "150")
+        Assert.Contains("download and commit: FailedWriteCommit", strOutput)
+        Assert.Contains("box at 16: 32 78", strOutput)
+    End Sub
+
 End Class

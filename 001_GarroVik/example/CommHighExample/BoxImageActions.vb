@@ -53,17 +53,18 @@ Public Module BoxImageActions
         Console.WriteLine("  " & Hex(oHandler.EpromImage, 18) & If(Box IsNot Nothing, "; box: " & Hex(Box.Eeprom, 18), ""))
     End Sub
 
-    ''' <summary>single [id] [value]: a single global parameter read, written, verified and committed.</summary>
+    ''' <summary>single [id] [value]: a single global parameter (four bytes at its address) read, written with commit, verified.</summary>
     Public Sub SingleParameterAction()
         Dim oHandler As clsCommunicationCMDHandler = ConnectedHandler()
         If oHandler Is Nothing Then Return
-        Dim iID As Integer = If(ActionArgs.Length > 0, Integer.Parse(ActionArgs(0)), &H10)
+        Dim iID As Integer = If(ActionArgs.Length > 0, Integer.Parse(ActionArgs(0)), &H20)
         Dim lstRead As New List(Of KeyValuePair(Of Integer, Byte()))
         If Show("upload", oHandler.uploadSingleParameter(Nothing, New List(Of Integer) From {iID}, EParameterTypes.PARAMETER_GLOBAL, lstRead)) Then Console.WriteLine("  " & iID & " = " & Hex(lstRead.Single().Value, 8))
-        Dim lstWrite As New List(Of KeyValuePair(Of Integer, Byte())) From {New KeyValuePair(Of Integer, Byte())(iID, {CByte(If(ActionArgs.Length > 1, Integer.Parse(ActionArgs(1)), 77))})}
+        ' a parameter value is four bytes (the read answers four)
+        Dim lstWrite As New List(Of KeyValuePair(Of Integer, Byte())) From {New KeyValuePair(Of Integer, Byte())(iID, BitConverter.GetBytes(If(ActionArgs.Length > 1, Integer.Parse(ActionArgs(1)), 77)))}
         Show("download and commit", oHandler.downloadSingleParameter(lstWrite, True, EParameterTypes.PARAMETER_GLOBAL, False))
         Show("verify", oHandler.verifySingleParameter(lstWrite))
-        If Box IsNot Nothing Then Console.WriteLine("  box: " & Hex(Box.Eeprom, 18))
+        If Box IsNot Nothing Then Console.WriteLine("  box at " & iID & ": " & Hex(Box.Eeprom.Skip(iID).ToArray(), 4))
     End Sub
 
     ''' <summary>s0: S0 reset of the connected boxes, then a restart of the first.</summary>
