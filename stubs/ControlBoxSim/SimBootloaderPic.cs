@@ -16,7 +16,8 @@
 //    vector (the first block) is programmed.
 // The boot block keeps the bootloader: erases and writes there leave it as it is.
 // On the HS bus of a USB2LOGICdrive adapter (PIC-HSBUS), SimUsb2LogicDrive hands it the raw bytes
-// once the adapter is in its HS bootloader mode (HsBus below).
+// once the adapter is in its HS bootloader mode (HsBus below): a box's bootloader, or the one an
+// HS-Touch handset (SimHsTouch) hands over to on the enter-bootloader request.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -167,13 +168,13 @@ namespace ControlBoxSim
 
         private static readonly List<byte> hsBus = new List<byte>();
 
-        /// <summary>A byte on the HS bus (the adapter in its HS bootloader mode): the box whose PIC bootloader runs takes it.</summary>
-        internal static void HsBus(IEnumerable<SimControlBox> boxes, byte b, Action<byte[]> write)
+        /// <summary>A byte on the HS bus (the adapter in its HS bootloader mode): the device (box or handset) whose PIC bootloader runs takes it.</summary>
+        internal static void HsBus(IEnumerable<SimBootloader> bootloaders, byte b, Action<byte[]> write)
         {
-            SimControlBox box = boxes.FirstOrDefault(x => x.Bootloader is SimPICBootloader && x.Bootloader.Active);
-            if (box == null) return;
+            SimBootloader bootloader = bootloaders.FirstOrDefault(x => x is SimPICBootloader && x.Active);
+            if (bootloader == null) return;
             hsBus.Add(b);
-            for (int used; hsBus.Count > 0 && (used = box.Bootloader.Take(hsBus, out byte[] answer)) > 0; hsBus.RemoveRange(0, used))
+            for (int used; hsBus.Count > 0 && (used = bootloader.Take(hsBus, out byte[] answer)) > 0; hsBus.RemoveRange(0, used))
                 if (answer != null) write(answer);
         }
 

@@ -7,7 +7,10 @@
 // the XOR of all before it.
 //  - GET_ID 0x94 0x16 0x01 0x01: 0x96 0x01 0x01 major minor build (its firmware version);
 //  - READ 0x95 0x04 count address(2): 0x96 0x05 and four bytes from its memory (count of them used);
-//  - WRITE 0x99 0x03 count address(2) four bytes: stores count bytes, 0x93 0x06 0x00 (0xFF past its memory).
+//  - WRITE 0x99 0x03 count address(2) four bytes: stores count bytes, 0x93 0x06 0x00 (0xFF past its memory);
+//  - ENTER BOOTLOADER 0x93 0x05 0x01: 0x93 0x07 0x01, then its PIC bootloader (SimPICBootloader, a PIC18F46K22)
+//    takes over and erases the application; the adapter's HS bootloader mode hands it the bus, and the
+//    handset answers telegrams again once the bootloader has run the application it was flashed with.
 // Other telegrams (the identify command of newer units, the version channels of other handsets) go
 // unanswered, as by a handset that does not know them. A pause of more than 20 ms between bytes ends
 // a telegram that is not complete.
@@ -24,6 +27,8 @@ namespace ControlBoxSim
         /// <summary>The parameter memory (EEPROM) the handset keeps its layout in.</summary>
         public byte[] Memory { get; } = Enumerable.Repeat((byte)0xFF, MemorySize).ToArray();
         public Version Firmware { get; } = new Version(1, 7, 2);
+        /// <summary>Its PIC bootloader; while it is active the application does not run.</summary>
+        public SimPICBootloader Bootloader { get; } = new SimPICBootloader();
 
         private readonly List<byte> telegram = new List<byte>();
         private DateTime lastByte = DateTime.MinValue;
@@ -41,6 +46,7 @@ namespace ControlBoxSim
         /// <summary>One byte from the bus; the answer once it completes a telegram addressed to the handset, else null.</summary>
         public byte[] Receive(byte b)
         {
+            if (Bootloader.Active) return null;
             DateTime now = DateTime.Now;
             if ((now - lastByte).TotalMilliseconds > 20) telegram.Clear();
             lastByte = now;
@@ -57,6 +63,11 @@ namespace ControlBoxSim
         {
             if (t[0] == 0x94 && t[1] == 0x16 && t[2] == 0x01 && t[3] == 0x01)
                 return Answer(0x01, 0x01, (byte)Firmware.Major, (byte)Firmware.Minor, (byte)Firmware.Build);
+            if (t[0] == 0x93 && t[1] == 0x05 && t[2] == 0x01)
+            {
+                Bootloader.Enter();
+                return Answer(0x07, 0x01);
+            }
             if (t[0] == 0x95 && t[1] == 0x04)
             {
                 int count = t[2], address = (t[3] << 8) | t[4];

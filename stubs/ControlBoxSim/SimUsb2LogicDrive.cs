@@ -25,7 +25,7 @@ namespace ControlBoxSim
         };
 
         public List<SimControlBox> Boxes { get; }
-        /// <summary>Adapter mode (command 0x03); in its HS bootloader mode (5) all but its own commands go to the HS bus.</summary>
+        /// <summary>Adapter mode (command 0x03); in its HS bootloader mode (5) all but its own commands go to the HS bus (a box's or the handset's PIC bootloader).</summary>
         private byte mode;
         /// <summary>A handset on the HS bus (SimHsTouch): in the HS bus mode (2) all but the adapter's own commands go to it.</summary>
         public SimHsTouch Handset { get; set; }
@@ -54,7 +54,7 @@ namespace ControlBoxSim
             {
                 if (mode == 5 && !AdapterCommand())
                 {
-                    SimPICBootloader.HsBus(Boxes, received[0], Write);
+                    SimPICBootloader.HsBus(Boxes.Select(b => b.Bootloader).Append(Handset?.Bootloader), received[0], Write);
                     received.RemoveAt(0);
                     continue;
                 }

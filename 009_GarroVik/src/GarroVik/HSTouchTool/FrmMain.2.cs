@@ -359,7 +359,7 @@ namespace GarroVik.HSTouchTool
 
             oMRU = new clsMRUHandler(C_RECENT_CONFIG_MRU_FILES, RecentFilesSubMenuItem, EventMRUFilePathClick);
 
-            oFlashMRU = new clsMRUHandler(C_RECENT_FLASH_CONFIG_MRU_FILES, FlashRecentFilesToolStripMenuItem, EventMRUFilePathClick);
+            oFlashMRU = new clsMRUHandler(C_RECENT_FLASH_CONFIG_MRU_FILES, FlashRecentFilesToolStripMenuItem, EventMRUFlashFilePathClick);
 
             InitListView();
 

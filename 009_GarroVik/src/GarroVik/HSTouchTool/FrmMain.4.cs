@@ -968,7 +968,7 @@ namespace GarroVik.HSTouchTool
                 }
                 else  // Add this path name to the MRU list but only if load was OK
                 {
-                    oMRU.AddMRUFilePath(sFilePath);
+                    oFlashMRU.AddMRUFilePath(sFilePath);
                     ShowResults("Success");
                 }
                 // The info menu item stays enabled only while a successfully parsed image is held.

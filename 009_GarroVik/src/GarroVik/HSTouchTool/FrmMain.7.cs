@@ -170,7 +170,7 @@ namespace GarroVik.HSTouchTool
                 this.LoadAndParseHexImageFile(sMRUFilePath);
             }
             else
-                oMRU.RemoveMRUFilePath(sMRUFilePath);
+                oFlashMRU.RemoveMRUFilePath(sMRUFilePath);
         }
 
         #endregion

@@ -34,7 +34,7 @@ public enum EDeviceClasses
     // Bit 30 marks them (with their own bits 16 and up), so no existing flag test matches them and the
     // names of the existing values do not change; X | marker keeps the flags of X for the tests.
     CONTROLBOX = ALL_CAN_DEVICES | 0x40010000,
-    DEVICE_CLASS_HS_TOUCHTOOL = 0x40020000,
+    DEVICE_CLASS_HS_TOUCHTOOL = DORTERIOHandsetDevices | 0x40020000,
     SW_CONTROLBOX = ALL_LIN_DEVICES | 0x40030000,
     AMP_DRIVE_CONTROL = 0x40040000,
     APP_INTEG = 0x40050000,

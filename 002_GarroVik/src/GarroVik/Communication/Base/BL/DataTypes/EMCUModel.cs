@@ -130,8 +130,9 @@ namespace GarroVik.Communication.Base.BL.DataTypes
         NRF51822_CFAC = 0x1021,
         NRF52810 = 0x1022,
         NRF52832 = 0x1023,
-        PIC18F65K22 = 0x1024,
-        PIC18F6722 = 0x1025,
+        // the PIC18 family range PIC18F6722..PIC18F65K22 (AppInfoHeaderAbstract.MCUType) holds 0x700..0x702
+        PIC18F65K22 = 0x703,
+        PIC18F6722 = 0x6FF,
         R5F10AMCAFP = 0x1026,
         R5F10AMGAFP = 0x1027,
         R5F10PPC = 0x1028,
@@ -158,8 +159,9 @@ namespace GarroVik.Communication.Base.BL.DataTypes
         STM32F103RE = 0x103D,
         STM32F302 = 0x103E,
         STM32_100RE_MVLLQ = 0x103F,
-        XMC1301 = 0x1040,
-        XMC1302 = 0x1041,
+        // the Infineon range XMC1302..XMC1301 holds the TLE987x models 0xC00, 0xC01
+        XMC1301 = 0xC02,
+        XMC1302 = 0xBFF,
 
 
     }
