@@ -72,4 +72,18 @@ Public Class FaultMemoryTests : Implements IDisposable
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CommandHandlerClearsTheFaultMemory()
+        Dim oHandler = New clsCommHigh(New GarroVik.clsSessionData()).CommunicationCMDHandler
+        oHandler.setCOMPort("LIN1")
+        Try
+            Assert.True(oHandler.initControlboxOpenPort())
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.clearFaultMemory())
+            Assert.Empty(oBox.FaultLog)
+            Assert.Equal(0, oBox.TotalFaultsSinceClear)
+        Finally
+            oHandler.disconnectControlbox(True)
+        End Try
+    End Sub
+
 End Class
