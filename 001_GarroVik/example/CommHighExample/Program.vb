@@ -57,6 +57,7 @@ Public Module Program
                 Case "production" : ProductionAction()
                 Case "watch" : WatchAction()
                 Case "id" : IdAction()
+                Case "blversion" : BootloaderVersionAction()
                 Case "global" : GlobalImageAction()
                 Case "adaptive" : AreaImageAction(False)
                 Case "factory" : AreaImageAction(True)

@@ -57,6 +57,8 @@ Partial Public Class clsCBIDData
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxCANTerminationEnabled, New clsCBIDDataElement(ECBIDData.ControlboxCANTerminationEnabled, 2, False, True, Nothing, Nothing, "{0+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxDaisyChainTerminationEnabled, New clsCBIDDataElement(ECBIDData.ControlboxDaisyChainTerminationEnabled, 2, False, True, Nothing, Nothing, "{0+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxBootloaderVersion, New clsCBIDDataElement(ECBIDData.ControlboxBootloaderVersion, 4, False, True, Nothing, Nothing, "{0+1} / {2+1}"))
+        ' the box's bootloader version (major, minor, build in bytes 2-3), as the bootloader-version reads take it
+        dicControlboxIDDataElement.Add(ECBIDData.BOOTLOADER_VERSION, New clsCBIDDataElement(ECBIDData.BOOTLOADER_VERSION, 4, False, True, Nothing, Nothing, "Vers. {0}.{1}.{2+1}"))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxSyncPRHandshakeState, New clsCBIDDataElement(ECBIDData.ControlboxSyncPRHandshakeState, 1, False, True, Nothing, Nothing))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxSyncPRrevCounterState, New clsCBIDDataElement(ECBIDData.ControlboxSyncPRrevCounterState, 1, False, True, Nothing, Nothing))
         dicControlboxIDDataElement.Add(ECBIDData.ControlboxDaisyChainConnectorCalibrated, New clsCBIDDataElement(ECBIDData.ControlboxDaisyChainConnectorCalibrated, 2, False, True, Nothing, AddressOf parseBranding, "{0+1}", , , False, True))

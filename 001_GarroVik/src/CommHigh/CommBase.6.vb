@@ -400,12 +400,12 @@ Partial Public Class CommBase
         Dim oCommError As New SCommunicationError
         Dim hData As Integer = 0
         Dim aucData As Byte()
-        aucData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.COORDINATOR_ASC_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
+        aucData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BOOTLOADERVERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
         ' The buffer is zeroed so that bytes the read does not fill cannot become version digits.
         Array.Clear(aucData, 0, aucData.Length)
         ' The coordinator version is tried first. Its two bytes give major.minor with build 0, so
         ' for example {3,1} gives 3.1.0.
-        oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.COORDINATOR_ASC_VERSION, aucData, hData, 1, EXCPErrorPacketCode.NONE)
+        oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BOOTLOADERVERSION, aucData, hData, 1, EXCPErrorPacketCode.NONE)
         Try
             If Not oCommError.IsError AndAlso hData >= 0 AndAlso aucData.Length >= 2 Then
                 oBLVersion = New System.Version(aucData(0), aucData(1), 0)
@@ -413,9 +413,9 @@ Partial Public Class CommBase
                 ' As a fallback, the bootloader version is read, with hData reset first so the
                 ' earlier read does not affect it.
                 hData = 0
-                aucData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BOOTLOADER_ASC_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
+                aucData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BOOTLOADER_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
                 Array.Clear(aucData, 0, aucData.Length)
-                oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BOOTLOADER_ASC_VERSION, aucData, hData, 1, EXCPErrorPacketCode.NONE)
+                oCommError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BOOTLOADER_VERSION, aucData, hData, 1, EXCPErrorPacketCode.NONE)
                 If Not oCommError.IsError AndAlso hData >= 0 AndAlso aucData.Length >= 3 Then
                     ' The build number is little-endian in bytes 2 and 3. For example,
                     ' {2,5,0x34,0x12} gives 2.5.4660.

@@ -589,28 +589,28 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim bytCBIDData() As Byte
         Dim iReceivedDataLength As Integer = 0
 
-        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.policy_Version_Code, _
+        bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BOOTLOADERVERSION, _
                                                                                              oConnectedControlboxInfo.Controlbox.DeviceType)
         Array.Clear(bytCBIDData, LENGTH_ZERO, bytCBIDData.Length)
 
-        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.policy_Version_Code, bytCBIDData, iReceivedDataLength)
+        oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BOOTLOADERVERSION, bytCBIDData, iReceivedDataLength)
 
         Try
             If Not oCommError.IsError AndAlso iReceivedDataLength >= LENGTH_ZERO Then
 
-                ' A valid Version_Code reply gives major and minor from bytes 0 and 1, with the
-                ' build always 0. Only a failed read falls through to Build_Version_Number.
+                ' A valid BOOTLOADERVERSION reply gives major and minor from bytes 0 and 1, with the
+                ' build always 0. Only a failed read falls through to BOOTLOADER_VERSION.
                 Dim val As Version = New Version(bytCBIDData(0), bytCBIDData(1), 0)
                 oBLVersion = val
                 blnReturnValue = True
 
             Else
 
-                bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.policy_Build_Version_Number, _
+                bytCBIDData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.BOOTLOADER_VERSION, _
                                                                                                      oConnectedControlboxInfo.Controlbox.DeviceType)
                 Array.Clear(bytCBIDData, LENGTH_ZERO, bytCBIDData.Length)
 
-                oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.policy_Build_Version_Number, bytCBIDData, iReceivedDataLength)
+                oCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.BOOTLOADER_VERSION, bytCBIDData, iReceivedDataLength)
 
                 If Not oCommError.IsError AndAlso iReceivedDataLength >= LENGTH_ZERO Then
 
