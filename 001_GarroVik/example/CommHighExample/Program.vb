@@ -73,6 +73,7 @@ Public Module Program
                 Case "flash" : FlashAction()
                 Case "logiclink" : LogiclinkAction()
                 Case "powersupply" : PowerSupplyAction()
+                Case "hstouch" : HsTouchAction()
                 Case Else
                     Console.WriteLine("unknown action: " & action)
                     Return 1

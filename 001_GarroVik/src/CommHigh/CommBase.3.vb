@@ -76,10 +76,10 @@ Namespace CommHigh
             ' STouchParameter(True) value is what is returned.
             oTouchParameter = New SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter(True)
 
-            If oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchS Then
+            If oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.HSTOUCH Then
                 enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH
                 iMaxTouchParameterSize = 256
-            ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchM OrElse
+            ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.HSTOUCH_UI OrElse
                    oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchL Then
                 enParameterFamily = SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI
                 iMaxTouchParameterSize = 512
@@ -98,7 +98,7 @@ Namespace CommHigh
                 Else
                     Dim iParameterImageSize As Integer = 0
                     'calc size in data
-                    If oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.eHSTouchS Then
+                    If oConnectedControlboxInfo?.Controlbox.DeviceType = DataTypes.EDevice.HSTOUCH Then
                         ' For S panels only the used part of the image is kept. M and L panels
                         ' keep the full buffer, so a 512-byte read yields a 512-byte image.
                         iParameterImageSize = UART.Accessory.HSTOUCH.GetParameterImageSizeUsed(bData)
@@ -141,12 +141,14 @@ Namespace CommHigh
         Public Function VerifyHSTouchParameter(oConnectedControlboxInfo As clsConnectedControlboxInfo, oTouchParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter) As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError)
             Dim FeatureResult As (errorNumber As enCommunicationErrors, info As DataTypes.SCommunicationError) = (enCommunicationErrors.OK, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.None))
             Dim sDeviceParameter As String = ""
+            Dim oDeviceParameter As SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter = Nothing
 
             FeatureResult = CommTouchDeviceCheck(oConnectedControlboxInfo, oTouchParameter.DeviceFamily, oTouchParameter.ParameterStructureVersionAsVersion)
 
             If (Not FeatureResult.info.IsError) Then
-                FeatureResult = UploadHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
+                FeatureResult = UploadHSTouchParameter(oConnectedControlboxInfo, oDeviceParameter)
                 If (Not FeatureResult.info.IsError) Then
+                    sDeviceParameter = oDeviceParameter.Parameter
                     If (sDeviceParameter.Length > 0) Then
                         ' Only the common prefix is compared. A stored string of 300 characters
                         ' against a device string of 1024 characters compares the first 300, so
@@ -204,11 +206,11 @@ Namespace CommHigh
 
             If (oConnectedControlboxInfo.Controlbox IsNot Nothing) Then
                 If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI Then
-                    If oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchM Then
+                    If oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.HSTOUCH_UI Then
                         Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eWrongDeviceType))
                     Else
                         If (deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI) Then
-                            If (oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL OrElse oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchM) Then
+                            If (oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchL OrElse oConnectedControlboxInfo.Controlbox.DeviceType = GarroVik.Communication.Base.DataTypes.EDevice.HSTOUCH_UI) Then
                                 ' Version.CompareTo is exact, so 1.2 and 1.2.0 differ because an
                                 ' unset build number counts as lower. A Nothing structureVersion
                                 ' also fails, since any Version compares greater than Nothing.
@@ -221,7 +223,7 @@ Namespace CommHigh
                 End If
 
                 If deviceType = GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH Then
-                    If (oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.eHSTouchS) Then
+                    If (oConnectedControlboxInfo.Controlbox.DeviceType <> GarroVik.Communication.Base.DataTypes.EDevice.HSTOUCH) Then
                         Return (enCommunicationErrors.eWrongDeviceType, New DataTypes.SCommunicationError(DataTypes.ECommunicationError.eWrongDeviceType))
                     End If
                 End If

@@ -421,10 +421,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         oTouchParameter = New STouchParameter(True)
 
-        If oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_TOUCH Then
+        If oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.HSTOUCH Then
             eDeviceFamily = EnDeviceFamily.TOUCH
             iReadLength = 256
-        ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_B01 OrElse oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_B02 Then
+        ElseIf oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.HSTOUCH_UI OrElse oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_B02 Then
             eDeviceFamily = EnDeviceFamily.TOUCH_UI
             ' B01 and B02 share the HSB0 family and need a 512-byte read buffer.
             iReadLength = 512
@@ -444,7 +444,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 ' For HS Touch only the used part of the 256-byte read is kept, and its size is
                 ' taken from the buffer content. The used size must not exceed the buffer length,
                 ' or the copy below fails.
-                If oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.IXDALIN_HS_TOUCH Then
+                If oConnectedControlboxInfo?.Controlbox.DeviceType = EDevice.HSTOUCH Then
                     ' get HS Touch parameter lenght
                     iparameterLenght = Communication.UART.Accessory.HSTOUCH.GetParameterImageSizeUsed(btarReadBuffer)
                 Else
@@ -528,7 +528,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             ' before the revision check.
             If deviceType = EnDeviceFamily.TOUCH_UI Then
                 ' check if device type is correct
-                If (oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B01 AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
+                If (oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.HSTOUCH_UI AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
                     eComError = enCommunicationErrors.ERR_INCOMPATIBLE_FILE_DEVICE
                     Return eComError
                 End If
@@ -545,7 +545,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             End If
 
             ' For the HS family only the device type is checked; no version comparison is made.
-            If deviceType = EnDeviceFamily.TOUCH AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_TOUCH Then
+            If deviceType = EnDeviceFamily.TOUCH AndAlso oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.HSTOUCH Then
                 ' check if device type is correct
                 eComError = enCommunicationErrors.ERR_INCOMPATIBLE_FILE_DEVICE
             End If
@@ -687,8 +687,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' rather than as a read error.
         If eComError <> enCommunicationErrors.OK Then Return eComError
 
-        eComError = uploadHSTouchParameter(oConnectedControlboxInfo, oTouchParameter)
+        Dim oDeviceParameter As STouchParameter = Nothing
+        eComError = uploadHSTouchParameter(oConnectedControlboxInfo, oDeviceParameter)
         If eComError <> enCommunicationErrors.OK Then Return eComError
+        btarParameter = oDeviceParameter.Parameter
 
         If btarParameter.Length > 0 Then
 
