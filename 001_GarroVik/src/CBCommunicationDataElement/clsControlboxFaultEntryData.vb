@@ -890,9 +890,9 @@ Public Class clsControlboxFaultEntryData
             ' Every fault number that cannot be resolved to a snapshot template ends here. That
             ' covers a number not in the group table, a group with no link for oVersion.Minor, and
             ' a link to a key with no template. Fault numbers -1 and -2 always end here: they map
-            ' to group 0, which links to -1, and no template has key -1. The lookup needs
-            ' dicFaultNonDiagElementPattern to hold an entry for -1.
-            ret = Me.dicFaultNonDiagElementPattern(-1)
+            ' to group 0, which links to -1, and no template has key -1. The generic pattern is the
+            ' fault base's unknown-format entry (key 0 of dicFaultNonDiagElementPattern).
+            ret = Me.dicFaultNonDiagElementPattern(0)
         End If
         Return ret
 

@@ -2,13 +2,13 @@ Imports System.Diagnostics
 Imports System.IO
 
 ''' <summary>
-''' The bootloader version a running box reports in its ID data, read through the example program
-''' (CommHighExample, the simulated UART box behind the port, in its own process as the pty needs).
+''' Reads of a running UART box through the example program (CommHighExample, the simulated box
+''' behind the port, in its own process as the pty needs): its bootloader version and diagnosis data.
 ''' </summary>
-Public Class BootloaderVersionTests
+Public Class RunningBoxReadTests
 
     Private Shared Function RunExample(ParamArray args As String()) As (Code As Integer, Output As String)
-        Dim sFolder As String = Path.GetDirectoryName(GetType(BootloaderVersionTests).Assembly.Location)
+        Dim sFolder As String = Path.GetDirectoryName(GetType(RunningBoxReadTests).Assembly.Location)
         Dim oStart As New ProcessStartInfo("mono", "CommHighExample.exe " & String.Join(" ", args)) With {
             .WorkingDirectory = sFolder, .UseShellExecute = False, .RedirectStandardOutput = True}
         oStart.EnvironmentVariables("LD_PRELOAD") = Path.Combine(sFolder, "libptyserial.so")
@@ -26,6 +26,16 @@ Public Class BootloaderVersionTests
         Dim r = RunExample("COM21", "blversion")
         Assert.Contains("bootloader version: OK" & vbLf & "  1.4.0", r.Output)
         Assert.Contains("handler bootloader version: ok" & vbLf & "  1.4.0", r.Output)
+        Assert.Equal(0, r.Code)
+    End Sub
+
+    <Fact>
+    Public Sub DiagnosisDataOfAUartBoxIsGeneratedAndSaved()
+        ' clsCommHigh's command handler: images, ID items and the fault log (read with the box's firmware version) into an LDD file
+        Dim r = RunExample("COM21", "diagnosis")
+        Assert.Contains("diagnosis data: OK" & vbLf & "  image 512 bytes", r.Output)
+        Assert.Contains("diagnosis.ldd: OK", r.Output)
+        Assert.Contains("clear fault memory: OK", r.Output)
         Assert.Equal(0, r.Code)
     End Sub
 
