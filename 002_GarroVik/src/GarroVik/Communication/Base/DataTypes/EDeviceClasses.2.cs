@@ -65,7 +65,7 @@ public enum EDeviceClasses
     CanBUS_High = 0x401E0000,
     CanXCP = XCPOnCANDevices | 0x401F0000,
     Controlbox_and_Dongle = XCPDevices | XCPOnCANDevices | XCPOnLINDevices | 0x40200000,
-    Controlbox_and_Dongle_and_Debugger = 0x40210000,
+    Controlbox_and_Dongle_and_Debugger = Controlbox_and_Dongle | 0x40210000,
     DONGLE = 0x40220000,
     DONGLEDATA_DESIGN_INFO = 0x40230000,
     EBOOT_CODESYS = 0x40240000,
