@@ -4,7 +4,9 @@
 // LIN traffic (direct mode, packets, wake-up pulses) goes over the simulated LIN bus in the
 // BabyLIN stand-in library (libBabyLIN.so, stubs/BabyLIN), where a simulated slave can answer;
 // in LIN slave mode the dongle listens to the bus, answers the headers of the IDs given a
-// response and reports the frames of the IDs it was asked to receive.
+// response and reports the frames of the IDs it was asked to receive. Firmware updates write the
+// image of a firmware file (layout in the firmware region) into the device it names, which then reports
+// the file's version.
 // Only the members the communication library (002) calls. Compiled into LOGIClinkAPINet.dll.
 using System;
 using System.Collections.Generic;
@@ -156,16 +158,18 @@ namespace LOGIClinkAPINet
             return ll_status_t.ll_status_success;
         }
 
+        /// <summary>The version of the firmware the device holds (ll_device_all: the core's, as product and library version).</summary>
         public ll_status_t GetFwVersion(ll_device_t enDevice, out uint iMajor, out uint iMinor, out uint iPatch, out uint iInternalVersion, out byte localChanges)
         {
-            iMajor = 1; iMinor = 2; iPatch = 0; iInternalVersion = 0; localChanges = 0;
+            ll_fw_file_info_t fw = firmware[enDevice == ll_device_t.ll_device_all ? ll_device_t.ll_core : enDevice].Info;
+            iMajor = fw.app_ver_major; iMinor = fw.app_ver_minor; iPatch = fw.app_patch_level; iInternalVersion = fw.internalVersion; localChanges = fw.localChanges;
             return connected ? ll_status_t.ll_status_success : ll_status_t.ll_status_not_connected;
         }
 
         public ll_status_t GetLLSerialNumber(out ulong uSerial, out ushort uHwRev, out ll_version_t enVersion)
         {
             uSerial = BitConverter.ToUInt32(DongleAddress, 2);
-            uHwRev = 1;
+            uHwRev = C_HW_REV;
             enVersion = ll_version_t.STANDARD;
             return connected ? ll_status_t.ll_status_success : ll_status_t.ll_status_not_connected;
         }
@@ -275,31 +279,112 @@ namespace LOGIClinkAPINet
         #endregion
 
         #region firmware
-        public ll_status_t GetFwFileInfo(string sFlashFilePath, out ll_fw_file_info_t fileInfo)
+        // A firmware file of the dongle: the fields of ll_fw_file_info_t packed, little-endian (the device
+        // to flash first, then application version major, minor, patch level (2 bytes), lowest and highest
+        // hardware revision, internal version (4 bytes), local changes: 12 bytes), the image, and the
+        // CRC-32 of all bytes before it (4 bytes).
+        private const int C_FW_HEADER_SIZE = 12;
+        private const int C_FW_BLOCK_SIZE = 256;
+        private const byte C_HW_REV = 1;
+
+        /// <summary>What a device of the dongle holds: its firmware image and the file header it came with.</summary>
+        private class Firmware
+        {
+            public ll_fw_file_info_t Info;
+            public byte[] Memory = new byte[0];
+            public uint Crc;
+        }
+
+        // each device as delivered: firmware 1.2.0 (product 1, library 2 for ll_device_all)
+        private readonly Dictionary<ll_device_t, Firmware> firmware = new[] { ll_device_t.ll_core, ll_device_t.ll_ble_fw, ll_device_t.ll_ble_fwsd, ll_device_t.ll_wifi }
+            .ToDictionary(d => d, d => new Firmware { Info = new ll_fw_file_info_t { deviceToFlash = d, app_ver_major = 1, app_ver_minor = 2, minHwRev = C_HW_REV, maxHwRev = C_HW_REV } });
+
+        private static ll_status_t ReadFwFile(string sFilePath, out ll_fw_file_info_t fileInfo, out byte[] image)
         {
             fileInfo = new ll_fw_file_info_t();
-            if (!File.Exists(sFlashFilePath))
+            image = new byte[0];
+            if (!File.Exists(sFilePath))
             {
                 return ll_status_t.ll_status_file_problem;
             }
-            fileInfo.deviceToFlash = ll_device_t.ll_core;
-            fileInfo.app_ver_major = 1;
+            byte[] file = File.ReadAllBytes(sFilePath);
+            if (file.Length < C_FW_HEADER_SIZE + 4 || Crc32(file, file.Length - 4) != BitConverter.ToUInt32(file, file.Length - 4)
+                || !Enum.IsDefined(typeof(ll_device_t), file[0]) || file[0] == (byte)ll_device_t.ll_device_all)
+            {
+                return ll_status_t.ll_status_file_problem;
+            }
+            fileInfo = new ll_fw_file_info_t
+            {
+                deviceToFlash = (ll_device_t)file[0],
+                app_ver_major = file[1],
+                app_ver_minor = file[2],
+                app_patch_level = BitConverter.ToUInt16(file, 3),
+                minHwRev = file[5],
+                maxHwRev = file[6],
+                internalVersion = BitConverter.ToUInt32(file, 7),
+                localChanges = file[11]
+            };
+            image = file.Skip(C_FW_HEADER_SIZE).Take(file.Length - C_FW_HEADER_SIZE - 4).ToArray();
             return ll_status_t.ll_status_success;
         }
 
+        public ll_status_t GetFwFileInfo(string sFlashFilePath, out ll_fw_file_info_t fileInfo)
+        {
+            return ReadFwFile(sFlashFilePath, out fileInfo, out byte[] _);
+        }
+
+        /// <summary>
+        /// The device the file names erases its firmware memory, takes the image block by block (progress
+        /// after each block), then checks the CRC-32 of header and memory against the file's and runs the
+        /// new firmware, whose version it reports from then on.
+        /// </summary>
         public ll_status_t UpdateFirmware(string sFilePath)
         {
             if (!connected)
             {
                 return ll_status_t.ll_status_not_connected;
             }
-            if (!File.Exists(sFilePath))
+            ll_status_t status = ReadFwFile(sFilePath, out ll_fw_file_info_t fileInfo, out byte[] image);
+            if (status != ll_status_t.ll_status_success)
+            {
+                return status;
+            }
+            if (C_HW_REV < fileInfo.minHwRev || C_HW_REV > fileInfo.maxHwRev)
+            {
+                return ll_status_t.ll_status_ll_incompatible_fw_hw;
+            }
+            byte[] file = File.ReadAllBytes(sFilePath);
+            var fw = new Firmware { Info = fileInfo, Memory = Enumerable.Repeat((byte)0xFF, image.Length).ToArray(), Crc = BitConverter.ToUInt32(file, file.Length - 4) };
+            firmware[fileInfo.deviceToFlash].Memory = fw.Memory;
+            ushort total = (ushort)Math.Max(1, (image.Length + C_FW_BLOCK_SIZE - 1) / C_FW_BLOCK_SIZE);
+            for (int block = 0; block < total; block++)
+            {
+                int offset = block * C_FW_BLOCK_SIZE;
+                Array.Copy(image, offset, fw.Memory, offset, Math.Min(C_FW_BLOCK_SIZE, image.Length - offset));
+                Raise(FwUpdateProgressCbEvent, nameof(FwUpdateProgressCbEvent), new fwUpdateProgress { progress = (ushort)(block + 1), total = total });
+            }
+            byte[] written = file.Take(C_FW_HEADER_SIZE).Concat(fw.Memory).ToArray();
+            if (Crc32(written, written.Length) != fw.Crc)
             {
                 return ll_status_t.ll_status_file_problem;
             }
-            ushort total = (ushort)Math.Min(ushort.MaxValue, new FileInfo(sFilePath).Length);
-            Raise(FwUpdateProgressCbEvent, nameof(FwUpdateProgressCbEvent), new fwUpdateProgress { progress = total, total = total });
+            firmware[fileInfo.deviceToFlash] = fw;
             return ll_status_t.ll_status_success;
+        }
+
+        /// <summary>CRC-32 (IEEE 802.3, reflected, polynomial 0xEDB88320) of the first count bytes.</summary>
+        private static uint Crc32(byte[] data, int count)
+        {
+            uint crc = 0xFFFFFFFF;
+            for (int i = 0; i < count; i++)
+            {
+                crc ^= data[i];
+                for (int bit = 0; bit < 8; bit++)
+                {
+                    crc = (crc & 1) != 0 ? (crc >> 1) ^ 0xEDB88320 : crc >> 1;
+                }
+            }
+            return ~crc;
         }
         #endregion
 
@@ -413,10 +498,13 @@ namespace LOGIClinkAPINet
                 return ll_status_t.ll_status_invalid_parameter;
             }
             SimLinBus_write(aSendBuffer, aSendBuffer.Length);
+            // the dongle's own bytes come back over the single-wire bus; it drops them, so a direct
+            // read hands back only what others sent (002's tunnel reads the answer alone)
+            SimLinBus_read(C_BUS_LISTENER, new byte[aSendBuffer.Length], aSendBuffer.Length, 0);
             return ll_status_t.ll_status_success;
         }
 
-        /// <summary>Reads iCount bytes off the bus; fewer within uTimeout ms is a timeout and the buffer holds what came.</summary>
+        /// <summary>Reads iCount bytes others sent on the bus; fewer within uTimeout ms is a timeout and the buffer holds what came.</summary>
         public ll_status_t LINReadDirect(out byte[] aReadBuffer, byte iCount, ushort uTimeout)
         {
             aReadBuffer = new byte[iCount];

@@ -12,6 +12,7 @@
 //        mono CommExample.exe LIN1 flash <file.hex>                      (LD bootloader on LIN, the adapter in UART mode)
 //        mono CommExample.exe CAN-COMn|COMn flash app_pic.hex          (a handset's PIC bootloader, SimPICBootloader: flashed
 //                                                                         on the adapter's HS bus, detected on UART)
+//        mono CommExample.exe USB-LL0 flash <file.bin>                   (the LOGIClink dongle's own firmware, LOGIClinkHexFileParser)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
 //   running: the box runs its application until the flasher has it enter its bootloader.
 using System;
@@ -47,6 +48,7 @@ namespace CommExample
             clsFlasher flasher = Read(file);
             if (flasher == null) return 2;
             IHexFileParser parser = flasher.FlashImageParser;
+            if (port.StartsWith("USB-LL", StringComparison.OrdinalIgnoreCase)) return FlashLOGIClink(port, flasher) == ECommunicationError.OK ? 0 : 2;
             // the bootloader the image is for: Cypress rows, an encrypted (TEA) container image for MISADEX, else LD
             bool cypress = CypressRows(parser) != null;
             bool misadex = (parser.FlashData as FlashDataJos)?.ImageFormat == SolleDex.EFlashImageFormat.TEA_BASE64 || parser is TeaHexFileParser;
@@ -102,6 +104,11 @@ namespace CommExample
                     // the encrypted image as it is (TeaHexFileParser)
                     flasher = new clsFlasher(new TeaHexFileParser());
                     error = flasher.ReadFlashImageFile(file, true);
+                    break;
+                case ".bin":
+                    // a LOGIClink firmware file, checked by the LOGIClink API (the programs pick this parser for .bin)
+                    flasher = new clsFlasher(new LOGIClinkHexFileParser());
+                    error = flasher.ReadFlashImageFile(file);
                     break;
                 case ".jos":
                     // a container file is read as its text (SolleDex.readHexFile only loads the container)
@@ -183,6 +190,40 @@ namespace CommExample
                     }
                 }
                 Console.WriteLine("flash: " + Text(error));
+                return error;
+            }
+            finally
+            {
+                comm.Close();
+            }
+        }
+
+        /// <summary>
+        /// The dongle's firmware update as the programs run it: clsFlasher on the open USB-LL port takes
+        /// FlasherLOGIClink, which updates through the LOGIClink API (LOGIClinkFlasher, the dongle its own bootloader).
+        /// </summary>
+        private static ECommunicationError FlashLOGIClink(string port, clsFlasher flasher)
+        {
+            var header = ((LOGIClinkHexFileParser)flasher.FlashImageParser).LOGIClinkAppHeader;
+            Console.WriteLine("image: " + header.DeviceInterface + ", version " + header.AppVersion + ", internal version " + header.Version + ", hardware revision " + header.MinHWRev + ".." + header.MaxHWRev);
+            var comm = new Communication();
+            SCommunicationError open = comm.Open(port);
+            Console.WriteLine("open " + port + ": " + (open.IsError ? "error " + open.ErrorCode : "ok"));
+            if (open.IsError) return open.ErrorCode;
+            try
+            {
+                var dongle = new GarroVik.Communication.Accessory.LOGIClink(comm.SerialPort);
+                dongle.Connect();
+                dongle.GetVersion(out Version before);
+                Console.WriteLine("firmware before: " + before);
+                flasher.CBCommunicationObject = comm;
+                flasher.PercentageUpdateDelegate = p => { if (p == 100) Console.WriteLine("  100 %"); };
+                ECommunicationError error = flasher.FlashFirmware();
+                Console.WriteLine("flash: " + Text(error));
+                // the flash ends with the API connection closed: connect again to read what the dongle runs now
+                dongle.Connect();
+                dongle.GetVersion(out Version _);
+                ShowBootloader(dongle);
                 return error;
             }
             finally
