@@ -39,4 +39,27 @@ Public Class RunningBoxReadTests
         Assert.Equal(0, r.Code)
     End Sub
 
+    <Fact>
+    Public Sub IdItemsAreReadUnderTheBoxNumbersByBothGenerations()
+        ' firmware version, displayed name (written and read back), production data, EEPROM defect flag, diagnosis data
+        Dim r = RunExample("COM21", "idreads")
+        Assert.Contains("handler firmware version: ok" & vbLf & "  2.5.1793", r.Output)
+        Assert.Contains("handler displayed name: ok" & vbLf & "  SIM-DMS", r.Output)
+        Assert.Contains("handler write and verify displayed name: ok" & vbLf & "handler displayed name: ok" & vbLf & "  SIM-RENAMED", r.Output)
+        Dim sHex As String = r.Output.Split({"handler production data: "}, StringSplitOptions.None)(1).Split(ChrW(10))(0)
+        Assert.Equal(32, sHex.Length)
+        Assert.Contains("handler EEPROM defect check: OK" & vbLf & "handler ID data summary: OK", r.Output)
+        Assert.Contains("EEPROM defect check: OK", r.Output)
+        Assert.Contains("production data: OK" & vbLf & "  " & sHex, r.Output)
+        Assert.Contains("diagnosis data: OK" & vbLf & "  image 512 bytes", r.Output)
+        Assert.Equal(0, r.Code)
+
+        ' a box whose data flash cannot be erased: both generations refuse it
+        r = RunExample("COM21", "idreads", "eeprombug")
+        Assert.Contains("handler EEPROM defect check: No_TransferDataAllowed_EEPROMProcessorBugDataFlashNotErasable", r.Output)
+        Assert.Contains(vbLf & "EEPROM defect check: WriteDataError", r.Output)
+        Assert.DoesNotContain("diagnosis data", r.Output)
+        Assert.Equal(2, r.Code)
+    End Sub
+
 End Class

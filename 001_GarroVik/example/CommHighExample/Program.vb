@@ -58,6 +58,7 @@ Public Module Program
                 Case "watch" : WatchAction()
                 Case "id" : IdAction()
                 Case "blversion" : BootloaderVersionAction()
+                Case "idreads" : IdReadsAction()
                 Case "global" : GlobalImageAction()
                 Case "adaptive" : AreaImageAction(False)
                 Case "factory" : AreaImageAction(True)

@@ -159,9 +159,9 @@ Namespace CommHigh
 			Dim iActualDataLength As Integer = 0
 			' Reset first so that every failure path reports a length of zero.
 			iLocalParmeterLength = 0
-			Dim aReadData As Byte() = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LCL_DATA, oConnectedControlboxInfo.Controlbox.DeviceType)
+			Dim aReadData As Byte() = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.LENGTH_OF_LOCAL_PARAM, oConnectedControlboxInfo.Controlbox.DeviceType)
 
-			serr = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.LCL_DATA, aReadData, iActualDataLength, 1, EXCPErrorPacketCode.NoError)
+			serr = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.LENGTH_OF_LOCAL_PARAM, aReadData, iActualDataLength, 1, EXCPErrorPacketCode.NoError)
 			Dim bIsError = serr.IsError
 			If Not serr.IsError AndAlso iActualDataLength > 0 Then
 				' The first two bytes hold the image length low byte first, e.g. bytes 0x20, 0x01

@@ -91,8 +91,8 @@ Namespace CommHigh
 			If oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.UnknownXCPOnLIN AndAlso TypeOf oConnectedControlboxInfo.Controlbox Is UnknownXCPOnLINControlbox Then    'only a temporary Controlbox, if the real type is not known
 				CType(oConnectedControlboxInfo.Controlbox, UnknownXCPOnLINControlbox).ReadProductionDataFromImage = bReadFromDMImage
 
-				bProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.productionData, oConnectedControlboxInfo.Controlbox.DeviceType)
-				oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.productionData, bProductionData, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+				bProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_INFORMATION, oConnectedControlboxInfo.Controlbox.DeviceType)
+				oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION, bProductionData, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 
 				If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 					If Not bProductionData Is Nothing AndAlso bProductionData.Length = 32 Then
@@ -153,14 +153,14 @@ Namespace CommHigh
 
 			Else
 
-				bProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.productionData, oConnectedControlboxInfo.Controlbox.DeviceType)
-				oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.productionData, bProductionData, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
+				bProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_INFORMATION, oConnectedControlboxInfo.Controlbox.DeviceType)
+				oError = ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION, bProductionData, iResultCodeLen, 1, CType(255, EXCPErrorPacketCode))
 
 				If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 					Dim oCBIDData As CBCommunicationDataElement.clsCBIDDataElement
 					' On the non-LIN path the serial number comes from the data element's
 					' formatted value, while the UART form is parsed from the same raw bytes.
-					oCBIDData = (New CBCommunicationDataElement.clsCBIDData(oConnectedControlboxInfo)).getControlboxIDDataElement(ECBIDData.productionData)
+					oCBIDData = (New CBCommunicationDataElement.clsCBIDData(oConnectedControlboxInfo)).getControlboxIDDataElement(ECBIDData.PRODUCTION_INFORMATION)
 					oCBIDData.RawData = bProductionData
 					serienNummerLINXCP = oCBIDData.FormattedValue
 

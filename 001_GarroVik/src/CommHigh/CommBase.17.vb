@@ -391,7 +391,7 @@ Namespace CommHigh
 			End If
 
 			Dim strIDData As String = ""
-			retVal = ReadIDDataParsed(oConnectedControlboxInfo, ECBIDData.ProductionData, strIDData)
+			retVal = ReadIDDataParsed(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION, strIDData)
 			If Not retVal.Item2.IsError Then
 				oDiagnosisData.ProductionData = strIDData
 			End If
@@ -427,7 +427,7 @@ Namespace CommHigh
 
 			Dim strProductionDataSerialNumber As String = ""
 			' Without a ProductionData entry, SerialNumber is stored as "".
-			Dim oDataElement As clsDiagnosisCBInfoData = lstDiagnosisCBInfoData.Find(Function(o) o.CBInfoID = ECBIDData.ProductionData)
+			Dim oDataElement As clsDiagnosisCBInfoData = lstDiagnosisCBInfoData.Find(Function(o) o.CBInfoID = ECBIDData.PRODUCTION_INFORMATION)
 			If oDataElement IsNot Nothing Then
 				' Only a LINRaspberryPi class whose controlbox is an UnknownXCPOnLINControlbox
 				' uses the LIN parser. Every other class parses the production data in the UART

@@ -116,17 +116,17 @@ Partial Public Class CommBase
         Dim returnStatusWORD As Int32 = 0
         Dim hasEEPROMProcessorBugDataFlashNotErasable As Boolean = False
         ' This uses Controlbox.DeviceType before the initialization check below.
-        Dim byteLengthOfReturnStatus As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.EEPROM_STATUS, oConnectedControlboxInfo.Controlbox.DeviceType)
+        Dim byteLengthOfReturnStatus As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, oConnectedControlboxInfo.Controlbox.DeviceType)
 
         If oConnectedControlboxInfo.IsControlboxInitialized = False Then
             Return (enCommunicationErrors.CBControlBoxInitialized_Or_CheckAliveStatusNotSet, New SCommunicationError(ECommunicationError.CBControlBoxInitialized_Or_CheckAliveStatusNotSet))
         End If
 
         'Create a byte array to hold all relevant information
-        aReturnStatus = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EEPROM_STATUS, oConnectedControlboxInfo.Controlbox.DeviceType)
+        aReturnStatus = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, oConnectedControlboxInfo.Controlbox.DeviceType)
         'And clear the contents
         Array.Clear(aReturnStatus, 0, aReturnStatus.Length)
-        rError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EEPROM_STATUS, aReturnStatus, returnStatusWORD, 1, EXCPErrorPacketCode.NONE)
+        rError = Me.ReadIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, aReturnStatus, returnStatusWORD, 1, EXCPErrorPacketCode.NONE)
 
         ' On a read failure the flag is taken as not set. The first item is then Success while the
         ' second still carries the read error.

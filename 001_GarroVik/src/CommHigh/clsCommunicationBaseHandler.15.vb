@@ -257,10 +257,10 @@ Namespace CommHigh
 			If (oConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.STANDARD) AndAlso (TypeOf (oConnectedControlboxInfo.Controlbox) Is GarroVik.Communication.LIN.Base.UnknownXCPOnLINControlbox) Then
 				CType(oConnectedControlboxInfo.Controlbox, GarroVik.Communication.LIN.Base.UnknownXCPOnLINControlbox).ReadProductionDataFromImage = bReadProductionDataFromImage
 
-				byArrProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_DATA, oConnectedControlboxInfo.Controlbox.DeviceType)
+				byArrProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_INFORMATION, oConnectedControlboxInfo.Controlbox.DeviceType)
 
 				Dim enErr As EXCPErrorPacketCode = EXCPErrorPacketCode.InvalidDataReceived
-				oCBCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_DATA, byArrProductionData, iBytesRead, enErr)
+				oCBCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION, byArrProductionData, iBytesRead, enErr)
 
 				If ((Not oCBCommError.IsError) AndAlso iBytesRead >= 0) Then
 					' Only a 32-byte response is parsed directly. Any other length goes to the
@@ -319,15 +319,15 @@ Namespace CommHigh
 				' empty string here.
 				sTypePlateSerial = ""
 			Else
-				byArrProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_DATA, oConnectedControlboxInfo.Controlbox.DeviceType)
+				byArrProductionData = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.PRODUCTION_INFORMATION, oConnectedControlboxInfo.Controlbox.DeviceType)
 				Dim enErr As EXCPErrorPacketCode = EXCPErrorPacketCode.InvalidDataReceived
-				oCBCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_DATA, byArrProductionData, iBytesRead, enErr)
+				oCBCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.PRODUCTION_INFORMATION, byArrProductionData, iBytesRead, enErr)
 
 				' On a failed read sTypePlateSerial and sProductionDataHexString are not assigned.
 				' The caller keeps whatever values it passed in.
 				If ((Not oCBCommError.IsError) AndAlso iBytesRead >= 0) Then
 					Dim oCBIDDataElement As New clsCBIDData(oConnectedControlboxInfo)
-					Dim oControlboxIDDataElement As clsCBIDDataElement = oCBIDDataElement.getControlboxIDDataElement(ECBIDData.PRODUCTION_DATA)
+					Dim oControlboxIDDataElement As clsCBIDDataElement = oCBIDDataElement.getControlboxIDDataElement(ECBIDData.PRODUCTION_INFORMATION)
 
 					oControlboxIDDataElement.RawData = byArrProductionData
 
@@ -385,11 +385,11 @@ Namespace CommHigh
 			Dim bVersionRead As Boolean = False
 
 			Dim iBytesRead As Integer = 0
-			Dim byArr As Byte() = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.CB_SW_INFO, oConnectedControlboxInfo.Controlbox.DeviceType)
+			Dim byArr As Byte() = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.APP_VERSION, oConnectedControlboxInfo.Controlbox.DeviceType)
 			' The template buffer is cleared so that bytes not filled by the read are zero.
 			Array.Clear(byArr, 0, byArr.Length)
 
-			oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.CB_SW_INFO, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
+			oSCommError = readIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.APP_VERSION, byArr, iBytesRead, EXCPErrorPacketCode.InvalidDataReceived)
 			Try
 				'FW-Type: Byte 0
 				'HW-Type: Byte 1

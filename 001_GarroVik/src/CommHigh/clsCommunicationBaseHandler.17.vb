@@ -72,12 +72,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
     ''' <summary>
     ''' Read Displayed Controlbox Name if Controlbox is initialized
-    ''' For CBIDData.CID_DISPLAYED_CONTROLBOX_NAME and for internal use
+    ''' For ECBIDData.DISPLAYED_PRODUCT_NAME and for internal use
     ''' </summary>
     Protected Function readDisplayedControlboxName(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef strDisplayedControlboxName As String) As Boolean
         ' read the 30 char displayed ontrolbox name   - get displayed controlbox name even on upper/lower level
         Dim nByteRead As Integer = 0
-        Dim nCBIDLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
+        Dim nCBIDLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
         Dim nByteArray As Byte()
 
         strDisplayedControlboxName = ""
@@ -88,7 +88,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         End If
 
         'Create empty 30 bytes char array
-        nByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
+        nByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
         ' Zeroing the buffer means any tail the device does not fill ends up as nulls, which are
         ' trimmed after decoding.
         Array.Clear(nByteArray, 0, nByteArray.Length)
@@ -97,7 +97,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' full-length reply is decoded. ASCII decoding turns bytes above 0x7F into '?', Trim
         ' removes only leading and trailing nulls, and the regex removes control and other \p{C}
         ' characters anywhere. For example, "AB" followed by 28 zero bytes gives "AB".
-        readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, nByteArray, nByteRead,, )
+        readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.DISPLAYED_PRODUCT_NAME, nByteArray, nByteRead,, )
 
         ' returned length must be 30 to interprete values!
         If nByteRead = nCBIDLength Then
@@ -162,11 +162,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
     ''' <summary>
     ''' WRITE Displayed Controlbox Name if Controlbox is initialized
-    ''' For CBIDData.CID_DISPLAYED_CONTROLBOX_NAME and for internal use
+    ''' For ECBIDData.DISPLAYED_PRODUCT_NAME and for internal use
     ''' </summary>
     Protected Function writeDisplayedControlboxName(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal strDisplayedControlboxName As String) As Boolean
         Dim nByteWriteRead As Integer = 0
-        Dim nCBIDLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
+        Dim nCBIDLength As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
         Dim nByteArray As Byte()
         ' The name must not be Nothing. It is cut to the field length before the init check, so a
         ' 35-character name becomes its first 30 characters when the field is 30 bytes long.
@@ -180,7 +180,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         End If
 
         'Create empty byte array with 30 chars (0x20)
-        nByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
+        nByteArray = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType)
 
         'filling byte array to 30 chars with controlbox name
         For i As Integer = 0 To strDisplayedControlboxName.Length - 1
@@ -190,11 +190,11 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             nByteArray(i) = CByte(Asc(strDisplayedControlboxName(i)))
         Next i
 
-        writeAndRetryIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, nByteArray, nByteWriteRead)
+        writeAndRetryIDDataLowLevel(oConnectedControlboxInfo, ECBIDData.DISPLAYED_PRODUCT_NAME, nByteArray, nByteWriteRead)
 
         ' A write counts only if the reported byte count equals the getLength value. A short but
         ' positive write returns False.
-        If Not (nByteWriteRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.CID_DISPLAYED_CONTROLBOX_NAME, oConnectedControlboxInfo.Controlbox.DeviceType, False)) Then
+        If Not (nByteWriteRead = oConnectedControlboxInfo.CBIDInfoParser.getLength(ECBIDData.DISPLAYED_PRODUCT_NAME, oConnectedControlboxInfo.Controlbox.DeviceType, False)) Then
             Return False
         End If
 

@@ -660,21 +660,21 @@ Namespace CommHigh
             Dim iStartPosition As Integer = 0
             Dim hasEEPROMProcessorBugDataFlashNotErasable As Boolean = False
 
-            Dim bytelengthCBID_EEPROMProcessorBugDataFlashNotErasable As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.EEPROMProcessorBugDataFlashNotErasable, oConnectedControlboxInfo.Controlbox.DeviceType)
+            Dim bytelengthCBID_EEPROMProcessorBugDataFlashNotErasable As Integer = oConnectedControlboxInfo.CBIDInfoParser.getResultCodeLengthOfControlboxID(ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, oConnectedControlboxInfo.Controlbox.DeviceType)
 
             If False = oConnectedControlboxInfo.IsControlboxInitialized Then
                 ' An uninitialized box is not queried at all.
                 Return 0
             End If
 
-            resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EEPROMProcessorBugDataFlashNotErasable, oConnectedControlboxInfo.Controlbox.DeviceType)
+            resultCode = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, oConnectedControlboxInfo.Controlbox.DeviceType)
             ' reset possible value from previous result for CBid without length attribute
             Array.Clear(resultCode, 0, resultCode.Length)
 
             ' A failed read counts as no defect. The value spans the length from
             ' getResultCodeLengthOfControlboxID, and only exactly 1 flags the defect, so 0 or 2
             ' pass.
-            If True = readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.EEPROMProcessorBugDataFlashNotErasable, resultCode, iStartPosition, 1, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE) Then
+            If True = readIDDataLowLevelRetry(oConnectedControlboxInfo, ECBIDData.EEPROM_PROCESSOR_BUG_NOT_ERASABLE_DATAFLASH, resultCode, iStartPosition, 1, ControlBoxXCP.EXCPErrorPacketCode.ERR_NONE) Then
                 readValue = GarroVik.Tools.Utilities.clsConvert.convertByteArray2Int32(resultCode, 0, bytelengthCBID_EEPROMProcessorBugDataFlashNotErasable, False)
                 hasEEPROMProcessorBugDataFlashNotErasable = (readValue = 1)
             Else

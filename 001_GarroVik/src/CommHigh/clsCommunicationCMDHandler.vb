@@ -1048,7 +1048,7 @@ Namespace CommHigh
                 Next oConnectedControlboxInfo
             Else
                 ' For non-ETH boxes the serial comes from the parsed ID data of the first box.
-                strNetworkSerial = readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.eNetworkSerial)
+                strNetworkSerial = readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.NETWORK_NODE_ID)
 
                 ' Without software activation no entry is added, so dictCBSummary is returned
                 ' empty.
@@ -1091,7 +1091,7 @@ Namespace CommHigh
             If FirstConnectedControlboxInfo.Controlbox.DeviceClassType = EDeviceClasses.eETH Then
                 ' The result of this read is not used. The serial below is taken from the stored
                 ' node identification.
-                readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.eNetworkSerial)
+                readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.NETWORK_NODE_ID)
 
                 Dim strUserChanged As String = ""
                 Dim strDateChanged As String = ""
@@ -1112,7 +1112,7 @@ Namespace CommHigh
                                                                strLatestFilename, strUserChanged, strDateChanged,
                                                                strUserCreator, strDateCreator))
             Else
-                strNetworkSerial = readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.eNetworkSerial)
+                strNetworkSerial = readIDDataParsed(FirstConnectedControlboxInfo, ECBIDData.NETWORK_NODE_ID)
 
                 ' With software inactive and a non-ETH box, the dictionary stays empty.
                 If bIsSoftwareActivated Then
