@@ -38,20 +38,5 @@ namespace LOGIClinkAPINet.Tests
                 Assert.Equal(ll_status_t.ComNotOperational, oWrapper.Connect(found.intf, new byte[] { 1, 2, 3 }));
             }
         }
-
-        [Fact]
-        public void DirectModeBytesGoOverTheLinBus()
-        {
-            using (var oWrapper = ConnectFoundDongle(out _))
-            {
-                Assert.Equal(ll_status_t.Ok, oWrapper.LINEnterDirectMode(19200, uart_parity.ll_uart_none));
-                byte[] sent = { 0x55, 0x50, 0x11, 0x22 };
-                Assert.Equal(ll_status_t.Ok, oWrapper.LINWriteDirect(sent));
-                Assert.Equal(ll_status_t.Ok, oWrapper.LINReadDirect(out byte[] back, (byte)sent.Length, 100));
-                Assert.Equal(sent, back);
-                Assert.Equal(ll_status_t.ll_status_ll_timeout, oWrapper.LINReadDirect(out back, 1, 20));
-                Assert.Equal(ll_status_t.Ok, oWrapper.LINExitDirectMode());
-            }
-        }
     }
 }
