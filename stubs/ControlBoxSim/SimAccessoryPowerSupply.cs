@@ -6,7 +6,10 @@
 // last byte is the XOR of all before it.
 //  - GET_ID 0x94 0x16 0x05 0x01 (power supply channel): 0x96 0x01 0x05 major minor build (its firmware);
 //  - READ 0x93 0x27 address: 0x97 0xB2, the four bytes of the cell, status 0x00;
-//  - WRITE 0x97 0x26 address four bytes: stores them, 0x94 0xB3 0x00 0x00 (0xFF for an address it does not have).
+//  - WRITE 0x97 0x26 address four bytes: stores them, 0x94 0xB3 0x00 0x00 (0xFF for an address it does not have);
+//  - ENTER BOOTLOADER 0x93 0x05 0x01: 0x93 0x07 0x01, then its LD bootloader (SimLDBootloader, an STM8S003F3,
+//    pages of 64 bytes counted from address 0) takes over and erases the application; the adapter's PS
+//    bootloader mode hands it the bus, and the unit answers telegrams again once the bootloader has left.
 // Telegrams for other channels (the handsets' version channels) go unanswered.
 using System;
 using System.Collections.Generic;
@@ -22,6 +25,8 @@ namespace ControlBoxSim
         public byte[][] Eeprom { get; } = Enumerable.Range(0, Cells).Select(i => new byte[4]).ToArray();
         public Version Firmware { get; set; } = new Version(1, 0, 3);
         public int Writes { get; private set; }
+        /// <summary>Its LD bootloader (STM8S003F3, 640 pages of 64 bytes: its flash ends at 0x9FFF); while it is active the application does not run.</summary>
+        public SimLDBootloader Bootloader { get; } = new SimLDBootloader(0x0A00, 6, 640);
 
         private readonly List<byte> telegram = new List<byte>();
         private DateTime lastByte = DateTime.MinValue;
@@ -39,6 +44,7 @@ namespace ControlBoxSim
         /// <summary>One byte from the bus; the answer once it completes a telegram addressed to the power supply, else null.</summary>
         public byte[] Receive(byte b)
         {
+            if (Bootloader.Active) return null;
             DateTime now = DateTime.Now;
             if ((now - lastByte).TotalMilliseconds > 20) telegram.Clear();
             lastByte = now;
@@ -55,6 +61,11 @@ namespace ControlBoxSim
         {
             if (t[0] == 0x94 && t[1] == 0x16 && t[2] == 0x05 && t[3] == 0x01)
                 return Answer(0x01, 0x05, (byte)Firmware.Major, (byte)Firmware.Minor, (byte)Firmware.Build);
+            if (t[0] == 0x93 && t[1] == 0x05 && t[2] == 0x01)
+            {
+                Bootloader.Enter();
+                return Answer(0x07, 0x01);
+            }
             if (t[0] == 0x93 && t[1] == 0x27)
                 return t[2] < Cells ? Answer(new byte[] { 0xB2 }.Concat(Eeprom[t[2]]).Concat(new byte[] { 0x00 }).ToArray()) : null;
             if (t[0] == 0x97 && t[1] == 0x26)

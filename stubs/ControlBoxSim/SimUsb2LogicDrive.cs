@@ -29,7 +29,7 @@ namespace ControlBoxSim
         private byte mode;
         /// <summary>A handset on the HS bus (SimHsTouch): in the HS bus mode (2) all but the adapter's own commands go to it.</summary>
         public SimHsTouch Handset { get; set; }
-        /// <summary>A power supply on the HS bus (SimPowerSupply, SimAccessoryPowerSupply.cs), answering in the HS bus mode like a handset.</summary>
+        /// <summary>A power supply on the HS bus (SimPowerSupply, SimAccessoryPowerSupply.cs), answering in the HS bus mode like a handset; in the PS bootloader mode (6) all but the adapter's own commands go to its LD bootloader.</summary>
         public SimPowerSupply PowerSupply { get; set; }
 
         public SimUsb2LogicDrive(IEnumerable<SimControlBox> boxes, string portName) : base(portName)
@@ -63,6 +63,16 @@ namespace ControlBoxSim
                     byte[] answer = Handset.Receive(received[0]);
                     received.RemoveAt(0);
                     if (answer != null) Write(answer);
+                    continue;
+                }
+                if (mode == 6 && PowerSupply != null && !AdapterCommand())
+                {
+                    // PS bootloader mode: the bus goes to the power supply's LD bootloader while it runs
+                    if (!PowerSupply.Bootloader.Active) { received.RemoveAt(0); continue; }
+                    int used = PowerSupply.Bootloader.Take(received, out byte[] reply);
+                    if (used == 0) return;                // the rest of the command is still to come
+                    received.RemoveRange(0, used);
+                    if (reply != null) Write(reply);
                     continue;
                 }
                 if (mode == 2 && PowerSupply != null && !AdapterCommand())

@@ -13,6 +13,8 @@
 //        mono CommExample.exe CAN-COMn|COMn flash app_pic.hex          (a handset's PIC bootloader, SimPICBootloader: flashed
 //                                                                         on the adapter's HS bus, detected on UART)
 //        mono CommExample.exe USB-LL0 flash <file.bin>                   (the LOGIClink dongle's own firmware, LOGIClinkHexFileParser)
+//        mono CommExample.exe CAN-COMn flash app_ps.hex                  (an image whose app header names the power supply: the
+//                                                                         LOGICpower on the adapter's HS bus, its LD bootloader)
 //   noise: the line corrupts one block of program data; silent: the bootloader does not answer;
 //   running: the box runs its application until the flasher has it enter its bootloader.
 using System;
@@ -58,19 +60,21 @@ namespace CommExample
             if (can) port = port.Substring(4);
             // app_pic*.hex: a handset's PIC bootloader (PIC18F46K22), on UART or (CAN-COMn) on the adapter's HS bus
             bool pic = Path.GetFileName(file).StartsWith("app_pic", StringComparison.OrdinalIgnoreCase);
-            SimBootloader bootloader = pic ? new SimPICBootloader() : cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
+            // an image for the power supply (LOGICDRIVE_PWR_SUPPLY in its app header): a LOGICpower running its application on the HS bus
+            SimPowerSupply supply = can && parser is IntelHexFileParser && parser.AppInfoHeader.isProductTypeSupported(EProductType.LOGICDRIVE_PWR_SUPPLY) ? new SimPowerSupply() : null;
+            SimBootloader bootloader = supply != null ? supply.Bootloader : pic ? new SimPICBootloader() : cypress ? new SimCypressBootloader() : misadex ? new SimMISADEXBootloader(lin)
                 : can ? new SimLDBootloader(0x1017, 6, 1024)
                 // LIN1 with a hex file: the LD bootloader on LIN (an STM8S005K6, pages of 128 bytes from 0x8400, error answer 0x55)
                 : lin ? new SimLDBootloader(0x0A10, 7, 248) { ErrorAnswer = 0x55 } : (SimBootloader)new SimLDBootloader();
             // running: the box runs its application, the flasher has it enter its bootloader (XCP PROGRAM_START)
-            bootloader.Active = mode != "running";
+            bootloader.Active = mode != "running" && supply == null;
             bootloader.CorruptNextPage = mode == "noise";
             bootloader.Answering = mode != "silent";
             var box = new SimControlBox(0, 0x5EED0002, lin ? SimControlBox.EFamily.Lin : can ? SimControlBox.EFamily.Can : SimControlBox.EFamily.Uart) { Bootloader = bootloader };
             if (lin) SimLinBus.Attach(box);
-            using (lin ? null : can ? new SimUsb2LogicDrive(new[] { box }, port) : new SimSerialPort(box, port))
+            using (lin ? null : supply != null ? new SimUsb2LogicDrive(new SimControlBox[0], port) { PowerSupply = supply } : can ? new SimUsb2LogicDrive(new[] { box }, port) : new SimSerialPort(box, port))
             {
-                ECommunicationError result = Flash(port, flasher, pic ? (can ? EBootloaderClasses.PIC_HSBUS : EBootloaderClasses.PIC) : can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
+                ECommunicationError result = Flash(port, flasher, supply != null ? EBootloaderClasses.LD_HSBUS__STM8 : pic ? (can ? EBootloaderClasses.PIC_HSBUS : EBootloaderClasses.PIC) : can ? EBootloaderClasses.LD_CAN__FM3 : cypress ? EBootloaderClasses.LD_CYPRESS
                     : misadex ? (lin ? EBootloaderClasses.MISADEX_LIN : EBootloaderClasses.MISADEX_UART) : lin ? EBootloaderClasses.LD_LIN__R8C_STM32_FM4_STM8 : EBootloaderClasses.LD__R8C_STM32_FM4_STM8);
                 if (!cypress)
                 {
@@ -149,7 +153,7 @@ namespace CommExample
                 // the Cypress probe is one of the legacy probes
                 Communication.LegacyDeviceDetection = kind == EBootloaderClasses.LD_CYPRESS || kind == EBootloaderClasses.PIC || kind == EBootloaderClasses.PIC_HSBUS;
                 ECommunicationError error;
-                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8 || kind == EBootloaderClasses.LD_CAN__FM3
+                if (kind == EBootloaderClasses.LD__R8C_STM32_FM4_STM8 || kind == EBootloaderClasses.LD_CAN__FM3 || kind == EBootloaderClasses.LD_HSBUS__STM8
                     || kind == EBootloaderClasses.PIC || kind == EBootloaderClasses.PIC_HSBUS)
                 {
                     // on UART the PIC bootloader is found by the detection (the COM flasher picks it only for an HSTOUCH box)
@@ -159,7 +163,9 @@ namespace CommExample
                     // on the adapter's COM port the XCP-on-CAN device class chooses the CAN flasher
                     // PIC-HSBUS: the adapter recognised, the port counts as USB2LOGICdrive and its flasher (FlasherCAN) searches all CAN classes
                     if (kind == EBootloaderClasses.PIC_HSBUS) GarroVik.Communication.Wrapper.Adapter.USB2LOGICdrive.Connect(comm.SerialPort);
-                    error = kind == EBootloaderClasses.LD_CAN__FM3 ? flasher.FlashFirmware(EDeviceClasses.XCPOnCANDevices) : flasher.FlashFirmware();
+                    // the power supply: its device class (LOGICpower's) takes the CAN flasher on the adapter's COM port
+                    error = kind == EBootloaderClasses.LD_CAN__FM3 ? flasher.FlashFirmware(EDeviceClasses.XCPOnCANDevices)
+                        : kind == EBootloaderClasses.LD_HSBUS__STM8 ? flasher.FlashFirmware(EDeviceClasses.PowerSupply) : flasher.FlashFirmware();
                     ShowBootloader(comm.Bootloader);
                 }
                 else
