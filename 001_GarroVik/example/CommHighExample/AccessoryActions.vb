@@ -11,8 +11,7 @@ Public Module AccessoryActions
     ''' given, default the device's) fits the device, downloads two runtime parameters, verifies and
     ''' reads them back, clears the runtime layer and reads them again.</summary>
     Public Sub LogiclinkAction()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, EDeviceClasses.LOGIClink)) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(EDeviceClasses.LOGIClink) Then Return
         Dim oInfo As clsConnectedControlboxInfo = Cmd.CommHandler.FirstConnectedControlboxInfo
         Console.WriteLine("  " & oInfo.Controlbox.DeviceType.ToString() & " " & oInfo.ComparableFormattedConfigRevision)
 
@@ -47,8 +46,7 @@ Public Module AccessoryActions
     Public Sub PowerSupplyAction()
         Dim oSupply As New ControlBoxSim.SimPowerSupply()
         Using oAdapter As New ControlBoxSim.SimUsb2LogicDrive(New ControlBoxSim.SimControlBox() {}, Port) With {.PowerSupply = oSupply}
-            If Not Show("detect", Cmd.InitControlboxOpenPort(False, EDeviceClasses.PowerSupply)) Then Return
-            Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+            If Not DetectAndConnect(EDeviceClasses.PowerSupply) Then Return
             Console.WriteLine("  " & Cmd.CommHandler.FirstConnectedControlboxInfo.Controlbox.DeviceType.ToString() & " " & Cmd.CommHandler.FirstConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.FirmwareVersion.ToString())
             Dim sParameter As String = Nothing
             If Not Show("upload", Cmd.SetFirst().UploadPowerSupplyParameter(sParameter).OverallResult.Item1) Then Return

@@ -7,7 +7,7 @@ Imports GarroVik.Communication.Base.CB.DataTypes
 Public Module BoxImageActions
 
     ''' <summary>The command handler of clsCommHigh on the port, with the box detected and connected.</summary>
-    Private Function ConnectedHandler() As clsCommunicationCMDHandler
+    Public Function ConnectedHandler() As clsCommunicationCMDHandler
         Dim oHandler As clsCommunicationCMDHandler = New clsCommHigh(Session).CommunicationCMDHandler
         oHandler.COMPort = Port
         If Show("detect", oHandler.initControlboxOpenPort()) AndAlso Show("connect", oHandler.connectControlbox(False)) Then Return oHandler

@@ -33,16 +33,14 @@ Public Module ConnectionActions
 
     ''' <summary>connect: detect, connect, alive check, disconnect.</summary>
     Public Sub ConnectAction()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         Show("alive", Cmd.SetFirst().CheckCBIsAlive(False).OverallResult.Item1)
         Show("disconnect", Cmd.SetFirst().DisconnectControlbox().OverallResult.Item1)
     End Sub
 
     ''' <summary>production: detect, connect, read the production data.</summary>
     Public Sub ProductionAction()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         Dim lstData As List(Of (clsConnectedControlboxInfo, String)) = Nothing
         If Show("production data", Cmd.ReadProductionData(lstData).OverallResult.Item1) Then
             For Each oItem In lstData
@@ -88,6 +86,13 @@ Public Module ConnectionActions
     ''' <summary>The box classes of the port: XCP on LIN for LIN ports, XCP on UART else.</summary>
     Public Function DeviceClasses() As EDeviceClasses
         Return If(Port.StartsWith("LIN", StringComparison.OrdinalIgnoreCase), EDeviceClasses.XCPOnLINDevices, EDeviceClasses.XCPDevices)
+    End Function
+
+    ''' <summary>Detects the devices of the classes given on the port (CommCMD) and connects the first; False when none is found.</summary>
+    Public Function DetectAndConnect(classes As EDeviceClasses) As Boolean
+        If Not Show("detect", Cmd.InitControlboxOpenPort(False, classes)) Then Return False
+        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        Return True
     End Function
 
 End Module

@@ -20,8 +20,7 @@ Public Module DongleActions
             HandlerDongleAction()
             Return
         End If
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         ' the program's setting under which boxes are asked for their dongle
         CommBase.LegacyDeviceDetection = True
         If Not Show("dongle connected", Cmd.SetFirst().CheckIsDongleConnected(False).OverallResult.Item1) Then Return
@@ -38,9 +37,8 @@ Public Module DongleActions
     End Sub
 
     Private Sub HandlerDongleAction()
-        Dim oHandler As clsCommunicationCMDHandler = New clsCommHigh(Session).CommunicationCMDHandler
-        oHandler.COMPort = Port
-        If Not (Show("detect", oHandler.initControlboxOpenPort()) AndAlso Show("connect", oHandler.connectControlbox(False))) Then Return
+        Dim oHandler As clsCommunicationCMDHandler = ConnectedHandler()
+        If oHandler Is Nothing Then Return
         CommBase.LegacyDeviceDetection = True
         If Not Show("dongle connected", oHandler.checkIsDongleConnected(False)) Then Return
 

@@ -7,8 +7,7 @@ Public Module FaultActions
     ''' <summary>faults: detect, connect, read the fault log (all entries), clear it, read it again.</summary>
     Public Sub FaultsAction()
         Box?.Tick()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         PrintFaults()
         Show("clear fault memory", Cmd.SetFirst().ClearFaultMemory().OverallResult.Item1)
         PrintFaults()

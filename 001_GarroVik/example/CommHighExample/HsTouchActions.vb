@@ -15,8 +15,7 @@ Public Module HsTouchActions
     Public Sub HsTouchAction()
         Dim oHandset As ControlBoxSim.SimHsTouch = If(Box Is Nothing, Nothing, New ControlBoxSim.SimHsTouch())
         Using oAdapter As New ControlBoxSim.SimUsb2LogicDrive(New ControlBoxSim.SimControlBox() {}, Port) With {.Handset = oHandset}
-            If Not Show("detect", Cmd.InitControlboxOpenPort(False, EDeviceClasses.DORTERIOHandsetDevices)) Then Return
-            Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+            If Not DetectAndConnect(EDeviceClasses.DORTERIOHandsetDevices) Then Return
             Dim oInfo As clsConnectedControlboxInfo = Cmd.CommHandler.FirstConnectedControlboxInfo
             Console.WriteLine("  " & oInfo.Controlbox.DeviceType.ToString() & " " & oInfo.Controlbox.ControlboxVersionInfo.FirmwareVersion.ToString())
             Dim oRead As STouchParameter = Nothing

@@ -10,8 +10,7 @@ Public Module ProductionDataActions
     ''' formula engine, written into the calibration data); read it all again through the command
     ''' handler generation (clsCommHigh); then the mistake: an IU characteristic of 2 bytes.</summary>
     Public Sub CalibrationAction()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         Dim lstRead As List(Of (clsConnectedControlboxInfo, String)) = Nothing
 
         Show("write IU characteristic", Cmd.SetFirst().WriteIUCharacteristic("0102030405060708090A0B0C0D0E0F10").OverallResult.Item1)

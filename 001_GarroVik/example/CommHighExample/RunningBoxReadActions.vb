@@ -9,8 +9,7 @@ Public Module RunningBoxReadActions
     ''' (ReadBootloaderVersion), then through clsCommHigh's command handler (readBLVersion).
     ''' </summary>
     Public Sub BootloaderVersionAction()
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         Dim lstVersion As List(Of (clsConnectedControlboxInfo, Version)) = Nothing
         If Show("bootloader version", Cmd.SetFirst().ReadBootloaderVersion(lstVersion).OverallResult.Item1) Then Console.WriteLine("  " & lstVersion.Single().Item2.ToString())
         Cmd.SetAll().DisconnectControlboxCloseCOMPort()
@@ -56,8 +55,7 @@ Public Module RunningBoxReadActions
             oHandler.disconnectControlbox(True)
         End Try
 
-        If Not Show("detect", Cmd.InitControlboxOpenPort(False, DeviceClasses())) Then Return
-        Show("connect", Cmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        If Not DetectAndConnect(DeviceClasses()) Then Return
         If Not Show("EEPROM defect check", Cmd.SetFirst().ReadHasControlboxEEPROMProcessorBugDataFlashNotErasable().OverallResult.Item1) Then Return
         Dim lstProduction As List(Of (clsConnectedControlboxInfo, (String, String, String))) = Nothing
         If Show("production data", Cmd.SetFirst().ReadProductionDataParsed(lstProduction).OverallResult.Item1) Then Console.WriteLine("  " & lstProduction.Single().Item2.Item3)
