@@ -58,9 +58,10 @@ namespace ControlBoxSim
                     received.RemoveAt(0);
                     continue;
                 }
-                if (mode == 2 && Handset != null && !AdapterCommand())
+                if (mode == 2 && (Handset != null || PowerSupply != null) && !AdapterCommand())
                 {
-                    byte[] answer = Handset.Receive(received[0]);
+                    // HS bus mode: the handset, else the power supply, gets each byte
+                    byte[] answer = Handset != null ? Handset.Receive(received[0]) : PowerSupply.Receive(received[0]);
                     received.RemoveAt(0);
                     if (answer != null) Write(answer);
                     continue;
@@ -73,13 +74,6 @@ namespace ControlBoxSim
                     if (used == 0) return;                // the rest of the command is still to come
                     received.RemoveRange(0, used);
                     if (reply != null) Write(reply);
-                    continue;
-                }
-                if (mode == 2 && PowerSupply != null && !AdapterCommand())
-                {
-                    byte[] answer = PowerSupply.Receive(received[0]);
-                    received.RemoveAt(0);
-                    if (answer != null) Write(answer);
                     continue;
                 }
                 int length;
