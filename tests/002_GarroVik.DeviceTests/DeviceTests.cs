@@ -375,11 +375,13 @@ namespace GarroVik.Communication.DeviceTests
             Assert.True(h[1] > h[0]);
         }
 
-        [Fact]
-        public void DaqListDeliversTheBoxValues()
+        [Theory]
+        [InlineData("COM7")]
+        [InlineData("CAN-COM8")]
+        public void DaqListDeliversTheBoxValues(string port)
         {
-            // one ODT: position (2 bytes) and time (4 bytes) of the box, sampled every DAQ cycle
-            var (code, output) = Example("COM7", "daq");
+            // one ODT: position (2 bytes) and time (4 bytes) of the box, sampled every DAQ cycle; each block is the XCP packet, PID first
+            var (code, output) = Example(port, "daq");
             Assert.Equal(0, code);
             Assert.Contains("first PID 0", output);
             Assert.Contains("  00-F4-01-", output);

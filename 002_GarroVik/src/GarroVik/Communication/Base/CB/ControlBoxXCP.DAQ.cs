@@ -412,16 +412,19 @@ namespace GarroVik.Communication.Base.CB
         private const int C_MAX_PACKETS_PER_READ = 256;
 
         /// <summary>
-        /// A packet of a UART box comes framed as [length][packet][checksum]; the DAQ layer reads the
-        /// packet itself (PID first). Other buses hand their packets over as they are.
+        /// A packet of a UART box comes framed as [length][packet][checksum], of a CAN box as
+        /// [0x42][two address bytes][length][packet][checksum]; the DAQ layer reads the packet itself
+        /// (PID first). Other buses hand their packets over as they are.
         /// </summary>
         protected byte[] UnframePacket(byte[] aPacket)
         {
-            if (this.DeviceClassType == EDeviceClasses.XCPDevices && aPacket.Length >= 2 && aPacket[0] == aPacket.Length - 2
+            // where the length byte stands: first on UART, after 0x42 and the two address bytes on CAN
+            int iLengthAt = (this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) ? 3 : 0;
+            if ((this.DeviceClassType == EDeviceClasses.XCPDevices || iLengthAt == 3) && aPacket.Length >= iLengthAt + 2 && aPacket[iLengthAt] == aPacket.Length - iLengthAt - 2
                 && aPacket[aPacket.Length - 1] == CalculateCheckSum(aPacket, aPacket.Length - 1))
             {
-                byte[] aData = new byte[aPacket.Length - 2];
-                Array.Copy(aPacket, 1, aData, 0, aData.Length);
+                byte[] aData = new byte[aPacket.Length - iLengthAt - 2];
+                Array.Copy(aPacket, iLengthAt + 1, aData, 0, aData.Length);
                 return aData;
             }
             return aPacket;
