@@ -418,8 +418,7 @@ namespace GarroVik.Communication.Base.CB
         /// </summary>
         protected byte[] UnframePacket(byte[] aPacket)
         {
-            // where the length byte stands: first on UART, after 0x42 and the two address bytes on CAN
-            int iLengthAt = (this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) ? 3 : 0;
+            int iLengthAt = LengthByteAt;
             if ((this.DeviceClassType == EDeviceClasses.XCPDevices || iLengthAt == 3) && aPacket.Length >= iLengthAt + 2 && aPacket[iLengthAt] == aPacket.Length - iLengthAt - 2
                 && aPacket[aPacket.Length - 1] == CalculateCheckSum(aPacket, aPacket.Length - 1))
             {

@@ -312,8 +312,7 @@ namespace GarroVik.Communication.Base.CB
                 }
                 int iNeed = iBytesToReceive;
                 int iGot = 0;
-                // where an error packet's length byte stands: first on UART, after 0x42 and the two address bytes on CAN
-                int iErr = (this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) ? 3 : 0;
+                int iErr = LengthByteAt;
                 bool bErrorPacket = false;
                 DateTime dtDeadline = DateTime.Now.AddMilliseconds(this.iTimeoutRead);
                 while (iGot < iNeed && DateTime.Now < dtDeadline)
@@ -351,6 +350,9 @@ namespace GarroVik.Communication.Base.CB
                 return new SCommunicationError(ECommunicationError.GeneralIOError, e);
             }
         }
+
+        /// <summary>Where the length byte of a framed packet stands: first on UART, after 0x42 and the two address bytes on CAN.</summary>
+        protected int LengthByteAt => (this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) ? 3 : 0;
 
         /// <summary>Waits until the port holds iBytesToReceive bytes: the ms waited, or -1 after the read timeout.</summary>
         public override long WaitForBytesReceived(int iBytesToReceive)
