@@ -419,7 +419,7 @@ namespace GarroVik.Communication.Base.CB
         protected byte[] UnframePacket(byte[] aPacket)
         {
             int iLengthAt = LengthByteAt;
-            if ((this.DeviceClassType == EDeviceClasses.XCPDevices || iLengthAt == 3) && aPacket.Length >= iLengthAt + 2 && aPacket[iLengthAt] == aPacket.Length - iLengthAt - 2
+            if ((this.DeviceClassType == EDeviceClasses.XCPDevices || this.DeviceClassType == EDeviceClasses.XCPOnCANDevices) && aPacket.Length >= iLengthAt + 2 && aPacket[iLengthAt] == aPacket.Length - iLengthAt - 2
                 && aPacket[aPacket.Length - 1] == CalculateCheckSum(aPacket, aPacket.Length - 1))
             {
                 byte[] aData = new byte[aPacket.Length - iLengthAt - 2];
