@@ -1193,7 +1193,7 @@ namespace GarroVik.Communication.Accessory
             aReadData = new byte[iBytesToRead];
 
             // Read the data packages
-            for (int i = 0; i < Math.Round((double)(iBytesToRead) / (double)(PDPPayloadSize)); i++)
+            for (int i = 0; i < Math.Ceiling((double)(iBytesToRead) / (double)(PDPPayloadSize)); i++)
             {
                 oResult = TransferData(new byte[0], 0, out aReceiveData, PDPPackageSize);
                 if (oResult.IsError) break;
@@ -1270,10 +1270,10 @@ namespace GarroVik.Communication.Accessory
 
             SCommunicationError oResult = new SCommunicationError(ECommunicationError.NO_ERROR);
 
-            // This uses the same packet count and round-to-nearest rule as PDPUpload. Data packets
+            // This uses the same packet count and round-up rule as PDPUpload. Data packets
             // are sent without waiting for a reply, and only one status frame is read after the
             // last one.
-            for (int i = 0; i < Math.Round((double)(iBytesToWrite) / (double)(PDPPayloadSize)); i++)
+            for (int i = 0; i < Math.Ceiling((double)(iBytesToWrite) / (double)(PDPPayloadSize)); i++)
             {
                 aSendData = new byte[PDPPackageSize];
                 // The sequence id layout matches PDPUpload: a 2-bit counter in bits 7..6 and the
@@ -1283,9 +1283,8 @@ namespace GarroVik.Communication.Accessory
                 aSendData[1] = bPositionId;
 
                 // Each packet takes PDPPayloadSize bytes starting at i * PDPPayloadSize.
-                // aWriteData must hold at least that many bytes for every packet the loop sends,
-                // or Array.Copy throws.
-                Array.Copy(aWriteData, i * PDPPayloadSize, aSendData, 2, (i * PDPPayloadSize < iBytesToWrite ? PDPPayloadSize : iBytesToWrite - ((i - 1) * PDPPayloadSize)));
+                // The last packet takes only the bytes that remain.
+                Array.Copy(aWriteData, i * PDPPayloadSize, aSendData, 2, ((i * PDPPayloadSize + PDPPayloadSize) <= iBytesToWrite ? PDPPayloadSize : iBytesToWrite - (i * PDPPayloadSize)));
 
                 oResult = TransferData(aSendData, PDPPackageSize, out aEchoData, 0);      //Send only
                 if (oResult.IsError) break;
