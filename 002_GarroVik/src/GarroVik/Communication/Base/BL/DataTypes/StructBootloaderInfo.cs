@@ -51,7 +51,7 @@ namespace GarroVik.Communication.Base.BL.DataTypes
             // The null check covers instances made with the parameterless struct default, where
             // SWVersion was never set.
             full.AppendLine("SWVersion:" + new string('\t', 2) + this.SWVersion?.ToString());
-            full.AppendLine("MCUModel:" + new string('\t', 2) + this.MCUModel.ToString());
+            full.AppendLine("MCUModel:" + new string('\t', 2) + this.MCUModel?.ToString());
             full.AppendLine("MultiDeviceSupport:" + new string('\t', 1) + this.MultiDeviceSupport.ToString());
             full.AppendLine("MultiCastSupport:" + new string('\t', 2) + this.MultiCastSupport.ToString());
             return full.ToString();
