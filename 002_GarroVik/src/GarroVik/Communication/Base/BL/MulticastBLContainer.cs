@@ -81,7 +81,7 @@ namespace GarroVik.Communication.Base.BL
 
             if (!BroadcastConnect().IsError)
             {
-                foreach (var device in devices)
+                foreach (var device in allDevices)
                 {
                     // A device may belong to only one container. On a clash this container is
                     // disconnected first, which clears Container on its devices, and only then is
@@ -119,15 +119,18 @@ namespace GarroVik.Communication.Base.BL
                     ShowAndLogDebugMessage("de-CONTAINER-izing", EDebugLevel.INFORMATION);
                 }
 
-                // Container is cleared on every device even if the disconnect returns an error;
-                // that error is not looked at.
+                // Container is cleared on every device owned by this container even if the
+                // disconnect returns an error; that error is not looked at.
                 BroadcastDisconnect();
 
                 if (allDevices != null)
                 {
                     foreach (IMulticastBLDevice dev in allDevices)
                     {
-                        dev.Container = null;
+                        if (dev.Container == this)
+                        {
+                            dev.Container = null;
+                        }
                     }
                 }
             }
