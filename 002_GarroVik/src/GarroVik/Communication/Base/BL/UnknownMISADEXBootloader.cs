@@ -347,11 +347,11 @@ namespace GarroVik.Communication.Base.BL
                         return oError;
                     }
 
-                    // The extended info is stored on a copy of the struct. It reaches
-                    // BootloaderVersionInfo only if that copy is reachable through the boxed
-                    // SpecificBootloaderInfo object.
+                    // The extended info is stored on a copy of the struct, which is then written
+                    // back to SpecificBootloaderInfo so it reaches BootloaderVersionInfo.
                     SXModemBootloaderInfo selInfo = (SXModemBootloaderInfo)oBootloaderInfo.SpecificBootloaderInfo;
                     selInfo.ExtendedBootloaderInfo = oExtendedBootloaderInfo;
+                    oBootloaderInfo.SpecificBootloaderInfo = selInfo;
                 }
                 // BootloaderVersionInfo is replaced only on full success. Every earlier return
                 // leaves the previous value in place.
@@ -669,6 +669,10 @@ namespace GarroVik.Communication.Base.BL
             {
                 oError = new SCommunicationError(ECommunicationError.RECEIVING_DATA_FAILED);
             }
+            if (oError.IsError)
+            {
+                return oError;
+            }
             return new SCommunicationError(ECommunicationError.NO_ERROR, iBytesRead);
         }
 
@@ -848,7 +852,7 @@ namespace GarroVik.Communication.Base.BL
             // This is the index of the last block, not a block count; the loop runs from 0 to this
             // value inclusive. Example: a 1024-byte image with 128-byte blocks gives 1024 / 128 -
             // 1 = 7, so blocks 0..7 are sent, eight in all.
-            iFlashblockNums = (int)(Math.Max(aFlashImage.Length, 0) / (double)iFlashblockSize - 1); // no CRC block is needed as last block!
+            iFlashblockNums = (int)(Math.Ceiling(Math.Max(aFlashImage.Length, 0) / (double)iFlashblockSize) - 1); // no CRC block is needed as last block!
 
             int iPercentage = 0;
             int iPercentage_Last = 0;
@@ -1493,7 +1497,7 @@ namespace GarroVik.Communication.Base.BL
             oError = TransferRawData(new byte[] { (byte)EBIN_CMD.BL_CMD_APP_BOOT }, 1, out aReadData, 1); // Wirft bei richtiger ABwicklung ein Timeout/Fehlerantwort erscheiint...
             if (oError.IsError == false)
             {
-                if (aReadData.Length > 1)
+                if (aReadData.Length != 0)
                 {
                     if (aReadData[0] == MISADEX_ACK)
                     {
