@@ -149,7 +149,7 @@ namespace GarroVik.Communication.Base.CB
 
                 // A device may belong to only one container at a time. Meeting one that is already
                 // bound disconnects this container and throws.
-                foreach (IMulticastCBDevice IMCBD in devices)
+                foreach (IMulticastCBDevice IMCBD in allDevices)
                     if (IMCBD.Container == null)
                         IMCBD.Container = this;
                     else
@@ -515,10 +515,10 @@ namespace GarroVik.Communication.Base.CB
                             bool bPostChangeReadTimeOut = false;
                             bool bTimeout = false;
 
-                            // Each round asks every device, in list order, for one full chunk from
+                            // Each round asks every device, in list order, for one chunk from
                             // its own multicast receive address. With iBytesToReceive 10 and
-                            // ChunkSize 4, rounds start at 0, 4 and 8, and each read requests 4
-                            // bytes. With ChunkSize -1, the whole reply is read in one round.
+                            // ChunkSize 4, rounds start at 0, 4 and 8, and the last read requests
+                            // the remaining 2 bytes. With ChunkSize -1, the whole reply is read in one round.
                             for (int count = 0; count <= iBytesToReceive - 1; count = count + iMaxReadSize)
                             {
                                 foreach (var device in allDevices)
@@ -526,7 +526,7 @@ namespace GarroVik.Communication.Base.CB
 
                                     var CurrDevice = device;
                                     var arrMulticastAddress = device.ControlboxVersionInfo.ReceiveAddressPPPMulticast;
-                                    var byExpectedPayloadLength = iMaxReadSize;
+                                    var byExpectedPayloadLength = Math.Min(iMaxReadSize, iBytesToReceive - count);
 
                                     byte[] recData = new byte[byExpectedPayloadLength];
                                     bool bTimeoutCurrent = false;
@@ -680,11 +680,10 @@ namespace GarroVik.Communication.Base.CB
                                     {
                                         refPacketInfoForAttributions.PacketType = EPacketType.DATA_PACKET; refPacketInfoForAttributions.ErrorCodeDataPacket = new byte[] { }; refPacketInfoForAttributions.RawDataPacket = receivedBytes; refPacketInfoForAttributions.DateTimeString = DateTime.Now.ToString();
 
-                                        // This compares the last read's byte count, not this
-                                        // device's buffer length, with iBytesToReceive. With 8
-                                        // expected and 5 read, a non-empty buffer gives
+                                        // This compares this device's buffer length with
+                                        // iBytesToReceive. A short non-empty buffer gives
                                         // SEGMENT_TOO_SHORT and an emptied buffer gives TIMED_OUT.
-                                        if (iBytesRead != iBytesToReceive)
+                                        if (receivedBytes.Length != iBytesToReceive)
                                         {
                                             if (receivedBytes.Length != 0)
                                             {
