@@ -151,10 +151,10 @@ namespace GarroVik.Communication.Base.DataTypes {
             }
             if (bRetVal) {
                 // Specific Minimum and/or max Version!
-                if ((this.MinVersion?.CompareTo(new Version(0, 0, 0)) != 0) && (this.MaxVersion?.CompareTo(new Version(0, 0, 0)) != 0)) {
+                if ((this.MinVersion?.CompareTo(new Version(0, 0, 0)) != 0) || (this.MaxVersion?.CompareTo(new Version(0, 0, 0)) != 0)) {
                     // Both sides are reduced to the same depth, so with level 2 a firmware 3.4.9
                     // passes a maximum of 3.4.0.
-                    bRetVal = ((this.MinVersion != null) ? (GetVersionRed(oFirmwareVersion).CompareTo(GetVersionRed(this.MinVersion)) >= 0) : true) && ((this.MaxVersion != null) ? (GetVersionRed(oFirmwareVersion).CompareTo(GetVersionRed(this.MaxVersion)) <= 0) : true);
+                    bRetVal = ((this.MinVersion != null && this.MinVersion.CompareTo(new Version(0, 0, 0)) != 0) ? (GetVersionRed(oFirmwareVersion).CompareTo(GetVersionRed(this.MinVersion)) >= 0) : true) && ((this.MaxVersion != null && this.MaxVersion.CompareTo(new Version(0, 0, 0)) != 0) ? (GetVersionRed(oFirmwareVersion).CompareTo(GetVersionRed(this.MaxVersion)) <= 0) : true);
                 }
             }
             return bRetVal;
