@@ -475,7 +475,7 @@ namespace GarroVik.Communication.Base.DataTypes
                 if (iComparisonResult == 0)
                 {
                     // Device objects are compared by reference. Two distinct non-null objects
-                    // always give -1 no matter the argument order. If either is null, this step
+                    // are ordered by their identity hash code. If either is null, this step
                     // adds nothing and the display text decides.
                     if ((oLeftObj.ConnectedDevice != null) && (oRightObj.ConnectedDevice != null))
                     {
@@ -485,7 +485,7 @@ namespace GarroVik.Communication.Base.DataTypes
                         }
                         else
                         {
-                            iComparisonResult = -1;
+                            iComparisonResult = System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(oLeftObj.ConnectedDevice).CompareTo(System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(oRightObj.ConnectedDevice));
                         }
                     }
                 }
