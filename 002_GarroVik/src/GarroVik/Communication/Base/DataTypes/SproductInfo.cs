@@ -20,8 +20,9 @@ namespace GarroVik.Communication.Base.DataTypes
         }
 
         /// <summary>
-        /// The chained constructor runs first, then `this = other` overwrites everything, so the
-        /// explicit arguments have no effect on the result. The same holds for every "other, ..."
+        /// The chained constructor runs first, then `this = other` copies everything, and the
+        /// explicit arguments are applied again afterwards, so they replace the copied values;
+        /// values not passed are kept from other. The same holds for every "other, ..."
         /// overload below.
         /// </summary>
         public SDeviceClassification(SDeviceClassification other, EDeviceClasses oDeviceClass
@@ -30,6 +31,11 @@ namespace GarroVik.Communication.Base.DataTypes
             : this(oDeviceClass, oProductType, oDeviceType, oProductLine, oFirmwarePlatformType, false)
         {
             this = other;
+            this.DeviceClass = oDeviceClass;
+            this.InternalProductType = oProductType;
+            this.DeviceType = oDeviceType;
+            this.ProductLine = oProductLine;
+            this.FirmwarePlatformType = oFirmwarePlatformType;
         }
 
         public SDeviceClassification(EDeviceClasses oDeviceClass, EInternalProductType oProductType, EDevice oDeviceType
@@ -45,6 +51,12 @@ namespace GarroVik.Communication.Base.DataTypes
             : this(oDeviceClass, oProductType, oDeviceType, oProductLine, oFirmwarePlatformType, bMultiDeviceSupport)
         {
             this = other;
+            this.DeviceClass = oDeviceClass;
+            this.InternalProductType = oProductType;
+            this.DeviceType = oDeviceType;
+            this.ProductLine = oProductLine;
+            this.FirmwarePlatformType = oFirmwarePlatformType;
+            this.MultiDeviceSupport = bMultiDeviceSupport;
         }
 
         /// <summary>
@@ -116,6 +128,10 @@ namespace GarroVik.Communication.Base.DataTypes
             : this(oDeviceType, iNumberOfMFChannels, sDisplayName, sDongleDisplayName)
         {
             this = other;
+            this.DeviceType = oDeviceType;
+            this.DisplayName = sDisplayName;
+            this.DongleDisplayName = sDongleDisplayName;
+            this.MFChannels = iNumberOfMFChannels;
         }
 
         public SDeviceDisplay(EDevice oDeviceType, int iNumberOfMFChannels
@@ -131,6 +147,9 @@ namespace GarroVik.Communication.Base.DataTypes
             : this(oDeviceType, 0, sDisplayName, sDongleDisplayName)
         {
             this = other;
+            this.DeviceType = oDeviceType;
+            this.DisplayName = sDisplayName;
+            this.DongleDisplayName = sDongleDisplayName;
         }
 
         /// <summary>
@@ -175,7 +194,7 @@ namespace GarroVik.Communication.Base.DataTypes
         }
 
         /// <summary>
-        /// Unlike the other copy overloads, this one copies `other` first and then applies the
+        /// Like the other copy overloads, this one copies `other` first and then applies the
         /// arguments, so the new type and versions replace the copied ones.
         /// </summary>
         public SExtDeviceItem(SExtDeviceItem other, EProductType iInternalProductType
@@ -242,8 +261,8 @@ namespace GarroVik.Communication.Base.DataTypes
         }
 
         /// <summary>
-        /// The arguments are discarded by the following `this = other`, so the result is a plain
-        /// copy of other.
+        /// The arguments are applied again after `this = other`, so they replace the copied
+        /// values.
         /// </summary>
         public SProduct(SProduct other, EInternalProductType oProductType,
                         List<EInternalProductVariant> lstProductVariants,
@@ -251,6 +270,10 @@ namespace GarroVik.Communication.Base.DataTypes
             : this(oProductType, lstProductVariants, oFWPlatform, oProductLine)
         {
             this = other;
+            this.InternalProductType = oProductType;
+            this.ProductVariants = lstProductVariants;
+            this.FWPlatformType = oFWPlatform;
+            this.ProductLine = oProductLine;
         }
 
         /// <summary>
