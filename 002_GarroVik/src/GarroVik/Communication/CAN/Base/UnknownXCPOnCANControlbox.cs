@@ -637,6 +637,7 @@ namespace GarroVik.Communication.CAN.Base
             StopBits stopBits = oSerial.StopBits;
             int readTimeout = oSerial.ReadTimeout;
             int writeTimeout = oSerial.WriteTimeout;
+            EPortMode activePortMode = oSerial.ActivePortMode;
             
             try
             {
@@ -658,6 +659,9 @@ namespace GarroVik.Communication.CAN.Base
                 oSerial.StopBits = stopBits;
                 oSerial.ReadTimeout = readTimeout;
                 oSerial.WriteTimeout = writeTimeout;
+                // With the old settings back the port is set up for CAN only if it was before; the
+                // adapter may have left another mode, so that mode is not restored either.
+                oSerial.ActivePortMode = activePortMode == EPortMode.USB2LD_CAN_MCD ? activePortMode : EPortMode.NONE;
             }
             
         }
