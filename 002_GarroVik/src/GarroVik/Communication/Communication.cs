@@ -537,10 +537,10 @@ namespace GarroVik.Communication
                 else
                 {
                     // A new wrapper is made only when the name prefix points to another port type.
-                    // The old wrapper is dropped without being closed.
+                    // The old wrapper is closed before it is replaced.
                     if (oSerial.PortType != GetPortType(value))
                     {
-                        oSerial = GetPortWrapper(GetPortType(value));
+                        SetPortWrapper(GetPortWrapper(GetPortType(value)));
                     }
                 }
 
