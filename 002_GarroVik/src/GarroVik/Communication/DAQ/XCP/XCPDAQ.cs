@@ -1295,10 +1295,12 @@ public class XCPDAQ
                         }
                         else
                         {
-                            // In the relative modes the row is keyed by DAQ list. Adding a second
-                            // ODT of the same list throws ArgumentException, which Dictionary.Add
-                            // raises for a duplicate key.
-                            this.ODTDAQAssignment.Add(test.DAQList, test.ODTList);
+                            // In the relative modes the row is keyed by DAQ list, so only the
+                            // first ODT of each list is recorded.
+                            if (!this.ODTDAQAssignment.ContainsKey(test.DAQList))
+                            {
+                                this.ODTDAQAssignment.Add(test.DAQList, test.ODTList);
+                            }
                         }
                     }
                 }
@@ -2251,19 +2253,18 @@ public class XCPDAQ
 
                 StructXCPDAQData oXCPDAQRawDataPtr;
 
-                // This second Count check can differ from the first one. The lock is taken only
-                // once a packet is known to be there.
+                // This second Count check can differ from the first one, so it is repeated under
+                // the lock before Dequeue.
+                System.Threading.Monitor.Enter(oPadLockPreParsedXCPDAQParameterQueue_4);
                 if (this.PreParsedXCPDAQParameterQueue.Count > 0)
                 {
-                    System.Threading.Monitor.Enter(oPadLockPreParsedXCPDAQParameterQueue_4);
                     oXCPDAQRawDataPtr = this.PreParsedXCPDAQParameterQueue.Dequeue();
                     System.Threading.Monitor.Exit(oPadLockPreParsedXCPDAQParameterQueue_4);
                 }
                 else
                 {
-                    // This branch can only run if Count changed between the two checks. It calls
-                    // Monitor.Exit without a matching Enter, which throws
-                    // SynchronizationLockException and ends this thread.
+                    // This branch can only run if Count changed between the two checks. It
+                    // releases the lock taken before the check.
                     System.Threading.Monitor.Exit(oPadLockPreParsedXCPDAQParameterQueue_4);
 
                     //if queue is empty -->Threadsleep -->check for exit condition;
@@ -2399,10 +2400,10 @@ public class XCPDAQ
                                             {
                                                 case 1:
                                                     // The raw value is masked with the hex mask and
-                                                    // shifted right by BitOffset. For example, byte 0xAB
-                                                    // with mask "F0" and offset 4 gives 0x0A = 10. The
+                                                    // shifted right by BitOffset. For example, byte 0x2B
+                                                    // with mask "F0" and offset 4 gives 0x02 = 2. The
                                                     // mask string is parsed again for every sample.
-                                                    i64YValue = (btDataBlock[iNewODTEntryOffset] & SByte.Parse(sBitStartMask, NumberStyles.HexNumber)) >> iBitStart;
+                                                    i64YValue = ((sbyte)btDataBlock[iNewODTEntryOffset] & SByte.Parse(sBitStartMask, NumberStyles.HexNumber)) >> iBitStart;
 
                                                     break;
 
@@ -2714,14 +2715,14 @@ public class XCPDAQ
                     //for timestamp extra
                     if (!newOdtEntryFlag)
                     {
-                        if ((iModuleParameter + iNextModParameter) <= ODT_Entry_Size) // Combines all dataSizes of adjacent parameters - what ever they are - and organizes them into one ODTEntries if they fit
+                        if ((oNewDAQODTList[iDAQEntryIndex][iODTEntryEntry].Keys[0] + iNextModParameter) <= ODT_Entry_Size) // Combines all dataSizes of adjacent parameters - what ever they are - and organizes them into one ODTEntries if they fit
                         {
                             bCombineODTEntry = true;
                         }
                     }
                     else
                     {
-                        if ((iModuleParameter + iNextModParameter) <= ODT_Entry_Size - (Int16)this.TimeStampSize) //If ODT_Entry is a new one parameter my have to be organized into as a fresh and new
+                        if ((oNewDAQODTList[iDAQEntryIndex][iODTEntryEntry].Keys[0] + iNextModParameter) <= ODT_Entry_Size - (Int16)this.TimeStampSize) //If ODT_Entry is a new one parameter my have to be organized into as a fresh and new
                         {
                             bCombineODTEntry = true;
                         }
@@ -2932,9 +2933,9 @@ public class XCPDAQ
                     }
                 }
 
-                // The ODT counter moves on after each DAQ list, so the next list starts at a new
-                // ODT key in absolute mode.
-                internalIteratorODT++;
+                // The ODT counter moves past the last ODT key of this DAQ list, so the next list
+                // starts at the following ODT key in absolute mode.
+                internalIteratorODT = this.DAQODTList[daqAdresspackCnt].Keys[this.DAQODTList[daqAdresspackCnt].Count - 1] + 1;
             }
         }
 
