@@ -709,7 +709,7 @@ namespace GarroVik.Communication.LIN.BL
 			int iRet = 0;
 			ShowAndLogDebugMessage($"   > MulticastStateChange: UnicastReconnect()", EDebugLevel.INFORMATION);
 
-			this.IsOnline();
+			iRet = this.IsOnline() ? 0 : -1;
 
 			if (iRet < 0)
 			{
@@ -1202,9 +1202,9 @@ namespace GarroVik.Communication.LIN.BL
 			aReadBuffer = new byte[iBytesToRead];
 			byte[] aWrite = new byte[8];
 
-			// The frame count is rounded, not rounded up, and every frame copies a full 7 bytes.
+			// The frame count is rounded up, and a short last frame is padded with zeros.
 			// The first frame is marked 0xB3, the last 0xB4 and the ones between 0xB2.
-			int iCount = (int)Math.Round((iBytesToWrite) / 7.0);
+			int iCount = (int)Math.Ceiling((iBytesToWrite) / 7.0);
 
 			if ((aWriteBuffer == null) || (aWriteBuffer.Length == 0))
 			{
@@ -1223,7 +1223,8 @@ namespace GarroVik.Communication.LIN.BL
 					else if (i > 0 && i < (iCount - 1))
 						aWrite[0] = 0xB2;
 
-					Array.Copy(aWriteBuffer, 7 * i, aWrite, 1, 7);
+					Array.Clear(aWrite, 1, 7);
+					Array.Copy(aWriteBuffer, 7 * i, aWrite, 1, Math.Min(7, iBytesToWrite - 7 * i));
 
 					iRet = WriteInt(PID_BIN_BOOTLOADER_MISADEX_SEND, aWrite, 0, aWrite.Length);
 				}
