@@ -2077,6 +2077,10 @@ namespace GarroVik.Communication.LIN.Base
                             iBytesWritten = -40;
                         }
                     }
+                    else
+                    {
+                        iBytesWritten = -40;
+                    }
                 }
             }
 
@@ -2576,8 +2580,8 @@ namespace GarroVik.Communication.LIN.Base
                 return false;
             }
 
-            // Every node is pinged even after a failure. iRetVal keeps only the last node's
-            // result, so an earlier failure can be overwritten by a later success.
+            // Every node is pinged even after a failure. A later success does not overwrite an
+            // earlier failure in iRetVal.
             foreach (ControlBox oControlBox in liControlBoxes)
             {
                 iBytesWritten = oPort.Write(C_PID_SERVICE_DEVICE_SEND, new byte[] { oControlBox.ControlboxVersionInfo.ServiceAddress[0], C_SERVICE_CMD_PING }, 0, 2);
@@ -2592,7 +2596,7 @@ namespace GarroVik.Communication.LIN.Base
                         if (aData[0] == oControlBox.ControlboxVersionInfo.ServiceAddress[0] && aData[1] == C_SERVICE_ACK && oControlBox.ControlboxVersionInfo.UniqueIDHash == uiUniqueIDHash)
                         {
                             ((ISharedPortWrapperLIN)oPort).ResetWakeUpTime();
-                            iRetVal = new SCommunicationError(ECommunicationError.OK);
+                            if (!iRetVal.IsError) iRetVal = new SCommunicationError(ECommunicationError.OK);
                             continue;
                         }
                         else
