@@ -81,6 +81,7 @@ namespace GarroVik.Communication.LIN.CB
                 {
                     return oError;
                 }
+                iImageSize = aBuffer[0] | (aBuffer[1] << 8);
             }
 
             byte[] aConfiguration = new byte[iImageSize];
