@@ -2142,8 +2142,7 @@ public partial class FactoryParameterDMDInline : FactoryParameterDMS
 
         iIndex = 174;
         // This is a signed 16-bit gain with Scaling -14, limited to -2..1.99. The default is 1,
-        // meaning no gain correction. NumericPrecision is 0 here, unlike the Vdh offset at key
-        // 173.
+        // meaning no gain correction. Two decimals are shown, matching the 1.99 limit.
         stSubParameter = new()
         {
             ParameterID = iParameterID + 172,
@@ -2175,7 +2174,7 @@ public partial class FactoryParameterDMDInline : FactoryParameterDMS
             ComboboxElements = new List<Enum>(),
             EnableComboboxValueInput = false,
             Unit = "",
-            NumericPrecision = 0,
+            NumericPrecision = 2,
             DefaultValue = 1
         };
         oSubParameter.Add(iIndex, stSubParameter);
