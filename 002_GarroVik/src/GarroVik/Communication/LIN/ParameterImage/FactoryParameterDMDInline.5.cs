@@ -2092,9 +2092,9 @@ namespace GarroVik.Communication.LIN.ParameterImage
             para.ComboboxElements = new List<Enum>();
             para.EnableComboboxValueInput = false;
             para.Unit = string.Empty;
-            // Precision 0 shows the gain as a whole number even though the range allows fractions
-            // such as 1.5, so fractional values display rounded.
-            para.NumericPrecision = 0;
+            // Precision 2 matches the two decimals of the range limit 1.99, so fractional gains
+            // such as 1.5 can be shown and entered.
+            para.NumericPrecision = 2;
             para.DefaultValue = 1;
             lstParameter.Add(174, para);
 
