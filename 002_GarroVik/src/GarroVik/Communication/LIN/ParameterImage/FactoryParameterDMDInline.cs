@@ -1932,7 +1932,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             tempParameter.ComboboxElements = new List<System.Enum>();
             tempParameter.EnableComboboxValueInput = false;
             tempParameter.Unit = "";
-            tempParameter.NumericPrecision = 0;
+            tempParameter.NumericPrecision = 4;
             tempParameter.DefaultValue = 1;
             lstParameter.Add(174, tempParameter);
 
