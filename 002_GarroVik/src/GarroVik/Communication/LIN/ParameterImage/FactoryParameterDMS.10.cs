@@ -386,12 +386,12 @@ namespace GarroVik.Communication.LIN.ParameterImage
                             roundedMin = (decimal)Math.Ceiling((double)min * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
 
                         else
-                            roundedMin = (decimal)Math.Floor((double)min * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
+                            roundedMin = (decimal)Math.Ceiling((double)min * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
 
                         if (max >= 0)
                             roundedMax = (decimal)Math.Floor((double)max * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
                         else
-                            roundedMax = (decimal)Math.Ceiling((double)max * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
+                            roundedMax = (decimal)Math.Floor((double)max * (double)Math.Pow(10, p.NumericPrecision)) / (decimal)Math.Pow(10, p.NumericPrecision);
 
                         // A negative Multiplier turns the scaled range around. Taking the max and
                         // min restores Min <= Max.
