@@ -278,9 +278,8 @@ namespace GarroVik.Communication.LIN.ParameterImage
                         Int32 iMFTCrcOffset = oMFT.PointerToMftCRC;
                         Int32 iOverallCrcOffset = oMFT.PointerToOverAllCRC;
 
-                        // If either CRC pointer falls outside the image, its check and all payload
-                        // decoding are silently skipped. The method still sets oMFTHeader and
-                        // returns true with an empty value dictionary.
+                        // If either CRC pointer falls outside the image, an error is added and
+                        // the method returns false.
                         if (CheckByteLimits(btEEPROM, iMFTCrcOffset, 2))
                         {
                             // Check MFT CRC
@@ -462,18 +461,17 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                             {
                                                 SParameterDefinition oElemT = oPerPair2.Value;
 
-                                                // For COMPLEX elements the parent's conversion
+                                                // For COMPLEX elements each child's conversion
                                                 // function is tested and called with the whole
-                                                // payload, while rounding uses each child's
-                                                // precision. With a parent function, every child
-                                                // gets the same converted value.
-                                                if (oElem.ConvertFunctionToPC == null)
+                                                // payload, and rounding uses each child's
+                                                // precision.
+                                                if (oElemT.ConvertFunctionToPC == null)
                                                 {
                                                     dPCValue = Math.Round((System.Convert.ToDecimal(oPayload[oElemT.ParameterID])), oElemT.NumericPrecision);
                                                 }
                                                 else
                                                 {
-                                                    dPCValue = Math.Round((System.Convert.ToDecimal(oElem.ConvertFunctionToPC(oElem, oPayload))), oElemT.NumericPrecision);
+                                                    dPCValue = Math.Round((System.Convert.ToDecimal(oElemT.ConvertFunctionToPC(oElemT, oPayload))), oElemT.NumericPrecision);
                                                 }
 
                                                 if ((oElem.ParamClassificationEn != EParameterClassification.FW_PARAMETER) || includePseudoPCParameter)
@@ -495,10 +493,20 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                 ShowAndLogDebugMessage("-----------------------------------------------");
 
                             }
+                            else
+                            {
+                                lstErrors.Add("Error: Overall CRC pointer of the factory parameter image is out of range");
+                                return false;
+                            }
 
                         }
-                        // This is only reached when the config version matches. It is assigned
-                        // even when the CRC pointers were out of range and nothing was parsed.
+                        else
+                        {
+                            lstErrors.Add("Error: Mft CRC pointer of the factory parameter image is out of range");
+                            return false;
+                        }
+                        // This is only reached when the config version matches and both CRC
+                        // pointers lie within the image.
                         oMFTHeader = oMFT;
 
                     }
@@ -597,16 +605,14 @@ namespace GarroVik.Communication.LIN.ParameterImage
                     if (oDefinitions.ContainsKey(kvPair.Key))
                     {
                         SParameterDefinition oElem = oDefinitions[kvPair.Key];
-                        // Firmware values are read back out of the passed image at each
-                        // definition's Bitoffset and Bitcount. The byte arrays in
-                        // dictMergeFWParameter are never read; only their keys are used.
-                        tempFirmwareOnlyParm.Add(kvPair.Key, ExtractedFirmwareValue64(btEEPROMImage, oElem.SignedEn, oElem.Bitoffset, oElem.Bitcount));
+                        // Firmware values are read from the byte arrays in
+                        // dictMergeFWParameter using each definition's sign and Bitcount.
+                        tempFirmwareOnlyParm.Add(kvPair.Key, ExtractedFirmwareValue64(kvPair.Value, oElem.SignedEn, 0, oElem.Bitcount));
                     }
                     else
                     {
                         // Searches COMPLEX children for an ID that is not top level. The error
-                        // fires at the first composite parent lacking the ID, even if a later
-                        // parent holds it.
+                        // fires only when no composite parent holds the ID.
                         foreach (KeyValuePair<Int32, SParameterDefinition> kvElem in oDefinitions)
                         {
 
@@ -619,9 +625,9 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                     SParameterDefinition oChild = slParameterList[kvPair.Key];
                                     // Add throws if a second composite also contains the same
                                     // child ID.
-                                    tempFirmwareOnlyParm.Add(kvPair.Key, ExtractedFirmwareValue64(btEEPROMImage, oChild.SignedEn, oChild.Bitoffset, oChild.Bitcount));
+                                    tempFirmwareOnlyParm.Add(kvPair.Key, ExtractedFirmwareValue64(kvPair.Value, oChild.SignedEn, 0, oChild.Bitcount));
                                 }
-                                else
+                                else if (!oDefinitions.Values.Any(d => d.ParameterList != null && d.ParameterList.ContainsKey(kvPair.Key)))
                                 {
                                     lstErrors.Add("Parameter ID is unknown: " + kvPair.Key);
                                     return false;
