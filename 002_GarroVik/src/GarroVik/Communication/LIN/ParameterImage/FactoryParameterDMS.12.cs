@@ -370,13 +370,12 @@ namespace GarroVik.Communication.LIN.ParameterImage
                             // large for the bitcount is truncated silently rather than rejected.
                             Array.Copy(BitConverter.GetBytes(lValue), 0, btPayloadData, 0, iByteCount);
                             dictFWParameterData.Add(iKey, btPayloadData);
-                            iResult++;
+                            if (iResult >= 0) iResult++;
                         }
                         else
                         {
-                            // A missing ID sets -10 but the loop goes on; a later valid ID
-                            // increments from -10, so the result is only reliable as an error
-                            // marker if the missing ID comes last.
+                            // A missing ID sets -10 but the loop goes on; later valid IDs are
+                            // still converted but leave the -10 error marker in place.
                             iResult = -10;//Adjust structure failed
                         }
                     }
