@@ -262,7 +262,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                             }
                             // Parameters wider than 32 bits are always rejected here. The signed
                             // range for n bits is -2^(n-1)..2^(n-1)-1.
-                            if (param.Bitcount <= 32 && ((param.SignedEn == ESigned.SIGNED && IsValueFittingBitcount(tempFWValue, param.Bitcount, param.SignedEn, out _, out _)) || (param.SignedEn == ESigned.UNSIGNED && IsValueFittingBitcount(tempUFWValue, param.Bitcount, param.SignedEn, out _, out _))))
+                            if (param.Bitcount <= 32 && ((param.SignedEn == ESigned.SIGNED && IsValueFittingBitcount(tempFWValue, param.Bitcount, param.SignedEn, out _, out _)) || (param.SignedEn == ESigned.UNSIGNED && IsValueFittingBitcount(tempFWValue < 0 ? tempUFWValue : tempFWValue, param.Bitcount, param.SignedEn, out _, out _))))
                             {
                                 // Only the low Bitcount bits of the two's complement value are
                                 // kept. For example, -1 in 4 bits is stored as 1111, which is 0x0F
@@ -391,7 +391,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
         /// <returns></returns>
         public static uint ConvertInt32ToUInt32(int i)
         {
-            return (uint)((i + 2 ^ 32) % 34);
+            return unchecked((uint)i);
         }
 
         /// <summary>
