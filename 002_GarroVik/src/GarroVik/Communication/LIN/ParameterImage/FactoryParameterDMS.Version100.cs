@@ -3801,13 +3801,13 @@ That//s why the option of directly parameterizing the register value is provided
             // removes any duplicates that get past these filters.
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 85 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 87 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
-            // This filter keeps only IDs already present, unlike the filters around it.
-            lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 46, 7 + parameterOffset + 72, 7 + parameterOffset + 73, 7 + parameterOffset + 74 }.Where(x => lstBaseParameterFWCalc.Contains(x)));
+            // This filter skips IDs already present, like the filters around it.
+            lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 46, 7 + parameterOffset + 72, 7 + parameterOffset + 73, 7 + parameterOffset + 74 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 73, 7 + parameterOffset + 74 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 73, 7 + parameterOffset + 75 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 46, 7 + parameterOffset + 44, 7 + parameterOffset + 73, 7 + parameterOffset + 75 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
-            // This filter also keeps only IDs already present.
-            lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 40, 7 + parameterOffset + 32 }.Where(x => lstBaseParameterFWCalc.Contains(x)));
+            // This filter also skips IDs already present.
+            lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 40, 7 + parameterOffset + 32 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 46, 7 + parameterOffset + 76, 7 + parameterOffset + 73, 7 + parameterOffset + 74 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 51, 7 + parameterOffset + 54, 7 + parameterOffset + 56 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
             lstBaseParameterFWCalc.AddRange(new int[] { 7 + parameterOffset + 51, 7 + parameterOffset + 54, 7 + parameterOffset + 59 }.Where(x => !lstBaseParameterFWCalc.Contains(x)));
