@@ -2227,7 +2227,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                 ComboboxElements = new List<Enum>(),
                 EnableComboboxValueInput = false,
                 Unit = "",
-                NumericPrecision = 0,
+                NumericPrecision = 2,
                 DefaultValue = 1
             });
 
