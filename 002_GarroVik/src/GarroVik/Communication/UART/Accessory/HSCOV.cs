@@ -175,6 +175,7 @@ namespace GarroVik.Communication.UART.Accessory
 					}
 					if (!flag)
 					{
+						flag = true;
 						for (int j = 0; j < CMD_ANSWER_ENTER_BOOTLOADER_LENGTH; j++)
 						{
 							if (array[j] != CMD_ANSWER_ENTER_BOOTLOADER[j])
