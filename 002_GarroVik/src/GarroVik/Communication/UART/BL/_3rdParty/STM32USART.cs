@@ -98,7 +98,7 @@ namespace GarroVik.Communication.UART.BL._3rdParty
         /// </summary>
         private SCommunicationError TransferRawPacket(byte[] aPacketToSend, int iBytesToSend, out byte[] aPacketToReceive, int iBytesToReceive)
         {
-            aPacketToReceive = new byte[iBytesToReceive];
+            aPacketToReceive = new byte[Math.Max(iBytesToReceive, 0)];
             int iBytesRead = 0;
             int iRetry;
             bool bError = false;
@@ -268,9 +268,9 @@ namespace GarroVik.Communication.UART.BL._3rdParty
             {
                 return new SCommunicationError(ECommunicationError.INVALID_DATA_LENGTH);
             }
-            // In C#, + binds tighter than <<, so this shifts byte 1 left by (1 + byte 2) bits. For
-            // example, bytes 1 and 2 of 0x04 and 0x10 give 4 << 17.
-            iProductID = aReceiveData[1] << 1 + aReceiveData[2];
+            // Byte 1 is the high byte and byte 2 the low byte. For example, bytes 1 and 2 of 0x04
+            // and 0x10 give 0x410.
+            iProductID = (aReceiveData[1] << 8) + aReceiveData[2];
             return new SCommunicationError(ECommunicationError.OK);
         }
 
@@ -343,7 +343,7 @@ namespace GarroVik.Communication.UART.BL._3rdParty
         {
             // A count of 255 is rejected because a first byte of 255 is how EraseGlobalMemory asks
             // for the whole memory. Page numbers must each fit in one byte.
-            if (liPagesToErase.Count < 0 || liPagesToErase.Count > 255 || liPagesToErase.Count == 255 || liPagesToErase.Any((int x) => x < 0 || 255 < x))
+            if (liPagesToErase.Count < 1 || liPagesToErase.Count > 255 || liPagesToErase.Count == 255 || liPagesToErase.Any((int x) => x < 0 || 255 < x))
             {
                 return new SCommunicationError(ECommunicationError.INVALID_PARAMETER);
             }
@@ -353,8 +353,8 @@ namespace GarroVik.Communication.UART.BL._3rdParty
                 return result;
             }
             byte[] aSendData = new byte[1 + liPagesToErase.Count];
-            // The first byte holds the page count minus one, so 3 pages send 2. An empty list
-            // sends 0xFF, the same byte EraseGlobalMemory uses.
+            // The first byte holds the page count minus one, so 3 pages send 2. An empty list is
+            // rejected above, since it would send 0xFF, the same byte EraseGlobalMemory uses.
             aSendData[0] = (byte)(liPagesToErase.Count - 1 & 0xFF);
             for (int i = 0; i < liPagesToErase.Count; i++)
             {
