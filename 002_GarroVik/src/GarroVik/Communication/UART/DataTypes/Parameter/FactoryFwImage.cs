@@ -205,9 +205,9 @@ namespace GarroVik.Communication.UART.DataTypes.Parameter
                 switch (StructureType)
                 {
                     case EFactoryImageStructure.VERSION_CRC:
-                        // This writes three bytes into a header that PayloadStart treats as two,
-                        // so the Build byte lands on payload byte 0.
-                        Byte[] bHeader = new byte[3] { (byte)oConfigVersion.Major, (byte)oConfigVersion.Minor, (byte)oConfigVersion.Build };
+                        // This writes Major and Minor into the two header bytes that precede the
+                        // payload.
+                        Byte[] bHeader = new byte[2] { (byte)oConfigVersion.Major, (byte)oConfigVersion.Minor };
                         Array.Copy(bHeader, 0, RawData, 0, bHeader.Length);
                         // Falls through to mark the header valid after writing the version bytes.
                         goto case EFactoryImageStructure.PLAIN_NOHEADER_CRC;
