@@ -64,7 +64,7 @@ namespace GarroVik.Communication.Utilities
 				// Big-endian input is reversed into the buffer to match BitConverter's order on a
 				// little-endian host; for example, bytes 12 34 become 0x1234.
 				if (bBigEndian)
-					bArray[bArray.Length - 1 - ii] = bValue[iStart + ii];
+					bArray[iLength - 1 - ii] = bValue[iStart + ii];
 				else
 					bArray[ii] = bValue[iStart + ii];
 			}
