@@ -129,8 +129,10 @@ namespace GarroVik.Communication.Utilities
                 if (bDeepsearch && string.IsNullOrEmpty(strReturn))
                 {
                     // Deep search re-reads the raw file for both section groups of the entry
-                    // application's config, passing the caller's default through.
-                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, strDefault, true);
+                    // application's config; a missing or unreadable value leaves the empty result.
+                    string sNotFound = Guid.NewGuid().ToString();
+                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, true);
+                    if (strReturn == sNotFound) { strReturn = string.Empty; }
                 }
 
                 if (string.IsNullOrEmpty(strReturn))
@@ -160,11 +162,11 @@ namespace GarroVik.Communication.Utilities
                 {
                     // An indexer failure, such as an unknown property name, still gets one chance
                     // through the file-based lookup before falling back.
-                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, strDefault, true);
+                    string sNotFound = Guid.NewGuid().ToString();
+                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, true);
 
-                    // A non-empty file result is used as is, even when it is the formatted error
-                    // text that the file lookup returns on its own failure with no default.
-                    if (string.IsNullOrEmpty(strReturn) == false)
+                    // A non-empty value found in the file is used as is.
+                    if (string.IsNullOrEmpty(strReturn) == false && strReturn != sNotFound)
                     {
                         return strReturn;
                     } 
@@ -321,12 +323,12 @@ namespace GarroVik.Communication.Utilities
                     return (getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sDefault));
                 case ESettingsSectionGroup.Both:
                     sSectionGroup = "applicationSettings";
-                    string sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sDefault);
+                    string sMissing = Guid.NewGuid().ToString();
+                    string sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sMissing);
 
-                    // The user section is tried only when the application section gave back
-                    // exactly the default, so a real value equal to the default also triggers the
-                    // second lookup.
-                    if (sValue == sDefault)
+                    // The user section is tried only when the application section had no value
+                    // for the key or could not be read.
+                    if (sValue == sMissing)
                     {
                         sSectionGroup = "userSettings";
                         sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sDefault);
