@@ -182,8 +182,8 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
 
         /// <summary>
         /// These rows are sent unchanged for DOWNWARDS. SendMoveToPositionAutomatic(short, int)
-        /// also overwrites bytes 4 and 5 and the checksum of the same row in place, so after that
-        /// call the DOWNWARDS command carries the last position written.
+        /// writes bytes 4 and 5 and the checksum into a copy of the row, so the DOWNWARDS
+        /// command always carries the minimum position.
         /// </summary>
         protected byte[][] CMD_MoveToHeightAutomaticMin = {
             new byte[]{ 0x96, 0x5F, 0x00, 0x01, 0x80, 0x00, 0x48},
@@ -634,7 +634,7 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
             }
 
             // Generate command and calculate XOR checksum
-            byte[] CMD_MoveToHeightAutomaticMinMod = CMD_MoveToHeightAutomaticMin[iMotorGroup];
+            byte[] CMD_MoveToHeightAutomaticMinMod = (byte[])CMD_MoveToHeightAutomaticMin[iMotorGroup].Clone();
             CMD_MoveToHeightAutomaticMinMod[4] = (byte)((iPositionInPulses & 0xFF00) >> 8);
             CMD_MoveToHeightAutomaticMinMod[5] = (byte)(iPositionInPulses & 0xFF);
             CalcCheckSum(ref CMD_MoveToHeightAutomaticMinMod);
@@ -671,8 +671,8 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
                 case EMoveDirection.UPWARDS:
                     oError = SendHandsetCommand(CMD_MoveToHeightAutomaticMax[iMotorGroup]);
                     break;
-                // DOWNWARDS sends the CMD_MoveToHeightAutomaticMin row, including any position
-                // bytes left there by the short overload.
+                // DOWNWARDS sends the precomputed row from CMD_MoveToHeightAutomaticMin as it
+                // stands.
                 case EMoveDirection.DOWNWARDS:
                     oError = SendHandsetCommand(CMD_MoveToHeightAutomaticMin[iMotorGroup]);
                     break;
