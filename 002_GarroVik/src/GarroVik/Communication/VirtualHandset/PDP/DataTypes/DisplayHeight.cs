@@ -22,8 +22,8 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
             bPercentHeight = aData[3];
             // Only the low nibble is the display format, so at most sixteen formats fit.
             enDisplayFormate = (EDisplayFormat)(aData[4] & 0x0F);
-            // Masks bit 4 but shifts by 5, so this decodes to 0 whatever the received byte holds.
-            enPositionRepresents = (EPositionRepresents)((aData[4] & 0x10) >> 5);
+            // The position flag is bit 4.
+            enPositionRepresents = (EPositionRepresents)((aData[4] & 0x10) >> 4);
         }
 
         public DisplayHeight(short sHeight, byte bPercentHeight, EDisplayFormat enDisplayFormate, EPositionRepresents enPositionRepresents, ETransmissionType enTransmissionType, bool bActive)
@@ -49,9 +49,9 @@ namespace GarroVik.Communication.VirtualHandset.PDP.DataTypes
                 aRaw[1] = (byte)((sHeight & 0xFF00) >> 8);
                 aRaw[2] = (byte)(sHeight & 0x00FF);
                 aRaw[3] = bPercentHeight;
-                // The position value is shifted left 5 then masked with 0x10, so only a value with
-                // bit 4 set after shifting survives; for small enum values this writes 0.
-                aRaw[4] = (byte)(((byte)enDisplayFormate & 0x0F) | ((byte)enPositionRepresents << 5 & 0x10));
+                // The position value is shifted left 4 then masked with 0x10, so it occupies bit 4
+                // above the format nibble.
+                aRaw[4] = (byte)(((byte)enDisplayFormate & 0x0F) | ((byte)enPositionRepresents << 4 & 0x10));
 
                 return aRaw;
             }
