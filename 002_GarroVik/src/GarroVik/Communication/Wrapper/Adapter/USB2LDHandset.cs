@@ -85,9 +85,8 @@ namespace GarroVik.Communication.Wrapper.Adapter
             // reply of the wrong length is retried.
             for (int iRetry = 0; iRetry < 4; iRetry++)
             {
-                // Sends the whole array; iDataBytesToSend is only range-checked and does not limit
-                // how much is sent.
-                vsErrorInfo = TransferRawPacket(aDataToSend, aDataToSend.Length, out aDataToReceive, aDataToReceive.Length);
+                // Sends only the first iDataBytesToSend bytes of the array.
+                vsErrorInfo = TransferRawPacket(aDataToSend, iDataBytesToSend, out aDataToReceive, aDataToReceive.Length);
 
                 if (vsErrorInfo.AffectedDataBytesOrElements == 0)
                 {
@@ -161,7 +160,9 @@ namespace GarroVik.Communication.Wrapper.Adapter
                 // Keeps the two leading bytes and grows the buffer to the full reply length before
                 // the rest is read.
                 Array.Resize(ref viBytesReceived, iBytesToReceive);
-                oSerialPort.Read(out viBytesReceived, 2, iBytesToReceive - 2);
+                byte[] viRemainingBytes;
+                oSerialPort.Read(out viRemainingBytes, 2, iBytesToReceive - 2);
+                Array.Copy(viRemainingBytes, 2, viBytesReceived, 2, iBytesToReceive - 2);
                 aPacketToReceive = viBytesReceived;
                 vsPacketInfo.PacketType = EPacketType.DATA_PACKET;
 
