@@ -528,12 +528,20 @@ namespace GarroVik.Communication.Wrapper.Adapter
                             }
                         }
 
-                        // Here oError starts as CS_OK, so only the too-few-bytes branch below sets
+                        // A wrong answer, too few bytes read or too few bytes on the bus each set
                         // an error result.
                         if (IsEqual)
                         {
                             oError = new SCommunicationError(ECommunicationError.CS_OK);
                         }
+                        else //No correct positive response
+                        {
+                            oError = new SCommunicationError(ECommunicationError.R_USB2LOGCIDRIVE_WRAPPER__SWITCH_HSMODE__NO_CORRECT_RESPONSE);
+                        }
+                    }
+                    else //No right number of Bytes received
+                    {
+                        oError = new SCommunicationError(ECommunicationError.R_USB2LOGCIDRIVE_WRAPPER__SWITCH_HSMODE__NO_CORRECT_RESPONSE);
                     }
                 }
                 else //Nothing or to less Bytes on bus
