@@ -149,12 +149,17 @@ namespace GarroVik.Communication.Wrapper.Base
         }
 
         /// <summary>
-        /// Shallow copy that shares the internal array and the lock object with the original, so
-        /// changes to one can show up in the other.
+        /// Shallow copy with its own list and lock; the ports themselves are shared with the
+        /// original.
         /// </summary>
         public object Clone()
         {
-            return this.MemberwiseClone();
+            lock (_lock)
+            {
+                PortList clone = new PortList();
+                clone.AddRange(ToArray());
+                return clone;
+            }
         }
     }
 }
