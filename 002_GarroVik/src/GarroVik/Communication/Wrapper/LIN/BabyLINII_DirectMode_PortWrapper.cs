@@ -386,9 +386,9 @@ namespace GarroVik.Communication.Wrapper.LIN
                 {
                     try
                     {
-                        // TryEnter here does not wait. If the lock is not taken, the finally block
-                        // still calls Exit, which throws SynchronizationLockException.
-                        Monitor.TryEnter(oStaticLock);
+                        // Enter waits for the lock, so the finally block releases a lock that is
+                        // held.
+                        Monitor.Enter(oStaticLock);
                         GetBabyLINPorts();
                     }
                     finally
@@ -550,13 +550,13 @@ namespace GarroVik.Communication.Wrapper.LIN
                             {
                                 ipPortHandle = BabyLin.BLC_openPort(p);
                             }
-                            // If opening fails but a handle from an earlier scan exists, all
-                            // handles are closed and the port is opened again. This recovers a
+                            // If opening fails but a handle from an earlier scan exists, that
+                            // handle is closed and the port is opened again. This recovers a
                             // port that is still held.
                             if ((ipPortHandle == IntPtr.Zero) && (handleDict != null) && handleDict.ContainsKey(p.portNr))
                             {
                                 ipPortHandle = handleDict[p.portNr];
-                                BabyLin.BLC_closeAll();
+                                BabyLin.BLC_close(ipPortHandle);
                                 ipPortHandle = BabyLin.BLC_openPort(p);
                             }
 
@@ -747,10 +747,10 @@ namespace GarroVik.Communication.Wrapper.LIN
                 }
 
                 IntPtr tmpPortHandle = BabyLin.BLC_openPort(p);
-                // If opening fails, the handle kept from the last scan is reused.
+                // If opening fails and a scan recorded this port, opening is tried once more.
                 if ((tmpPortHandle == IntPtr.Zero) && (portNum >= 0) && (handleDict != null) && handleDict.ContainsKey(portNum))
                 {
-                    tmpPortHandle = handleDict[portNum];
+                    tmpPortHandle = BabyLin.BLC_openPort(p);
                 }
                 if (tmpPortHandle != IntPtr.Zero)
                 {
@@ -768,9 +768,8 @@ namespace GarroVik.Communication.Wrapper.LIN
                         chan = FindLINChannel(out channelInfo);
                     }
 
-                    // Channel 0 and -1 both leave the port closed, so channel 0 is never used even
-                    // when it is the LIN channel.
-                    if (chan > 0)
+                    // Channel -1 leaves the port closed; channel 0 and above are used.
+                    if (chan >= 0)
                     {
                         ChannelNumber = chan;
 
@@ -824,6 +823,10 @@ namespace GarroVik.Communication.Wrapper.LIN
 
             if (bIsOpen == false)
             {
+                if (PortHandle != IntPtr.Zero)
+                {
+                    BabyLin.BLC_close(PortHandle);
+                }
                 PortHandle = IntPtr.Zero;
             }
         }
@@ -1020,11 +1023,11 @@ namespace GarroVik.Communication.Wrapper.LIN
 
                         if (returncode >= 0)
                         {
-                            // Skips the pending echo before copying. The copy length is count, or
-                            // 256 if count is larger, so a count above the skipped size can go
-                            // past the end of btBuf.
-                            Array.Copy(btBuf, iComCounter + offset, buffer, 0, (btBuf.Length >= count) ? count : btBuf.Length);
-                            returncode = buffer.Length;
+                            // Skips the pending echo before copying. Only the bytes received after
+                            // the echo are copied, up to the buffer size.
+                            int iCopy = Math.Max(0, Math.Min(buffer.Length, returncode - iComCounter - offset));
+                            Array.Copy(btBuf, iComCounter + offset, buffer, 0, iCopy);
+                            returncode = iCopy;
                             iComCounter = 0;
                         }
                     }
@@ -1410,9 +1413,8 @@ namespace GarroVik.Communication.Wrapper.LIN
                 ShowAndLogDebugMessage("Write: Return code: " + retval.ToString() + " = " + BabyLin.BLC_getErrorString(retval), EDebugLevel.ERROR);
             }
 
-            // This always returns the payload length, even when the bus write failed. Failures
-            // appear only in the log.
-            return aBuffer.Length;
+            // This returns the payload length, or the error code when the bus write failed.
+            return (retval < 0) ? retval : aBuffer.Length;
         }
 
         /// <summary>
@@ -2179,18 +2181,20 @@ namespace GarroVik.Communication.Wrapper.LIN
 
         private void FrameCallBack(IntPtr handle, BLC_jumboframe_t frame)
         {
+            bool bLocked = false;
             try
             {
                 // A callback that arrives while another one holds oSafeStuff is dropped, not
                 // queued.
-                if(Monitor.TryEnter(oSafeStuff))
+                Monitor.TryEnter(oSafeStuff, ref bLocked);
+                if(bLocked)
                 {
                     byte[] aBytes = null;
 
                     // A frame flagged as having an error, or a frame with no data, is passed on as
-                    // an empty payload. Note that only the exact flag value is matched, not
-                    // combined flags.
-                    if ((frame.lenOfData < 1) || (frame.frameFlags == (int)EBabyLINFrames.FrameHasError))
+                    // an empty payload. The error flag is tested on its own, so combined flags
+                    // are also caught.
+                    if ((frame.lenOfData < 1) || ((frame.frameFlags & (int)EBabyLINFrames.FrameHasError) != 0))
                     {
                         aBytes = new byte[0];
                     }
@@ -2216,7 +2220,10 @@ namespace GarroVik.Communication.Wrapper.LIN
             }
             finally
             {
-                Monitor.Exit(oSafeStuff);
+                if (bLocked)
+                {
+                    Monitor.Exit(oSafeStuff);
+                }
             }
         }
         #endregion Communication_Methods
