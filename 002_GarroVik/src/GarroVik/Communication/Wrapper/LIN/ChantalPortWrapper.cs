@@ -221,6 +221,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 		KeyValuePair<DateTime, UInt32> kvpStartTimeAndValue = new KeyValuePair<DateTime, UInt32>();
 
 		private List<byte> liUartReceiveBuffer = new List<byte>();
+		private readonly object oUartBufferLock = new object();
 		private DateTime dtLastReceivedPackage = DateTime.MinValue;
 
 		//	The USniff sends the responses via two packages, the first is the ACK.
@@ -739,7 +740,10 @@ namespace GarroVik.Communication.Wrapper.LIN
 		{
 			if (enLINMode == ELINType.UART)
 			{
-				this.liUartReceiveBuffer = new List<byte>();
+				lock (this.oUartBufferLock)
+				{
+					this.liUartReceiveBuffer = new List<byte>();
+				}
 			}
 		}
 
@@ -992,13 +996,16 @@ namespace GarroVik.Communication.Wrapper.LIN
 			{
 				Thread.Sleep(1);
 			}
-			if (this.liUartReceiveBuffer.Count < count)
-				return -2;
-
-			for (int iCnt = 0; iCnt < count; iCnt++)
+			lock (this.oUartBufferLock)
 			{
-				buffer[iCnt] = this.liUartReceiveBuffer[0];
-				this.liUartReceiveBuffer.RemoveAt(0);
+				if (this.liUartReceiveBuffer.Count < count)
+					return -2;
+
+				for (int iCnt = 0; iCnt < count; iCnt++)
+				{
+					buffer[iCnt] = this.liUartReceiveBuffer[0];
+					this.liUartReceiveBuffer.RemoveAt(0);
+				}
 			}
 			return count;
 		}
@@ -1321,8 +1328,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 			aReadData = new byte[0];
 
 			// All command exchanges are serialized on oSyncLock. If the lock is not taken within
-			// 1500 ms, the method returns OK with an empty aReadData, and callers that index [0]
-			// then throw.
+			// 1500 ms, the method returns TIMEOUT with an empty aReadData.
 			if (Monitor.TryEnter(this.oSyncLock, 1500))
 			{
 				try
@@ -1346,6 +1352,10 @@ namespace GarroVik.Communication.Wrapper.LIN
 				{
 					Monitor.Exit(this.oSyncLock);
 				}
+			}
+			else
+			{
+				oError = new SCommunicationError(ECommunicationError.TIMEOUT);
 			}
 			return oError;
 		}
@@ -1733,9 +1743,12 @@ namespace GarroVik.Communication.Wrapper.LIN
 					if (aData[1] != (aData.Length - 2))
 						return;
 
-					for (int iPackageCounter = 2; iPackageCounter < aData.Length; iPackageCounter++)
+					lock (this.oUartBufferLock)
 					{
-						this.liUartReceiveBuffer.Add(aData[iPackageCounter]);
+						for (int iPackageCounter = 2; iPackageCounter < aData.Length; iPackageCounter++)
+						{
+							this.liUartReceiveBuffer.Add(aData[iPackageCounter]);
+						}
 					}
 					break;
 			}
@@ -1908,7 +1921,12 @@ namespace GarroVik.Communication.Wrapper.LIN
 			this.OpenAbstract();
 
 			byte[] aData = new byte[4];
-			this.TransferData(EChannel.USniff, ECommand.USniff, EUSniffCmd.GetTimeStamp, 1, new byte[] { 0x00 }, 4, out aData);
+			if (this.TransferData(EChannel.USniff, ECommand.USniff, EUSniffCmd.GetTimeStamp, 1, new byte[] { 0x00 }, 4, out aData).IsError)
+			{
+				bIsOpen = false;
+				this.ShowAndLogDebugMessage("Open()", EDebugLevel.ERROR);
+				return;
+			}
 			// This maps the device tick counter to wall time. All later LIN timestamps are derived
 			// from this pair.
 			this.kvpStartTimeAndValue = new KeyValuePair<DateTime, UInt32>(DateTime.Now, BitConverter.ToUInt32(aData, 0));
