@@ -451,6 +451,8 @@ namespace GarroVik.Communication.Wrapper.LIN
 					for (int i = 0; i < asSplit.Length; i++)
 						aOptionalPortAddress[i] = Convert.ToByte(asSplit[i], 16);
 				}
+				else
+					aOptionalPortAddress = new byte[0];
 			}
 		}
 
@@ -645,10 +647,10 @@ namespace GarroVik.Communication.Wrapper.LIN
 						}
 					}
 				}
-				// The new key is numbered by the current count. It is added only if this address
+				// The new key follows the highest listed number. It is added only if this address
 				// is not yet listed.
 				if (bDeviceFound == false)
-					dicAvailableLOGIClinkLIN.TryAdd((C_PORTNAME_PREFIX + dicAvailableLOGIClinkLIN.Keys.Count).ToString(), new LOGIClink_PortWrapper.SInterface(ll_intf.ll_intf_lin, PortNameAddress));
+					dicAvailableLOGIClinkLIN.TryAdd(GetDeviceName(BitConverter.ToString(PortNameAddress), PortNameAddress), new LOGIClink_PortWrapper.SInterface(ll_intf.ll_intf_lin, PortNameAddress));
 			}
 
 			// bIsOpen from the scan is provisional; only the outcome of Connect decides the final
@@ -1215,13 +1217,17 @@ namespace GarroVik.Communication.Wrapper.LIN
 				ResetWakeUpTime();
 			}
 			else
+			{
 				aBuffer = new byte[8];
+				if (bReceived == true)
+					bTimeOutExpired = true;
+			}
 
 			bReceived = false;
 
 			ShowAndLogDebugMessage("Read(): Status: " + eApiStatus.ToString() + " Received: " + sReceived, EDebugLevel.RAW_COM, aBuffer);
 			// Return codes: -10 for a bad PID or count, -2 for a collision, -30 when the request
-			// was sent but no reply came, -1 when the API call itself failed, otherwise the number
+			// was sent but no matching reply came, -1 when the API call itself failed, otherwise the number
 			// of bytes.
 			if (eApiStatus == ll_status_t.ll_status_ok)
 			{
@@ -1531,11 +1537,13 @@ namespace GarroVik.Communication.Wrapper.LIN
 			ll_status_t eApiStatus = LOGIClink.LINSendPacket(aPID, aData, true);
 			// important! some device are very slow, and need time between calls (e.g. LOGIClink 2600 hardware dongle!)
 			Thread.Sleep(250);
-			// Service-mode and busy errors trigger a reconnect. The status then becomes the
-			// Disconnect result, not the Connect result.
+			// Service-mode and busy errors trigger a reconnect, after which the package is sent
+			// once more and that status is used.
 			if (eApiStatus == ll_status_t.ll_error_service_mode || eApiStatus == ll_status_t.ll_error_device_busy)
 			{
 				eApiStatus = Reconnect();
+				eApiStatus = LOGIClink.LINSendPacket(aPID, aData, true);
+				Thread.Sleep(250);
 			}
 			if (eApiStatus == ll_status_t.ll_status_ok)
 				return new SCommunicationError(ECommunicationError.CE_SUCCESS);
