@@ -368,10 +368,10 @@ namespace GarroVik.Communication.Wrapper.LogicLink
         /// </summary>
         public LOGIClinkAPINet.ll_status_t Connect(LOGIClinkAPINet.ll_intf ll_Interface, byte[] aAddress)
         {
-            // The lock is only waited on for 500 ms, and the body runs whether or not it was
-            // taken; lockTaken decides only whether the finally block releases it, so Monitor.Exit
+            // The lock is waited on without a time limit, so the body always runs under it;
+            // lockTaken decides whether the finally block releases it, so Monitor.Exit
             // is never called on a lock this thread does not hold.
-            bool lockTaken = Monitor.TryEnter( padLock0, TimeSpan.FromMilliseconds(500));
+            bool lockTaken = Monitor.TryEnter( padLock0, Timeout.Infinite);
           
             ShowAndLogDebugMessage("Connect()", GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel.INFORMATION);
             try
@@ -404,9 +404,8 @@ namespace GarroVik.Communication.Wrapper.LogicLink
 
         public LOGIClinkAPINet.ll_status_t Connect_Encrypted(LOGIClinkAPINet.ll_intf ll_Interface, byte[] aAddress, byte[] oConnectEncr)
         {
-            // Same bounded wait as Connect; the body also runs when the lock was not taken within
-            // 500 ms.
-            bool lockTaken = Monitor.TryEnter(padLock0, TimeSpan.FromMilliseconds(500));
+            // Same unbounded wait as Connect; the body runs only under the lock.
+            bool lockTaken = Monitor.TryEnter(padLock0, Timeout.Infinite);
 
             ShowAndLogDebugMessage("Connect_Encrypted()", GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel.INFORMATION);
             try
@@ -437,8 +436,8 @@ namespace GarroVik.Communication.Wrapper.LogicLink
 
         public LOGIClinkAPINet.ll_status_t Disconnect()
         {
-            // Same bounded wait as Connect; the count is changed even when the lock was not taken.
-            bool lockTaken = Monitor.TryEnter(padLock0, TimeSpan.FromMilliseconds(500));
+            // Same unbounded wait as Connect; the count is changed only under the lock.
+            bool lockTaken = Monitor.TryEnter(padLock0, Timeout.Infinite);
 
             ShowAndLogDebugMessage("Disconnect()", GarroVik.Communication.Base.DataTypes.Debug.EDebugLevel.INFORMATION);
             try
