@@ -210,9 +210,8 @@ namespace GarroVik.Communication.Wrapper.LogicLink
                             i.ToString()),
                         EDebugLevel.INFORMATION);
                 }
-                // The single API number is passed as text, and Version needs at least two parts,
-                // so a bare number makes this throw.
-                return new Version(i.ToString()).ToString();
+                // The single API number is returned as text, since Version needs at least two parts.
+                return i.ToString();
             }
         }
 
@@ -227,7 +226,7 @@ namespace GarroVik.Communication.Wrapper.LogicLink
                             (i).ToString()),
                         EDebugLevel.INFORMATION);
                 }
-                return new Version(i.ToString()).ToString();
+                return i.ToString();
             }
         }
 
@@ -276,6 +275,7 @@ namespace GarroVik.Communication.Wrapper.LogicLink
             set
             {
                 sPortName = value;
+                aOptionalPortAddress = new Byte[0];
                 string sAddress;
                 // short name: only the interface name is given, else name followed by an address
                 if (sPortName.Length > C_PORTNAME_PREFIX.Length + 2)
@@ -841,8 +841,11 @@ namespace GarroVik.Communication.Wrapper.LogicLink
         /// </summary>
         ~LOGIClink_PortWrapper()
         {
-            // The finalizer calls Close, which disconnects the shared library instance.
-            Close();
+            // The finalizer calls Close only for an open port, since Close disconnects the shared library instance.
+            if (this.bIsOpen)
+            {
+                Close();
+            }
         }
 
         private static string C_DEBUG_NAME = "LL_PORT";
