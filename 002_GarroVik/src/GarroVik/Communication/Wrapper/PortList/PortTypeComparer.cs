@@ -225,9 +225,9 @@ namespace GarroVik.Communication.Wrapper.PortList
                 }
             } while (i2 < s2.Length);
 
-            // Reached when s2 ran out while s1 still has characters; the longer string is still
-            // reported as smaller, which is not symmetric with the check above.
-            return -1;
+            // Reached when s2 ran out while s1 still has characters; the longer string is
+            // reported as larger, symmetric with the check above.
+            return 1;
         }
 
         /// <summary>
