@@ -791,7 +791,7 @@ namespace GarroVik.Communication.Wrapper.UART
 
         public int Read(out Byte[] buffer, int offset, int count)
         {
-              buffer = new Byte[count - offset];
+              buffer = new Byte[offset + count];
 
               try
               {
@@ -808,7 +808,7 @@ namespace GarroVik.Communication.Wrapper.UART
 
         public int Read(out Char[] buffer, int offset, int count)
         {
-            buffer = new Char[count - offset];
+            buffer = new Char[offset + count];
 
             try
             {
