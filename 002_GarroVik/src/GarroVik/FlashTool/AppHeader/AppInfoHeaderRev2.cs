@@ -285,9 +285,9 @@ namespace GarroVik.FlashTool.AppHeader
 		{
 			clsProductInfoTableEntry rtTableEntry = new clsProductInfoTableEntry();
 
-			// The product name pointer is used as read, without the address rebasing applied to
-			// the header pointers.
+			// The product name pointer is rebased into the image like the header pointers.
 			Int32 iProdNamePtr = Tools.ConvertByteArray2Int(FlashImageData, intActualTableEntryPointer + 2, PointerLength, false, false);
+			iProdNamePtr = (iProdNamePtr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
 			// The product type is 12 bits: the low nibble of byte 1 is the high part and byte 0 is
 			// the low part, so bytes 0x34 0x12 give 0x234.
