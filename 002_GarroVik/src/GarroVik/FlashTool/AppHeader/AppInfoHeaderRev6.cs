@@ -544,11 +544,11 @@ namespace GarroVik.FlashTool.AppHeader
                 EByteOrder blockCRCByteOrder = (EByteOrder)GarroVik.Communication.Utilities.Tools.ConvertByteArray2Int(FlashImageData,
                    GarroVik.Communication.Utilities.Tools.getAlignedOffsetForByte(tableCRCBlockOrganizationAddress + 1 + 1, appHeaderRevSpecificPointer) + 4, 1, bBigEndian, false);
 
-                // Unlike the header CRC block below, this container pointer is aligned to the
-                // pointer length rather than to the alignment limit.
+                // Like the header CRC block below, this container pointer is aligned to the
+                // alignment limit.
                 int addressPointerContainerPosPointer = GarroVik.Communication.Utilities.Tools.getAlignedOffsetForByte(
                     GarroVik.Communication.Utilities.Tools.getAlignedOffsetForByte(tableCRCBlockOrganizationAddress + 1 + 1, appHeaderRevSpecificPointer)
-                    + 4 + 1, iPointerLength);
+                    + 4 + 1, appHeaderRevSpecificPointer);
                 int addressPointerContainerAddress = GarroVik.Communication.Utilities.Tools.ConvertByteArray2Int(FlashImageData, addressPointerContainerPosPointer, iPointerLength, bBigEndian, false);
 
                 //calculate Apphdr address in case flash image has been created by FlashCreater with CodingOffset as Start Pos Iro set to non-zero value
