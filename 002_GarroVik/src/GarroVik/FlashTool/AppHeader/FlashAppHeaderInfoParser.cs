@@ -545,9 +545,9 @@ namespace GarroVik.FlashTool.AppHeader
                 if (iMagicNumberCounters[1] * 2 == C_MAGICNUMBER_BE.Length)
                 {
                     iStartIndex_AppHeader = i - this.MagicNumberLength + 1;
-                    // The endianness is set to little here too, but parseAppHeader checks the
+                    // The endianness is set to big here, and parseAppHeader checks the
                     // marker again and uses the endianness it finds.
-                    oEndian = EEndian.LittleEndian;
+                    oEndian = EEndian.BigEndian;
                     break;
                 }
             } // search in whole image end
