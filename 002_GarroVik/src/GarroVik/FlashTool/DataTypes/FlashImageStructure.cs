@@ -46,7 +46,7 @@ namespace GarroVik.FlashTool.DataTypes
         /// <summary>
         /// Size of C_ADDRESS_RESETVECTOR_START_FM4
         /// </summary>
-        protected internal const int C_RESETVECTOR_SIZE_FM4 = -576;
+        protected internal const int C_RESETVECTOR_SIZE_FM4 = 576;
 
         /// <summary>
         /// End-address of Cortex Reset Vectors in Byte-Array
