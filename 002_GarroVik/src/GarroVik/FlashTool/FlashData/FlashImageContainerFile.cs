@@ -294,11 +294,18 @@ public class FlashImageContainerFile
 
                     case SolleDex.EFlashImageFormat.INTELHEX:
                         IntelHexFileParser hexFile = new IntelHexFileParser();
-                        // Unlike ImageRAW, the result of readHexData is not checked here before
-                        // reading hexFile.FlashData.
-                        hexFile.readHexData(this.sAppHeaderRAW);
-                        this.appHeaderInfoParser = hexFile.FlashData.AppHeaderInfoParser;
-                        this.bAppHeader = hexFile.FlashData.FlashImageData;
+                        // As in ImageRAW, the result of readHexData is checked before reading
+                        // hexFile.FlashData.
+                        if (hexFile.readHexData(this.sAppHeaderRAW) == ECommunicationError.OK)
+                        {
+                            this.appHeaderInfoParser = hexFile.FlashData.AppHeaderInfoParser;
+                            this.bAppHeader = hexFile.FlashData.FlashImageData;
+                        }
+                        else
+                        {
+                            this.appHeaderInfoParser = null;
+                            this.bAppHeader = new byte[0];
+                        }
                         break;
 
                     default:
