@@ -141,7 +141,7 @@ namespace GarroVik.FlashTool.Flasher
                                                 // Copies the range from FirstStartAddress up to
                                                 // LastAddress out of the parsed buffer, starting at
                                                 // FirstAddressInByteArray.
-                                                byte[] fwData1 = new byte[oJosFlashData.LastAddress - oJosFlashData.FirstStartAddress];
+                                                byte[] fwData1 = new byte[oJosFlashData.LastAddress - oJosFlashData.FirstStartAddress+1];
                                                 Array.Copy(oJosFlashData.FlashImageData, oJosFlashData.FirstAddressInByteArray, fwData1, 0, fwData1.Length);
                                                 return fwData1;
                                             
@@ -235,9 +235,9 @@ namespace GarroVik.FlashTool.Flasher
                             // bootloader. PageSize must be nonzero, so ReadBootloaderData has to
                             // run before this.
                             byte[] firmContainer = { };
-                            int picCount = (int)Math.Round((double)(this.FlashData.FlashImageSize + (this.FlashData.PageSize - this.FlashData.FlashImageSize % this.FlashData.PageSize)) / this.FlashData.PageSize);
-                            firmContainer = new byte[picCount * (this.FlashData.PageSize) + 1];
-                            Array.Copy(this.FlashData.FlashImageData, this.FlashData.FirstAddressInByteArray, firmContainer, 0, picCount * (this.FlashData.PageSize));
+                            int picCount = (int)Math.Ceiling((double)this.FlashData.FlashImageSize / this.FlashData.PageSize);
+                            firmContainer = new byte[picCount * (this.FlashData.PageSize)];
+                            Array.Copy(this.FlashData.FlashImageData, this.FlashData.FirstAddressInByteArray, firmContainer, 0, (int)this.FlashData.FlashImageSize);
                             return firmContainer;
                     
                     }
@@ -366,7 +366,7 @@ namespace GarroVik.FlashTool.Flasher
             DateTime startSessionTimeStamp = DateTime.Now;
 
             //step 1: Check for boot 
-            this.Connect();
+            returnValue = this.Connect();
             Communication.Communication.GUIUpdate();
             this.ShowAndLogDebugMessage("BootloaderConnect Timing [ms]: " + ((int)Math.Round(DateTime.Now.Subtract(startSessionTimeStamp).TotalMilliseconds)).ToString(), EDebugLevel.INFORMATION);
             startSessionTimeStamp = DateTime.Now;
