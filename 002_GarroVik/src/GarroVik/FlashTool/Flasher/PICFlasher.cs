@@ -189,7 +189,7 @@ namespace GarroVik.FlashTool.Flasher
             ECommunicationError eComError = ECommunicationError.OK;
             DateTime dt = DateTime.Now;
 
-            this.Connect();
+            eComError = this.Connect();
 
             Communication.Communication.GUIUpdate();
             // The elapsed time is rounded to whole milliseconds. For example, 1234.6 ms is logged
