@@ -85,6 +85,7 @@ namespace GarroVik.FlashTool.Parser
             bool bEOF = false;
             FlashData.FirstStartAddress = int.MaxValue;
             FlashData.LastAddress = 0;
+            FlashDataBlocks = null;
 
             FilePath = "embedded";
 
