@@ -115,7 +115,7 @@ namespace CommExample
                     error = flasher.ReadFlashImageFile(file);
                     break;
                 case ".jos":
-                    // a container file is read as its text (SolleDex.readHexFile only loads the container)
+                    // a container file is read as its text
                     flasher = new clsFlasher(new SolleDex());
                     error = flasher.ReadFlashImageString(File.ReadAllText(file), true);
                     break;

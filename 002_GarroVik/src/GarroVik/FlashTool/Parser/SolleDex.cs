@@ -239,6 +239,11 @@ namespace GarroVik.FlashTool.Parser
                 if (LoadRawFile(strPath, ref flashImageContainerFile))
                 {
                     FilePath = strPath;
+                    string sXml = "";
+                    if (BuildRawXML(ref sXml, flashImageContainerFile))
+                        errorStatus = readHexData(sXml, bIgnoreAppHeaderCheck);
+                    else
+                        errorStatus = ECommunicationError.FLASHIMAGE_PARSING_ERROR;
                 }
                 else
                 {
@@ -317,7 +322,7 @@ namespace GarroVik.FlashTool.Parser
         {
             try
             {
-                using (FileStream fs = new FileStream(sFilePath, FileMode.Open))
+                using (FileStream fs = new FileStream(sFilePath, FileMode.Open, FileAccess.Read, FileShare.Read))
                 {
 
                     XmlSerializer xml = XmlSerializer.FromTypes(new[] { typeof(FlashImageContainerFile) })[0];
