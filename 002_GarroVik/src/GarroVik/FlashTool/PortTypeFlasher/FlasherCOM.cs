@@ -265,8 +265,8 @@ namespace GarroVik.FlashTool.PortTypeFlasher
                                             break;
                                         case EBootloader.MISADEX:
                                             // For an MISADEX bootloader whose image names none of
-                                            // these GD32 products, oCB stays null. The following
-                                            // Connect call then relies on that value.
+                                            // these GD32 products, the generic XCP-on-UART box is
+                                            // used.
                                             if (oFlashImageParser.AppInfoHeader?.isProductTypeSupported(EProductType.HS_TOUCH_FX_GD32_UART) == true)
                                             {
                                                 oCB = new HSTouchGD32_UART(oComm.SerialPort);
@@ -279,16 +279,19 @@ namespace GarroVik.FlashTool.PortTypeFlasher
                                             {
                                                 oCB = new HSUFGD32_UART(oComm.SerialPort);
                                             }
+                                            else
+                                            {
+                                                oCB = new UnknownXCPOnUARTControlbox(oComm.SerialPort);
+                                            }
                                             break;
                                         default:
-                                            // This default branch dereferences the header without
-                                            // a null check, unlike the branches above, so it
-                                            // requires an image with an application info header.
-                                            if (oFlashImageParser.AppInfoHeader.isProductTypeSupported(EProductType.HSTOUCH))
+                                            // Without an application info header, this default
+                                            // branch uses the generic XCP-on-UART box.
+                                            if (oFlashImageParser.AppInfoHeader?.isProductTypeSupported(EProductType.HSTOUCH) == true)
                                             {
                                                 oCB = new HSTOUCH(oComm.SerialPort, false);
                                             }
-                                            else if (oFlashImageParser.AppInfoHeader.isProductTypeSupported(EProductType.HSC_LAZ_P010))
+                                            else if (oFlashImageParser.AppInfoHeader?.isProductTypeSupported(EProductType.HSC_LAZ_P010) == true)
                                             {
                                                 oCB = new HSCLAZ(oComm.SerialPort);
                                             }
@@ -729,7 +732,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
             }
 
             //if there is only OK in the End then no device available
-            if (iCounter == 0)
+            if ((iCounter == 0) && (result == ECommunicationError.OK))
             {
                 // In all other cases the result of the last pass is returned unchanged.
                 result = ECommunicationError.FLASHING_INV_DEVICE_COUNT_CONNECTED;
