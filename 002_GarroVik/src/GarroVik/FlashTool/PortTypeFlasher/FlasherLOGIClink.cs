@@ -333,9 +333,9 @@ namespace GarroVik.FlashTool.PortTypeFlasher
             } //while (iRetVal == eCommunicationError.OK  & iFlashRetryCounter < iDeviceCount)
 
             // iUpperCounter stays 0 only when the loop never ran, for example when the early image
-            // check already failed. In that case the original error is overwritten with the
-            // device-count error.
-            if (iUpperCounter == 0)
+            // check already failed. In that case the original error is kept; the device-count
+            // error is only reported when no other error was set.
+            if (iUpperCounter == 0 && iRetVal == ECommunicationError.OK)
             {
                 iRetVal = ECommunicationError.FLASHING_INV_DEVICE_COUNT_CONNECTED;
             }
