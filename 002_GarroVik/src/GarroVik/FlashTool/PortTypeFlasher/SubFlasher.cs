@@ -12,6 +12,7 @@ using GarroVik.Communication.Wrapper.LIN;
 using GarroVik.Communication.Base.CB;
 using System.ComponentModel;
 using GarroVik.Communication.FlashTool.Interfaces;
+using System.Runtime.ExceptionServices;
 
 namespace GarroVik.FlashTool.PortTypeFlasher
 {
@@ -164,6 +165,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
             ProcessPriorityClass processPriorityClass = ProcessPriorityClass.High;
             Boolean bFlashingFinished = false;
             Thread FlashingThread;
+            Exception oFlashException = null;
             int iTimeOutCounter = 0;
 
             //save current process priority
@@ -176,10 +178,20 @@ namespace GarroVik.FlashTool.PortTypeFlasher
                 // sees the flag; Join then guarantees the thread has ended.
                 FlashingThread = new Thread(() =>
                 {
-                    // An exception thrown here ends the background thread before bFlashingFinished
-                    // is set, so the polling loop below waits forever.
-                    iRetVal = FlashFirmwareNonThreading(oConcreteFlasher);
-                    bFlashingFinished = true;
+                    // An exception thrown here is kept and rethrown on the calling thread after
+                    // the polling loop below has ended.
+                    try
+                    {
+                        iRetVal = FlashFirmwareNonThreading(oConcreteFlasher);
+                    }
+                    catch (Exception ex)
+                    {
+                        oFlashException = ex;
+                    }
+                    finally
+                    {
+                        bFlashingFinished = true;
+                    }
                 })
                 { IsBackground = true, Priority = selectedThreadPriority, Name = "FlashThread" };
                 FlashingThread.Start();
@@ -197,6 +209,9 @@ namespace GarroVik.FlashTool.PortTypeFlasher
                     iTimeOutCounter++;
                 }
                 FlashingThread.Join();
+
+                if (oFlashException != null)
+                    ExceptionDispatchInfo.Capture(oFlashException).Throw();
 
                 return iRetVal;
             }
