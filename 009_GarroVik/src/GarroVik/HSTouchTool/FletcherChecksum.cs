@@ -53,9 +53,9 @@ namespace GarroVik.HSTouchTool
                 // sumA 3, sumB 4 and a result of 0x0403. Empty input returns 0.
                 return (sumA + (sumB * (modulo + 1)));
             }
-            UInt64 c0 = 255 - ((sumA + sumB) % 255);
-            UInt64 c1 = 255 - ((sumA + c0) % 255);
-            return (c0<<8 | c1);
+            UInt64 c0 = modulo - ((sumA + sumB) % modulo);
+            UInt64 c1 = modulo - ((sumA + c0) % modulo);
+            return (c0<<(8 * partLength) | c1);
 
         }
         public UInt64 GetChecksum(String inputWord, EFletcherAlgorithm n, Boolean returnCheckBytes = false)
