@@ -255,9 +255,9 @@ namespace GarroVik.HSTouchTool
         }
 
         /// <summary>
-        /// Only the four corners are checked here. Each must parse as a byte (0..255); empty,
-        /// negative or non-numeric text lands in the catch and yields false. The parameter fields
-        /// are not checked here.
+        /// The four corners and the four parameter fields must each parse as a byte (0..255);
+        /// empty, negative or non-numeric text lands in the catch and yields false. Only the
+        /// corners are checked for size.
         /// </summary>
         private bool CheckGestureValidity()
         {
@@ -268,6 +268,10 @@ namespace GarroVik.HSTouchTool
                 var y1 = Convert.ToByte(this.etbGestureAreaTopLeftY1.Text);
                 var x2 = Convert.ToByte(this.etbGestureAreaBottomRightX2.Text);
                 var y2 = Convert.ToByte(this.etbGestureAreaBottomRightY2.Text);
+                Convert.ToByte(this.etbGestureAreaMinimalNumberOfSamples.Text);
+                Convert.ToByte(this.etbGestureAreaFinishTimeout10ms.Text);
+                Convert.ToByte(this.etbGestureAreaRequiredTotalDistance.Text);
+                Convert.ToByte(this.etbGestureAreaMaxChangeBetweenMeasurements.Text);
 
                 // Both sides must differ by at least 2, in either corner order. X1 = 10, X2 = 11
                 // is rejected; X1 = 10, X2 = 12 or X1 = 12, X2 = 10 passes.
