@@ -46,13 +46,13 @@ namespace GarroVik.HSTouchTool
                 SButton oButtonY = (SButton)((ListViewItem)y).Tag;
 
                 // Order by key code, then by the upper-left corner, then by the lower-right
-                // corner; a larger value on either axis decides.
+                // corner; within a corner X is compared before Y.
                 if ((byte)oButtonX.Key > (byte)oButtonY.Key) { iComparisonResult = 1; }
                 else if ((byte)oButtonX.Key < (byte)oButtonY.Key) { iComparisonResult = -1; }
-                else if ((oButtonX.X1 > oButtonY.X1) || (oButtonX.Y1 > oButtonY.Y1)) { iComparisonResult = 1; }
-                else if ((oButtonX.X1 < oButtonY.X1) || (oButtonX.Y1 < oButtonY.Y1)) { iComparisonResult = -1; }
-                else if ((oButtonX.X2 > oButtonY.X2) || (oButtonX.Y2 > oButtonY.Y2)) { iComparisonResult = 1; }
-                else if ((oButtonX.X2 < oButtonY.X2) || (oButtonX.Y2 < oButtonY.Y2)) { iComparisonResult = -1; }
+                else if (oButtonX.X1 != oButtonY.X1) { iComparisonResult = (oButtonX.X1 > oButtonY.X1) ? 1 : -1; }
+                else if (oButtonX.Y1 != oButtonY.Y1) { iComparisonResult = (oButtonX.Y1 > oButtonY.Y1) ? 1 : -1; }
+                else if (oButtonX.X2 != oButtonY.X2) { iComparisonResult = (oButtonX.X2 > oButtonY.X2) ? 1 : -1; }
+                else if (oButtonX.Y2 != oButtonY.Y2) { iComparisonResult = (oButtonX.Y2 > oButtonY.Y2) ? 1 : -1; }
                 else { iComparisonResult = 0; }
 
                 // SortOrder.None makes every pair compare equal, so the parameterless comparer
