@@ -489,15 +489,14 @@ namespace GarroVik.HSTouchTool
         {
             enhDrawingArea.Size = new Size(520, 186);
             
-            // The Y coordinate is computed from the background label's X position, not its Y. The
-            // -1 moves the area one pixel up.
-            enhDrawingArea.Location = new Point(lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - enhDrawingArea.Width / 2, lblPanelBackground.Location.X + lblPanelBackground.Height / 2 - enhDrawingArea.Height / 2-1);
+            // The area is centred on the background label.
+            enhDrawingArea.Location = new Point(lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - enhDrawingArea.Width / 2, lblPanelBackground.Location.Y + lblPanelBackground.Height / 2 - enhDrawingArea.Height / 2);
                         
 
             pbDisplay.Size = new Size(526, 192);
             // Uses the same centring as the drawing area; pbDisplay is 6 pixels larger in each
             // dimension, so the area sits inside it with a 3-pixel frame.
-            pbDisplay.Location = new Point(lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - pbDisplay.Width / 2, lblPanelBackground.Location.X + lblPanelBackground.Height / 2 - pbDisplay.Height / 2-1);
+            pbDisplay.Location = new Point(lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - pbDisplay.Width / 2, lblPanelBackground.Location.Y + lblPanelBackground.Height / 2 - pbDisplay.Height / 2);
 
             lbl0.Location = new Point(pbDisplay.Location.X - 6, 7);
             lblLeftTopEdge.Location = new Point(pbDisplay.Location.X - 4, pbDisplay.Location.Y - 4);
