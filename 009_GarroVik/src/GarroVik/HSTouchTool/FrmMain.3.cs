@@ -744,7 +744,7 @@ namespace GarroVik.HSTouchTool
                       // used only when it does not connect.
                       if (USB2LOGICdrive.Connect(CBCommunicationObject.SerialPort))
                         retValBootloaderControlbox = InitBootloader(EBootloaderClasses.BUSLOAD_USB2LOGIC_MICRO, EDeviceClassifications.ALL);
-                      else if (CBCommunicationObject.SerialPort.PortType == EPortType.CAN)
+                      else if (CBCommunicationObject.SerialPort.PortType == EPortType.CAN || CBCommunicationObject.SerialPort.PortType == EPortType.SocketCAN)
                         retValBootloaderControlbox = InitBootloader(EBootloaderClasses.BUSLOAD | EBootloaderClasses.BUSLOAD_BYTESTUFFING | EBootloaderClasses.BUSLOAD_CAN, EDeviceClassifications.ALL);
                       else if (CBCommunicationObject.SerialPort.PortType == EPortType.LIN || CBCommunicationObject.SerialPort.PortType == EPortType.LIN_Peak || CBCommunicationObject.SerialPort.PortType == EPortType.LIN_Vector || CBCommunicationObject.SerialPort.PortType == EPortType.SocketLIN)
                         retValBootloaderControlbox = InitBootloader(EBootloaderClasses.BUSLOAD_LIN, EDeviceClassifications.CHIPLOAD);
