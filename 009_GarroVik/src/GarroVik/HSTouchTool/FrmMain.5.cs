@@ -336,6 +336,9 @@ namespace GarroVik.HSTouchTool {
                         MessageBox.Show ("Button was not added to the button list.\r\n\r\nMax number of buttons defined.", "Max number of buttons defined!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                         return;
                     }
+                } else {
+                    MessageBox.Show ("Button was not added to the button list.\r\n\r\nMax number of buttons defined.", "Max number of buttons defined!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
             }
 
