@@ -391,7 +391,7 @@ namespace GarroVik.HSTouchTool
             {
                 if ( FilePath.HasContainerFilePath )
                 {
-                    strFileDialogPath = ChooseParameterFileOpenDialog( true );
+                    strFileDialogPath = ChooseParameterFileSaveDialog( );
                 }
                 else if ( FilePath.HasFilePath )
                 {
