@@ -72,6 +72,7 @@ namespace GarroVik.HSTouchTool
                 // below matches the tab that is selected now and not the one selected before the
                 // load.
                 enDeviceType = GetCurrentGUIState();
+                oButtonImage = oButtonList;
 
                 if (enDeviceType == EnDeviceFamily.TOUCH_UI)
                 {
