@@ -117,7 +117,11 @@ namespace GarroVik.HSTouchTool
                 }
                 enhDrawingArea.SelectObject(oDrawingObject);
             }
-            // This runs whether or not the test above passed. If the Tag is not an SButton, the
+            if (oDrawingObject == null)
+            {
+                return;
+            }
+            // For any object, this runs whether or not the test above passed. If the Tag is not an SButton, the
             // object is treated as a pending new drawing and Modify stays disabled.
             SButton b = oDrawingObject.Tag as SButton;
             if (b != null)
