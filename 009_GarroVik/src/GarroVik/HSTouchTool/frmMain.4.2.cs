@@ -35,10 +35,10 @@ namespace Garrovik.HSTouchTool
         {
           if (soa.Key > sob.Key) iComparisonResult = 1;
           else if (soa.Key < sob.Key) iComparisonResult = -1;
-          else if (soa.X1 > sob.X1 || soa.Y1 > sob.Y1) iComparisonResult = 1;
-          else if (soa.X1 < sob.X1 || soa.Y1 < sob.Y1) iComparisonResult = -1;
-          else if (soa.X2 > sob.X2 || soa.Y2 > sob.Y2) iComparisonResult = 1;
-          else if (soa.X2 < sob.X2 || soa.Y2 < sob.Y2) iComparisonResult = -1;
+          else if (soa.X1 != sob.X1) iComparisonResult = soa.X1.CompareTo(sob.X1);
+          else if (soa.Y1 != sob.Y1) iComparisonResult = soa.Y1.CompareTo(sob.Y1);
+          else if (soa.X2 != sob.X2) iComparisonResult = soa.X2.CompareTo(sob.X2);
+          else if (soa.Y2 != sob.Y2) iComparisonResult = soa.Y2.CompareTo(sob.Y2);
           else iComparisonResult = 0;
         }
         // None makes all items equal, so the list keeps its order.
