@@ -1398,13 +1398,13 @@ namespace de.lorrezo.BLC
         private static extern IntPtr x86_internal_SDF_openLDF([In, MarshalAs(UnmanagedType.LPStr)] string filename);
 
         /// <summary>
-        /// This declaration is bound to the BLC_close export.
+        /// This declaration is bound to the SDF_close export.
         /// </summary>
-        [DllImport(@"BabyLIN-DLL x64\" + BABYLIN_DLL_NAME, EntryPoint = "BLC_close",
+        [DllImport(@"BabyLIN-DLL x64\" + BABYLIN_DLL_NAME, EntryPoint = "SDF_close",
             CharSet = CharSet.Ansi)]
         private static extern int x64_internal_SDF_close(IntPtr handle);
 
-        [DllImport(@"BabyLIN-DLL x86\" + BABYLIN_DLL_NAME, EntryPoint = "BLC_close",
+        [DllImport(@"BabyLIN-DLL x86\" + BABYLIN_DLL_NAME, EntryPoint = "SDF_close",
             CharSet = CharSet.Ansi)]
         private static extern int x86_internal_SDF_close(IntPtr handle);
 
