@@ -387,7 +387,7 @@ namespace de.lorrezo.BLC
 			IntPtr returnValue = internal_SDF_getSectionHandle(sdfhandle, sectionNr);
 
 			// exception handling
-			BabyLinException.HandleExceptionThrowingForSDF(sdfhandle, 0, "SDF_getSectionHandle", true, (sdfhandle == IntPtr.Zero));
+			BabyLinException.HandleExceptionThrowingForSDF(sdfhandle, 0, "SDF_getSectionHandle", true, (returnValue == IntPtr.Zero));
 
 			return returnValue;
 		}
