@@ -21,10 +21,10 @@ namespace de.lorrezo.BLC
         public static int BLC_getNodeForSignal(BLC_HANDLE handle, Int32 signalNr)
         {
             int retVal = internal_BLC_getNodeForSignal(handle, signalNr);
-            // No extra flag is passed here, unlike the frame lookups. The return value is
-            // therefore checked under the handler's default rule, even though it also carries the
-            // node for the signal.
-            BabyLinException.HandleExceptionThrowingForBLC(handle, retVal, "BLC_getNodeForSignal");
+            // The extra flag tells the exception handler to treat only values below -1 as errors,
+            // because the return value also carries the node for the signal (-1 for a virtual
+            // signal).
+            BabyLinException.HandleExceptionThrowingForBLC(handle, retVal, "BLC_getNodeForSignal", true, retVal < -1);
             return (retVal);
         }
         private static Int32 internal_BLC_getNodeForSignal(BLC_HANDLE handle, Int32 signalNr)
