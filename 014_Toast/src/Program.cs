@@ -43,7 +43,9 @@ namespace Toast
                 using (var stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(path))
                 {
                     // The stream is null when no resource has that name, so a missing embedded
-                    // library ends in an exception here rather than a null return.
+                    // library returns null and leaves resolution to the runtime.
+                    if (stream == null)
+                        return null;
                     var assembly = Assembly.Load(new BinaryReader(stream).ReadBytes((int)stream.Length));
                     _libs[name] = assembly;
                     return assembly; 
