@@ -31,6 +31,7 @@ namespace GarroVik.Tools2.DateTimeParser
             var timeFormats = new[]
             {
             "HH:mm",
+            "H:mm",    // 24-Stunden Format einstellig
             "HHmm",    // 24-Stunden Format ohne Doppelpunkt
             "Hmm",     // 24-Stunden Format einstellig ohne Doppelpunkt
             "HH:mm:ss",    // 24-Stunden mit Sekunden
@@ -64,7 +65,7 @@ namespace GarroVik.Tools2.DateTimeParser
                     ? replacements.First(r => r.Item1 == word).Item2
                     : word));
 
-            // 18 date formats times 16 time formats give 288 patterns, rebuilt on every call.
+            // 18 date formats times 17 time formats give 306 patterns, rebuilt on every call.
             string[] comboFormats = dateFormats.SelectMany(x => timeFormats.Select(y => x + separator + y)).ToArray();
 
             try
