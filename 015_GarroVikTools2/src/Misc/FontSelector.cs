@@ -104,6 +104,7 @@ namespace GarroVik.Tools2.Misc
                 };
 
                 fontForm.Controls.AddRange(new Control[] { btnOk, btnCancel });
+                tabControl.SendToBack();
                 fontForm.AcceptButton = btnOk;
                 fontForm.CancelButton = btnCancel;
 
@@ -186,6 +187,9 @@ namespace GarroVik.Tools2.Misc
                         {
                             try
                             {
+                                FontFamily privateFamily = privateFonts.Families.FirstOrDefault(f => f.Name.Equals(fontName, StringComparison.OrdinalIgnoreCase));
+                                if (privateFamily != null)
+                                    return new Font(privateFamily, 12);
                                 return new Font(fontName, 12);
                             }
                             catch
