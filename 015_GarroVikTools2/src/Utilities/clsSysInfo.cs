@@ -103,24 +103,24 @@ namespace GarroVik.Tools2.Utilities
             // nothing was appended.
             try
             {
+                var ticks = (long)GetTickCount64();
                 if (bShort)
                 {
-                    // Environment.TickCount is a signed 32-bit millisecond count, so after about
-                    // 24.9 days of uptime it wraps negative and every part below comes out wrong.
-                    // GetUpTimeApi uses the 64-bit counter and does not have this limit.
-                    str = str + Math.Round((double)(Environment.TickCount / 86400000)) + "d ";
-                    str = str + Math.Round((double)(Environment.TickCount / 3600000 % 24)) + "h ";
-                    str = str + Math.Round((double)(Environment.TickCount / 60000 % 60)) + "m ";
-                    str = str + Math.Round((double)(Environment.TickCount / 1000 % 60)) + "s";
+                    // The 64-bit millisecond count is read once, so it does not wrap the way
+                    // Environment.TickCount does and all parts below come from the same value.
+                    str = str + Math.Round((double)(ticks / 86400000)) + "d ";
+                    str = str + Math.Round((double)(ticks / 3600000 % 24)) + "h ";
+                    str = str + Math.Round((double)(ticks / 60000 % 60)) + "m ";
+                    str = str + Math.Round((double)(ticks / 1000 % 60)) + "s";
                 }
                 else
                 {
                     // Same arithmetic as the short form, only with long unit words. Both branches
                     // have to change together to stay consistent.
-                    str = str + Math.Round((double)(Environment.TickCount / 86400000)) + " days ";
-                    str = str + Math.Round((double)(Environment.TickCount / 3600000 % 24)) + " hours ";
-                    str = str + Math.Round((double)(Environment.TickCount / 60000 % 60)) + " minutes ";
-                    str = str + Math.Round((double)(Environment.TickCount / 1000 % 60)) + " seconds";
+                    str = str + Math.Round((double)(ticks / 86400000)) + " days ";
+                    str = str + Math.Round((double)(ticks / 3600000 % 24)) + " hours ";
+                    str = str + Math.Round((double)(ticks / 60000 % 60)) + " minutes ";
+                    str = str + Math.Round((double)(ticks / 1000 % 60)) + " seconds";
                 }
             }
             catch (Exception)
@@ -368,9 +368,11 @@ namespace GarroVik.Tools2.Utilities
 
         public static bool IsStartedOnWindows10()
         {
-            // The registry product name is read instead of the version number. A missing key or
+            // The registry product name and build number are read; Windows 11 still reports a
+            // Windows 10 product name but a build of 22000 or higher. A missing key or
             // value makes this throw a NullReferenceException rather than return false.
-            return Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion").GetValue("ProductName").ToString().StartsWith("Windows 10");
+            using (var key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion"))
+                return key.GetValue("ProductName").ToString().StartsWith("Windows 10") && Convert.ToInt32(key.GetValue("CurrentBuildNumber")) < 22000;
         }
 
         /// <summary>Returns whether the code is run as an Administrator</summary>
@@ -408,7 +410,7 @@ namespace GarroVik.Tools2.Utilities
             var rules = oDirInfo.GetAccessControl().GetAccessRules(true, true, typeof(SecurityIdentifier));
 
             // Group membership is resolved through a domain context. On a machine that is not in a
-            // domain, creating that context can throw.
+            // domain, the local machine context is used instead.
             var groups = GetACLUserGroups(identity);
             var granted = false;
 
@@ -463,7 +465,15 @@ namespace GarroVik.Tools2.Utilities
             var result = new List<GroupPrincipal>();
 
             // establish context
-            PrincipalContext domainPrincipalContext = new PrincipalContext(ContextType.Domain);
+            PrincipalContext domainPrincipalContext;
+            try
+            {
+                domainPrincipalContext = new PrincipalContext(ContextType.Domain);
+            }
+            catch (PrincipalException)
+            {
+                domainPrincipalContext = new PrincipalContext(ContextType.Machine);
+            }
 
             // find your user
             var objUsr = UserPrincipal.FindByIdentity(domainPrincipalContext, userName);
@@ -746,12 +756,11 @@ namespace GarroVik.Tools2.Utilities
 
         public string GetMimeTypeInfo(string aFile)
         {
-            RegistryKey key;
+            RegistryKey key = null;
 
             try
             {
-                // A missing extension key makes key null, and the catch then fails the same way
-                // and throws.
+                // A missing extension key makes key null, and the catch then returns null.
                 key = Registry.ClassesRoot.OpenSubKey(Path.GetExtension(aFile));
                 return key.GetValue("Content Type").ToString().ToLower();
             }
@@ -759,7 +768,7 @@ namespace GarroVik.Tools2.Utilities
             {
                 // When there is no Content Type, the coarser PerceivedType is returned, for
                 // example "text" or "image".
-                return Registry.ClassesRoot.OpenSubKey(Path.GetExtension(aFile)).GetValue("PerceivedType").ToString().ToLower();
+                return key?.GetValue("PerceivedType")?.ToString().ToLower();
             }
         }
 
