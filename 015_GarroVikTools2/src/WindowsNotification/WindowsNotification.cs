@@ -162,6 +162,10 @@ namespace GarroVik.Tools2.WindowsNotification
                 processedString = processedString.Substring(match.Index + match.Length);
             }
             string[] segments = processedString.Split(new char[] { '@' }, 2);
+            if (segments.Length < 2)
+            {
+                return false;
+            }
 
             return executeSchtasksReminder(segments[0], segments[1], identifier);
         }
@@ -208,7 +212,7 @@ namespace GarroVik.Tools2.WindowsNotification
                         return true;
                     }
 
-                    return true;
+                    return process.HasExited && process.ExitCode == 0;
                 }
                 catch (Exception ex)
                 {
@@ -236,6 +240,10 @@ namespace GarroVik.Tools2.WindowsNotification
             }
 
             string[] segments = processedString.Split(new char[] { '@' }, 2);
+            if (segments.Length < 2)
+            {
+                return false;
+            }
             return executeWindowsActionCenterNotification(pathNotifier, segments[0], segments[1], identifier, iTimeout);
         }
 
@@ -282,7 +290,7 @@ namespace GarroVik.Tools2.WindowsNotification
                     string swReturn = process.StandardOutput.ReadToEnd();
                     process.WaitForExit(1000);
 
-                    if (swReturn != null && (swReturn.Contains("Next Run") || swReturn.Contains("successfully")))
+                    if ((process.HasExited && process.ExitCode == 0) || (swReturn != null && (swReturn.Contains("Next Run") || swReturn.Contains("successfully"))))
                     {
                         return true;
                     }
@@ -320,14 +328,26 @@ namespace GarroVik.Tools2.WindowsNotification
             {
                 if (_form == null)
                 {
-                    _form = new Form
+                    using (ManualResetEvent ready = new ManualResetEvent(false))
                     {
-                        Size = new Size(0, 0),
-                        FormBorderStyle = FormBorderStyle.None,
-                        WindowState = FormWindowState.Minimized,
-                        Location = new Point(-1000, -1000), // Platziere das Formular außerhalb des sichtbaren Bereichs
-                        Visible = true // Das Formular bleibt nicht sichtbar, wird jedoch für Invoke verwendet
-                    };
+                        Thread uiThread = new Thread(() =>
+                        {
+                            _form = new Form
+                            {
+                                Size = new Size(0, 0),
+                                FormBorderStyle = FormBorderStyle.None,
+                                WindowState = FormWindowState.Minimized,
+                                Location = new Point(-1000, -1000), // Platziere das Formular außerhalb des sichtbaren Bereichs
+                                Visible = true // Das Formular bleibt nicht sichtbar, wird jedoch für Invoke verwendet
+                            };
+                            ready.Set();
+                            Application.Run();
+                        });
+                        uiThread.IsBackground = true;
+                        uiThread.SetApartmentState(ApartmentState.STA);
+                        uiThread.Start();
+                        ready.WaitOne();
+                    }
                 }
                 _ownerOwner = _form;
             }
