@@ -87,6 +87,7 @@ namespace GarroVik.Tools2.UserControls
 
             // control buttons
 
+            setButtonCaptions(oButtons);
             Button1.DialogResult = determineDialogResult(Button1.Text);
             // Each button's result comes from its caption, so the caption decides what ShowDialog
             // returns.
@@ -188,6 +189,34 @@ namespace GarroVik.Tools2.UserControls
             gbGroupBox.Height = intHeight - C_TOPBORDER - C_BOTTOMBORDER;
             lbFiles.Width = intWidth - C_LEFTBORDER - C_RIGHTBORDER - C_INNERBORDERRIGHT;
             lbFiles.Height = intHeight - C_TOPBORDER - C_BOTTOMBORDER - C_INNERBORDERBOTTOM;
+        }
+
+        private void setButtonCaptions(MessageBoxButtons oButtons)
+        {
+            string[] astrCaptions;
+            switch (oButtons)
+            {
+                case MessageBoxButtons.OKCancel: astrCaptions = new[] { "OK", "Cancel" }; break;
+                case MessageBoxButtons.AbortRetryIgnore: astrCaptions = new[] { "Abort", "Retry", "Ignore" }; break;
+                case MessageBoxButtons.YesNoCancel: astrCaptions = new[] { "Yes", "No", "Cancel" }; break;
+                case MessageBoxButtons.YesNo: astrCaptions = new[] { "Yes", "No" }; break;
+                case MessageBoxButtons.RetryCancel: astrCaptions = new[] { "Retry", "Cancel" }; break;
+                default: astrCaptions = new[] { "OK" }; break;
+            }
+
+            Button[] aButtons = { Button1, Button2, Button3 };
+            for (int i = 0; i < aButtons.Length; i++)
+            {
+                if (i < astrCaptions.Length)
+                {
+                    aButtons[i].Text = astrCaptions[i];
+                    aButtons[i].Visible = true;
+                }
+                else
+                {
+                    aButtons[i].Visible = false;
+                }
+            }
         }
 
         //
@@ -427,6 +456,7 @@ namespace GarroVik.Tools2.UserControls
             this.lbFiles.Size = new System.Drawing.Size(357, 147);
             this.lbFiles.Sorted = true;
             this.lbFiles.TabIndex = 0;
+            this.lbFiles.DoubleClick += new System.EventHandler(this.lbFiles_DoubleClick);
             
             // 
             // TableLayoutPanel1
@@ -457,6 +487,7 @@ namespace GarroVik.Tools2.UserControls
             this.Button3.Size = new System.Drawing.Size(83, 36);
             this.Button3.TabIndex = 2;
             this.Button3.Text = "Button3";
+            this.Button3.Click += new System.EventHandler(this.Button3_Click);
             this.Button3.UseVisualStyleBackColor = false;
             
             // 
@@ -470,6 +501,7 @@ namespace GarroVik.Tools2.UserControls
             this.Button2.Size = new System.Drawing.Size(85, 36);
             this.Button2.TabIndex = 1;
             this.Button2.Text = "Button2";
+            this.Button2.Click += new System.EventHandler(this.Button2_Click);
             this.Button2.UseVisualStyleBackColor = false;
             
             // 
@@ -483,6 +515,7 @@ namespace GarroVik.Tools2.UserControls
             this.Button1.Size = new System.Drawing.Size(85, 36);
             this.Button1.TabIndex = 0;
             this.Button1.Text = "Button1";
+            this.Button1.Click += new System.EventHandler(this.Button1_Click);
             this.Button1.UseVisualStyleBackColor = false;
            
             // 
