@@ -645,14 +645,14 @@ namespace GarroVik.UserControls2
                         {
                             if (lastitem || tempindex < 0 || tempindex >= Items.Count)
                             {
-                                // The deep copy is applied only on this append path. A
-                                // BinaryFormatter copy needs every dropped object to be
+                                // The deep copy is applied on both the append and insert
+                                // paths. A BinaryFormatter copy needs every dropped object to be
                                 // [Serializable].
                                 Items.Add(UseDeepCopyOnMultipleListBoxDrop ? CloneDeepCopy(o) : o);
                             }
                             else
                             {
-                                Items.Insert(tempindex, o);
+                                Items.Insert(tempindex, UseDeepCopyOnMultipleListBoxDrop ? CloneDeepCopy(o) : o);
                             }
 
                             // With DragCopy false the drop becomes a move, and each object is
