@@ -90,9 +90,9 @@ namespace GarroVik.UserControls2
         /// </summary>
         public EnhancedTabControl() : base()
         {
-            // The selected font starts equal to the control's Font. Until a different font is
+            // The selected font starts unset, so the control's current Font is used. Until a different font is
             // assigned to _SelectedFont, UpdateTextSize returns at once and no tab text is padded.
-            this.oFontSelected = base.Font;
+            this.oFontSelected = null;
             base.Layout += new System.Windows.Forms.LayoutEventHandler(this.EnhancedTabControl_Layout);
             base.ControlAdded += new System.Windows.Forms.ControlEventHandler(this.EnhancedTabControl_ControlAdded);
             base.ControlRemoved += new System.Windows.Forms.ControlEventHandler(this.EnhancedTabControl_ControlRemoved);
@@ -201,7 +201,7 @@ namespace GarroVik.UserControls2
         {
             get
             {
-                return this.oFontSelected;
+                return this.oFontSelected ?? base.Font;
             }
             set
             {
@@ -737,6 +737,8 @@ namespace GarroVik.UserControls2
 
                             // Draw the bitmap to the graphics surface at the correct location
                             g.DrawImage(bm, new System.Drawing.Point(this.GetTabRect(nIndex).X, this.GetTabRect(nIndex).Y));
+                            gr.Dispose();
+                            bm.Dispose();
                         }
                     }
                 }
@@ -771,6 +773,8 @@ namespace GarroVik.UserControls2
 
                             // Draw the bitmap to the graphics surface at the correct location
                             g.DrawImage(bm, new System.Drawing.Point(this.GetTabRect(nIndex).X, this.GetTabRect(nIndex).Y));
+                            gr.Dispose();
+                            bm.Dispose();
                         }
                     }
                 }
@@ -850,13 +854,18 @@ namespace GarroVik.UserControls2
         /// </summary>
         private void UpdateTextSize()
         {
+            UpdateTextSize(this.SelectedIndex);
+        }
+
+        private void UpdateTextSize(int iSelectedIndex)
+        {
             if (DesignMode)
             {
                 return;
             }
             // Font.Equals compares the font's properties, so a separate but equal Font instance
             // also counts as no difference and nothing is padded.
-            if (this.Font.Equals(oFontSelected))
+            if (oFontSelected == null || this.Font.Equals(oFontSelected))
             {
                 return;
             }
@@ -870,7 +879,7 @@ namespace GarroVik.UserControls2
                     // Trailing spaces are stripped before measuring so that repeated calls don't
                     // pile up padding. A page text that really ends in spaces loses them.
                     string sText = TabPages[i].Text.TrimEnd(' ');
-                    if (this.SelectedIndex == i)
+                    if (iSelectedIndex == i)
                     {
                         // Target width: the unpadded text measured in the selected font, which is
                         // what the header must fit.
@@ -932,7 +941,7 @@ namespace GarroVik.UserControls2
         /// <param name="e">The EventArgs.</param>
         private void EnhancedTabControl_Selecting(object sender, System.Windows.Forms.TabControlCancelEventArgs e)
         {
-            UpdateTextSize();
+            UpdateTextSize(e.TabPageIndex);
         }
 
         #endregion Selected Font Size Updates
