@@ -60,6 +60,7 @@ namespace GarroVik.UserControls2
         {
             this.bChecked = false;
             this.bMouseOver = false;
+            this.CheckOnClick = true;
             this.DropDownItemClicked += new System.Windows.Forms.ToolStripItemClickedEventHandler(OnDropDownItemClicked);
         }
         #endregion
@@ -216,6 +217,7 @@ namespace GarroVik.UserControls2
                         // The default is handled as if it had been clicked, so every other menu
                         // item is unchecked.
                         this.UpdateSelectionState(defaultItem);
+                        defaultItem.Checked = true;
                         return;
                     }
                 }
@@ -297,11 +299,12 @@ namespace GarroVik.UserControls2
                         iIndex++;
                     }
                 }
-                // If nothing would remain checked, the default item is checked so one option stays
+                // If nothing would remain checked, the default item is made to end up checked so one
+                // option stays on; a clicked default is left unchecked here so its own toggle turns it
                 // on. With DefaultItemIndex at -1 no item is forced and all may be off.
                 if ((null != defaultItem) && (this.DefaultItemIndex >= 0) && (iCounter == 0))
                 {
-                    defaultItem.Checked = true;
+                    defaultItem.Checked = !defaultItem.Equals(clicked);
                 }
             }
         }
