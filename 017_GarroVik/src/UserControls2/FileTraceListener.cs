@@ -35,6 +35,11 @@ namespace GarroVik.UserControls2
     private TextWriterTraceListener objTraceListener;
 
     /// <summary>
+    /// The file writer that StartListener registers in Trace.Listeners.
+    /// </summary>
+    private TextWriterTraceListener fileWriter;
+
+    /// <summary>
     /// This field holds the file path that we have used to
     /// create our logger. We expose it, so that caller can
     /// get this information if it needs to. (Can also be 
@@ -132,8 +137,12 @@ namespace GarroVik.UserControls2
       if (objTraceListener != null)
         Trace.Listeners.Remove(objTraceListener);
 
-      // close the trace listener
-      Trace.Close();
+      // detach and close our own file writer only
+      if (fileWriter != null)
+      {
+        Trace.Listeners.Remove(fileWriter);
+        fileWriter.Close();
+      }
 
       // close the backing stream
       if (objStream != null)
@@ -162,14 +171,14 @@ namespace GarroVik.UserControls2
       Directory.CreateDirectory(Path.GetDirectoryName(filePath));
 
       // Create a stream to write to the file
-      objStream = new FileStream(filePath, FileMode.OpenOrCreate);
+      objStream = new FileStream(filePath, FileMode.Append);
 
       // Start sending trace messages to the stream
       TextWriterTraceListener writer = new TextWriterTraceListener(objStream);
+      fileWriter = writer;
 
       // The file writer is a separate listener in the global Trace.Listeners and receives every
-      // Trace call. OpenOrCreate does not truncate, so an existing file is overwritten from offset
-      // 0 and older bytes past the new end remain.
+      // Trace call. Append keeps an existing file and adds new records after its end.
       Trace.Listeners.Add(writer);
     }
 
