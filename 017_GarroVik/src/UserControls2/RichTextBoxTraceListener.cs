@@ -50,8 +50,8 @@ namespace GarroVik.UserControls2
 
         public bool UpdateDisabledTextbox = true; //Update textbox even if disabled
         /// <summary>
-        /// Default of 500000 / 5 = 100000 WriteLine calls between trim checks. Only the
-        /// two-argument constructor recomputes it from TBLimit.
+        /// Default of 500000 / 5 = 100000 WriteLine calls between trim checks. The two- and
+        /// six-argument constructors recompute it from TBLimit.
         /// </summary>
         int LimitLinesCheckInterval = 1* C_LIMIT/5;
         public int BufferedDisplayDelayInMs = 2000; //max interval for adding text to display
@@ -96,6 +96,7 @@ namespace GarroVik.UserControls2
             this.UseBufferedDisplayDelay = useBufferedDisplayDelay;
             this.DisplayDelayBufferSize = displayDelayBufferSize;
             this.BufferedDisplayDelayInMs = bufferedDisplayDelayInMs;
+            this.LimitLinesCheckInterval = TBLimit / 5;
             // Values of 500 or less are raised to 500. For example, 300 becomes 500 and 800 stays
             // 800.
             this.UpdateDisplayScrollTime = (updateDisplayScrollDelay <= 500) ? 500 : updateDisplayScrollDelay; // below 1/2 sec is not allowed - will not be displayed
@@ -280,10 +281,8 @@ namespace GarroVik.UserControls2
                             }
                             else //if focused
                             {
-                                // Append overwrites the most recently added slot instead of adding
-                                // a new one. Lines from Write while focused therefore replace each
-                                // other or the last WriteLine entry. When nextFree is 0, slot 0 is
-                                // overwritten.
+                                // Append adds the text to the most recently added slot instead of
+                                // taking a new one. Before any Add, it takes a new slot.
                                 this.limitLinesBuffer.Append(msg);
                             }
                         }));
@@ -400,6 +399,7 @@ namespace GarroVik.UserControls2
             this.UseBufferedDisplayDelay = useBufferedDisplayDelay;
             this.DisplayDelayBufferSize = displayDelayBufferSize;
             this.BufferedDisplayDelayInMs = bufferedDisplayDelayInMs;
+            this.LimitLinesCheckInterval = TBLimit / 5;
             // Values of 500 or less are raised to 500.
             this.UpdateDisplayScrollTime = (updateDisplayScrollDelay <= 500) ? 500 : updateDisplayScrollDelay; // below 1/2 sec is not allowed - will not be displayed
             Debug.Listeners.Add(this);
@@ -551,7 +551,7 @@ namespace GarroVik.UserControls2
                             }
                             else //if focused
                             {
-                                // Overwrites the most recently added slot, so Write output while
+                                // Adds to the most recently added slot, so Write output while
                                 // focused does not take a new entry.
                                 this.limitLinesBuffer.Append(msg);
                             }
@@ -648,9 +648,9 @@ namespace GarroVik.UserControls2
 
         public void Append(string s)
         {
-            // Replaces the last added entry. Before any Add, it writes slot 0 without advancing,
-            // so ToString will not output it while nextFree is 0 and filled is false.
-            buffer[this.nextFree == 0 ? 0 : this.nextFree - 1] = s;
+            // Adds to the text of the last added entry. Before any Add, it takes a new slot.
+            if (this.nextFree == 0 && !this.filled) { Add(s); return; }
+            buffer[(this.nextFree + buffer.Length - 1) % buffer.Length] += s;
             empty = false;
         }
 
