@@ -768,7 +768,7 @@ namespace GarroVik.UserControls2
                     else
                     {
                         iTargetY = pPreferLocation.Y;
-                        iChangeValue = iTargetY <= Location.Y - iAnimationSpeed ? iAnimationSpeed : (iTargetY - Location.Y) % iAnimationSpeed;
+                        iChangeValue = iTargetY <= Location.Y - iAnimationSpeed ? iAnimationSpeed : -((iTargetY - Location.Y) % iAnimationSpeed);
                         iNewY = Location.Y - iChangeValue;
                     }
                     break;
@@ -777,13 +777,13 @@ namespace GarroVik.UserControls2
                     if (bShown)
                     {
                         iTargetX = -Width;
-                        iChangeValue = iTargetX <= Location.X + iAnimationSpeed ? iAnimationSpeed : -((iTargetX - Location.X) % iAnimationSpeed);
+                        iChangeValue = iTargetX <= Location.X - iAnimationSpeed ? iAnimationSpeed : -((iTargetX - Location.X) % iAnimationSpeed);
                         iNewX = Location.X - iChangeValue;
                     }
                     else
                     {
                         iTargetX = pPreferLocation.X;
-                        iChangeValue = iTargetX >= Location.X - iAnimationSpeed ? iAnimationSpeed : (iTargetX - Location.X) % iAnimationSpeed;
+                        iChangeValue = iTargetX >= Location.X + iAnimationSpeed ? iAnimationSpeed : (iTargetX - Location.X) % iAnimationSpeed;
                         iNewX = Location.X + iChangeValue;
                     }
                     break;
@@ -792,13 +792,13 @@ namespace GarroVik.UserControls2
                     if (bShown)
                     {
                         iTargetX = cParent.Width;
-                        iChangeValue = iTargetX >= Location.X - iAnimationSpeed ? iAnimationSpeed : (iTargetX - Location.X) % iAnimationSpeed;
+                        iChangeValue = iTargetX >= Location.X + iAnimationSpeed ? iAnimationSpeed : (iTargetX - Location.X) % iAnimationSpeed;
                         iNewX = Location.X + iChangeValue;
                     }
                     else
                     {
                         iTargetX = pPreferLocation.X;
-                        iChangeValue = iTargetX <= Location.X - iAnimationSpeed ? iAnimationSpeed : (iTargetX - Location.X) % iAnimationSpeed;
+                        iChangeValue = iTargetX <= Location.X - iAnimationSpeed ? iAnimationSpeed : -((iTargetX - Location.X) % iAnimationSpeed);
                         iNewX = Location.X - iChangeValue;
                     }
                     break;
