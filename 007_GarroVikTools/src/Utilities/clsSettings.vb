@@ -129,8 +129,10 @@ Public Class clsSettings
 
             If bDeepsearch AndAlso String.IsNullOrEmpty(sTemp) Then
                 ' The trailing True is bMainApp, so the search reads the application's config
-                ' file, not the DLL's.
-                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, strDefault, True)
+                ' file, not the DLL's. A missing or unreadable value leaves the empty result.
+                Dim sNotFound As String = Guid.NewGuid().ToString()
+                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, True)
+                If sTemp = sNotFound Then sTemp = String.Empty
             End If
 
 
@@ -152,9 +154,10 @@ Public Class clsSettings
             ' The file search also runs when the indexer threw, for example for an unknown key. An
             ' empty result falls through to the default or the error text.
             If bDeepsearch AndAlso String.IsNullOrEmpty(sTemp) Then
-                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, strDefault, True)
+                Dim sNotFound As String = Guid.NewGuid().ToString()
+                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, True)
 
-                If Not String.IsNullOrEmpty(sTemp) Then
+                If Not String.IsNullOrEmpty(sTemp) AndAlso sTemp <> sNotFound Then
                     Return sTemp
                 End If
             End If
@@ -323,13 +326,11 @@ Public Class clsSettings
             Case ESettingsSectionGroup.Both
                 'Starts searching in applicationSettings and then go for userSettings
                 sSectionGroup = "applicationSettings"
-                Dim sTmp As String = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, sDefault)
-                ' A value in applicationSettings that equals sDefault looks the same as a missing
-                ' one, so userSettings is read too. In VB an empty string equals Nothing, so with
-                ' no default an empty application entry also moves on. When sDefault is empty, a
-                ' read error returns the error text, which differs from sDefault, so userSettings
-                ' is skipped.
-                If sTmp = sDefault Then
+                Dim sMissing As String = Guid.NewGuid().ToString()
+                Dim sTmp As String = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, sMissing)
+                ' userSettings is read when applicationSettings had no value for the key or could
+                ' not be read.
+                If sTmp = sMissing Then
                     sSectionGroup = "userSettings"
                     sTmp = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, sDefault)
                 End If
