@@ -940,9 +940,15 @@ Namespace GarroVik.Communication
             Dim retval As New SCommunicationError(ECommunicationError.NONE)
             Dim bFlashFirmwareFinished As Boolean = False
 
+            Dim oFlashException As Exception = Nothing
             Dim FlashFirmwareThread As New Threading.Thread(Sub()
-                                                                retval = FlashFirmware(sFilePath)
-                                                                bFlashFirmwareFinished = True
+                                                                Try
+                                                                    retval = FlashFirmware(sFilePath)
+                                                                Catch ex As Exception
+                                                                    oFlashException = ex
+                                                                Finally
+                                                                    bFlashFirmwareFinished = True
+                                                                End Try
                                                             End Sub)
             FlashFirmwareThread.IsBackground = True
             FlashFirmwareThread.Start()
@@ -955,6 +961,7 @@ Namespace GarroVik.Communication
 
             ' Disconnects after every flash attempt, whether it succeeded or not.
             Disconnect()
+            If oFlashException IsNot Nothing Then System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(oFlashException).Throw()
 
             If retval.IsError = False Then
                 ' The final 100 is sent only on success, whatever the last callback reported. On

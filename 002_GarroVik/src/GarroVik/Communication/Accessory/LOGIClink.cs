@@ -1160,10 +1160,23 @@ namespace GarroVik.Communication.Accessory
         {
             SCommunicationError iRetVal = new SCommunicationError(ECommunicationError.NO_ERROR);
             bool bFlashingFinished = false;
+            Exception oFlashException = null;
             Thread thrLOGIClinkFirmwareFlash = new Thread(() =>
             {
-                iRetVal = FlashFirmware(sFilePath);
-                bFlashingFinished = true;
+                // An exception thrown here is kept and rethrown on the calling thread after the
+                // polling loop below has ended.
+                try
+                {
+                    iRetVal = FlashFirmware(sFilePath);
+                }
+                catch (Exception ex)
+                {
+                    oFlashException = ex;
+                }
+                finally
+                {
+                    bFlashingFinished = true;
+                }
             });
             thrLOGIClinkFirmwareFlash.IsBackground = true;
             thrLOGIClinkFirmwareFlash.Start();
@@ -1179,6 +1192,8 @@ namespace GarroVik.Communication.Accessory
             // The API connection is closed after every flash, failed or not. Callers must call
             // Connect again before any further access.
             this.Disconnect(); // Closes the LOGIClink API connection
+            if (oFlashException != null)
+                System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(oFlashException).Throw();
             if (iRetVal.IsError == false)
             {
                 // The device may report its last block below 100 %, so success always ends with a
