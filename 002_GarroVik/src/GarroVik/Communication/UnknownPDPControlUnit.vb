@@ -966,10 +966,10 @@ getout:
          Dim i As Integer
          Dim bCrc6Response As Byte
 
-         ' One frame is sent per 4-byte payload, counted with Math.Round, which rounds halves to
-         ' even. For multiples of four the count is exact, e.g. 256 bytes gives 64 frames, i =
-         ' 0..63. For 0 bytes the loop does not run.
-         Dim iPackages As Integer = Math.Round(iBytesToRead / PDPPayloadSize) - 1
+         ' One frame is sent per 4-byte payload, rounded up: 256 bytes gives 64 frames, i =
+         ' 0..63, and so does 254, whose last frame carries 2 bytes. For 0 bytes the loop does
+         ' not run.
+         Dim iPackages As Integer = Math.Ceiling(iBytesToRead / PDPPayloadSize) - 1
          For i = 0 To iPackages
             Dim abEmpty(-1) As Byte
             oResult = TransferData(abEmpty, 0, aResponsePackage, PDPPackageSize)
@@ -1038,7 +1038,7 @@ getout:
          Dim i As Integer
 
 
-         Dim iPackages As Integer = Math.Round(iBytesToWrite / PDPPayloadSize) - 1
+         Dim iPackages As Integer = Math.Ceiling(iBytesToWrite / PDPPayloadSize) - 1
          For i = 0 To iPackages
             ' A new zeroed array per frame keeps the last, shorter chunk from carrying bytes of
             ' the previous frame in its padding.
