@@ -132,8 +132,7 @@ Namespace GarroVik.Communication
             Public SWVersion As Version
             ''' <summary>
             ''' This is typed as [Enum] so it can hold values from different enums. It stays Nothing
-            ''' unless it is assigned or New(True) is used, and ToFullString calls ToString on it,
-            ''' so it must be set first.
+            ''' unless it is assigned or New(True) is used; ToFullString then writes an empty value.
             ''' </summary>
             Public MCUModel As [Enum]
             Public SpecificBootloaderInfo As Object
@@ -161,7 +160,7 @@ Namespace GarroVik.Communication
                 strBuilder.AppendLine("BootloaderType:" & New String(vbTab, 2) & BootloaderType.ToString)
                 ' The null-conditional call writes an empty value when SWVersion is Nothing.
                 strBuilder.AppendLine("SWVersion:" & New String(vbTab, 2) & SWVersion?.ToString)
-                strBuilder.AppendLine("MCUModel:" & New String(vbTab, 2) & MCUModel.ToString)
+                strBuilder.AppendLine("MCUModel:" & New String(vbTab, 2) & MCUModel?.ToString)
                 strBuilder.AppendLine("MultiDeviceSupport:" & New String(vbTab, 1) & MultiDeviceSupport.ToString)
                 strBuilder.AppendLine("MultiCastSupport:" & New String(vbTab, 2) & MultiCastSupport.ToString)
 
