@@ -78,7 +78,7 @@ Namespace GarroVik.Communication
 
             ShowVerboseDebugMessage("CONTAINER-ized", -1)
             If Not BroadcastConnect().IsError Then
-                For Each dev In devices
+                For Each dev In allDevices
                     ' A device may belong to one container at a time. On a second use the devices
                     ' are disconnected and the constructor throws.
                     If dev.Container Is Nothing Then
@@ -111,7 +111,7 @@ Namespace GarroVik.Communication
                 BroadcastDisconnect()
                 If allDevices IsNot Nothing Then
                     For Each dev In allDevices
-                        dev.Container = Nothing
+                        If dev.Container Is Me Then dev.Container = Nothing
                     Next
                 End If
             Finally
