@@ -195,7 +195,8 @@ namespace GarroVik.Communication.Base.CB
                 // Releasing the binding lets these devices be used by a new container.
                 if (allDevices != null)
                     foreach (IMulticastCBDevice IMCBD in allDevices)
-                        IMCBD.Container = null;
+                        if (IMCBD.Container == this)
+                            IMCBD.Container = null;
             }
             finally
             {
