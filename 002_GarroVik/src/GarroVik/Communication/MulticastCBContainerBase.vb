@@ -93,7 +93,7 @@ Namespace GarroVik.Communication
                 ' A device may belong to only one container at a time. Finding one already claimed
                 ' disconnects this container and throws; disposing the old container first clears
                 ' the Container link of its devices.
-                For Each device In devices
+                For Each device In allDevices
                     If device.Container Is Nothing Then
                         device.Container = Me
                     Else
@@ -123,7 +123,7 @@ Namespace GarroVik.Communication
 
                 If Not allDevices Is Nothing Then
                     For Each dev In allDevices
-                        dev.Container = Nothing
+                        If dev.Container Is Me Then dev.Container = Nothing
                     Next
                 End If
             Finally
@@ -453,7 +453,7 @@ Namespace GarroVik.Communication
                                     '*****************************
                                     '           OPTION 2.: Only one normal packet transferred, for repeater case not intended to transfer yet.
                                     Dim RESPONSE_ADDRESS As Byte() = dev.ControlboxVersionInfo.ReceiveAddressPPPMulticast
-                                    Dim bytesToReadThisChunk As Integer = iChunkSize
+                                    Dim bytesToReadThisChunk As Integer = Math.Min(iChunkSize, iBytesToReceive - chunkStart)
                                     bytesReceivedMulticast = New Byte(bytesToReadThisChunk - 1) {}
                                     packetRead = False
 
@@ -573,10 +573,10 @@ Namespace GarroVik.Communication
                                     errStruct.ErrorCodeDataPacket = New Byte() {}
                                     errStruct.RawDataPacket = results
                                     errStruct.DateTimeString = Now.ToString()
-                                    ' iByteRead is the count of the last single read only. When it
-                                    ' differs from iBytesToReceive, an empty result is reported as
-                                    ' a slave timeout and a non-empty one as missing data.
-                                    If iByteRead <> iBytesToReceive Then ' check if whole valid (and empty chunks always missing error)
+                                    ' When this device's bytes differ from iBytesToReceive, an empty
+                                    ' result is reported as a slave timeout and a non-empty one as
+                                    ' missing data.
+                                    If results.Length <> iBytesToReceive Then ' check if whole valid (and empty chunks always missing error)
                                         If results.Length = 0 Then
                                             bCheckForEmptySuccessPacket = True
                                         Else
