@@ -467,8 +467,7 @@ Namespace GarroVik.Communication
                 For i As Integer = 0 To CInt(Math.Max(0, Math.Ceiling(iReadBytes / 8)) - 1)
                     'get data 0 div 8 = 0; 7 div 8 = 0; 8 div 8 = 1, 16 div 8 =2  ...
                     oError = Me.TransferRawData(New Byte() {aMISADEXInfoCMD, CByte(i + 1)}, 2, aReadBuffer, 8)
-                    ' The first failed page stops the loop. The count still returned covers only
-                    ' the pages that arrived.
+                    ' The first failed page stops the loop, and its error is returned.
                     If Not oError.IsError Then
                         If aDataToRead.Length >= (i * 8) + 8 Then
                             Array.Copy(aReadBuffer, 0, aDataToRead, i * 8, 8)
@@ -487,6 +486,7 @@ Namespace GarroVik.Communication
             Else
                 oError = New SCommunicationError(ECommunicationError.UnknownError)
             End If
+            If oError.IsError Then Return oError
             Return New SCommunicationError(ECommunicationError.NoError, iDataToTransfer)
         End Function
 
@@ -1180,7 +1180,7 @@ Namespace GarroVik.Communication
             oError = Me.TransferRawData(New Byte() {EBIN_CMD.BL_CMD_APP_BOOT}, 1, aReadBuffer, aReadBuffer.Length)
 
             If Not oError.IsError Then
-                If aReadBuffer.Length > 1 Then
+                If aReadBuffer.Length > 0 Then
                     'Package Successful transfered
                     If aReadBuffer(0) = MISADEX_ACK Then
                         'Answer received
