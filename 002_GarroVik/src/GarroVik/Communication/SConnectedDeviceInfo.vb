@@ -475,9 +475,9 @@ Public Structure SConnectedDeviceInfo
             ' before any non-null ID.
             iReturn = String.Compare(cdX.DeviceID, cdY.DeviceID, StringComparison.InvariantCultureIgnoreCase)
             ' When both sides hold a device object, only the very same instance ties. Two distinct
-            ' objects give -1 whichever order they are passed in. If either side has no device,
+            ' objects are ordered by their identity hash code. If either side has no device,
             ' this step is skipped.
-            If (iReturn = 0 And cdX.ConnectedDevice IsNot Nothing And cdY.ConnectedDevice IsNot Nothing) Then iReturn = IIf(cdX.ConnectedDevice Is cdY.ConnectedDevice, 0, -1)
+            If (iReturn = 0 And cdX.ConnectedDevice IsNot Nothing And cdY.ConnectedDevice IsNot Nothing) Then iReturn = IIf(cdX.ConnectedDevice Is cdY.ConnectedDevice, 0, System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(cdX.ConnectedDevice).CompareTo(System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(cdY.ConnectedDevice)))
             If iReturn = 0 Then iReturn = String.Compare(cdX.DisplayNameAndVersion, cdY.DisplayNameAndVersion, StringComparison.InvariantCultureIgnoreCase)
         End If
         Return iReturn
