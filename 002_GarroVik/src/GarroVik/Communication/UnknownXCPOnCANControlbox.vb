@@ -598,6 +598,7 @@ Public Class UnknownXCPOnCANControlbox
         Dim eStopBitsTemp As SerialPortWrapper.EStopBits = oSerial.StopBits
         Dim iReadTimeoutTemp As Integer = oSerial.ReadTimeout
         Dim iWriteTimeoutTemp As Integer = oSerial.WriteTimeout
+        Dim eActivePortModeTemp As IPortWrapper.EPortMode = oSerial.ActivePortMode
 
         Try
             ' initialize serialinterface
@@ -614,6 +615,8 @@ Public Class UnknownXCPOnCANControlbox
             oSerial.StopBits = eStopBitsTemp
             oSerial.ReadTimeout = iReadTimeoutTemp
             oSerial.WriteTimeout = iWriteTimeoutTemp
+            ' With the old settings back the port is set up for CAN only if it was before.
+            If eActivePortModeTemp <> IPortWrapper.EPortMode.USB2LD_CAN_MCD Then oSerial.ActivePortMode = IPortWrapper.EPortMode.NONE
 
         End Try
     End Function
