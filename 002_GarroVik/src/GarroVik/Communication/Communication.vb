@@ -105,7 +105,7 @@ Namespace Garrovik.Communication
                 ' The port type comes from the name prefix. A prefix change replaces the wrapper
                 ' with a new instance, so settings made on the old wrapper do not carry over.
                 If oSerial.PortType <> GetPortType(value) Then
-                    oSerial = GetPortWrapper(GetPortType(value))
+                    SetPortWrapper(GetPortWrapper(GetPortType(value)))
                 End If
                 oSerial.PortName = value
             End Set
