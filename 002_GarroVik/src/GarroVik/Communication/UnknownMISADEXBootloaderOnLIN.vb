@@ -667,7 +667,7 @@ Namespace GarroVik.Communication
 
             ShowVerboseDebugMessage("   > MulticastStateChange: UnicastReconnect()", 1, False)
 
-            Me.IsOnline()
+            If Not Me.IsOnline() Then iCount = -1
 
             If iCount < 0 Then
                 Return New SCommunicationError(ECommunicationError.ERROR_LIN_CONNECTION)
@@ -1048,7 +1048,7 @@ Namespace GarroVik.Communication
 
             Dim iResult As Integer = 0
             Dim aDataOnWire(7) As Byte '8 Bytes
-            Dim iBlocks As Integer = iBytesToWrite / 7
+            Dim iBlocks As Integer = CInt(Math.Ceiling(iBytesToWrite / 7))
 
             Try
                 For i As Integer = 0 To iBlocks - 1
@@ -1059,7 +1059,8 @@ Namespace GarroVik.Communication
                     Else
                         aDataOnWire(0) = &HB2
                     End If
-                    Array.Copy(aWriteBuffer, 7 * i, aDataOnWire, 1, 7) 'CMD + 7 Byte
+                    Array.Clear(aDataOnWire, 1, 7)
+                    Array.Copy(aWriteBuffer, 7 * i, aDataOnWire, 1, Math.Min(7, iBytesToWrite - 7 * i)) 'CMD + 7 Byte
                     iResult = WriteInt(PID_BIN_BOOTLOADER_MISADEX_SEND, aDataOnWire, 0, aDataOnWire.Length)
                 Next
 
