@@ -1830,6 +1830,8 @@ Namespace GarroVik.Communication
                         Exit For
                     End If
                     iSerialBytesWritten = -40
+                Else
+                    iSerialBytesWritten = -40
                 End If
             Next
 
@@ -2605,7 +2607,7 @@ Namespace GarroVik.Communication
                            oControlBox.ControlboxVersionInfo.UniqueIDHash = i Then
 
                             CType(oPort, ISharedPortWrapperLIN).ResetWakeUpTime()
-                            oCommunicationError = New SCommunicationError(ECommunicationError.OK)
+                            If Not oCommunicationError.IsError Then oCommunicationError = New SCommunicationError(ECommunicationError.OK)
                         Else
                             oCommunicationError = New SCommunicationError(ECommunicationError.ERROR_INCORRECT_PRODUCT_ID)
                         End If
