@@ -910,7 +910,7 @@ Namespace GarroVik.Communication
                             If Me.IdentificationFieldType = ControlBoxXCP.EnumIdentificationFieldType.ABSOLUTE_ODT_NUMBER Then
                                 ODTDAQAssignment.Add(iODTEntryCounter + iODTList, oODTEntryData.DAQList)
                             Else
-                                ODTDAQAssignment.Add(oODTEntryData.DAQList, oODTEntryData.ODTList)
+                                If Not ODTDAQAssignment.ContainsKey(oODTEntryData.DAQList) Then ODTDAQAssignment.Add(oODTEntryData.DAQList, oODTEntryData.ODTList)
 
                             End If
                         End If
@@ -1728,8 +1728,8 @@ Namespace GarroVik.Communication
                     bIsParseXCPDAQParameterDataQueueWaitingForFinishing = False
                 End If
                 Dim PreParsedXCPDAQParameterData As StructXCPDAQData
+                Monitor.Enter(Me.oPadLockPreParsedXCPDAQParameterQueue_4)
                 If Me.PreParsedXCPDAQParameterQueue.Count > 0 Then
-                    Monitor.Enter(Me.oPadLockPreParsedXCPDAQParameterQueue_4)
                     PreParsedXCPDAQParameterData = Me.PreParsedXCPDAQParameterQueue.Dequeue
                     Monitor.Exit(Me.oPadLockPreParsedXCPDAQParameterQueue_4)
                 Else
@@ -2040,9 +2040,10 @@ Namespace GarroVik.Communication
                        (iOldODTPos + iCurODTSize) = iNextODTPos Then
                         ' Example limits with a 17-byte maximum and a 2-byte timestamp: at most 17
                         ' bytes for later merges, at most 15 for the first.
-                        If CUMODTGap = False And (iCurODTSize + iNextODTSize) <= Me.ODT_Entry_Size Then
+                        Dim iMergedODTSize As Integer = dicDAQEvent_dicODTList_List_newDicOX(iIntervallCode).Item(CumODTList).Keys(0)
+                        If CUMODTGap = False And (iMergedODTSize + iNextODTSize) <= Me.ODT_Entry_Size Then
                             CUMODTnr = True
-                        ElseIf CUMODTGap = True And (iCurODTSize + iNextODTSize) <= Me.ODT_Entry_Size - CInt(Me.TimeStampSize) Then
+                        ElseIf CUMODTGap = True And (iMergedODTSize + iNextODTSize) <= Me.ODT_Entry_Size - CInt(Me.TimeStampSize) Then
                             CUMODTnr = True
                         End If
                     End If
@@ -2206,8 +2207,8 @@ Namespace GarroVik.Communication
 
                 Next
 
-                ' Advances the absolute ODT start for the next DAQ list.
-                iCumDAQODTCnt += 1
+                ' The absolute ODT start of the next DAQ list follows the last ODT of this one.
+                iCumDAQODTCnt = Me.DAQODTList(iCurrentDaqListNumber).Keys(Me.DAQODTList(iCurrentDaqListNumber).Count - 1) + 1
             Next
 
             Return oCommunicationError
