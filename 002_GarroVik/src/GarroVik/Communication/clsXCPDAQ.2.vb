@@ -694,9 +694,10 @@ Namespace Garrovik.Communication
                     ' 4-byte entry.
                     If iNextAddress > -1 AndAlso iAddress + iGranularity = iNextAddress Then
                         ' First in ODT has no timestam offset
-                        If Not bFirstInODT And (iGranularity + iNextGranularity) <= ODT_Entry_Size Then
+                        Dim iEntryLength As Integer = slSortedByEntryLengthSorted(iDAQListKey)(iEntryOffset).Keys(0)
+                        If Not bFirstInODT And (iEntryLength + iNextGranularity) <= ODT_Entry_Size Then
                             bConcatinate = True
-                        ElseIf bFirstInODT And (iGranularity + iNextGranularity) <= (ODT_Entry_Size - CByte(TimeStampSize)) Then
+                        ElseIf bFirstInODT And (iEntryLength + iNextGranularity) <= (ODT_Entry_Size - CByte(TimeStampSize)) Then
                             bConcatinate = True
                         End If
                     End If
@@ -1227,7 +1228,7 @@ Namespace Garrovik.Communication
                                 ' and ODT 2 give absolute PID 6, which maps back to this DAQ list.
                                 ODTDAQAssignment.Add(oXCPDAQODTEntryDataStruct.AbsolutePID, oXCPDAQODTEntryDataStruct.DAQList)
                             Else
-                                ODTDAQAssignment.Add(oXCPDAQODTEntryDataStruct.DAQList, oXCPDAQODTEntryDataStruct.ODTList)
+                                If Not ODTDAQAssignment.ContainsKey(oXCPDAQODTEntryDataStruct.DAQList) Then ODTDAQAssignment.Add(oXCPDAQODTEntryDataStruct.DAQList, oXCPDAQODTEntryDataStruct.ODTList)
                             End If
                         End If
                     Next iODTEntry ' ODT_entry
@@ -2349,9 +2350,9 @@ Namespace Garrovik.Communication
                     bParseThreadWaiting = False
 
                     Dim oXCPDAQParameterPacket As StructXCPDAQData
-                    ' Count is read again just before the locked dequeue.
+                    ' Count is read again under the lock before the dequeue.
+                    Monitor.Enter(oPadLockPreParsedXCPDAQParameterQueue_4)
                     If PreParsedXCPDAQParameterQueue.Count > 0 Then
-                        Monitor.Enter(oPadLockPreParsedXCPDAQParameterQueue_4)
                         oXCPDAQParameterPacket = PreParsedXCPDAQParameterQueue.Dequeue()
                         Monitor.Exit(oPadLockPreParsedXCPDAQParameterQueue_4)
                     Else
