@@ -69,6 +69,7 @@ Namespace GarroVik.Communication
                 If oError.IsError Then
                     Return oError
                 End If
+                maxLength = aLenght(0) Or (CInt(aLenght(1)) << 8)
             End If
             Dim aFactoryData As Byte() = New Byte(maxLength - 1) {}
             oError = MyBase.Read(IControlBox.EnumDataLocation.FactoryConfiguration, aFactoryData, 0, maxLength, oErrorPacket)
