@@ -196,6 +196,7 @@ Namespace GarroVik.Communication
                     Next n
 
                     If Not (bSuccess) Then
+                        bSuccess = True
                         For n = 0 To (CMD_ANSWER_ENTER_BOOTLOADER_LENGTH - 1)
                             If (ReadBuffer(n) <> CMD_ANSWER_ENTER_BOOTLOADER(n)) Then
                                 bSuccess = False
