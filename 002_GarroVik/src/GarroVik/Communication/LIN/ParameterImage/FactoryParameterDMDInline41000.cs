@@ -1973,7 +1973,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                     ComboboxElements = new List<Enum>() {
                                     },
                                     Unit = "",
-                                    NumericPrecision = 0,
+                                    NumericPrecision = 2,
                                     DefaultValue = 1 }},
                 {  175, new SParameterDefinition()
                         {           ParameterID = iParameterID + 185,
