@@ -2206,7 +2206,7 @@ If set to 127, Infineon default calibration values from 100TP page are used."
                 tmpSparam.ComboboxElements = New List(Of [Enum])
                 tmpSparam.EnableComboboxValueInput = False
                 tmpSparam.Unit = ""
-                tmpSparam.NumericPrecision = 0
+                tmpSparam.NumericPrecision = 2
                 tmpSparam.DefaultValue = 1
                 paramDefinitions.Add(row, tmpSparam)
 
