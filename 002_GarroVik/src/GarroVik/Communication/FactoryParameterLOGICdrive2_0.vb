@@ -326,18 +326,18 @@ Namespace GarroVik.Communication
                     If bRound Then
                         Dim decRoundedMin As Decimal = decMinValue
                         Dim decRoundedMax As Decimal = decMaxValue
-                        ' Min is rounded away from zero and Max toward zero at NumericPrecision
-                        ' decimals, and the math passes through Double. Example with precision 2:
-                        ' min 0.0039 becomes 0.01, and max 2.5561 becomes 2.55.
+                        ' Min is rounded up and Max down at NumericPrecision decimals, so both stay
+                        ' inside the firmware range; the math passes through Double. Example with
+                        ' precision 2: min 0.0039 becomes 0.01, and max 2.5561 becomes 2.55.
                         If decMinValue >= 0D Then
                             decRoundedMin = CDec(Math.Ceiling(CDbl(decMinValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
                         Else
-                            decRoundedMin = CDec(Math.Floor(CDbl(decMinValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
+                            decRoundedMin = CDec(Math.Ceiling(CDbl(decMinValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
                         End If
                         If decMaxValue >= 0D Then
                             decRoundedMax = CDec(Math.Floor(CDbl(decMaxValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
                         Else
-                            decRoundedMax = CDec(Math.Ceiling(CDbl(decMaxValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
+                            decRoundedMax = CDec(Math.Floor(CDbl(decMaxValue) * Math.Pow(10, kvpParameter.Value.NumericPrecision)) / Math.Pow(10, kvpParameter.Value.NumericPrecision))
                         End If
                         ' Min and Max are reassigned through Math.Min and Math.Max because a
                         ' negative scale turns the raw maximum into the smaller PC value. This
