@@ -736,13 +736,13 @@ Namespace GarroVik.Communication
 
                                             Dim bComplexDefinition As SParameterDefinition = kvpComplexParameterDefinition.Value
 
-                                            ' The parent's ConvertFunctionToPC is called with the
-                                            ' parent definition, while rounding uses each child's
+                                            ' Each child's ConvertFunctionToPC is called with the
+                                            ' child definition, and rounding uses each child's
                                             ' NumericPrecision.
-                                            If Definition.ConvertFunctionToPC Is Nothing Then
+                                            If bComplexDefinition.ConvertFunctionToPC Is Nothing Then
                                                 dPCValue = Math.Round(CDec(Payload(bComplexDefinition.ParameterID)), bComplexDefinition.NumericPrecision)
                                             Else
-                                                dPCValue = Math.Round(CDec(Definition.ConvertFunctionToPC(Definition, Payload)), bComplexDefinition.NumericPrecision)
+                                                dPCValue = Math.Round(CDec(bComplexDefinition.ConvertFunctionToPC(bComplexDefinition, Payload)), bComplexDefinition.NumericPrecision)
                                             End If
                                             ' Whether a child is returned depends on the parent's
                                             ' classification, not the child's.
@@ -758,7 +758,13 @@ Namespace GarroVik.Communication
                             Next
                             ShowVerboseDebugMessage("-----------------------------------------------", 0, False)
 
+                        Else
+                            lstErrors.Add("Error: Overall CRC pointer of the factory parameter image is out of range")
+                            Return False
                         End If
+                    Else
+                        lstErrors.Add("Error: Mft CRC pointer of the factory parameter image is out of range")
+                        Return False
                     End If
                     oMFTHeader = MFTHeader
                 Else
