@@ -120,16 +120,16 @@ Partial Public Class FactoryParameterLOGICdrive2_0
             Dim slDefinitions = ParameterSetDefinitions.Item(oConfigVersion)
 
 
-            ' Only the keys of dictMergeFWParameter are used. Each value is read from
-            ' btEEPROMImage at the definition's bit offset and bit count.
+            ' Each value is read from its byte array in dictMergeFWParameter with the
+            ' definition's sign and bit count.
             For Each mergeParam In dictMergeFWParameter
                 If slDefinitions.ContainsKey(mergeParam.Key) Then
 
                     Dim FWParamDef = slDefinitions.Item(mergeParam.Key)
 
-                    dictMergeFWParam.Add(mergeParam.Key, ExtractedFirmwareValue64(btEEPROMImage, _
+                    dictMergeFWParam.Add(mergeParam.Key, ExtractedFirmwareValue64(mergeParam.Value, _
                                                                     FWParamDef.SignedEn, _
-                                                                    FWParamDef.Bitoffset, _
+                                                                    0, _
                                                                     FWParamDef.Bitcount, False))
                 Else
                     'Parameter darf nicht in der Parameterdefinition sein und kann trotzdem per img migrieren
@@ -141,11 +141,11 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 
                             If elements.ContainsKey(mergeParam.Key) Then
                                 Dim FWParamDef = elements.Item(mergeParam.Key)
-                                dictMergeFWParam.Add(mergeParam.Key, ExtractedFirmwareValue64(btEEPROMImage, _
+                                dictMergeFWParam.Add(mergeParam.Key, ExtractedFirmwareValue64(mergeParam.Value, _
                                                                                 FWParamDef.SignedEn, _
-                                                                                FWParamDef.Bitoffset, _
+                                                                                0, _
                                                                                 FWParamDef.Bitcount, False))
-                            Else
+                            ElseIf Not slDefinitions.Values.Any(Function(d) d.ParameterList IsNot Nothing AndAlso d.ParameterList.ContainsKey(mergeParam.Key)) Then
                                 lstErrors.Add("Parameter ID is unknown: " & mergeParam.Key)
                                 Return False
                             End If
