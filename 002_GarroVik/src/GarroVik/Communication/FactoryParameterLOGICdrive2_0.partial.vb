@@ -539,10 +539,10 @@ Partial Public Class FactoryParameterLOGICdrive2_0
                         dictFWParameterData.Add(iParameterID, dataBuffer)
 
 
-                        iCount += 1
+                        If iCount >= 0 Then iCount += 1
                     Else
-                        ' A chosen ID missing from the definition or from the PC values sets -10.
-                        ' Later successful IDs keep counting up from that value.
+                        ' A chosen ID missing from the definition or from the PC values sets -10,
+                        ' which later successful IDs leave in place.
                         iCount = -10
                     End If
 
