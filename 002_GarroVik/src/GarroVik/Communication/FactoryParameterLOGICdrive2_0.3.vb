@@ -221,7 +221,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
                         ' through to the error.
                         If oParameter.Bitcount <= 32 Then
                             Dim lngOut, lngOutU As Int32
-                            If (oParameter.SignedEn = EnumSigned.SIGNED AndAlso IsValueFittingBitcount(oParameterValueFW, oParameter.Bitcount, oParameter.SignedEn, lngOut, lngOutU)) OrElse (oParameter.SignedEn = EnumSigned.UNSIGNED AndAlso IsValueFittingBitcount(u32TryNew, oParameter.Bitcount, oParameter.SignedEn, lngOutU, lngOut)) Then
+                            If (oParameter.SignedEn = EnumSigned.SIGNED AndAlso IsValueFittingBitcount(oParameterValueFW, oParameter.Bitcount, oParameter.SignedEn, lngOut, lngOutU)) OrElse (oParameter.SignedEn = EnumSigned.UNSIGNED AndAlso IsValueFittingBitcount(If(oParameterValueFW < 0, u32TryNew, oParameterValueFW), oParameter.Bitcount, oParameter.SignedEn, lngOutU, lngOut)) Then
                                 Dim baValue As System.Collections.BitArray
                                 ' The low Bitcount bits of the two's-complement value are kept,
                                 ' LSB first. For example, 5 in 10 bits gives bytes 05 00, and -3
