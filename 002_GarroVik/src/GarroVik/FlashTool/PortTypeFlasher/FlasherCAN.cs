@@ -314,7 +314,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
           {
             currentControlBox = new HSTOUCH(this.oComm.SerialPort, true);
           }
-          else if(oFlashImageParser.AppInfoHeader.isProductTypeSupported(EProductType.HSTOUCH))
+          else if(oFlashImageParser.AppInfoHeader?.isProductTypeSupported(EProductType.HSTOUCH)??false)
           {
             currentControlBox = new HSTOUCH(this.oComm.SerialPort, true);
           }
@@ -693,7 +693,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
       }
 
       // No pass ran, so nothing was flashed.
-      if(cntConnectedLoop == 0)
+      if((cntConnectedLoop == 0) && (iRetVal == ECommunicationError.OK))
       {
         iRetVal = ECommunicationError.FLASHING_INV_DEVICE_COUNT_CONNECTED;
       }
