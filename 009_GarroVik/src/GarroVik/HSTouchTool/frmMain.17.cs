@@ -422,14 +422,14 @@ namespace Garrovik.HSTouchTool
             enhDrawingArea.Size = new System.Drawing.Size(520, 186);
             enhDrawingArea.Location = new Point(
                     lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - enhDrawingArea.Width / 2,
-                    lblPanelBackground.Location.X + lblPanelBackground.Height / 2 - enhDrawingArea.Height / 2 - 1
+                    lblPanelBackground.Location.Y + lblPanelBackground.Height / 2 - enhDrawingArea.Height / 2
                 );
 
             //HSTouchIL
             pbDisplay.Size = new Size(526, 192);
             pbDisplay.Location = new Point(
                 lblPanelBackground.Location.X + lblPanelBackground.Width / 2 - pbDisplay.Width / 2,
-                lblPanelBackground.Location.X + lblPanelBackground.Height / 2 - pbDisplay.Height / 2 - 1
+                lblPanelBackground.Location.Y + lblPanelBackground.Height / 2 - pbDisplay.Height / 2
                 );
             
             // The edge and scale labels are placed relative to the centred frame, so they move
