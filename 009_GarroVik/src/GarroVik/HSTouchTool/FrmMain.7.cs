@@ -335,6 +335,7 @@ namespace GarroVik.HSTouchTool
 
                 // The GUI state is read again after loading because the loaded file can switch the
                 // shown family, and the list must belong to that new state.
+                buttonList = oButtonList;
                 if (GetCurrentGUIState() == EnDeviceFamily.TOUCH_UI)
                 {
                     buttonList = oButtonList_DMUIC;
