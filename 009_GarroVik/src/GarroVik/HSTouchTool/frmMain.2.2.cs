@@ -403,6 +403,11 @@ namespace Garrovik.HSTouchTool
                 this.enhDrawingArea.SelectObject(oDrawingObject);
             }
 
+            if (oDrawingObject == null)
+            {
+                return;
+            }
+
             if (oDrawingObject.Tag != null && oDrawingObject.Tag is SButton)
             {
                 this.CurrentButton = (SButton)oDrawingObject.Tag;
