@@ -16,7 +16,7 @@ Public Class DateTimeParser
     }
         ' Liste der Zeitformate
         Dim timeFormats() As String = {
-            "HH:mm", "HHmm", "Hmm",
+            "HH:mm", "H:mm", "HHmm", "Hmm",
             "HH:mm:ss", "hh:mm tt", "hh:mmtt", "h:mm tt", "h:mmtt",
             "hh:mm:ss tt", "hh:mm:sstt", "HH", "H",
             "hhtt", "hh tt", "htt", "h tt"
