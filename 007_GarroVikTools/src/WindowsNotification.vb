@@ -119,6 +119,7 @@ Public Class WindowsNotification
         End If
 
         Dim parts As String() = sURLReminder.Split(New Char() {"@"c}, 2)
+        If parts.Length < 2 Then Return False
         Return executeSchtasksReminder(parts(0), parts(1), reminderName)
     End Function
 
@@ -156,7 +157,7 @@ Public Class WindowsNotification
                 ElseIf output.Contains("successfully") Then
                     Return True
                 End If
-                Return True
+                Return process.HasExited AndAlso process.ExitCode = 0
             Catch ex As Exception
                 Return False
             End Try
@@ -181,6 +182,7 @@ Public Class WindowsNotification
         End If
 
         Dim parts As String() = sURLReminder.Split(New Char() {"@"c}, 2)
+        If parts.Length < 2 Then Return False
         Return executeWindowsActionCenterNotification(pathNotifier, parts(0), parts(1), reminderName, iTimeout)
     End Function
 
@@ -220,7 +222,7 @@ Public Class WindowsNotification
                 Dim output As String = process.StandardOutput.ReadToEnd()
                 process.WaitForExit(1000) ' Warten Sie auf das Ende des Prozesses
 
-                If output.Contains("Next Run") OrElse output.Contains("successfully") Then
+                If (process.HasExited AndAlso process.ExitCode = 0) OrElse output.Contains("Next Run") OrElse output.Contains("successfully") Then
                     Return True
                 Else
                     Return False
@@ -256,13 +258,24 @@ Public Class WindowsNotification
         ' If neither owner nor context, use hidden form (invisible) or context
         If owner Is Nothing AndAlso context Is Nothing Then
             If _form Is Nothing Then
-                _form = New Form With {
-                    .Size = New System.Drawing.Size(0, 0),
-                    .FormBorderStyle = FormBorderStyle.None,
-                    .WindowState = FormWindowState.Minimized,
-                    .Location = New System.Drawing.Point(-1000, -1000),
-                    .Visible = True
-                    }
+                ' The hidden form gets its own thread with a message loop, so Invoke from any
+                ' thread reaches it.
+                Using ready As New ManualResetEvent(False)
+                    Dim uiThread As New Thread(Sub()
+                                                   _form = New Form With {
+                                                       .Size = New System.Drawing.Size(0, 0),
+                                                       .FormBorderStyle = FormBorderStyle.None,
+                                                       .WindowState = FormWindowState.Minimized,
+                                                       .Location = New System.Drawing.Point(-1000, -1000),
+                                                       .Visible = True
+                                                       }
+                                                   ready.Set()
+                                                   Application.Run()
+                                               End Sub) With {.IsBackground = True}
+                    uiThread.SetApartmentState(ApartmentState.STA)
+                    uiThread.Start()
+                    ready.WaitOne()
+                End Using
             End If
 
             frm = _form
