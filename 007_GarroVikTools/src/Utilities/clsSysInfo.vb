@@ -438,8 +438,10 @@ Namespace Utilities
 
         Public Shared Function isStartedOnWindows10() As Boolean
             ' A missing registry key or ProductName value throws, and nothing here catches it.
-            Dim strProductName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion").GetValue("ProductName").ToString()
-            Return strProductName.StartsWith("Windows 10")
+            ' Windows 11 still reports a Windows 10 product name, but a build of 22000 or higher.
+            Using oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
+                Return oKey.GetValue("ProductName").ToString().StartsWith("Windows 10") AndAlso CInt(oKey.GetValue("CurrentBuildNumber")) < 22000
+            End Using
         End Function
 
         Public Shared Function isAdmin() As Boolean
@@ -475,8 +477,8 @@ Namespace Utilities
             ' compared with the user and group SIDs.
             dirInfo.GetAccessControl().GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
             Dim myRules As Security.AccessControl.AuthorizationRuleCollection = dirInfo.GetAccessControl().GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            ' Group lookup goes through a domain PrincipalContext, so this relies on the machine
-            ' being able to reach its domain.
+            ' Group lookup goes through a domain PrincipalContext, or the local machine context on a
+            ' machine that is not in a domain.
             Dim userGroups = GetACLUserGroups(indentety)
             Dim accessAllowed As Boolean = False
 
@@ -525,7 +527,13 @@ Namespace Utilities
         Public Shared Function GetACLUserGroups(userName As String) As List(Of GroupPrincipal)
             Dim groups As New List(Of GroupPrincipal)
 
-            Dim oPrincipal = UserPrincipal.FindByIdentity(New PrincipalContext(ContextType.Domain), userName)
+            Dim oContext As PrincipalContext
+            Try
+                oContext = New PrincipalContext(ContextType.Domain)
+            Catch ex As PrincipalException
+                oContext = New PrincipalContext(ContextType.Machine)
+            End Try
+            Dim oPrincipal = UserPrincipal.FindByIdentity(oContext, userName)
 
             ' A user who cannot be found in the domain yields an empty list.
             If oPrincipal IsNot Nothing Then
@@ -685,16 +693,18 @@ Namespace Utilities
         Public Shared Function getUptime(ByVal bShort As Boolean) As String
             Dim strRet As String = String.Empty
             Try
+                ' Read once from the 64-bit count, which does not wrap after 24.9 days.
+                Dim lTicks As Long = CLng(GetTickCount64())
                 If bShort Then
-                    strRet &= Math.Round(Environment.TickCount / 86400000) & "d "
-                    strRet &= Math.Round((Environment.TickCount / 3600000) Mod 24) & "h "
-                    strRet &= Math.Round((Environment.TickCount / 60000) Mod 60) & "m "
-                    strRet &= Math.Round((Environment.TickCount / 1000) Mod 60) & "s"
+                    strRet &= Math.Round(lTicks / 86400000) & "d "
+                    strRet &= Math.Round((lTicks / 3600000) Mod 24) & "h "
+                    strRet &= Math.Round((lTicks / 60000) Mod 60) & "m "
+                    strRet &= Math.Round((lTicks / 1000) Mod 60) & "s"
                 Else
-                    strRet &= Math.Round(Environment.TickCount / 86400000) & " days "
-                    strRet &= Math.Round((Environment.TickCount / 3600000) Mod 24) & " hours "
-                    strRet &= Math.Round((Environment.TickCount / 60000) Mod 60) & " minutes "
-                    strRet &= Math.Round((Environment.TickCount / 1000) Mod 60) & " seconds"
+                    strRet &= Math.Round(lTicks / 86400000) & " days "
+                    strRet &= Math.Round((lTicks / 3600000) Mod 24) & " hours "
+                    strRet &= Math.Round((lTicks / 60000) Mod 60) & " minutes "
+                    strRet &= Math.Round((lTicks / 1000) Mod 60) & " seconds"
                 End If
             Catch ex As Exception
 
@@ -964,13 +974,14 @@ Namespace Utilities
 
 
         Public Function getMimeTypeInfo(ByVal aFile As String) As String
+            Dim oKey As Microsoft.Win32.RegistryKey = Nothing
             Try
                 ' The extension's "Content Type" value is preferred. If reading it fails,
-                ' PerceivedType is tried instead. An exception from that second lookup reaches the
-                ' caller.
-                Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(System.IO.Path.GetExtension(aFile)).GetValue("Content Type").ToString().ToLower
+                ' PerceivedType is tried instead. An extension unknown to the registry gives Nothing.
+                oKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(System.IO.Path.GetExtension(aFile))
+                Return oKey.GetValue("Content Type").ToString().ToLower
             Catch
-                Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(System.IO.Path.GetExtension(aFile)).GetValue("PerceivedType").ToString().ToLower
+                Return oKey?.GetValue("PerceivedType")?.ToString().ToLower
             End Try
         End Function
 
