@@ -65,16 +65,15 @@ Public Class EnhancedTabControl
     Dim bPerformTabLayout As Boolean = True
 
     ''' <summary>
-    ''' This takes the Font at construction. A later change to Font does not update the selected
-    ''' font.
+    ''' Nothing until a selected font is set, so the control's current Font is used.
     ''' </summary>
-    Dim oFontSelected As Font = Font
+    Dim oFontSelected As Font = Nothing
 
     <System.ComponentModel.Category("UserDefined Settings"), System.ComponentModel.DefaultValue(GetType(Font), Nothing),
     System.ComponentModel.Description("Font of selected tab.")>
     Public Property _SelectedFont As Font
         Get
-            Return oFontSelected
+            Return If(oFontSelected, Font)
         End Get
         Set(value As Font)
             ' Nothing never gets stored. It resets to the control's current Font, which makes
@@ -398,8 +397,7 @@ Public Class EnhancedTabControl
                 oBackgroundColor = _SelectedTabColor
                 oTextColor = _SelectedTabTextColor
 
-                ' Reaching here with Nothing is not possible through the property setter. The
-                ' check falls back to the normal font.
+                ' Without a selected font the normal font is used.
                 If oFontSelected Is Nothing Then
                     oFont = Font
                 Else
@@ -444,6 +442,8 @@ Public Class EnhancedTabControl
                         myBitmap.RotateFlip(RotateFlipType.Rotate180FlipNone)
 
                         g.DrawImage(myBitmap, New Point(GetTabRect(nIndex).X, GetTabRect(nIndex).Y))
+                        myGraphics.Dispose()
+                        myBitmap.Dispose()
                     End If
                 End If
             Else
@@ -462,6 +462,8 @@ Public Class EnhancedTabControl
                         myGraphics.DrawString(oTabText, oFont, shadowBrush, New Rectangle(0, 0, myBitmap.Width, myBitmap.Height), stringF)
 
                         g.DrawImage(myBitmap, New Point(GetTabRect(nIndex).X, GetTabRect(nIndex).Y))
+                        myGraphics.Dispose()
+                        myBitmap.Dispose()
                     End If
                 End If
 
@@ -515,13 +517,17 @@ Public Class EnhancedTabControl
 #Region "private methods"
 
     Private Sub UpdateTextSize()
+        UpdateTextSize(SelectedIndex)
+    End Sub
+
+    Private Sub UpdateTextSize(iSelectedIndex As Integer)
         'causes a stack overflow because padding changes tab size and fires item drawing --> prevent it (ugly, but works)
 
         If DesignMode Then Return
 
         ' When both fonts are equal no padding is needed. Note that any padding left on the texts
         ' is not trimmed here.
-        If Font.Equals(oFontSelected) Then
+        If oFontSelected Is Nothing OrElse Font.Equals(oFontSelected) Then
             Return
         Else
             bPreventGUIUpdate = True
@@ -534,7 +540,7 @@ Public Class EnhancedTabControl
                 ' pass.
                 Dim str As String = TabPages(i).Text.TrimEnd(" "c)
 
-                If SelectedIndex = i Then
+                If iSelectedIndex = i Then
                     ' This is the target width: the trimmed text measured in the selected font.
                     Dim cubSelWidth As Integer = TextRenderer.MeasureText(str, oFontSelected).Width
                     Dim oUsedFont As Font = Font
@@ -577,6 +583,6 @@ Public Class EnhancedTabControl
     End Sub
 
     Private Sub EnhancedTabControl_Selecting(sender As Object, e As TabControlCancelEventArgs) Handles Me.Selecting
-        UpdateTextSize()
+        UpdateTextSize(e.TabPageIndex)
     End Sub
 End Class
