@@ -63,6 +63,15 @@ namespace GarroVik.Communication.DeviceTests
         }
 
         [Fact]
+        public void PortNameOfAnotherTypeClosesTheOpenPort()
+        {
+            Open();
+            var oLinPort = comm.SerialPort;
+            comm.PortName = "USB-LL0";
+            Assert.False(oLinPort.IsOpen);
+        }
+
+        [Fact]
         public void SearchFindsEachSlaveWithItsHash()
         {
             Open();

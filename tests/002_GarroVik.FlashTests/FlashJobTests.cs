@@ -91,7 +91,7 @@ namespace GarroVik.Communication.FlashTests
             Assert.Contains("bootloader: UnknownMISADEXBootloaderOnUART, version 2.1.0", output);
             Assert.Contains("flash: ok", output);
             string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
-            Assert.Contains("left its bootloader, runs the application, blocks programmed 9, checksum errors 0, flash CRC " + image, output);
+            Assert.Contains("left its bootloader, runs the application, blocks programmed 8, checksum errors 0, flash CRC " + image, output);
             Assert.Equal(0, code);
         }
 

@@ -46,6 +46,17 @@ namespace GarroVik.Communication.FlashTests
         }
 
         [Fact]
+        public void ContainerFileGivesTheFlashDataOfItsText()
+        {
+            string file = Path.Combine(Firmware, "app_ld.jos");
+            var fromText = new SolleDex();
+            Assert.Equal(ECommunicationError.OK, fromText.readHexData(File.ReadAllText(file)));
+            var fromFile = new SolleDex();
+            Assert.Equal(ECommunicationError.OK, fromFile.readHexFile(file));
+            Assert.Equal(fromText.FlashData.FlashImageData, Assert.IsType<FlashDataJos>(fromFile.FlashData).FlashImageData);
+        }
+
+        [Fact]
         public void TeaImageIsKeptAsItsEncryptedBytes()
         {
             var parser = new TeaHexFileParser();

@@ -1,12 +1,20 @@
 using System;
+using System.Collections.Generic;
+using System.Reflection;
 using System.Text;
+using GarroVik.Communication.Accessory;
 using GarroVik.Communication.Base.BL;
 using GarroVik.Communication.Base.CB;
 using GarroVik.Communication.Base.DataTypes;
 using GarroVik.Communication.Base_Types.Device;
 using GarroVik.Communication.CAN.DataTypes.Fault;
+using GarroVik.Communication.LIN.ParameterImage;
+using GarroVik.Communication.UART.Accessory;
 using GarroVik.Communication.UART.DataTypes.Parameter;
 using GarroVik.Communication.UART.Parameter;
+using GarroVik.Communication.Wrapper.Base;
+using GarroVik.Communication.Wrapper.Base.DataTypes;
+using GarroVik.Communication.Wrapper.Interfaces;
 using GarroVik.FlashTool.AppHeader;
 using GarroVik.FlashTool.DataTypes;
 using GarroVik.FlashTool.Parser;
@@ -53,6 +61,16 @@ namespace GarroVik.Communication.Tests
         }
 
         [Fact]
+        public void SecondImageReadByTheSameParserHoldsOnlyItsOwnData()
+        {
+            IntelHexFileParser oParser = new IntelHexFileParser();
+            Assert.Equal(ECommunicationError.OK, oParser.readHexData(C_HEX, true));
+            Assert.Equal(ECommunicationError.OK, oParser.readHexData(":020010000506E3\n:00000001FF\n", true));
+            Assert.Equal(0x0010, oParser.FlashData.FirstStartAddress);
+            Assert.Equal(new byte[] { 0xFF, 0xFF }, new ArraySegment<byte>(oParser.FlashData.FlashImageData, 0, 2));
+        }
+
+        [Fact]
         public void IntelHexRecordWithWrongChecksumIsRefused()
         {
             IntelHexFileParser oParser = new IntelHexFileParser();
@@ -85,6 +103,18 @@ namespace GarroVik.Communication.Tests
             // No marker at the address.
             oParser = new FlashAppHeaderInfoParser(Image(0x12, 0x34, 0x56, 0x78, 0x01), 0);
             Assert.NotEqual(ECommunicationError.OK, oParser.parseAppHeader(ref eTarget, 0x100));
+        }
+
+        [Fact]
+        public void BigEndianRev3HeaderIsFoundWithItsModel()
+        {
+            // Big endian marker, revision 3, model STM32F103VC (0x0603), no products, versions at 0x200.
+            byte[] aImage = Image(0xFE, 0xED, 0xFA, 0xCE, 0x03, 0x06, 0x03, 0x00, 0x00, 0x00, 0x02, 0x00);
+            Array.Clear(aImage, 0x200, 0x100);
+            ETargetPlatformType eTarget = ETargetPlatformType.Unknown;
+            FlashAppHeaderInfoParser oParser = new FlashAppHeaderInfoParser(aImage, 0);
+            Assert.Equal(ECommunicationError.OK, oParser.findAndParseAppHeader(ref eTarget));
+            Assert.Equal(ETargetPlatformType.STM32, eTarget);
         }
     }
 
@@ -133,6 +163,69 @@ namespace GarroVik.Communication.Tests
         }
     }
 
+    public class DaqLayoutTests
+    {
+        // a measurement of iSize bytes at iAddress in a time interval, its own parameter
+        private class Measurement : DAQ.XCP.IXCPDAQMeasurement, DAQ.XCP.IXCPDAQParameter
+        {
+            public Measurement(DAQ.XCP.EDAQTimeInterval eInterval, int iAddress, int iSize) { DAQTimeInterval = eInterval; Address = iAddress; UsedBytes = iSize; }
+            public DAQ.XCP.IXCPDAQParameter IXCPDAQParameter => this;
+            public int DAQListIndex { get; set; } = -1;
+            public int ODTListNumber { get; set; } = -1;
+            public int ODTEntryNumber { get; set; } = -1;
+            public int ODTEntryByteIndex { get; set; } = -1;
+            public int GetODTEntryByteCount(int iGranularityODTEntrySize_DAQ) => UsedBytes;
+            public bool IsInternal { get; set; }
+            public string ParameterName { get; set; }
+            public string ShortName { get; set; }
+            public string AxisName { get; set; }
+            public string UnitString => "";
+            public DAQ.XCP.EDAQTimeInterval DAQTimeInterval { get; set; }
+            public int BaseAddress => Address;
+            public int AddressOffset => 0;
+            public int Address { get; }
+            public bool Signed => false;
+            public int BitCount { get; set; }
+            public int UsedBytes { get; }
+            public string BitMask { get; set; } = "FF";
+            public int BitOffset => 0;
+            public decimal Calculate(ulong u64Value) => u64Value;
+            public decimal Calculate(long lngValue) => lngValue;
+            public bool IsIDData => false;
+            public int IDDataID { get; set; }
+        }
+
+        // the layout of the debug set-up: ODTs of 17 bytes, the first one of a list with a 2-byte time stamp
+        private static Measurement[] Layout(params Measurement[] aMeasurements)
+        {
+            DAQ.XCP.XCPDAQ oDaq = new DAQ.XCP.XCPDAQ();
+            var dMeasurements = new System.Collections.Generic.Dictionary<string, DAQ.XCP.IXCPDAQMeasurement>();
+            for (int i = 0; i < aMeasurements.Length; i++) dMeasurements.Add("M" + i, aMeasurements[i]);
+            oDaq.DriveTestMeasurementDAQ = dMeasurements;
+            oDaq.DoTestParsingDAQODTParameter();
+            return aMeasurements;
+        }
+
+        [Fact]
+        public void AdjacentValuesMergeOnlyWhileTheyFit()
+        {
+            // five adjacent 4-byte values: 16 bytes in one entry, the fifth in its own
+            Measurement[] aM = Layout(new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x100, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x104, 4),
+                new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x108, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x10C, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x110, 4));
+            Assert.Equal(new[] { 1, 1, 1, 1, 0 }, Array.ConvertAll(aM, m => m.ODTListNumber));
+        }
+
+        [Fact]
+        public void AbsoluteOdtNumbersFollowThePreviousList()
+        {
+            // five separate 4-byte values fill ODTs 0 and 1 of the first list; the second list starts at ODT 2
+            Measurement[] aM = Layout(new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x100, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x108, 4),
+                new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x110, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x118, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x120, 4),
+                new Measurement(DAQ.XCP.EDAQTimeInterval.MAINTASK, 0x200, 4));
+            Assert.Equal(new[] { 0, 0, 0, 1, 1, 2 }, Array.ConvertAll(aM, m => m.ODTListNumber));
+        }
+    }
+
     public class FaultTests
     {
         [Fact]
@@ -142,6 +235,31 @@ namespace GarroVik.Communication.Tests
             Assert.Equal(" Con", oFault.ErrorCode);
             // A code the table does not name shows its number.
             Assert.Equal("4711", new SVisibleFaultLOGICDrive((EVisibleFaultsLOGICDrive)4711, null).ErrorCode);
+        }
+    }
+
+    public class SettingsTests
+    {
+        [Fact]
+        public void BothGroupsReadUserSettingsWithoutApplicationGroup()
+        {
+            // a user config holds only the userSettings group
+            string sFile = System.IO.Path.GetTempFileName();
+            const string sType = ", System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089";
+            System.IO.File.WriteAllText(sFile, "<?xml version=\"1.0\" encoding=\"utf-8\"?><configuration><configSections>"
+                + "<sectionGroup name=\"userSettings\" type=\"System.Configuration.UserSettingsGroup" + sType + "\">"
+                + "<section name=\"GarroVik.Communication.Properties.Settings\" type=\"System.Configuration.ClientSettingsSection" + sType + "\" />"
+                + "</sectionGroup></configSections><userSettings><GarroVik.Communication.Properties.Settings>"
+                + "<setting name=\"Port_Net_Address\" serializeAs=\"String\"><value>127.0.0.1:2048</value></setting>"
+                + "</GarroVik.Communication.Properties.Settings></userSettings></configuration>");
+            try
+            {
+                Assert.Equal("127.0.0.1:2048", Utilities.clsSettings.getConfigString(sFile, Properties.Settings.Default, Utilities.clsSettings.ESettingsSectionGroup.Both, "Port_Net_Address", ""));
+            }
+            finally
+            {
+                System.IO.File.Delete(sFile);
+            }
         }
     }
 
@@ -165,6 +283,114 @@ namespace GarroVik.Communication.Tests
             COMAPCTneo_FactoryFWImage_V100 oImage = (COMAPCTneo_FactoryFWImage_V100)FactoryPCtoFWConverter<COMAPCTneo_FactoryPCParameter_V100>.ToFwImage(oPc);
             Assert.Equal(1, oImage.ModeBits);
             Assert.True(oImage.ValidMFTHeader);
+        }
+
+        [Fact]
+        public void VersionHeaderLeavesPayloadEmpty()
+        {
+            FactoryFwImage oImage = new FactoryFwImage(EFactoryImageStructure.VERSION_CRC, EDevice.Unknown, new Version(1, 2, 3));
+            Assert.Equal(new byte[] { 1, 2, 0 }, new[] { oImage.RawData[0], oImage.RawData[1], oImage.PayloadData[0] });
+        }
+
+        [Fact]
+        public void DmsImageCutShortIsRefused()
+        {
+            FactoryParameterDMS oDms = new FactoryParameterDMS();
+            Version oVersion = new Version(1, 5, 0);
+            Dictionary<int, decimal> dictPc = new Dictionary<int, decimal>();
+            foreach (SParameterDefinition oDef in oDms.ParameterSetDefinitionsDict[oVersion].Values)
+                if (oDef.ParamClassificationEn != EParameterClassification.FW_PARAMETER && oDef.ParameterTypeEn != EFWParameterType.COMPLEX)
+                    dictPc[oDef.ParameterID] = oDef.DefaultValue;
+            Assert.True(oDms.Build(oVersion, out byte[] aImage, dictPc, out _));
+            // the header and its CRC are whole, the overall CRC at the end is cut off
+            byte[] aShort = new byte[200];
+            Array.Copy(aImage, aShort, aShort.Length);
+            Assert.False(new FactoryParameterDMS().Parse(oVersion, aShort, out _, out _));
+        }
+    }
+
+    /// <summary>Parameter download to a PDP unit on LIN, against a scripted unit.</summary>
+    public class PdpDownloadTests
+    {
+        /// <summary>A LIN port whose unit acknowledges every command and the address, and keeps the data frames' payload.</summary>
+        private sealed class PdpUnitPort : DummyPortWrapper, IPortWrapper
+        {
+            public readonly List<byte> Data = new List<byte>();
+            private readonly byte[] aCrcData = new byte[11];
+            private byte bCommand, bCrc;
+
+            public override EPortType PortType => EPortType.BABYLIN_II_DIRECTMODE_WRAPPER;
+
+            public new int Write(byte[] address, byte[] buffer, int offset, int count)
+            {
+                // the PDP package follows the two leading LIN bytes
+                bCommand = buffer[2];
+                if (bCommand == 0xE1) Array.Copy(buffer, 2, aCrcData, 0, 6);
+                if (bCommand == 0xE2)
+                {
+                    aCrcData[6] = buffer[2];
+                    Array.Copy(buffer, 4, aCrcData, 7, 4);
+                    bCrc = (byte)typeof(UnknownPDPControlUnit).GetMethod("CRC6_CDMA2000_A", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { aCrcData, 88 });
+                }
+                if (bCommand == 0xE4) Data.AddRange(new ArraySegment<byte>(buffer, 4, 4));
+                return count;
+            }
+
+            public new int Read(byte[] address, out byte[] buffer, int offset, int count)
+            {
+                // a command is answered with its acknowledge, the address and the data with a read/write response OK
+                buffer = bCommand == 0xEE ? new byte[] { 0, 0, 0xEF, 0xFF, 0, 0, 0, 0 } : new byte[] { 0, 0, 0xE5, bCrc, 0, 0, 0, 0 };
+                return buffer.Length;
+            }
+        }
+
+        [Fact]
+        public void WholeParameterImageReachesTheUnit()
+        {
+            // 254 bytes: 63 full packets and a last one of two bytes
+            byte[] aImage = new byte[UnknownPDPControlUnit.C_OVERALL_PARAMETER_IMAGE_SIZE];
+            for (int i = 0; i < aImage.Length; i++) aImage[i] = (byte)(i + 1);
+            PdpUnitPort oPort = new PdpUnitPort();
+            Assert.False(new UnknownPDPAccessoryDevice(oPort).Write(aImage, 0, aImage.Length).IsError);
+            Assert.Equal(64 * 4, oPort.Data.Count);
+            Assert.Equal(aImage, oPort.Data.GetRange(0, aImage.Length));
+        }
+    }
+
+    public class HandsetTests
+    {
+        /// <summary>A port that answers each write with the next scripted reply.</summary>
+        private sealed class ScriptedPort : DummyPortWrapper, IPortWrapper
+        {
+            private readonly Queue<byte> oRx = new Queue<byte>();
+            public readonly Queue<byte[]> Replies = new Queue<byte[]>();
+
+            public new bool IsOpen => true;
+            public new int BytesToRead => this.oRx.Count;
+            public new void DiscardInBuffer() => this.oRx.Clear();
+
+            public new void Write(byte[] buffer, int offset, int count)
+            {
+                if (this.Replies.Count > 0)
+                    foreach (byte b in this.Replies.Dequeue()) this.oRx.Enqueue(b);
+            }
+
+            public new int Read(out byte[] buffer, int offset, int count)
+            {
+                buffer = new byte[count];
+                int n = 0;
+                while (n < count && this.oRx.Count > 0) buffer[n++] = this.oRx.Dequeue();
+                return n;
+            }
+        }
+
+        [Fact]
+        public void HscovEntersItsBootloaderOnTheGenericAnswer()
+        {
+            ScriptedPort oPort = new ScriptedPort();
+            // 93 07 01 and its XOR checksum
+            oPort.Replies.Enqueue(new byte[] { 0x93, 0x07, 0x01, 0x95 });
+            Assert.False(new HSCOV(oPort).EnterBootloader().IsError);
         }
     }
 }

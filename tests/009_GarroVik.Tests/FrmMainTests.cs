@@ -165,6 +165,24 @@ namespace GarroVik.HSTouchTool.Tests
         }
 
         [Fact]
+        public void TouchUIKeepsAtMostSixteenButtons()
+        {
+            Control<ToolStripComboBox>("cmbHSType").SelectedItem = EnDeviceFamily.TOUCH_UI;
+            Application.DoEvents();
+            // closes the message box that refuses a button
+            var shut = new Timer { Interval = 200 };
+            shut.Tick += (o, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != form).ToList()) f.Close(); };
+            shut.Start();
+            for (int i = 0; i < 17; i++)
+            {
+                DesignButton(EnKey.ARROW_UP, 10 * i, 10, 10 * i + 5, 40);
+                Click("BtnAdd_Click");
+            }
+            shut.Stop();
+            Assert.Equal(16, Buttons("oButtonList_DMUIC").Count);
+        }
+
+        [Fact]
         public void SensitivityValueOutsideItsRangeIsRejected()
         {
             Text("etbSelfScanTime", "64");

@@ -24,6 +24,12 @@ namespace GarroVik.Tools2.Tests
         }
 
         [Fact]
+        public void SingleDigitHourWithColonIsParsed()
+        {
+            Assert.Equal((true, new DateTime(2024, 2, 1, 9, 5, 0), "02/01/2024", "09:05"), Parse("01.02.24@9:05"));
+        }
+
+        [Fact]
         public void WhatDoesNotParseGivesTodayAndEmptyStrings()
         {
             // Words are replaced only in lower case, and a date alone has no time.

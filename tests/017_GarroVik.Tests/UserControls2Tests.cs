@@ -5,6 +5,7 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using GarroVik.Tools2.UserControls;
 using GarroVik.UserControls2;
 using Xunit;
 
@@ -144,6 +145,20 @@ namespace GarroVik.UserControls2.Tests
         }
 
         [Fact]
+        public void FileSelectionDialogIsAcceptedWithItsOkButton()
+        {
+            List<string> files = new List<string> { "parameter.lpt", "images.lpt" };
+            using (FileSelectionDialog dlg = new FileSelectionDialog("File Selection Dialog", "Select file to open", "params.zip", files,
+                MessageBoxIcon.None, MessageBoxButtons.OKCancel, FileSelectionDialog.UserDefaultButtonEnum.Button1))
+            {
+                dlg.Show();
+                FindAll<Button>(dlg).First(b => b.Text == "OK").PerformClick();
+                Assert.Equal(DialogResult.OK, dlg.DialogResult);
+                Assert.Equal("images.lpt", dlg.SelectedFile);
+            }
+        }
+
+        [Fact]
         public void FileTraceListenerWritesTraceLinesToItsFile()
         {
             string file = Path.Combine(Path.GetTempPath(), "trace_" + Guid.NewGuid().ToString("N") + ".log");
@@ -160,6 +175,25 @@ namespace GarroVik.UserControls2.Tests
             string text = File.ReadAllText(file);
             Assert.Contains("connected COM3", text);
             Assert.Contains("parameter upload done", text);
+            File.Delete(file);
+        }
+
+        [Fact]
+        public void FileTraceListenerKeepsAnExistingLog()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "trace_" + Guid.NewGuid().ToString("N") + ".log");
+            string firstRun = "connected COM3, parameter upload done" + Environment.NewLine;
+            File.WriteAllText(file, firstRun);
+            FileTraceListener listener = new FileTraceListener(file);
+            try
+            {
+                Trace.WriteLine("verify ok");
+            }
+            finally
+            {
+                listener.Close();
+            }
+            Assert.Equal(firstRun + "verify ok" + Environment.NewLine, File.ReadAllText(file));
             File.Delete(file);
         }
 
@@ -216,6 +250,16 @@ namespace GarroVik.UserControls2.Tests
             RingStringBuffer buffer = new RingStringBuffer(3);
             foreach (string s in new[] { "a", "b", "c", "d" }) buffer.Add(s);
             Assert.Equal(new[] { "b", "c", "d" }, buffer.GetBuffer().Where(s => s != null).OrderBy(s => s));
+        }
+
+        [Fact]
+        public void RingBufferKeepsTextWrittenWithoutLineEnd()
+        {
+            RingStringBuffer buffer = new RingStringBuffer(3);
+            buffer.Append("COM3: ");
+            buffer.Append("connected");
+            buffer.Add("verify ok");
+            Assert.Equal("COM3: connected" + Environment.NewLine + "verify ok" + Environment.NewLine, buffer.ToString());
         }
     }
 }
