@@ -292,16 +292,32 @@ namespace GarroVik.Communication.Tests
             Assert.Equal(new byte[] { 1, 2, 0 }, new[] { oImage.RawData[0], oImage.RawData[1], oImage.PayloadData[0] });
         }
 
-        [Fact]
-        public void DmsImageCutShortIsRefused()
+        private static byte[] BuildDefaultDmsImage(Version oVersion)
         {
             FactoryParameterDMS oDms = new FactoryParameterDMS();
-            Version oVersion = new Version(1, 5, 0);
             Dictionary<int, decimal> dictPc = new Dictionary<int, decimal>();
             foreach (SParameterDefinition oDef in oDms.ParameterSetDefinitionsDict[oVersion].Values)
                 if (oDef.ParamClassificationEn != EParameterClassification.FW_PARAMETER && oDef.ParameterTypeEn != EFWParameterType.COMPLEX)
                     dictPc[oDef.ParameterID] = oDef.DefaultValue;
             Assert.True(oDms.Build(oVersion, out byte[] aImage, dictPc, out _));
+            return aImage;
+        }
+
+        [Fact]
+        public void DmsImageParsesBackToTheValuesItWasBuiltFrom()
+        {
+            Version oVersion = new Version(1, 5, 0);
+            byte[] aImage = BuildDefaultDmsImage(oVersion);
+            Assert.True(new FactoryParameterDMS().Parse(oVersion, aImage, out _, out Dictionary<int, decimal> dictParsed));
+            Assert.True(new FactoryParameterDMS().Build(oVersion, out byte[] aRebuilt, dictParsed, out _));
+            Assert.Equal(aImage, aRebuilt);
+        }
+
+        [Fact]
+        public void DmsImageCutShortIsRefused()
+        {
+            Version oVersion = new Version(1, 5, 0);
+            byte[] aImage = BuildDefaultDmsImage(oVersion);
             // the header and its CRC are whole, the overall CRC at the end is cut off
             byte[] aShort = new byte[200];
             Array.Copy(aImage, aShort, aShort.Length);

@@ -634,7 +634,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
         /// iOffset counts bytes unless bOffsetAsBitOffset is set. A signed value gives its top bit
         /// a weight of -2^(n-1). For example, 4 bits with bits 1..3 set read as -8 + 6 = -2.
         /// </summary>
-        private Int64 ExtractedFirmwareValue64(byte[] bValue, ESigned oSigned, int iOffset, int iBitcount, bool bOffsetAsBitOffset = true)
+        private Int64 ExtractedFirmwareValue64(byte[] bValue, ESigned oSigned, int iOffset, int iBitcount, bool bOffsetAsBitOffset = false)
         {
             BitArray bitarValue = new BitArray(bValue);
             int loopCnt = iBitcount;
