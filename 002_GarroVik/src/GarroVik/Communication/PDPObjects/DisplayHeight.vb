@@ -21,7 +21,7 @@ Namespace GarroVik.Communication.PDPObjects
             bPercentHeight = aData(3)
 
             enDisplayFormate = CType(aData(4) And &HF, IPDPVirtualHandset.enumDisplayFormat)
-            enPositionRepresents = CType((aData(4) And &H10) >> 5, IPDPVirtualHandset.enumPositionRepresents)
+            enPositionRepresents = CType((aData(4) And &H10) >> 4, IPDPVirtualHandset.enumPositionRepresents)
         End Sub
         Public Sub New(ByVal sHeight As Short, ByVal bPercentHeight As Byte, ByVal enDisplayFormate As GarroVik.Communication.IPDPVirtualHandset.enumDisplayFormat, ByVal enPositionRepresents As IPDPVirtualHandset.enumPositionRepresents, ByVal enTransmissionType As GarroVik.Communication.IPDPVirtualHandset.enumTransmissionType, ByVal bActive As Boolean)
             MyBase.New(enTransmissionType, bActive)
@@ -52,7 +52,7 @@ Namespace GarroVik.Communication.PDPObjects
                 aData(3) = bPercentHeight
                 ' Only the low nibble of the format is written, so format values above 15 lose
                 ' their upper bits.
-                aData(4) = CByte((CByte(enDisplayFormate) And &HF) Or ((CByte(enPositionRepresents) << 5) And &H10))
+                aData(4) = CByte((CByte(enDisplayFormate) And &HF) Or ((CByte(enPositionRepresents) << 4) And &H10))
 
                 Return aData
             End Get
