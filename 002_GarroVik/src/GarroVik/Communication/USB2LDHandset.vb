@@ -67,10 +67,10 @@ Namespace GarroVik.Communication
             ' The loop runs while the counter is 0 to 3, so up to four attempts are made in total.
             Do
                 oPacketInfo = New ControlBox.SErrorPacket
-                ' The array lengths, not the count parameters, set how much is sent and expected,
-                ' so aDataToReceive must be sized to the full expected reply. It is replaced by
-                ' TransferRawPacket's array.
-                oResponseError = Me.TransferRawPacket(aDataToSend, aDataToSend.Length, aDataToReceive, aDataToReceive.Length, oPacketInfo)
+                ' iDataBytesToSend sets how much is sent; the array length of aDataToReceive sets
+                ' how much is expected, so it must be sized to the full expected reply. It is
+                ' replaced by TransferRawPacket's array.
+                oResponseError = Me.TransferRawPacket(aDataToSend, iDataBytesToSend, aDataToReceive, aDataToReceive.Length, oPacketInfo)
 
                 'timeout error (return NW_ERR_INVALID_DATA because response has no data) -> fatal error, no more tries, send TransferRawPacket response back
                 If oResponseError.AffectedDataBytesOrElements = 0 Then
