@@ -447,7 +447,11 @@ Imports System.Threading
 
                         If bGoodResponse = True Then
                             sCommandError = New SCommunicationError(ECommunicationError.NONE)
+                        Else
+                            sCommandError = New SCommunicationError(ECommunicationError.EUSB2LOGICdriveSwitchHSBusError)
                         End If
+                    Else
+                        sCommandError = New SCommunicationError(ECommunicationError.EUSB2LOGICdriveSwitchHSBusError)
                     End If
                 Else
                     sCommandError = New SCommunicationError(ECommunicationError.EUSB2LOGICdriveSwitchHSBusError)
