@@ -165,7 +165,7 @@ Public Class PortTypeComparer
                         result = -1
                         Exit Do
                     ElseIf idx2 >= s2.Length Then
-                        result = -1
+                        result = 1
                         Exit Do
                     End If
                 Loop
