@@ -503,8 +503,8 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
 
                 End If
 
-                ' Channel index 0 is never used; a given or found channel must be at least 1.
-                If channelLIN > 0 Then
+                ' -1 means no LIN channel; channel 0 and above are used.
+                If channelLIN >= 0 Then
                     ' This is the channel we will work with -> remember its number and handle
                     Me.ChannelNumber = channelLIN
                     Dim tmpChannelHandle As IntPtr = Me.GetChannelHandle(Me.ChannelNumber)
@@ -541,8 +541,9 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
             bIsOpen = False
         End Try
 
-        ' After a failed open the port handle is reset to Zero.
+        ' After a failed open the port handle is closed and reset to Zero.
         If bIsOpen = False Then
+            If Not Me.PortHandle.Equals(IntPtr.Zero) Then de.lorrezo.BLC.BabyLin.BLC_close(Me.PortHandle)
             Me.PortHandle = IntPtr.Zero
         End If
 
@@ -1742,9 +1743,8 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
             If (bLockTaken) Then
 
 
-                ' Frames without data are skipped, and so are frames whose flags are exactly 1.
-                ' Combined flag values pass this check.
-                If frame.lenOfData < 1 OrElse frame.frameFlags = &H1 Then
+                ' Frames without data are skipped, and so are frames with the error flag (1) set.
+                If frame.lenOfData < 1 OrElse (frame.frameFlags And &H1) <> 0 Then
                     Return
                 End If
 
