@@ -304,6 +304,8 @@ Namespace GarroVik.Communication
 						sPortName = "LIN-LL0"
 						Return
 					End If
+				Else
+					aOptionalPortAddress = New Byte(-1) {}
 				End If
 			End Set
 		End Property
@@ -511,9 +513,8 @@ Namespace GarroVik.Communication
 				End If
 
 				If Not bFound Then
-					' The suffix is the current entry count. If that key exists already, TryAdd
-					' leaves the dictionary unchanged.
-					dicAvailableLOGIClinkLIN.TryAdd(C_PORTNAME_PREFIX + (dicAvailableLOGIClinkLIN.Keys.Count).ToString, New SInterface(CType(1, ll_intf), PortNameAddress))
+					' The suffix follows the highest listed number.
+					dicAvailableLOGIClinkLIN.TryAdd(GetDeviceName(BitConverter.ToString(PortNameAddress), PortNameAddress), New SInterface(CType(1, ll_intf), PortNameAddress))
 				End If
 
 			Else
@@ -905,7 +906,7 @@ Namespace GarroVik.Communication
 
 			' Return codes: -2 for a collision, -30 when nothing arrived, -1 when the receive call
 			' itself failed, and otherwise the aBuffer length. A response with a different PID
-			' still yields 8 zero bytes and a length of 8.
+			' counts as nothing arrived.
 			If bBusCollisionDetected Then
 				Return -2
 			Else
@@ -920,6 +921,7 @@ Namespace GarroVik.Communication
 					ResetWakeUpTime()
 				Else
 					ReDim aBuffer(7)
+					If bReceived Then bRequestFails = True
 				End If
 				bReceived = False
 
@@ -1199,10 +1201,11 @@ Namespace GarroVik.Communication
 
 			intStatus = LogicLink.LINSendPacket(aPID, aData, True)
 			Thread.Sleep(250)
-			' On status -204 or -201 the adapter is reconnected. The result then reflects the
-			' disconnect status of Reconnect.
+			' On status -204 or -201 the adapter is reconnected and the package sent once more.
 			If intStatus = CType(-204, ll_status_t) OrElse intStatus = CType(-201, ll_status_t) Then
 				intStatus = Reconnect()
+				intStatus = LogicLink.LINSendPacket(aPID, aData, True)
+				Thread.Sleep(250)
 			End If
 			If intStatus <> ll_status_t.LL_STATUS_OK Then
 				Return New SCommunicationError(ECommunicationError.LOGICLINK_SEND_PACKAGE)
