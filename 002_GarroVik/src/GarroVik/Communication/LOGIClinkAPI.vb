@@ -358,14 +358,14 @@ Public Class LOGIClinkAPI
 
 
     ''' <summary>
-    ''' If padLock0 can't be taken within 500 ms the call still runs. Finally releases the lock only
+    ''' The call waits for padLock0, so it always runs under the lock. Finally releases the lock only
     ''' when it was actually taken.
     ''' </summary>
     Public Function Connect(ByVal ll_Interface As ll_intf, _
                             ByVal aAddress() As Byte) As ll_status_t
 
 
-        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, 500)
+        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, Timeout.Infinite)
 
         Try
             If oWrapper Is Nothing Then
@@ -387,7 +387,7 @@ Public Class LOGIClinkAPI
     Public Function Connect_Encrypted(ByVal ll_Interface As ll_intf, _
                             ByVal aAddress() As Byte, ByVal oConnectEncr() As Byte) As ll_status_t
         ' Follows the same lock and counting rules as Connect.
-        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, 500)
+        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, Timeout.Infinite)
         Try
             If oWrapper Is Nothing Then
                 Return CType(-204, ll_status_t)
@@ -407,7 +407,7 @@ Public Class LOGIClinkAPI
     ''' </summary>
     Public Function Disconnect() As ll_status_t
 
-        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, 500)
+        Dim bLockTaken As Boolean = Monitor.TryEnter(padLock0, Timeout.Infinite)
 
         Try
             If oWrapper Is Nothing Then
