@@ -205,7 +205,7 @@ Public Class LOGIClink_PortWrapper
         Get
             Dim u32Version As UInt32
             Call LOGIClink.GetApiVersion(u32Version)
-            Return New System.Version(u32Version.ToString).ToString
+            Return u32Version.ToString
         End Get
     End Property
 
@@ -216,7 +216,7 @@ Public Class LOGIClink_PortWrapper
         Get
             Dim u32Version As UInt32
             Call LOGIClink.GetApiVersion(u32Version)
-            Return New System.Version(u32Version.ToString).ToString
+            Return u32Version.ToString
         End Get
     End Property
 
@@ -257,11 +257,11 @@ Public Class LOGIClink_PortWrapper
         End Get
         Set(value As String)
             sPortName = value
+            aOptionalPortAddress = New Byte() {}
             If sPortName.Length > (C_PORTNAME_PREFIX.Length + 2) Then
                 Dim s As String = sPortName.Remove(0, C_PORTNAME_PREFIX.Length)
                 Dim sAddressArray() As String
-                ' A long name without ":" or "-" is replaced by "USB-LL0", and the address is left
-                ' as it was.
+                ' A long name without ":" or "-" is replaced by "USB-LL0", with no address.
                 If Not (s.Contains(":") Or s.Contains("-")) Then
                     sPortName = C_PORTNAME_PREFIX & "0"
                     Exit Property
