@@ -145,7 +145,7 @@ Namespace Garrovik.Communication
                     Console.WriteLine("LOGIClink API .net Wrapper version: {0}", ApiVerMajor.ToString)
                 End If
 
-                Return New Version(ApiVerMajor.ToString).ToString()
+                Return ApiVerMajor.ToString()
             End Get
         End Property
 
@@ -157,7 +157,7 @@ Namespace Garrovik.Communication
                     Console.WriteLine("LOGIClink API version: {0}", ApiVerMajor.ToString)
                 End If
 
-                Return New Version(ApiVerMajor.ToString).ToString()
+                Return ApiVerMajor.ToString()
             End Get
         End Property
 
