@@ -47,6 +47,7 @@ Namespace GarroVik.Communication
 
         Private liLatestTimeStampDrift As List(Of Double) = New List(Of Double)
         Private liUartReceiveBuffer As List(Of Byte) = New List(Of Byte)
+        Private ReadOnly oUartBufferLock As New Object
 
         Private oLINBufferItem As LINBufferItem = Nothing
 
@@ -506,7 +507,9 @@ Namespace GarroVik.Communication
 
         Public Sub DiscardInBuffer() Implements IPortWrapper.DiscardInBuffer
             If enLINMode = ISharedPortWrapperLIN.enumLINType.UART Then
-                Me.liUartReceiveBuffer = New List(Of Byte)
+                SyncLock oUartBufferLock
+                    Me.liUartReceiveBuffer = New List(Of Byte)
+                End SyncLock
             End If
         End Sub
 
@@ -753,14 +756,16 @@ Namespace GarroVik.Communication
                 Thread.Sleep(1)
             Loop
 
-            If liUartReceiveBuffer.Count < count Then
-                Return -2
-            End If
+            SyncLock oUartBufferLock
+                If liUartReceiveBuffer.Count < count Then
+                    Return -2
+                End If
 
-            For i As Integer = 0 To count - 1
-                buffer(i) = liUartReceiveBuffer(0)
-                liUartReceiveBuffer.RemoveAt(0)
-            Next
+                For i As Integer = 0 To count - 1
+                    buffer(i) = liUartReceiveBuffer(0)
+                    liUartReceiveBuffer.RemoveAt(0)
+                Next
+            End SyncLock
 
             Return count
 
@@ -1031,6 +1036,8 @@ Namespace GarroVik.Communication
                 Finally
                     Monitor.Exit(oSyncLock)
                 End Try
+            Else
+                result = New SCommunicationError(ECommunicationError.CHANTAL_COMMUNICATION_TIME_OUT)
             End If
 
             Return result
@@ -1297,9 +1304,11 @@ Namespace GarroVik.Communication
                     If aData.Length < 1 OrElse aData(0) <> &H6 OrElse aData(1) <> aData.Length - 2 Then
                         Return
                     Else
-                        For i As Integer = 2 To aData.Length - 1
-                            Me.liUartReceiveBuffer.Add(aData(i))
-                        Next
+                        SyncLock oUartBufferLock
+                            For i As Integer = 2 To aData.Length - 1
+                                Me.liUartReceiveBuffer.Add(aData(i))
+                            Next
+                        End SyncLock
                     End If
 
             End Select
@@ -1467,7 +1476,11 @@ Namespace GarroVik.Communication
             ReDim data(3)
             ' The device counter is captured together with DateTime.Now and becomes the zero point
             ' for GetDateTimeSamp.
-            TransferData(EChannel.USniff, ECommand.USniff, EUSniffCmd.GetTimeStamp, 1, {0}, 4, data)
+            If TransferData(EChannel.USniff, ECommand.USniff, EUSniffCmd.GetTimeStamp, 1, {0}, 4, data).IsError Then
+                bIsOpen = False
+                ShowVerboseDebugMessage("Open Failed", -1)
+                Return
+            End If
 
             kvpStartTimeAndValue = New KeyValuePair(Of DateTime, UInteger)(DateTime.Now, BitConverter.ToUInt32(data, 0))
             kvpTimeLookUp = New KeyValuePair(Of DateTime, UInteger)(kvpStartTimeAndValue.Key, kvpStartTimeAndValue.Value)
