@@ -12,6 +12,7 @@ using GarroVik.Communication.LIN.ParameterImage;
 using GarroVik.Communication.UART.Accessory;
 using GarroVik.Communication.UART.DataTypes.Parameter;
 using GarroVik.Communication.UART.Parameter;
+using GarroVik.Communication.VirtualHandset.PDP.DataTypes;
 using GarroVik.Communication.Wrapper.Base;
 using GarroVik.Communication.Wrapper.Base.DataTypes;
 using GarroVik.Communication.Wrapper.Interfaces;
@@ -39,6 +40,14 @@ namespace GarroVik.Communication.Tests
             oComm.PortName = sPortName;
             Assert.Equal(sWrapper, oComm.SerialPort.GetType().Name);
             Assert.Equal(sPortName, oComm.SerialPort.PortName);
+        }
+
+        [Fact]
+        public void PortNamesSortTheSameWhicheverComesFirst()
+        {
+            var oComparer = new GarroVik.Communication.Wrapper.PortList.PortTypeComparer();
+            Assert.True(oComparer.Compare("COM1A", "COM1") > 0);
+            Assert.True(oComparer.Compare("COM1", "COM1A") < 0);
         }
     }
 
@@ -223,6 +232,18 @@ namespace GarroVik.Communication.Tests
                 new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x110, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x118, 4), new Measurement(DAQ.XCP.EDAQTimeInterval.SHORTTASK, 0x120, 4),
                 new Measurement(DAQ.XCP.EDAQTimeInterval.MAINTASK, 0x200, 4));
             Assert.Equal(new[] { 0, 0, 0, 1, 1, 2 }, Array.ConvertAll(aM, m => m.ODTListNumber));
+        }
+    }
+
+    public class PdpPacketTests
+    {
+        [Fact]
+        public void DisplayHeightKeepsItsPositionFlag()
+        {
+            DisplayHeight oHeight = new DisplayHeight(new byte[] { 0x60, 0x01, 0xF4, 50, 0x11, 0x00 });
+            Assert.Equal(500, oHeight.Height);
+            Assert.Equal(EPositionRepresents.AbitraryHeight, oHeight.PositionRepresents);
+            Assert.Equal(0x11, oHeight.RawPackage[4]);
         }
     }
 
