@@ -1221,6 +1221,8 @@ Namespace GarroVik.Communication
 			Thread.Sleep(250)
 			If intStatus = CType(-204, ll_status_t) OrElse intStatus = CType(-201, ll_status_t) Then
 				intStatus = Reconnect()
+				intStatus = LogicLink.LINRemoveResponseToPacket(aPID)
+				Thread.Sleep(250)
 			End If
 			If intStatus <> ll_status_t.LL_STATUS_OK Then
 				Return New SCommunicationError(ECommunicationError.LOGICLINK_SEND_PACKAGE)
@@ -1235,6 +1237,7 @@ Namespace GarroVik.Communication
 			intStatus = LogicLink.LINSendWakeUpPulse(1)
 			If intStatus = CType(-204, ll_status_t) OrElse intStatus = CType(-201, ll_status_t) Then
 				intStatus = Reconnect()
+				intStatus = LogicLink.LINSendWakeUpPulse(1)
 			End If
 			If intStatus = ll_status_t.LL_STATUS_OK Then
 				Return New SCommunicationError(ECommunicationError.NO)

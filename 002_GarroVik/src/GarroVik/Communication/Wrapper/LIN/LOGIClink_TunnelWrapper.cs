@@ -1563,6 +1563,8 @@ namespace GarroVik.Communication.Wrapper.LIN
 			if (eApiStatus == ll_status_t.ll_error_service_mode || eApiStatus == ll_status_t.ll_error_device_busy)
 			{
 				eApiStatus = Reconnect();
+				eApiStatus = LOGIClink.LINRemoveResponseToPacket(aPID);
+				Thread.Sleep(250);
 			}
 			if (eApiStatus == ll_status_t.ll_status_ok)
 				return new SCommunicationError(ECommunicationError.CE_SUCCESS);
@@ -1590,6 +1592,8 @@ namespace GarroVik.Communication.Wrapper.LIN
 			if (eApiStatus == ll_status_t.ll_error_service_mode || eApiStatus == ll_status_t.ll_error_device_busy)
 			{
 				eApiStatus = Reconnect();
+				eApiStatus = LOGIClink.LINReceivePacket(aReceiveAdress, true);
+				Thread.Sleep(250);
 			}
 			if (eApiStatus == ll_status_t.ll_status_ok)
 				return new SCommunicationError(ECommunicationError.CE_SUCCESS);
@@ -1614,6 +1618,8 @@ namespace GarroVik.Communication.Wrapper.LIN
 			if (eApiStatus == ll_status_t.ll_error_service_mode || eApiStatus == ll_status_t.ll_error_device_busy)
 			{
 				eApiStatus = Reconnect();
+				eApiStatus = LOGIClink.LINRemoveResponseToPacket(aReceiveAdress);
+				Thread.Sleep(250);
 			}
 			if (eApiStatus == ll_status_t.ll_status_ok)
 				return new SCommunicationError(ECommunicationError.CE_SUCCESS);
@@ -1632,6 +1638,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 			if (eApiStatus == ll_status_t.ll_error_service_mode || eApiStatus == ll_status_t.ll_error_device_busy)
 			{
 				eApiStatus = Reconnect();
+				eApiStatus = LOGIClink.LINSendWakeUpPulse(1);
 			}
 			if (eApiStatus == ll_status_t.ll_status_ok)
 				return new SCommunicationError(ECommunicationError.CE_SUCCESS);
