@@ -20,6 +20,8 @@ Public Class clsSettings
     ''' "ApplicationSettings/".
     ''' </summary>
     Private Const _strKeyError As String = "Error {0} retrieving key <{1}> from the application config"
+    ' Passed as the default of a file lookup, so a missing or unreadable value can be told apart from a stored one.
+    Private Shared ReadOnly _strNotFound As String = Guid.NewGuid().ToString()
     ''' <summary>
     ''' Filled on first use and kept for the rest of the process.
     ''' </summary>
@@ -130,9 +132,8 @@ Public Class clsSettings
             If bDeepsearch AndAlso String.IsNullOrEmpty(sTemp) Then
                 ' The trailing True is bMainApp, so the search reads the application's config
                 ' file, not the DLL's. A missing or unreadable value leaves the empty result.
-                Dim sNotFound As String = Guid.NewGuid().ToString()
-                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, True)
-                If sTemp = sNotFound Then sTemp = String.Empty
+                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, _strNotFound, True)
+                If sTemp = _strNotFound Then sTemp = String.Empty
             End If
 
 
@@ -154,10 +155,9 @@ Public Class clsSettings
             ' The file search also runs when the indexer threw, for example for an unknown key. An
             ' empty result falls through to the default or the error text.
             If bDeepsearch AndAlso String.IsNullOrEmpty(sTemp) Then
-                Dim sNotFound As String = Guid.NewGuid().ToString()
-                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, True)
+                sTemp = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, _strNotFound, True)
 
-                If Not String.IsNullOrEmpty(sTemp) AndAlso sTemp <> sNotFound Then
+                If Not String.IsNullOrEmpty(sTemp) AndAlso sTemp <> _strNotFound Then
                     Return sTemp
                 End If
             End If
@@ -326,11 +326,10 @@ Public Class clsSettings
             Case ESettingsSectionGroup.Both
                 'Starts searching in applicationSettings and then go for userSettings
                 sSectionGroup = "applicationSettings"
-                Dim sMissing As String = Guid.NewGuid().ToString()
-                Dim sTmp As String = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, sMissing)
+                Dim sTmp As String = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, _strNotFound)
                 ' userSettings is read when applicationSettings had no value for the key or could
                 ' not be read.
-                If sTmp = sMissing Then
+                If sTmp = _strNotFound Then
                     sSectionGroup = "userSettings"
                     sTmp = getConfigString(sConfigFile, sSectionGroup, sNameSpace, strKey, sDefault)
                 End If

@@ -42,6 +42,8 @@ namespace GarroVik.Communication.Utilities
         /// Format arguments: {0} is the exception message and {1} is the key path.
         /// </summary>
         private const string _strKeyError = "Error {0} retrieving key <{1}> from the application config";
+        // Passed as the default of a file lookup, so a missing or unreadable value can be told apart from a stored one.
+        private static readonly string _strNotFound = Guid.NewGuid().ToString();
 
         #endregion
 
@@ -130,9 +132,8 @@ namespace GarroVik.Communication.Utilities
                 {
                     // Deep search re-reads the raw file for both section groups of the entry
                     // application's config; a missing or unreadable value leaves the empty result.
-                    string sNotFound = Guid.NewGuid().ToString();
-                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, true);
-                    if (strReturn == sNotFound) { strReturn = string.Empty; }
+                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, _strNotFound, true);
+                    if (strReturn == _strNotFound) { strReturn = string.Empty; }
                 }
 
                 if (string.IsNullOrEmpty(strReturn))
@@ -162,11 +163,10 @@ namespace GarroVik.Communication.Utilities
                 {
                     // An indexer failure, such as an unknown property name, still gets one chance
                     // through the file-based lookup before falling back.
-                    string sNotFound = Guid.NewGuid().ToString();
-                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, sNotFound, true);
+                    strReturn = getConfigString(oSettings, ESettingsSectionGroup.Both, strKey, _strNotFound, true);
 
                     // A non-empty value found in the file is used as is.
-                    if (string.IsNullOrEmpty(strReturn) == false && strReturn != sNotFound)
+                    if (string.IsNullOrEmpty(strReturn) == false && strReturn != _strNotFound)
                     {
                         return strReturn;
                     } 
@@ -323,12 +323,11 @@ namespace GarroVik.Communication.Utilities
                     return (getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sDefault));
                 case ESettingsSectionGroup.Both:
                     sSectionGroup = "applicationSettings";
-                    string sMissing = Guid.NewGuid().ToString();
-                    string sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sMissing);
+                    string sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, _strNotFound);
 
                     // The user section is tried only when the application section had no value
                     // for the key or could not be read.
-                    if (sValue == sMissing)
+                    if (sValue == _strNotFound)
                     {
                         sSectionGroup = "userSettings";
                         sValue = getConfigString(sConfigFile, sSectionGroup, sSection, strKey, sDefault);
