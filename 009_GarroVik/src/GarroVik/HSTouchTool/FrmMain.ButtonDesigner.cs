@@ -328,15 +328,10 @@ namespace GarroVik.HSTouchTool {
                 return;
             }
 
-            // Once the list reaches the limit, TOUCH devices also have to pass the parameter byte
-            // size check before the button is added.
+            // Once the list reaches the limit, only TOUCH devices may add more buttons, and only
+            // while the parameter byte size check passes.
             if (selectedButtonList.GetButtonElementsCount() >= local_iMaxButtonCount) {
-                if (enDevicefamily == EnDeviceFamily.TOUCH) {
-                    if (CheckCriticalMaxCountLimit () == false) {
-                        MessageBox.Show ("Button was not added to the button list.\r\n\r\nMax number of buttons defined.", "Max number of buttons defined!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                        return;
-                    }
-                } else {
+                if (enDevicefamily != EnDeviceFamily.TOUCH || CheckCriticalMaxCountLimit () == false) {
                     MessageBox.Show ("Button was not added to the button list.\r\n\r\nMax number of buttons defined.", "Max number of buttons defined!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                     return;
                 }
