@@ -163,7 +163,7 @@ Namespace CBCommunicationDataElement
             '
             valSpeed = clsConvert.convertByteArray2Int(btar, i * 2, 2, False)
             ' Raw 65535 marks a channel without a speed and is printed as "-" with no unit.
-            valValid = (valSpeed <> 65535)
+            valValid = (valSpeed <> -1)
 
             ' Speed is in LD registers stored in rad/s but factor of unit_conversion is not to be applied
             ' In case motor does not spec that, then speed is in its generic units containing a factor of encoder ISRs
@@ -236,7 +236,7 @@ Namespace CBCommunicationDataElement
 
             Dim strCurrent As String = ""
 
-            If (nValue >= dblMaxValue) Then
+            If (nValue >= 32767) Then
 
               strCurrent = "Chan " & (i + 1).ToString() & ": -"
 
@@ -317,7 +317,7 @@ Namespace CBCommunicationDataElement
 
             Dim strCurrents As String = ""
 
-            If (downAvg >= dblMaxValue) Then
+            If (downAvg >= 32767) Then
 
               strCurrents = "Chan " & (i + 1).ToString() & ": -"
 
@@ -395,7 +395,7 @@ Namespace CBCommunicationDataElement
 
             Dim strCurrent As String = ""
 
-            If (downAvg >= dblMaxValue) Then
+            If (downAvg >= 32767) Then
 
               strCurrent = "Chan " & (i + 1).ToString() & ": -"
 
