@@ -145,9 +145,8 @@ Partial Public Class clsCBIDData
 			If headerSize >= 3 AndAlso btar.Length >= 3 Then
 				Dim iMenuLevelAmount As Integer = CInt(clsConvert.convertByteArray2UInt(btar, 1, 1, False))
 				Dim iCharPerLine As Integer = CInt(clsConvert.convertByteArray2UInt(btar, 2, 1, False))
-				' The / operator is floating-point division, and CInt rounds to the nearest
-				' integer, with halves going to the even number.
-				Dim iNumberOfMenuItems As Integer = CInt(iMenuLevelAmount * ((iCharPerLine + 7) / 8))
+				' The \ operator is integer division, so each level takes whole bytes.
+				Dim iNumberOfMenuItems As Integer = CInt(iMenuLevelAmount * ((iCharPerLine + 7) \ 8))
 
 				Dim arr_sMenuItems(iMenuLevelAmount - 1) As SMenuItems
 
@@ -155,7 +154,7 @@ Partial Public Class clsCBIDData
 					str = "Menu Levels: " & iMenuLevelAmount & vbCrLf
 					For i As Integer = 0 To iMenuLevelAmount - 1
 						''parse menu item
-						arr_sMenuItems(i) = New SMenuItems(btar.Skip(3 + i * iNumberOfMenuItems).Take(iNumberOfMenuItems).ToArray)
+						arr_sMenuItems(i) = New SMenuItems(btar.Skip(3 + i * ((iCharPerLine + 7) \ 8)).Take((iCharPerLine + 7) \ 8).ToArray)
 						str &= "Level " & i + 1 & ":" & vbCrLf & arr_sMenuItems(i).ToString
 						If i < iMenuLevelAmount - 1 Then
 							str &= vbCrLf
@@ -223,10 +222,11 @@ Partial Public Class clsCBIDData
 					Next
 					Dim iNACNADErase1TEraseCounter As Integer = CInt(clsConvert.convertByteArray2UInt(btar, 18, 2, False))
 					str &= String.Format(vbCrLf & "NAC/NAD/1T Erase Counter: " & Space(1) & iNACNADErase1TEraseCounter.ToString)
-					' This reads 4 bytes at offset 20, so the array must have 24 bytes; a 20-byte
-					' array ends in the catch and is shown as hex.
-					Dim iDataFlashEraseCounter As UInteger = clsConvert.convertByteArray2UInt32(btar, 20, 4, False)
-					str &= String.Format(vbCrLf & "Data Flash Erase Counter (Wear Leveling): " & Space(1) & iDataFlashEraseCounter.ToString)
+					' This reads 4 bytes at offset 20, so it is shown only when the array has 24 bytes.
+					If btar.Length >= 24 Then
+						Dim iDataFlashEraseCounter As UInteger = clsConvert.convertByteArray2UInt32(btar, 20, 4, False)
+						str &= String.Format(vbCrLf & "Data Flash Erase Counter (Wear Leveling): " & Space(1) & iDataFlashEraseCounter.ToString)
+					End If
 				Else
 					str &= "HEX: "
 					For z As Integer = 0 To btar.Length - 1
@@ -277,7 +277,7 @@ Partial Public Class clsCBIDData
 			' bytes, so at least 18 bytes in both the header size and the array.
 			If headerSize >= 16 + Math.Ceiling(iUniqueIDLength / 8) AndAlso btar.Length >= 16 + Math.Ceiling(iUniqueIDLength / 8) Then
 
-				Dim btarUniqueID(btar.Length - 16 - 1) As Byte
+				Dim btarUniqueID(Math.Max(btar.Length - 16, 8) - 1) As Byte
 				For j As Integer = 16 To btar.Length - 1
 					Dim pos As Integer = j - 16
 					' k is how many bits of the unique ID fall in this byte, capped at 8; a partly
@@ -296,9 +296,8 @@ Partial Public Class clsCBIDData
 				Dim strUniqueID As String = "Unique ID: " & Space(17)
 				Dim strUniqueIDHex As String = ""
 				If iUniqueIDLength <= 64 Then
-					' An ID of 64 bits or fewer is read as 8 bytes, so this needs at least 24
-					' input bytes; a shorter array ends in the catch and the whole block is shown
-					' as hex.
+					' An ID of 64 bits or fewer is read as 8 bytes; the buffer holds at least 8
+					' bytes, and those beyond the input stay 0.
 					Dim iUniqueID_Number As ULong = clsConvert.convertByteArray2UInt64(btarUniqueID, 0, 8, False)
 					strUniqueID &= iUniqueID_Number.ToString
 				Else
