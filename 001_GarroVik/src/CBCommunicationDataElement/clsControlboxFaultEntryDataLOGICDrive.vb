@@ -157,9 +157,9 @@ Namespace CBCommunicationDataElement
             Dim strPattern As String = "Direction= {1+0}[[If(Mod(??;2)>=1;""UP"";""DOWN"")]], position= {2+1}" & vbCr & "System time= {4+3}[[Int(??/86400) & "" days "" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]" & vbCr & "Num of drive-alignments= {8+1}"
             dicFaultEntryDataBaseElementPattern.Add(1, strPattern)
             ' This is the compact form of the same time formula: 90061 gives "1d01:01:01". It
-            ' reads its field from {2+3}, not from the {4+3} used above. The two strings are
+            ' reads its field from the same {4+3} used above. The two strings are
             ' separate, so a change to one formula must be copied to the other by hand.
-            Dim strSystemTimePattern As String = "{2+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"
+            Dim strSystemTimePattern As String = "{4+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"
             dictFaultEntryDataBaseElementPatternSystemTime.Add(1, strSystemTimePattern)
         End Sub
 
