@@ -202,9 +202,9 @@ Namespace CBCommunicationDataElement
             dicFaultBaseElementPattern.Add(1, strError)
             ' This is the same conversion in compact form, with "d" in place of " days ", so 90061
             ' gives "1d01:01:01".
-            Dim strSystemTime As String = "{2+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"
+            Dim strSystemTime As String = "{4+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"
             dictFaultBaseElementPatternSystemTime.Add(1, strSystemTime)
-            dictFaultBaseElementSystemTime.Add(1, New Tuple(Of Integer, Integer)(2, 4))
+            dictFaultBaseElementSystemTime.Add(1, New Tuple(Of Integer, Integer)(4, 4))
 
             ' The second tuple item is Nothing, so no byte-decoding delegate comes with this entry
             ' type, only the string patterns.
@@ -213,7 +213,7 @@ Namespace CBCommunicationDataElement
                                             New Dictionary(Of [Enum], String) From {
                                             {EFaultElements.DIRECTION, "{1+0}[[If(Mod(??;2)>=1;""UP"";""DOWN"")]]"},
                                             {EFaultElements.POSITION, "{2+1}"},
-                                            {EFaultElements.SYSTEM_TIME, "{2+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"},
+                                            {EFaultElements.SYSTEM_TIME, "{4+3}[[Int(??/86400) & ""d"" & Text(Int(Mod(??;86400)/3600);""00"") & "":"" & Text(Int(Mod(Mod(??;86400);3600)/60);""00"") & "":"" & Text(Mod(Mod(Mod(??;86400);3600);60);""00"")]]"},
                                             {EFaultElements.NUM_OF_DRIVE_ALLIGNMENTS, "{8+1}"}},
                                              Nothing))
 
