@@ -177,7 +177,7 @@ Namespace CommHigh
             ' then replaced by this new flow, so the caller's variable ends up pointing at the
             ' returned object.
             Dim oFlow As New CommTaskFlow(Of X)(Me.Self, If(flow Is Nothing, Nothing, CType(flow.Clone, CommTaskFlow(Of X))))
-            Dim ret As (enCommunicationErrors, SCommunicationError) = oCommBase.SendRestartBroadcast()
+            Dim ret As (enCommunicationErrors, SCommunicationError) = oCommBase.SendResolveCollision()
 
             ' Only one device entry is recorded, for FirstConnectedControlboxInfo. Any other
             ' connected boxes get no per-device result from this command.
@@ -356,7 +356,7 @@ Namespace CommHigh
             oCommBase.GetGlobalParameterImageSize(oConnectedControlboxInfo, bReadEpromSizeFromCB, iEpromSize)
             ' Only a positive size can pass this test. A size of zero or less always returns
             ' COMM_ERR_CANCELLED with ERR_EPROM_SIZE.
-            If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize <> iEpromSize Then
+            If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize = iEpromSize Then
                 Return (enCommunicationErrors.OK, New SCommunicationError(0))
             Else
                 Return (enCommunicationErrors.COMM_ERR_CANCELLED, New SCommunicationError(ECommunicationError.ERR_EPROM_SIZE))
