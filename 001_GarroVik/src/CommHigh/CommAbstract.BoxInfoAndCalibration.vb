@@ -245,9 +245,9 @@ Namespace CommHigh
                                      Optional ByRef flow As CommTaskFlow(Of X) = Nothing) As CommTaskFlow(Of X)
 
             lstCBIDData = New List(Of (clsConnectedControlboxInfo, List(Of IDataElement)))
-            ' The tuple is the single argument handed to the delegate. It carries only the
-            ' read-out and security flags, and this result type has no per-error-code detail.
-            Return ExecuteTaskFlow_T_VList(AddressOf oCommBase.GetCBIDData, New CommTaskControl() With {.SendConnect = CommTaskControl.EConnect.NONE}, (bReadOut, bIgnoreSecurity), lstCBIDData, flow)
+            ' The tuple is the single argument handed to the delegate. It carries the read-out
+            ' and security flags and the filter, and this result type has no per-error-code detail.
+            Return ExecuteTaskFlow_T_VList(AddressOf oCommBase.GetCBIDData, New CommTaskControl() With {.SendConnect = CommTaskControl.EConnect.NONE}, (bReadOut, bIgnoreSecurity, lstCBIDFilter), lstCBIDData, flow)
         End Function
 
         <MethodImpl(MethodImplOptions.Synchronized)>

@@ -415,7 +415,7 @@ Namespace CommHigh
 			End If
 
 			Dim lstCBInfoData As New List(Of IDataElement) 'List of Hex values
-			retVal = GetCBIDData(oConnectedControlboxInfo, New ValueTuple(Of Boolean, Boolean)(True, True), lstCBInfoData)
+			retVal = GetCBIDData(oConnectedControlboxInfo, New ValueTuple(Of Boolean, Boolean, List(Of ECBIDData))(True, True, Nothing), lstCBInfoData)
 
 			Dim lstDiagnosisCBInfoData As New List(Of ObjectData.clsDiagnosisCBInfoData)
 			If Not retVal.Item2.IsError Then

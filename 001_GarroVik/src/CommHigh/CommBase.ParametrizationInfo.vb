@@ -314,15 +314,13 @@ Partial Public Class CommBase
 
 #Region " Methods for CB ID Reading"
 
-    Public Function GetCBIDData(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (Boolean, Boolean), ByRef lstCBIDData As List(Of IDataElement)) As (enCommunicationErrors, SCommunicationError)
+    Public Function GetCBIDData(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (Boolean, Boolean, List(Of ECBIDData)), ByRef lstCBIDData As List(Of IDataElement)) As (enCommunicationErrors, SCommunicationError)
         ' Adapter for callers that only need the element list; the per-packet-code error
         ' dictionary is dropped.
         Dim combinedIDDataAndErrors As (List(Of IDataElement), Dictionary(Of EXCPErrorPacketCode, List(Of ECBIDData))) = (New List(Of IDataElement), New Dictionary(Of EXCPErrorPacketCode, List(Of ECBIDData)))
         lstCBIDData = New List(Of IDataElement)
         Try
-            ' An empty ID list is passed as the third item, so ReadAllIDData gets no explicit
-            ' selection of IDs.
-            Return GetCBIDData(oConnectedControlboxInfo, (parameter.Item1, parameter.Item2, New List(Of ECBIDData)), combinedIDDataAndErrors)
+            Return GetCBIDData(oConnectedControlboxInfo, parameter, combinedIDDataAndErrors)
         Finally
             ' Runs in Finally, so lstCBIDData is never Nothing. If the inner call throws, it stays
             ' the empty list created above.
