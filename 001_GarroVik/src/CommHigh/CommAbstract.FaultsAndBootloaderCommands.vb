@@ -137,7 +137,7 @@ Namespace CommHigh
                                         End If
 
                                     Else
-                                        dictCBIDData.Add(CurrentControlboxInfoTemp, New List(Of IDataElement))
+                                        dictCBIDData(CurrentControlboxInfoTemp) = New List(Of IDataElement)
 
                                     End If
                                 End If
@@ -396,9 +396,9 @@ Namespace CommHigh
                         Result = ResultTemp
                     End If
 
-                    ' When set, the loop stops after the first controlbox, whatever that box's
-                    ' result was.
-                    If taskControl.BreakOnFirstLostDevice Then Exit For
+                    ' When set, the loop stops after the first controlbox whose command did not
+                    ' succeed.
+                    If taskControl.BreakOnFirstLostDevice AndAlso ResultTemp.code <> enCommunicationErrors.OK Then Exit For
 
                 Next
 
