@@ -129,8 +129,9 @@ Partial Public MustInherit Class CommAbstract(Of X)
                     o.Controlbox.IsAlive()
                 End If
 
-                ' values is declared once, outside the loop, and passed ByRef. Whatever the
-                ' command leaves in it is what gets recorded for this box.
+                ' values is declared once, outside the loop, reset for each box and passed ByRef.
+                ' Whatever the command leaves in it is what gets recorded for this box.
+                values = Nothing
                 Dim result = command(o, values)
                 data.Add((o, values))
                 task.AddDevice(result.Item1, result.Item2, o, values)
@@ -167,6 +168,7 @@ Partial Public MustInherit Class CommAbstract(Of X)
                     info.Controlbox.IsAlive()
                 End If
 
+                values = Nothing
                 Dim result = command(info, o, values)
                 data.Add((info, values))
                 task.AddDevice(result.Item1, result.Item2, info, values)
