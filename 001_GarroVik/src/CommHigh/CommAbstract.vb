@@ -206,9 +206,9 @@ Partial Public MustInherit Class CommAbstract(Of X)
                     CloseCOMPortPersistent()
                     bPortNotBusy = False
                 Else
-                    ' This calls CommBase directly, so unlike the OpenCOMPort wrapper it does not
-                    ' clear DontOpenCOMPort, update the GUI or resume the check thread.
-                    oCommBase.OpenCOMPort()
+                    ' This uses the OpenCOMPort wrapper, so DontOpenCOMPort is cleared, the GUI is
+                    ' updated and the check thread is resumed.
+                    OpenCOMPort(True)
                     bPortNotBusy = True
                 End If
             End If
