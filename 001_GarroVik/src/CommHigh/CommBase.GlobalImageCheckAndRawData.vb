@@ -43,6 +43,7 @@ Namespace CommHigh
 				Dim iOldImageLen As Integer = aOldImage.Length, iNewImageLen As Integer = CommData.EpromImage.Length
 
 				If iOldImageLen <> iNewImageLen Then
+					CommData.EpromImage = aOldImage
 					' bDongle only selects which pair of error codes is reported; the check itself
 					' is the same.
 					If Not bDongle Then
