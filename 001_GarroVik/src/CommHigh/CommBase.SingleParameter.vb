@@ -318,6 +318,7 @@ Namespace CommHigh
                         End If
                         Dim byRead() As Byte = New Byte() {}
                         oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, param.Value.Length, bBreak)
+                        bBreak = False
                         If oError.IsError Then
                             returnVal = (enCommunicationErrors.ERR_COMM_COMMUNICATION_VERIFY_SINGLE_PARAMETER, oError)
                             If Not parameter.bBreakAfterError Then
