@@ -450,10 +450,8 @@ Namespace CommHigh
                                 iPType = 0
                         End Select
 
-                        If iPType <> 0 AndAlso GetType(EInternalProductType).GetField(iPType.ToString()).IsDefined(GetType(GenericProductTypeAttribute), False) Then
-                            Exit Select
-                        Else
-                            Continue For
+                        If iPType <> 0 AndAlso [Enum].IsDefined(GetType(EInternalProductType), iPType) AndAlso GetType(EInternalProductType).GetField(iPType.ToString()).IsDefined(GetType(GenericProductTypeAttribute), False) Then
+                            bIsGenericOrEmpty = True
                         End If
 
                     Case enParameterContextType.PV
