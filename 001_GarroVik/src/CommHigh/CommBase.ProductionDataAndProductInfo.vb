@@ -285,6 +285,7 @@ Namespace CommHigh
 
 			If oError.IsError = False AndAlso iResultCodeLen >= 0 Then
 				oBrandingEn = clsConvert.convertByteArray2Int32(bReadByteArray, 0, bReadByteArray.Length, False)
+				If setToCB = True Then oConnectedControlboxInfo.Branding = oBrandingEn
 
 			Else
 
@@ -385,6 +386,8 @@ Namespace CommHigh
 					strInternalProductInfo = ""
 					oError = New SCommunicationError(ECommunicationError.ERR_IO_EXCEPTION_OCCURED, ex)
 				End Try
+			ElseIf oError.IsError = False Then
+				oError = New SCommunicationError(ECommunicationError.ERR_IMAGE_WRONG_DATASIZE)
 			End If
 
 			If oError.IsError = True Then
