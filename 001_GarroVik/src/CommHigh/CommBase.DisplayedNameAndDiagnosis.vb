@@ -57,6 +57,7 @@ Namespace CommHigh
 							' symbol after them are dropped.
 							iDigitValue = CInt(strDigit)
 							lstMergePatternParts.Add(String.Concat(iDigitValue.ToString, ch.ToString))
+							lastCharacter = "-"c
 						ElseIf (ch = "*"c Or ch = "#"c) And Not bDigit2NumberStarted Then
 							iDigitValue = 1
 							If ch <> lastCharacter Then
@@ -189,7 +190,7 @@ Namespace CommHigh
 					Return WriteDisplayedControlboxName(oConnectedControlboxInfo, "", verify)
 				End If
 			Else
-				Return WriteDisplayedControlboxName(oConnectedControlboxInfo, SessionData.getFirmware()?.ActiveParameterSetCollection?.DisplayedControlboxName, verify)
+				Return WriteDisplayedControlboxName(oConnectedControlboxInfo, If(SessionData.getFirmware()?.ActiveParameterSetCollection?.DisplayedControlboxName, ""), verify)
 			End If
 		End Function
 
