@@ -153,7 +153,7 @@ Namespace CommHigh
             Try
                 ' uVolume / 100 is floating division, so 50 gives 0.5, and 65535 * 0.5 = 32767.5.
                 ' CUInt rounds that to even, giving 32768 (&H8000).
-                Dim uNewVolume As UInteger = CUInt(65535 * Math.Min(uVolume / 100, 100))
+                Dim uNewVolume As UInteger = CUInt(65535 * Math.Min(uVolume / 100, 1))
                 ' Same volume for the left and the right channel
                 Dim uNewVolumeAllChannels As UInteger = CUInt(uNewVolume And &HFFFFUL Or uNewVolume << C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE)
                 WaveOutSetVolume(IntPtr.Zero, uNewVolumeAllChannels)
@@ -332,15 +332,14 @@ Namespace CommHigh
                     ' starts with, and the method returns False.
                     If bResult Then
                         If bFastMode Then
-                            ' And does not short-circuit, so every box is still queried. But once
-                            ' one box fails, bNewAliveState stays False, and every later box is
-                            ' marked not alive too. For example, boxes A alive, B dead and C alive
-                            ' give True, False, False, and the method returns False.
-                            bNewAliveState = bNewAliveState And oControlbox.IsOnline()
+                            ' Every box is queried and keeps its own alive state. Once one box
+                            ' fails, bNewAliveState stays False. For example, boxes A alive,
+                            ' B dead and C alive give True, False, True, and the method returns False.
+                            oConnectedControlboxInfoNew.IsControlboxAlive = oControlbox.IsOnline()
                         Else
-                            bNewAliveState = bNewAliveState And oControlbox.IsAlive()
+                            oConnectedControlboxInfoNew.IsControlboxAlive = oControlbox.IsAlive()
                         End If
-                        oConnectedControlboxInfoNew.IsControlboxAlive = bNewAliveState
+                        bNewAliveState = bNewAliveState And oConnectedControlboxInfoNew.IsControlboxAlive
                     End If
 
                     ' Contains uses the type's Equals. Without an override, each new instance
