@@ -248,8 +248,8 @@ Namespace CommHigh
         ''' <param name="bSet">set: default = valve to close; reset: default = valve to open</param>
         Private Function setRelaisAndMosfetChannelPin(bSet As Boolean, oRelaisAndMosfetAddresses As CommData.SRelaisAndMosfetAddresses) As (enCommunicationErrors, SCommunicationError)
 
-            ' Each write below replaces this value, so the caller gets the result of the last
-            ' write made.
+            ' Each write below except the reset writes replaces this value, so the caller gets
+            ' the result of the last non-reset write made.
             Dim oResult = (enCommunicationErrors.OK, New SCommunicationError(Communication.Base.DataTypes.ECommunicationError.SUCCESS))
 
             Dim CurrentPWMValue As Int32 = 0
@@ -284,11 +284,11 @@ Namespace CommHigh
                     ' does.
                     oResult = WriteData(Me.FirstConnectedControlboxInfo, (EDataLocation.eDL_RAM, clsConvert.convertInteger2ByteArray(CurrentPWMValue, 2), oRelaisAndMosfetAddresses.PWMAddress)) 'MOT_PWM_OUT
                 Else
-                    oResult = WriteData(Me.FirstConnectedControlboxInfo, (EDataLocation.eDL_RAM, CType(CommData.SRelaisAndMosfetAddresses.enDrivingDirection.NONE, Byte), oRelaisAndMosfetAddresses.DirectionAddress)) 'Reset MOT_DIR_OUT
+                    WriteData(Me.FirstConnectedControlboxInfo, (EDataLocation.eDL_RAM, CType(CommData.SRelaisAndMosfetAddresses.enDrivingDirection.NONE, Byte), oRelaisAndMosfetAddresses.DirectionAddress)) 'Reset MOT_DIR_OUT
                 End If
             Else
                 'Reset bit if EnableMotCurrentMeasurementAddress cann´ be set
-                oResult = WriteData(Me.FirstConnectedControlboxInfo, (EDataLocation.eDL_RAM, CType(0, Byte), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress))
+                WriteData(Me.FirstConnectedControlboxInfo, (EDataLocation.eDL_RAM, CType(0, Byte), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress))
             End If
 
             Return oResult
