@@ -233,7 +233,7 @@ Partial Public Class CommBase
             Else
                 ' Waits 50 ms between polls, so a dongle that never settles costs about 200 ms in
                 ' total.
-                Threading.Thread.Sleep(C_DONGLEDATA_FILENAME_SIZE)
+                Threading.Thread.Sleep(50)
             End If
         Next
         ' Only an error-free read with state Good counts as connected. IsDongleConnected is
