@@ -117,7 +117,7 @@ Namespace CommHigh
                     ' Major and Minor must each fit in a byte, or CByte throws and the build
                     ' fails. The reader takes byte 2 as the low part and byte 3 as the high part
                     ' of Build.
-                    Array.Copy(New Byte() {CByte(conrev.Major), CByte(conrev.Minor), CByte(conrev.Build And &HF), CByte((conrev.Build And &HF0) >> 8)}, 0, myCommDatatoWriter, iPtr, 4) : iPtr = iPtr + 4 '0.00S
+                    Array.Copy(New Byte() {CByte(conrev.Major), CByte(conrev.Minor), CByte(conrev.Build And &HFF), CByte((conrev.Build And &HFF00) >> 8)}, 0, myCommDatatoWriter, iPtr, 4) : iPtr = iPtr + 4 '0.00S
 
                     'Step 4 : Build number
                     Dim buildnrAsInteger As Integer = 0
@@ -367,17 +367,17 @@ Namespace CommHigh
                     End If
 
                     '*** Displayed  Controlbox name && Filename **
-                    oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.UTF8.GetString(readDongleData, iReadPointer, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_DISPLAYEDCBNAME_SIZE
+                    oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_DISPLAYEDCBNAME_SIZE
 
                     oParsedDongleData.Branding = CType(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, 2, False), enBranding) : iReadPointer += 2
 
                     '*** filename **
-                    oParsedDongleData.FileName = System.Text.Encoding.UTF8.GetString(readDongleData, iReadPointer, C_DONGLEDATA_FILENAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_FILENAME_SIZE
+                    oParsedDongleData.FileName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_FILENAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_FILENAME_SIZE
 
                     '*** Parameterization info : User PC and  time date  **
-                    oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.UTF8.GetString(readDongleData, iReadPointer, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE
+                    oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE
 
-                    oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.UTF8.GetString(readDongleData, iReadPointer, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
+                    oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
 
                     oParsedDongleData.ValidByte = CByte(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, 1, False)) : iReadPointer += 1
 
