@@ -197,7 +197,7 @@ Partial Public Class CommBase
                 If swImage(i) <> swDongleData(i) Then
 
                     '---   (write) verification error   -------------------------------------------------------------------------
-                    CommData.EpromImage = swDongleData
+                    CommData.DongleDataImage = swDongleData
                     VerifyDongleDataUploadCompareCheck = New SCommunicationError(ECommunicationError.DONGLE_COMPARISON_CHECK_FAILED)
                     Exit Function
                 End If
@@ -385,9 +385,10 @@ Partial Public Class CommBase
             Try
                 oConnectedControlboxInfo.Bootloader.Connect()
                 bOK = oConnectedControlboxInfo.Bootloader.GetVersion(oBootloaderInfo)
-                oConnectedControlboxInfo.Bootloader.Disconnect()
             Catch ex As Exception
                 Return New SCommunicationError(ECommunicationError.BOOTLOADER_ERROR, ex)
+            Finally
+                oConnectedControlboxInfo.Bootloader.Disconnect()
             End Try
         End If
         If bOK Then Return New SCommunicationError
@@ -419,7 +420,7 @@ Partial Public Class CommBase
                 If Not oCommError.IsError AndAlso hData >= 0 AndAlso aucData.Length >= 3 Then
                     ' The build number is little-endian in bytes 2 and 3. For example,
                     ' {2,5,0x34,0x12} gives 2.5.4660.
-                    oBLVersion = New System.Version(aucData(0), aucData(1), (CInt(aucData(3)) << 8) + aucData(2))
+                    oBLVersion = New System.Version(aucData(0), aucData(1), If(aucData.Length >= 4, CInt(aucData(3)) << 8, 0) + aucData(2))
                 Else
                     ' When neither read gives usable data, the version is 0.0.0.
                     oBLVersion = New System.Version(0, 0, 0)
