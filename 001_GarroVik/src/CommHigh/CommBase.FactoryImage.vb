@@ -187,7 +187,7 @@ Partial Public Class CommBase
                         End If
                     Next
 
-                    If bMessageError = False Then
+                    If bMessageError = True Then
                         Return (enCommunicationErrors.V850CommitError_UnknownCommitPatternErrorNumber, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownCommitPatternErrorNumber, oBusific))
                     End If
 
@@ -204,7 +204,7 @@ Partial Public Class CommBase
                         If code = enCommunicationErrors.V850CommitError_NoConfig Then
                             oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
                         Else
-                            oResult = (code, New SCommunicationError(CType(ECommunicationError.V850_CommitErrorNoCfg - code, ECommunicationError)))
+                            oResult = (code, New SCommunicationError(CType(ECommunicationError.V850_CommitErrorNoCfg - (enCommunicationErrors.V850CommitError_NoConfig - code), ECommunicationError)))
                         End If
                     Else
                         oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
@@ -247,6 +247,7 @@ Partial Public Class CommBase
             Select Case oConnectedControlboxInfo.Controlbox.DeviceType
                 Case EDevice.DMS : factoryImage = New Communication.LIN.ParameterImage.FactoryParameterDMS
                 Case EDevice.DMD_Inline : factoryImage = New Communication.LIN.ParameterImage.FactoryParameterDMDInline
+                Case Else : Return (enCommunicationErrors.NotSupported_FunctionWorksOnlyForDMSandDMDInline, New SCommunicationError(ECommunicationError.InternApp_NotSupported))
             End Select
 
             ' The first read size comes from the configuration version reported by the box.
