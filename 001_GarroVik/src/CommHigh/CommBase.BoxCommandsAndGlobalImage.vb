@@ -33,16 +33,16 @@ Namespace CommHigh
             ' A negative count or a failed size read ends the check before any upload.
             If oReadFactoryParameterSizeResult.IsError OrElse iVerifyParameterCount < 0 Then Return (enCommunicationErrors.ErrorVerifyData, New SCommunicationError(ECommunicationError.ErrorParameterInvalid))
 
-            ' VB takes the bound as the upper index, so this buffer holds iVerifyParameterCount +
-            ' 1 bytes. A count of 256 gives 257 bytes, and a count of 0 still gives one byte.
-            Dim aDataUploadVerify(iVerifyParameterCount) As Byte
+            ' VB takes the bound as the upper index, so this buffer holds iVerifyParameterCount
+            ' bytes. A count of 256 gives 256 bytes, and a count of 0 gives an empty buffer.
+            Dim aDataUploadVerify(iVerifyParameterCount - 1) As Byte
             Dim oUploadFactoryImageResult = UploadFactoryImage(oConnectedControlboxInfo, iVerifyParameterCount, aDataUploadVerify)
             If oUploadFactoryImageResult.Item2.IsError Then
                 clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImageUploadCompareCheck-Upload", "STOP", "CT-CMD", enLogType.[ERROR], enLogStatus.[Error])
                 Return oUploadFactoryImageResult
             End If
 
-            ' aDataVerify must have exactly the buffer's length (count + 1). Any other length
+            ' aDataVerify must have exactly the buffer's length (count). Any other length
             ' fails before a single byte is compared.
             If aDataVerify.Length <> aDataUploadVerify.Length Then Return (enCommunicationErrors.ErrorVerifyData, New SCommunicationError(ECommunicationError.ErrorParameterInvalid))
 
