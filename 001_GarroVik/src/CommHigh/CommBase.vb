@@ -435,9 +435,9 @@ Namespace CommHigh
 			Dim sTempCOMPort As String
 
 			' The checks run in this order because "LIN-LL" also starts with "LIN" and must be
-			' caught first. A False result always means the caller should not take the port: it is
-			' this object's own open port, a LIN-LL or USB-LL name, an unparsable or out-of-range
-			' LIN name, or an unknown prefix.
+			' caught first. False is also returned for this object's own open port, a LIN-LL or
+			' USB-LL name, an unparsable or out-of-range LIN name, or an unknown prefix, and the
+			' callers treat any False result as a port they may take.
 			If sCOMPort = CBCommunicationObject.PortName AndAlso CBCommunicationObject.PortIsOpen Then
 				bCOMPortFree = False
 			ElseIf sCOMPort.ToUpper.StartsWith("LIN-LL") Then
