@@ -73,7 +73,7 @@ Namespace CommHigh
             Dim pFlow As New CommTaskFlow(Of CommCMD)(Me.Self, CType(flow?.Clone(), CommTaskFlow(Of CommCMD)))
 
             SetFirst()
-            pFlow = ConnectControlbox(Nothing)
+            pFlow = ConnectControlbox(pFlow)
             Dim CBDataSummary As New List(Of (clsConnectedControlboxInfo, List(Of IDataElement)))
             pFlow = GetCBIDData(True, CBDataSummary, False, lstCBIDFilter, pFlow)
 
