@@ -205,7 +205,7 @@ Namespace CommHigh
                     Case enCommunicationErrors.general_exception_error
                         Return (enCommunicationErrors.general_exception_error, New SCommunicationError(ECommunicationError.general_exception_error))
                     Case enCommunicationErrors.file_already_exists
-                        Return (enCommunicationErrors.file_already_exists, New SCommunicationError(ECommunicationError.LIN_bus_error))
+                        Return (enCommunicationErrors.file_already_exists, New SCommunicationError(ECommunicationError.general_failure))
                     Case enCommunicationErrors.communication_error_EnterBootMode
                         Return (enCommunicationErrors.communication_error_EnterBootMode, New SCommunicationError(ECommunicationError.communication_error_EnterBootMode))
                     Case enCommunicationErrors.communication_error_ExitBootMode
@@ -395,7 +395,7 @@ Namespace CommHigh
                     Case enCommunicationErrors.Pilot_verify_failed
                         Return (enCommunicationErrors.Pilot_verify_failed, New SCommunicationError(ECommunicationError.Pilot_verify_failed))
                     Case enCommunicationErrors.Pilot_no_response
-                        Return (enCommunicationErrors.Pilot_no_response, New SCommunicationError(ECommunicationError.sleep_mode_aborted))
+                        Return (enCommunicationErrors.Pilot_no_response, New SCommunicationError(ECommunicationError.general_failure))
                     Case enCommunicationErrors.CAL_NmotorError
                         Return (enCommunicationErrors.CAL_NmotorError, New SCommunicationError(ECommunicationError.CAL_NmotorError))
                     Case enCommunicationErrors.CAL_UmotorError
@@ -423,11 +423,11 @@ Namespace CommHigh
                     Case enCommunicationErrors.CAL_DataMissing
                         Return (enCommunicationErrors.CAL_DataMissing, New SCommunicationError(ECommunicationError.CAL_DataMissing))
                     Case enCommunicationErrors.DB_connection_failed
-                        Return (enCommunicationErrors.DB_connection_failed, New SCommunicationError(ECommunicationError.BinFile_Missing))
+                        Return (enCommunicationErrors.DB_connection_failed, New SCommunicationError(ECommunicationError.general_failure))
                     Case enCommunicationErrors.DB_read_failed
                         Return (enCommunicationErrors.DB_read_failed, New SCommunicationError(ECommunicationError.DB_read_failed))
                     Case enCommunicationErrors.DB_write_failed
-                        Return (enCommunicationErrors.DB_write_failed, New SCommunicationError(ECommunicationError.LIN_bus_error))
+                        Return (enCommunicationErrors.DB_write_failed, New SCommunicationError(ECommunicationError.general_failure))
                     Case enCommunicationErrors.DB_entry_not_found
                         Return (enCommunicationErrors.DB_entry_not_found, New SCommunicationError(ECommunicationError.DB_entry_not_found))
                     Case enCommunicationErrors.DB_entry_locked
@@ -965,7 +965,7 @@ Namespace CommHigh
                 Dim iKount As Integer = 0
                 For Each tmpFlasher As IFlasher In Flasher
                     If TypeOf tmpFlasher.FlashImageParser Is LOGIClinkHexFileParser Then
-                        If DirectCast(tmpFlasher.FlashImageParser, LOGIClinkHexFileParser).LOGIClinkAppHeader.DeviceInterface = EInterface.Unknown Then
+                        If DirectCast(tmpFlasher.FlashImageParser, LOGIClinkHexFileParser).LOGIClinkAppHeader.DeviceInterface <> EInterface.Unknown Then
                             sortedFlasher.Add(tmpFlasher)
                         Else
                             CBUnknown.Add(tmpFlasher)
@@ -1014,6 +1014,7 @@ Namespace CommHigh
                             commErrTmp = enCommunicationErrors.Pilot_failed_timeout
                         End If
                     End If
+                    If commErrTmp <> enCommunicationErrors.OK Then commErr = ErrorMapping(commErrTmp)
                 Else
                     'thats the point where the ControlBOX will be disconnected ... no meaningful error message can be displayed
                     commErr = (enCommunicationErrors.Pilot_failed, New SCommunicationError(ECommunicationError.Pilot_failed))
@@ -1119,6 +1120,7 @@ Namespace CommHigh
 
 
             For Each Item As String In lstFilePath
+                booFlasherWithJosFormat = False
 
                 If (My.Computer.FileSystem.FileExists(Item)) Then
                     ' The extension test ignores dots and case. "image.BIN" and "image.bin" both
@@ -1319,11 +1321,11 @@ Namespace CommHigh
             End Get
         End Property
         ''' <summary>
-        ''' Returns EProductLine.Unknown when entry 0 is not loaded. When it is loaded,
-        ''' AppInfoHeader is read directly.
+        ''' Returns EProductLine.Unknown when entry 0 is not loaded or has no
+        ''' AppInfoHeader.
         ''' </summary>
         Public Function GetFlashImageProductLine() As EProductLine
-            If IsFlashImageFileLoaded Then
+            If IsFlashImageFileLoaded AndAlso Not Flasher(0).FlashImageParser.AppInfoHeader Is Nothing Then
                 Return Flasher(0).FlashImageParser.AppInfoHeader.ProductLine
             End If
             Return DataTypes.EProductLine.Unknown
@@ -1495,7 +1497,7 @@ Namespace CommHigh
         ''' </summary>
         Public Function SetUpDownloadDeviceCountDelegate(ByVal oUpDownloadDeviceCountDelegate As Action(Of Integer, Integer)) As Boolean
             Me.UpDownloadDeviceCountDelegate = oUpDownloadDeviceCountDelegate
-
+            Return True
         End Function
 
 #Region "HW Calib Data"
