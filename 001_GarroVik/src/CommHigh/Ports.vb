@@ -385,10 +385,11 @@ End Class
 
 Public Module LockManager
     Private ReadOnly Locks As New System.Collections.Concurrent.ConcurrentDictionary(Of String, CommBase)
+    Private ReadOnly Names As New System.Collections.Concurrent.ConcurrentDictionary(Of String, String)
 
     Public ReadOnly Property LockNames As List(Of String)
         Get
-            Return Locks.Keys.ToList
+            Return Locks.Keys.Select(Function(h) Names(h)).ToList
         End Get
     End Property
 
@@ -399,6 +400,7 @@ Public Module LockManager
     Public Function GetLock(key As String, sessionData As OBS.ISessionData) As CommBase
         key = key.ToUpper
         Dim hashValue = GetHash(key)
+        Names.TryAdd(hashValue, key)
         ' Under a race, GetOrAdd may run the factory more than once, but only one CommBase is
         ' stored.
         Return Locks.GetOrAdd(hashValue, Function(k) New CommBase(sessionData, key))
