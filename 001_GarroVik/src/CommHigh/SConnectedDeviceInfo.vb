@@ -334,11 +334,11 @@ Public Structure SConnectedDeviceInfo
             Dim oConnectedDeviceInfo_y As SConnectedDeviceInfo = CType(y, SConnectedDeviceInfo)
             ' IDs compare case-insensitively under the invariant culture, so "ab" and "AB" tie.
             iCompare = String.Compare(oConnectedDeviceInfo_x.DeviceID, oConnectedDeviceInfo_y.DeviceID, StringComparison.InvariantCultureIgnoreCase)
-            ' Control box objects count as equal only when they are the same instance; their
+            ' Control box objects order by their identity hash code, so the same instance ties; their
             ' contents are not compared. If either side is Nothing, this step is skipped.
             If (iCompare = 0) And
                 (Not oConnectedDeviceInfo_x.ConnectedControlboxInfo Is Nothing) And
-                (Not oConnectedDeviceInfo_y.ConnectedControlboxInfo Is Nothing) Then iCompare = CType(IIf(oConnectedDeviceInfo_x.ConnectedControlboxInfo Is oConnectedDeviceInfo_y.ConnectedControlboxInfo, 0, -1), Integer)
+                (Not oConnectedDeviceInfo_y.ConnectedControlboxInfo Is Nothing) Then iCompare = RuntimeHelpers.GetHashCode(oConnectedDeviceInfo_x.ConnectedControlboxInfo).CompareTo(RuntimeHelpers.GetHashCode(oConnectedDeviceInfo_y.ConnectedControlboxInfo))
             If iCompare = 0 Then iCompare = String.Compare(oConnectedDeviceInfo_x.DisplayNameAndVersion, oConnectedDeviceInfo_y.DisplayNameAndVersion, StringComparison.InvariantCultureIgnoreCase)
         End If
         Return iCompare
