@@ -38,6 +38,7 @@ Public Structure SControlboxRestriction
     Private Function getVersionRed(ByVal oVersion As Version) As Version
         ' Levels of zero or below are raised to 1 and written back to the field.
         If LevelOfVersionCheck <= 0 Then LevelOfVersionCheck = 1
+        If LevelOfVersionCheck = 1 Then Return New Version(oVersion.Major, 0)
         Return New Version(oVersion.ToString(LevelOfVersionCheck))
     End Function
 
