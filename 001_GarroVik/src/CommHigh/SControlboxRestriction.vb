@@ -23,6 +23,7 @@ Public Structure SControlboxRestriction
     Private Function getVersionRed(oVersion As Version) As Version
         '  in case of wrong setting
         If Me.LevelOfVersionCheck <= 0 Then Me.LevelOfVersionCheck = 1
+        If Me.LevelOfVersionCheck = 1 Then Return New Version(oVersion.Major, 0)
         Return New Version(oVersion.ToString(Me.LevelOfVersionCheck))
     End Function
 
