@@ -430,6 +430,7 @@ Namespace CommHigh
                         bInvalidBranding = True
                         updateCommStatusInfo(New SConnectedDeviceInfo(False, EDeviceConnectionType.NONE, "") With {.InvalidBranding = True})
                     End If
+                    If bInvalidBranding AndAlso oCBConnectionState = enConnectionState.Disconnected Then SetCBConnectionState(enConnectionState.GotoDisconnect)
                 End If
 
                 Return True
@@ -477,6 +478,7 @@ Namespace CommHigh
                         bInvalidBranding = True
                         updateCommStatusInfo(New SConnectedDeviceInfo(False, EDeviceConnectionType.NONE, "") With {.InvalidBranding = True})
                     End If
+                    If bInvalidBranding AndAlso oCBConnectionState = enConnectionState.Disconnected Then SetCBConnectionState(enConnectionState.GotoDisconnect)
                 End If
                 Return True
             Else
@@ -1044,9 +1046,8 @@ Namespace CommHigh
 
         Public ReadOnly Property IsContinuousCBCallbackThreadRunning As Boolean
             Get
-                ' Only a missing or aborted thread counts as not running. A thread that ended
-                ' normally still reports True while its reference is kept.
-                If ContinuousCBCallbackThreadThread Is Nothing OrElse ContinuousCBCallbackThreadThread.ThreadState = ThreadState.Aborted Then
+                ' A missing, aborted or finished thread counts as not running.
+                If ContinuousCBCallbackThreadThread Is Nothing OrElse ContinuousCBCallbackThreadThread.ThreadState = ThreadState.Aborted OrElse Not ContinuousCBCallbackThreadThread.IsAlive Then
                     Return False
                 Else
                     Return True
