@@ -129,7 +129,7 @@ Namespace CommHigh
         If oController.createNewCleanPSC(out_oFirmware, False) Then
           oParameterSetCollection = out_oFirmware.ActiveParameterSetCollection
         Else
-          oRes = enCommunicationErrors.ER_UNKNOWN_ERROR
+          Return (enCommunicationErrors.ER_UNKNOWN_ERROR, New SCommunicationError(ECommunicationError.ER_UNDEFINED_ERROR))
         End If
       Else
         Return (enCommunicationErrors.ER_UNKNOWN_ERROR, New SCommunicationError(ECommunicationError.ER_UNDEFINED_ERROR))
@@ -149,7 +149,7 @@ Namespace CommHigh
           End If
         End If
         If oRes = enCommunicationErrors.OK Then
-          Dim oCurrDate As String = Now().ToString("yyyy-MM-dd HH: mm : ss")
+          Dim oCurrDate As String = Now().ToString("yyyy-MM-dd HH:mm:ss")
           If oFWPlatform = EFirmwareFamily.BasicSFamily Or oFWPlatform = EFirmwareFamily.LOGICdriveFamily Then
             oParameterSetCollection.ToolTip = "PSC uploaded @ " & oCurrDate
             oParameterSetCollection.DisplayedControlboxName = strCustomControlboxName
