@@ -728,15 +728,15 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 End If
                 ' Trimming NUL removes the zero padding, so an all-zero field reads back as an
                 ' empty string.
-                oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.UTF8.GetString(btImage, iPos, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(New Char() {ChrW(0)})
+                oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btImage, iPos, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(New Char() {ChrW(0)})
                 iPos += C_DONGLEDATA_DISPLAYEDCBNAME_SIZE
                 oParsedDongleData.Branding = CType(convertByteArray2Int32(btImage, iPos, 2, False), enBranding)
                 iPos += 2
-                oParsedDongleData.FileName = System.Text.Encoding.UTF8.GetString(btImage, iPos, C_DONGLEDATA_FILENAME_SIZE).Trim(New Char() {ChrW(0)})
+                oParsedDongleData.FileName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btImage, iPos, C_DONGLEDATA_FILENAME_SIZE).Trim(New Char() {ChrW(0)})
                 iPos += C_DONGLEDATA_FILENAME_SIZE
-                oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.UTF8.GetString(btImage, iPos, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(New Char() {ChrW(0)})
+                oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btImage, iPos, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(New Char() {ChrW(0)})
                 iPos += C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE
-                oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.UTF8.GetString(btImage, iPos, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(New Char() {ChrW(0)})
+                oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btImage, iPos, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(New Char() {ChrW(0)})
                 iPos += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
                 oParsedDongleData.ValidByte = CType(convertByteArray2Int32(btImage, iPos, 1, False), Byte)
                 iPos += 1
