@@ -165,6 +165,8 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim iRet As enCommunicationErrors = enCommunicationErrors.NoError
         Dim iDongleDataImage_Size As Integer = C_DONGLEDATASIZE_REV0
         Dim DongleDataImage() As Byte = Me.DongleDataImage
+        If (DongleDataImage Is Nothing) OrElse (DongleDataImage.Length = 0) Then Return enCommunicationErrors.ControlboxNotAvailableForPreMounted
+        iDongleDataImage_Size = DongleDataImage.Length
 
         If ((oConnectedControlboxInfo.IsInitialized = False) Or (Me.IsCOMPortOpen = False)) Then
             Return enCommunicationErrors.ControlboxNotAvailableForPreMounted
@@ -174,7 +176,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             'error! Controlbox not connected
             If (oConnectedControlboxInfo.IsControlboxAlive = False) Then Return enCommunicationErrors.ControlboxNotAvailableForPreMounted
 
-            ' Success only when the box reports exactly C_DONGLEDATASIZE_REV0 bytes written. Any
+            ' Success only when the box reports exactly the image length written. Any
             ' other count maps to ControlboxNotAvailableForPreMounted.
             If (oConnectedControlboxInfo.Controlbox.Write(IControlBox.EnumDataLocation.NVR, DongleDataImage, 83, iDongleDataImage_Size, Nothing) = iDongleDataImage_Size) Then
                 iRet = enCommunicationErrors.NoError
@@ -497,12 +499,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' Images not enabled at this index return ControlboxNotAvailableForBootdownload, but the
         ' reinit below still runs.
         If (Me(iIndex)) Then 'flashing activated
-            Me.CommunicationHelper.Flasher(iIndex).CBCommunicationObject = Me.CBCommunicationObject 'set the communication object
             'Check if Controlbox is alive
             Me.checkCBIsAlive(oConnectedControlboxInfo, False, EnumDeviceClass.EMPTY)
 
             Dim iFlashRet As enFlashToolErrors
             If (Me.CBCommunicationObject Is Nothing) Then Me.initControlboxOpenPort(False, EnumDeviceClass.EMPTY, False)
+            Me.CommunicationHelper.Flasher(iIndex).CBCommunicationObject = Me.CBCommunicationObject 'set the communication object
 
             If (oConnectedControlboxInfo.IsInitialized = True) Then
                 oConnectedControlboxInfo.Controlbox.Connect()
