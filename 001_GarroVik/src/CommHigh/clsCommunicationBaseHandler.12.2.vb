@@ -96,7 +96,7 @@ Namespace CommHigh
 
     Public Function setFlashFirmwareInfoDelegate(oFlashInfoDelegate As delegateFlashToolInfoUpdate, ByVal iIndex As Integer) As Boolean
 
-      If Not Me.IsFlashImageFileLoaded Then
+      If Not Me.IsFlashImageFileLoaded(iIndex) Then
         Return False
       End If
 
@@ -392,7 +392,7 @@ Namespace CommHigh
 
       If EpromImage IsNot Nothing AndAlso
          (iImageSize > 0 And
-         EpromImage.Length <> iImageSize) Then
+         EpromImage.Length = iImageSize) Then
         Return enCommunicationErrors.OK
       Else
         Return enCommunicationErrors.EPROM_IMAGE_LENGTH_WRONG
@@ -601,7 +601,11 @@ Namespace CommHigh
       ' one. The per-box codes go to the error dictionary.
       Dim iErrorCodeOverall As enCommunicationErrors = enCommunicationErrors.OK
       dictMetadata = New Dictionary(Of clsConnectedControlboxInfo, List(Of clsMetadataElement))
-      dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
+      If dictConnectedControlboxInfoWithErrors Is Nothing Then
+        dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
+      Else
+        dictConnectedControlboxInfoWithErrors.Clear()
+      End If
       For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
         Dim lstMetadata As List(Of clsMetadataElement) = New List(Of clsMetadataElement)
         Dim iErrorCode As enCommunicationErrors = uploadMetadataFromCB(oConnectedControlboxInfo, lstMetadata)
@@ -803,7 +807,11 @@ Namespace CommHigh
 
       Dim bOut As Boolean = True
       dictVersionInfo = New Dictionary(Of clsConnectedControlboxInfo, Version)
-      lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+      If lstConnectedControlboxInfoWithErrors Is Nothing Then
+        lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+      Else
+        lstConnectedControlboxInfoWithErrors.Clear()
+      End If
       For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
         ' A box whose read fails still gets an entry, holding whatever the read left in
         ' versionToRead. That starts as an empty Version, 0.0.
