@@ -301,7 +301,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         Try
             Array.Copy(aDataWrite, 0, data, 0, aDataWrite.Length)
-            iWrittenBytes = writeIDDataLowLevel(oConnectedControlboxInfo, oCBID, aDataWrite)
+            iWrittenBytes = writeIDDataLowLevel(oConnectedControlboxInfo, oCBID, data)
 
         Catch ex As Exception
             iWrittenBytes = -1
@@ -340,7 +340,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         Dim dictConnectedControlboxInfoWithResult As New Dictionary(Of clsConnectedControlboxInfo, _
                                                                       Integer)
-        lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+        If lstConnectedControlboxInfoWithErrors Is Nothing Then
+            lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+        End If
 
 
         For Each oItem In lstConnectedControlboxInfo
