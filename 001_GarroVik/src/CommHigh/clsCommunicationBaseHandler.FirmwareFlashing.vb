@@ -145,6 +145,7 @@ Namespace CommHigh
 
 				If CBCommunicationObject Is Nothing Then
 					Call Me.initControlboxOpenPort(False, CType(0, EDeviceClasses), False)
+					Me.CommunicationHelper.Flasher(iIndex).CBCommunicationObject = CBCommunicationObject
 				End If
 
 				If oConnectedControlboxInfo.IsControlboxInitialized Then
@@ -608,7 +609,7 @@ Namespace CommHigh
 			End Get
 		End Property
 		Public Function getFlashImageProductLine() As EProductLine
-			If Me.IsFlashImageFileLoaded Then
+			If Me.IsFlashImageFileLoaded AndAlso Not Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader Is Nothing Then
 				Return Me.CommunicationHelper.Flasher(0).FlashImageParser.AppInfoHeader.ProductLine
 			Else
 				Return CType(0, EProductLine)
