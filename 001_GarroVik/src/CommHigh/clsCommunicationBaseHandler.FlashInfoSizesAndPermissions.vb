@@ -126,6 +126,7 @@ Namespace CommHigh
         End Function
         Public Function setUpDownloadDeviceCounteDelegate(oUpDownloadDeviceCounteDelegate As Action(Of Integer, Integer)) As Boolean
             Me.UpDownloadDeviceCounteDelegate = oUpDownloadDeviceCounteDelegate
+            Return True
         End Function
 
         Private Function readFactoryParameterSize(oConnectedControlboxInfo As clsConnectedControlboxInfo) As Integer
@@ -406,7 +407,7 @@ Namespace CommHigh
             Dim bIsGenericProductType As Boolean = False
 
             'check if current control box has a generic product type
-            If GetType(EInternalProductType).GetField(oConnectedControlboxInfo.Controlbox?.ControlboxVersionInfo.InternalProductType.ToString).IsDefined(GetType(GenericProductTypeAttribute), False) Then
+            If GetType(EInternalProductType).GetField(If(oConnectedControlboxInfo.Controlbox?.ControlboxVersionInfo.InternalProductType.ToString, ""))?.IsDefined(GetType(GenericProductTypeAttribute), False) Then
                 bIsGenericProductType = True
             End If
 
