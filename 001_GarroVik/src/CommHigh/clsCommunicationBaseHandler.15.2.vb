@@ -335,7 +335,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                     oDiagnosisData.ParametrizationUserInfo = strUserInfo
                 End If
 
-                oDiagnosisData.ProductionData = readIDDataParsed(oConnectedControlboxInfo, enCBIDData.DONGLEDATA_PARAMETERIZATIONINFO_DATETIME)
+                oDiagnosisData.ProductionData = readIDDataParsed(oConnectedControlboxInfo, enCBIDData.PRODUCTION_INFORMATION)
                 oDiagnosisData.ProductionRawData = readProductionDataHexString(oConnectedControlboxInfo)
 
                 ' Branding stays -1 unless readIDBrandingParsed assigns a value through its ByRef
