@@ -32,7 +32,11 @@ Namespace CommHigh
 
 			Dim commError As enCommunicationErrors = enCommunicationErrors.OK
 			dictMetadata = New Dictionary(Of clsConnectedControlboxInfo, List(Of clsMetadataElement))
-			dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
+			If (dictConnectedControlboxInfoWithErrors Is Nothing) Then
+				dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
+			Else
+				dictConnectedControlboxInfoWithErrors.Clear()
+			End If
 			For Each oConnectedControlboxInfo In lstConnectedControlboxInfo
 				Dim lstMetadata As New List(Of clsMetadataElement)
 				Dim iTmpCommError As enCommunicationErrors = uploadMetadataFromCB(oConnectedControlboxInfo, lstMetadata)
