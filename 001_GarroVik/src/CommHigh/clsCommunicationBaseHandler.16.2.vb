@@ -82,8 +82,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                                   arrbIDData, EnumXCPErrorPacketCode.No_Packet)
 
 
-        ' If this read fails, the count stays 0 and nothing is added, but FaultEntries is still
-        ' replaced below with an empty list and True is returned.
+        ' If this read fails, False is returned and the previous FaultEntries stay in place.
         If lErr >= 0 Then
             'No check necessary, because Release does only run with FW version 2.0 or higher and this
             'and higher versions do always have this parameter
@@ -169,6 +168,8 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                             lstFaultEntries.Add(ctrlBasedFaultEntry)
                         End If
                     Next
+                Else
+                    Return False
                 End If
             ElseIf nNumberOfFW = 0 Then
                 ' With zero entries, one "no fault" element is added, so a box without faults
@@ -182,6 +183,8 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 DirectCast(oNoFaultEntry, IDataElement).RawData = New Byte() {}
                 lstFaultEntries.Add(oNoFaultEntry)
             End If
+        Else
+            Return False
         End If
         ' This replaces the whole list. Nothing read earlier is merged in.
         oConnectedControlboxInfo.FaultEntries = lstFaultEntries
@@ -544,9 +547,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim lErr As enCommunicationErrors = 0
         dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
         For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
-            ' A False result adds the box with ERR_CANNOT_ERASE_EEPROM. False comes from a failed
+            ' A True result adds the box with ERR_CANNOT_ERASE_EEPROM. False comes from a failed
             ' read as well as from a value other than 1.
-            If Not readHasControlboxEEPROMProcessorBugDataFlashNotErasable(oConnectedControlboxInfo) Then
+            If readHasControlboxEEPROMProcessorBugDataFlashNotErasable(oConnectedControlboxInfo) Then
                 lErr = enCommunicationErrors.ERR_CANNOT_ERASE_EEPROM
                 ' Dictionary.Add throws if the same box appears twice in the list.
                 dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, lErr)
@@ -734,7 +737,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     End Function
 
     Protected Function sendKillIDCodeBootloaderCommand(Optional bReconnectAfterFlash As Boolean = False) As enCommunicationErrors
-        Return sendKillIDCodeBootloaderCommand(Me.FirstConnectedControlboxInfo, False)
+        Return sendKillIDCodeBootloaderCommand(Me.FirstConnectedControlboxInfo, bReconnectAfterFlash)
     End Function
 
 #End Region
