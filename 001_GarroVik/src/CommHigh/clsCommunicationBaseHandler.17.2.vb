@@ -186,11 +186,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                             End If
 
                             ' convert calculated shunt calibration factor into reversed hex value string and check factor to be not wider than 2 Byte (valid values are from 0x8001 to 0x7FFF)
-                            strCalibFactorHEX = CInt(strCalibFactor).ToString("X4")
+                            Dim intCalibFactor As Integer = CInt(strCalibFactor)
+                            strCalibFactorHEX = (intCalibFactor And &HFFFF).ToString("X4")
                             ' Only the result is set here and the loop goes on. The string is
                             ' still patched and logged for this channel, and the loop is left at
                             ' the check further down.
-                            If strCalibFactorHEX.Length > 4 Then
+                            If intCalibFactor < -&H7FFF OrElse intCalibFactor > &H7FFF Then
                                 eResult = enCommunicationErrors.ERR_OutOfRange
                             End If
 
@@ -251,6 +252,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                             setRelaisAndMosfetChannelPin(False, oRelaisAndMosfetAddresses)
                         End If
                     End Try
+                    If eResult <> enCommunicationErrors.Success Then
+                        Exit For
+                    End If
                 Next intChannelIndex
             Catch ex As Exception
                 ' Any exception ends up here, for example from a non-numeric channel, the formula
@@ -321,11 +325,13 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 eResult = writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, Garrovik.Tools.Utilities.clsConvert.convertInteger2ByteArray(intPWM, 2), oRelaisAndMosfetAddresses.PWMAddress)
             Else
                 ' Reset driving direction to none
-                eResult = writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, CByte(SRelaisAndMosfetAddresses.enDrivingDirection.NONE), oRelaisAndMosfetAddresses.DirectionAddress)
+                writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, CByte(SRelaisAndMosfetAddresses.enDrivingDirection.NONE), oRelaisAndMosfetAddresses.DirectionAddress)
+                ' Reset enable PIN to 0
+                writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, CByte(0), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
             End If
         Else
             ' Reset enable PIN to 0
-            eResult = writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, CByte(0), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
+            writeDataToCB(Me.FirstConnectedControlboxInfo, Communication.IControlBox.EnumDataLocation.Eeprom, CByte(0), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
         End If
 
         Return eResult
