@@ -400,7 +400,7 @@ Namespace CommHigh
                     oConnectedControlboxInfo.setControlboxIDData(CType(eVal, ECBIDData), bufBinaryList)
                 End If
 
-                If iReadOutErrorCode <> EXCPErrorPacketCode.UNKNOWN_ERROR OrElse [Enum].IsDefined(GetType(EXCPErrorPacketCode), iReadOutErrorCode) Then
+                If iReadOutErrorCode <> EXCPErrorPacketCode.UNKNOWN_ERROR AndAlso [Enum].IsDefined(GetType(EXCPErrorPacketCode), iReadOutErrorCode) Then
                     If Not dictFailedToReadIDs.ContainsKey(iReadOutErrorCode) Then
                         dictFailedToReadIDs.Add(iReadOutErrorCode, New List(Of ECBIDData))
                     End If
@@ -448,7 +448,14 @@ Namespace CommHigh
                     If Not oConnectedControlboxInfo.WrongCBBranding Then
                         Dim listData As List(Of GarroVik.CBCommunicationDataElement.IDataElement)
 
-                        listData = getCBIDData(oConnectedControlboxInfo, bReadOut, bIgnoreSecurity, lstCBIDFilter, dictFailedToReadIDsAll)
+                        Dim dictFailedToReadIDs As Dictionary(Of EXCPErrorPacketCode, List(Of ECBIDData)) = Nothing
+                        listData = getCBIDData(oConnectedControlboxInfo, bReadOut, bIgnoreSecurity, lstCBIDFilter, dictFailedToReadIDs)
+                        For Each oFailed As KeyValuePair(Of EXCPErrorPacketCode, List(Of ECBIDData)) In dictFailedToReadIDs
+                            If Not dictFailedToReadIDsAll.ContainsKey(oFailed.Key) Then
+                                dictFailedToReadIDsAll.Add(oFailed.Key, New List(Of ECBIDData))
+                            End If
+                            dictFailedToReadIDsAll(oFailed.Key).AddRange(oFailed.Value)
+                        Next
 
                         If Not dictConnectedControlboxInfoAndData.ContainsKey(oConnectedControlboxInfo) Then
                             dictConnectedControlboxInfoAndData.Add(oConnectedControlboxInfo, listData)
