@@ -564,6 +564,7 @@ Namespace CommHigh
                 eErrCode = DirectCast(oConnectedControlboxInfo.Bootloader, IDevice).Connect
                 If False = eErrCode.IsError Then
                     eErrCode = oConnectedControlboxInfo.Bootloader.StartApplication
+                    If eErrCode.IsError Then EErr = enCommunicationErrors.Reprogramming_InitDiagnosticCommand_Failure
                 Else
                     EErr = enCommunicationErrors.Bootloader_ConnectError
                 End If
