@@ -206,7 +206,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             ' Maps a 0 to 100 scale onto the 16-bit range of one channel. For example, 100 gives
             ' 65535, and 50 gives 32767.5, which CUInt rounds half to even to 32768.
-            uiVolume_Left = CUInt(65535 * Math.Min(uVolume / 100.0, 100.0))
+            uiVolume_Left = CUInt(65535 * Math.Min(uVolume / 100.0, 1.0))
             uiVolume_Right = uiVolume_Left
 
             uiVolume = CUInt(uiVolume_Left And &HFFFF)
@@ -804,6 +804,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 strCBVersion = readAndGetConnectedControlboxVersionInfo(oConnectedControlboxInfo, strFullVersion)
                 ' Add throws ArgumentException if the same info appears twice by key equality.
                 dictReadVersion.Add(oConnectedControlboxInfo, strCBVersion)
+                dictConfigVersion.Add(oConnectedControlboxInfo, strFullVersion)
 
             Next
 
