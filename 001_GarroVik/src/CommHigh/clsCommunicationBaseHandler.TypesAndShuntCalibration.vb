@@ -676,6 +676,10 @@ Namespace CommHigh
                                 setRelaisAndMosfetChannelPin(False, oRelaisAndMosfetAddresses)
                             End If
                         End Try
+
+                        If iRetVal <> enCommunicationErrors.OK Then
+                            Exit For
+                        End If
                     Next
                 Catch ex As Exception
                     ' Any exception in the loop, such as a CInt on a non-numeric channel or
@@ -755,12 +759,12 @@ Namespace CommHigh
                 Else
                     ' If the direction write failed, the direction is reset to 0 and the PWM is
                     ' left unwritten.
-                    iRetval = writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, CByte(0), oRelaisAndMosfetAddresses.DirectionAddress)
+                    writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, CByte(0), oRelaisAndMosfetAddresses.DirectionAddress)
                 End If
             Else
-                ' If the enable write failed, the enable address is written with 0, and that
-                ' write's result is returned.
-                Return writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, CByte(0), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
+                ' If the enable write failed, the enable address is written with 0, and the
+                ' failed enable write's result is returned.
+                writeDataToCB(FirstConnectedControlboxInfo, Base.CB.DataTypes.EDataLocation.NONE, CByte(0), oRelaisAndMosfetAddresses.EnableMotCurrentMeasurementAddress)
             End If
 
             Return iRetval
