@@ -603,7 +603,7 @@ Namespace CommHigh
         ''' </param>
         ''' <returns></returns>
         Protected Function checkCBIsAlive(ByVal lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo), Optional ByRef bFastMode As Boolean = False, Optional ByVal oLimitCBClassesCheck As EnumDeviceClass = EnumDeviceClass.E_UNDEFINED,
-                                          Optional ByVal bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
+                                          Optional ByVal bBreakOnFirstLostDevice As Boolean = False, Optional ByRef lstAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing, Optional ByRef lstNotAliveControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
 
             checkCBIsAlive = True
             ' Both result lists start empty on every call.
