@@ -69,8 +69,11 @@ Namespace CommHigh
             Else
                 Try
                     CBCommunicationObject.Bootloader.Connect()
-                    bOk = CBCommunicationObject.Bootloader.GetVersion(oBootloaderInfo)
-                    CBCommunicationObject.Bootloader.Disconnect()
+                    Try
+                        bOk = CBCommunicationObject.Bootloader.GetVersion(oBootloaderInfo)
+                    Finally
+                        CBCommunicationObject.Bootloader.Disconnect()
+                    End Try
 
                     ' Mark as successful
                     bOk = True
@@ -103,7 +106,9 @@ Namespace CommHigh
         Protected Function readBLVersion(lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo), ByRef dictBLVersion As Dictionary(Of clsConnectedControlboxInfo, Version), Optional ByVal lstConnectedControlboxInfoWithErrors As List(Of clsConnectedControlboxInfo) = Nothing) As Boolean
             Dim bOK As Boolean = True
 
-            lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+            If lstConnectedControlboxInfoWithErrors Is Nothing Then
+                lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+            End If
             dictBLVersion = New Dictionary(Of clsConnectedControlboxInfo, Version)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim oBLVersion As New Version
