@@ -287,7 +287,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         ' strConfigVersion is filled only after a successful read and parse; otherwise it stays
         ' empty.
         If readDongleDataImage(oConnectedControlboxInfo) = 0 Then
-            oConnectedControlboxInfo.getConnectedDongleVersionInfo(strConfigVersion)
+            readAndGetConnectedDongleVersionInfo = oConnectedControlboxInfo.getConnectedDongleVersionInfo(strConfigVersion)
         End If
     End Function
     Protected Function readDongleDataImage(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As enCommunicationErrors
@@ -406,7 +406,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             oDongleData.ConfigVersion = oVersion
             ' Major and Minor must each fit in a byte. A larger value makes CType throw, and the
             ' Catch below then returns False.
-            Array.Copy(New Byte() {CType(oVersion.Major, Byte), CType(oVersion.Minor, Byte), CType(oVersion.Build And &HF, Byte), CType((oVersion.Build And &HF0) >> 8, Byte)}, 0, btData, iCount, 4)
+            Array.Copy(New Byte() {CType(oVersion.Major, Byte), CType(oVersion.Minor, Byte), CType(oVersion.Build And &HFF, Byte), CType((oVersion.Build And &HFF00) >> 8, Byte)}, 0, btData, iCount, 4)
             iCount += 4
 
             Dim iBuildNr As Integer = 0
