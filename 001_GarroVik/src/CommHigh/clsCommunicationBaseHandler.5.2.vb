@@ -363,7 +363,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                     Else
                         Dim bitcompare As Boolean = False
 
-                        Dim bitRefCode As New BitArray(New Integer() {CType(intErrorCodeFromSrg, Integer)})
+                        Dim bitRefCode As New BitArray(New Integer() {BitConverter.ToInt32(BitConverter.GetBytes(intErrorCodeFromSrg), 0)})
                         Dim enumErrorCode As Communication.ControlBoxXCP.EnumXCPCommitError
 
                         For intBit As Integer = 0 To bitRefCode.Length - 1
