@@ -562,7 +562,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
         If lstConnectedControlboxInfo Is Nothing Then lstConnectedControlboxInfo = Me.ConnectedControlboxInfoList
         Dim bResult As Boolean = True
-        lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+        If lstConnectedControlboxInfoWithErrors Is Nothing Then lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
         ' Controlboxes whose version read fails are left out of dictBLVersion, and the overall
         ' result becomes False.
         dictBLVersion = New Dictionary(Of clsConnectedControlboxInfo, Version)
