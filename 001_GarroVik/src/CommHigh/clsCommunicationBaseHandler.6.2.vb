@@ -159,6 +159,9 @@ Namespace CommHigh
                 If eError <> enCommunicationErrors.NO_ERROR Then
                     eLastError = eError
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, eError)
+                    dictDataRead.Add(oConnectedControlboxInfo, New Byte() {})
+                Else
+                    dictDataRead.Add(oConnectedControlboxInfo, EpromImage)
                 End If
             Next
 
@@ -182,6 +185,7 @@ Namespace CommHigh
 
             Dim eLastError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
             dictConnectedControlboxInfoWithErrors = New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
+            Dim dictDataReadStore As New Dictionary(Of clsConnectedControlboxInfo, Byte())
             For Each kvp As KeyValuePair(Of clsConnectedControlboxInfo, Byte()) In dictDataRead
 
                 Dim eError As enCommunicationErrors = enCommunicationErrors.NO_ERROR
@@ -205,9 +209,13 @@ Namespace CommHigh
                 If eError <> enCommunicationErrors.NO_ERROR Then
                     eLastError = eError
                     dictConnectedControlboxInfoWithErrors.Add(kvp.Key, eError)
+                    dictDataReadStore.Add(kvp.Key, New Byte() {})
+                Else
+                    dictDataReadStore.Add(kvp.Key, EpromImage)
                 End If
             Next
 
+            dictDataRead = dictDataReadStore
             Return eLastError
         End Function
 
