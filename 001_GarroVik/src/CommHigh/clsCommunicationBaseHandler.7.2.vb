@@ -188,15 +188,15 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function readDataFromCB(ByVal aDataReadPrototype() As Byte, ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()), ByVal lngAddress As Long, ByVal intLength As Integer, Optional ByRef dictConnectedControlboxInfoWithErrors As _
         Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing) As enCommunicationErrors
 
-        ' A new dictionary always replaces the caller's, and every box maps to the same prototype
-        ' array instance.
+        ' A new dictionary always replaces the caller's, and every box maps to its own copy of the
+        ' prototype array.
         dictDataRead = New Dictionary(Of clsConnectedControlboxInfo, Byte())
 
         For Each oConnectedControlboxInfo In Me.ConnectedControlboxInfoList
-            dictDataRead.Add(oConnectedControlboxInfo, aDataReadPrototype)
+            dictDataRead.Add(oConnectedControlboxInfo, CType(aDataReadPrototype.Clone(), Byte()))
         Next 'oCB
 
-        Return readDataFromCB(dictDataRead, dictConnectedControlboxInfoWithErrors)
+        Return readDataFromCB(dictDataRead, lngAddress, intLength, dictConnectedControlboxInfoWithErrors)
 
     End Function
 
@@ -272,12 +272,12 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
     Protected Function readDataFromCB(ByVal aDataReadPrototype() As Byte, ByRef dictDataRead As Dictionary(Of clsConnectedControlboxInfo, Byte()), ByVal EDataLocation As IControlBox.EnumDataLocation, ByVal lngAddress As Long, ByVal intLength As Integer, Optional ByRef dictConnectedControlboxInfoWithErrors As _
         Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors) = Nothing) As enCommunicationErrors
 
-        ' Every box maps to the same prototype array instance, and the caller's dictionary is
+        ' Every box maps to its own copy of the prototype array, and the caller's dictionary is
         ' replaced.
         dictDataRead = New Dictionary(Of clsConnectedControlboxInfo, Byte())
 
         For Each oConnectedControlboxInfo In Me.ConnectedControlboxInfoList
-            dictDataRead.Add(oConnectedControlboxInfo, aDataReadPrototype)
+            dictDataRead.Add(oConnectedControlboxInfo, CType(aDataReadPrototype.Clone(), Byte()))
         Next 'oCB
 
         Return readDataFromCB(dictDataRead, EDataLocation, lngAddress, intLength, dictConnectedControlboxInfoWithErrors)
