@@ -349,7 +349,8 @@ Namespace CommHigh
                     Dim bErrorBitFound As Boolean = False
                     ' A BitArray built from one Integer holds 32 bits, and index i matches the
                     ' value 1 << i.
-                    Dim oBitArray As New BitArray({CInt(iErrorBitMask)})
+                    Dim oBitArray As New BitArray({BitConverter.ToInt32(BitConverter.GetBytes(iErrorBitMask), 0)})
+                    Dim lFoundBit As Long = 0
                     ' The loop looks for the first set bit that is not one of the four reserved
                     ' flags. If the mask is 0 or holds only reserved bits, the result is
                     ' ERROR_CB_COMMIT_GENERAL_ERROR.
@@ -362,6 +363,7 @@ Namespace CommHigh
                                 Case ControlBoxXCP.EXCPCommitErrors.EXCP_ERR_RESERVED_40
                                 Case Else
                                     bErrorBitFound = True
+                                    lFoundBit = 1L << i
                                     Exit For
                             End Select
                         End If
@@ -369,11 +371,11 @@ Namespace CommHigh
                     If Not bErrorBitFound Then
                         Return enCommunicationErrors.ERROR_CB_COMMIT_GENERAL_ERROR
                     End If
-                    ' x And -x keeps only the lowest set bit of the whole mask. For example, a
-                    ' mask of 12 (binary 1100) gives 4.
-                    Dim cnDefinedError As enCommunicationErrors = CType(iErrorBitMask And -iErrorBitMask, enCommunicationErrors)
+                    ' The bit found by the loop above is used. For example, bit index 2
+                    ' gives 4.
+                    Dim cnDefinedError As enCommunicationErrors = CType(lFoundBit, enCommunicationErrors)
                     ' The commit error code is CB_COMMIT_ERROR_BASE minus that bit. For example, a
-                    ' lowest bit of 4 gives CB_COMMIT_ERROR_BASE - 4.
+                    ' bit of 4 gives CB_COMMIT_ERROR_BASE - 4.
                     cnDefinedError = CType(enCommunicationErrors.CB_COMMIT_ERROR_BASE - cnDefinedError, enCommunicationErrors)
                     ' If the result is not a named member of enCommunicationErrors, the generic
                     ' CB_COMMIT_ERROR is returned instead.
@@ -724,7 +726,7 @@ Namespace CommHigh
 
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
 
-                Dim iDataRead As Byte() = New Byte() {}
+                Dim iDataRead As Byte() = If(aDataReadPrototype Is Nothing, New Byte() {}, New Byte(aDataReadPrototype.Length - 1) {})
 
                 Dim enErrorCurrent As enCommunicationErrors = Me.readFactoryDataFromCB(oConnectedControlboxInfo, iDataRead)
                 If enErrorCurrent <> 0 Then
