@@ -170,16 +170,13 @@ Namespace CommHigh
                 End If
             Next
 
-' The commit condition below mixes And and Or, and And binds tighter. So commit runs when no error
-' was recorded, or when bBreakOnError is set and the list holds more than one parameter, whatever
-' error occurred. Every GoTo lands here, so a break on error still reaches the commit check. With
+' Commit below runs only when no error was recorded. Every GoTo lands here, so a break on error
+' still reaches the commit check. With
 ' an empty list the loop does nothing, oErrorCode stays 0 and commit runs if bCommit is set.
 LoopExit:
 
             'Step 3: Commit
-            If bCommit AndAlso
-                    (bBreakOnError And lstSingleParameterParameterization.Count > 1 Or
-                        oErrorCode = 0) Then
+            If bCommit AndAlso oErrorCode = 0 Then
                 ' The commit result replaces oErrorCode, so a write or verify error recorded above
                 ' is returned only when commit is skipped.
                 oErrorCode = commitSingleParameter(oConnectedControlboxInfo, oParameterType)
@@ -520,6 +517,11 @@ LoopExit:
 
             ' Each box is committed even after an earlier box failed.
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
+
+                'Step 1: Send Connect
+                If bSendConnect Then
+                    connectControlbox(oConnectedControlboxInfo)
+                End If
 
                 'Call Method to commit parameter for single controlbox
                 Dim oSingleCommunicationError As enCommunicationErrors = commitSingleParameter(oConnectedControlboxInfo, oParameterType)
