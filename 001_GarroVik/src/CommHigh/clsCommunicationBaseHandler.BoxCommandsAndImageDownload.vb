@@ -111,10 +111,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 		' A negative size means the size could not be read, and it is reported as
 		' IncompatibleFirmware without any upload.
 		If lengthOfFacotryParemterSpace >= 0 Then
-			' VB sizes an array by its upper bound, so this buffer holds the reported size plus
-			' one byte. A reported size of 256 gives 257 bytes, and the length check below then
-			' requires aDataVerify to be exactly 257 bytes long.
-			Dim aDataRead(lengthOfFacotryParemterSpace) As Byte
+			' VB sizes an array by its upper bound, so the bound is the reported size minus one
+			' and the buffer holds exactly the reported size. A reported size of 256 gives 256
+			' bytes, and the length check below then requires aDataVerify to be exactly 256 bytes long.
+			Dim aDataRead(lengthOfFacotryParemterSpace - 1) As Byte
 			errInternal = uploadFactoryImage(oConnectedControlboxInfo, aDataRead, lengthOfFacotryParemterSpace)
 
 			If errInternal = enCommunicationErrors.OK Then
@@ -374,7 +374,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 				connectControlbox(oConnectedControlboxInfo)
 			End If
 
-			Dim errorInternal As enCommunicationErrors = downloadImage(oConnectedControlboxInfo, bUseImageFileInfo, False, bSendConnect, oCommitErrorResult)
+			Dim errorInternal As enCommunicationErrors = downloadImage(oConnectedControlboxInfo, True, True, bUseImageFileInfo, oCommitErrorResult)
 			LastCommitError = CType((LastCommitError Or oCommitErrorResult), GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors)
 			If errorInternal <> enCommunicationErrors.OK Then
 				errResult = errorInternal
