@@ -26,7 +26,7 @@ Namespace CommHigh
 
             Try
                 Array.Copy(aDataWrite, 0, aDataRead, 0, aDataWrite.Length)
-                iLength = writeIDDataLowLevel(oConnectedControlboxInfo, oCBID, aDataWrite)
+                iLength = writeIDDataLowLevel(oConnectedControlboxInfo, oCBID, aDataRead)
             Catch ex As Exception
                 ' Any exception becomes length -1, so it is reported through the length comparison
                 ' below rather than thrown.
@@ -65,7 +65,7 @@ Namespace CommHigh
         Protected Function writeIDDataLowLevel(ByVal lstConnectedControlboxInfo As System.Collections.Generic.List(Of clsConnectedControlboxInfo), ByVal oCBID As enCBIDData, ByVal aDataWrite As Byte(), Optional ByVal lstConnectedControlboxInfoWithErrors As System.Collections.Generic.List(Of clsConnectedControlboxInfo) = Nothing) As System.Collections.Generic.Dictionary(Of clsConnectedControlboxInfo, Integer)
             Dim dictRet As New System.Collections.Generic.Dictionary(Of clsConnectedControlboxInfo, Integer)
 
-            lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
+            If lstConnectedControlboxInfoWithErrors Is Nothing Then lstConnectedControlboxInfoWithErrors = New List(Of clsConnectedControlboxInfo)
 
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
                 Dim iLength As Integer = writeIDDataLowLevel(oConnectedControlboxInfo, oCBID, aDataWrite)
@@ -215,10 +215,10 @@ Namespace CommHigh
 
             ' Create Image-based or DB-based display
             Dim oControlbox As clsControlbox = Me.SessionData.getControlbox
-            ' The type is checked without dongle. On a mismatch, a controlbox matching the
-            ' connected device type replaces the session one.
+            ' The type is checked without dongle. On a mismatch or without a session controlbox, a
+            ' controlbox matching the connected device type replaces the session one.
             Dim iCorrectResult As Integer = Me.isCorrectControlboxSetForCBComm(oConnectedControlboxInfo, bUseImageFileInfo, False)
-            If iCorrectResult <> enCommunicationErrors.NONE Then
+            If iCorrectResult <> enCommunicationErrors.NONE OrElse oControlbox Is Nothing Then
                 Dim controlbox As clsControlbox = Me.SessionData.getControlbox(oConnectedControlboxInfo.DeviceType, False)
 
                 ' With no matching controlbox, the cached short info string is returned, the same
