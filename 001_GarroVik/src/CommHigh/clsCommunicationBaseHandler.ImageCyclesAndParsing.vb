@@ -235,6 +235,8 @@ Namespace CommHigh
                 If lastDataReadError <> CType(0, enCommunicationErrors) Then
                     lastError = lastDataReadError
                     dictConnectedControlboxInfoWithErrors.Add(oConnectedControlboxInfo, lastDataReadError)
+                Else
+                    dictDataRead.Add(oConnectedControlboxInfo, Me.EpromImage)
                 End If
             Next
 
@@ -393,6 +395,7 @@ Namespace CommHigh
             If lastError = CType(0, enCommunicationErrors) Then
                 'Compare Array
                 If btEpromImageBup.Length <> Me.EpromImage.Length Then
+                    Me.EpromImage = btEpromImageBup
                     If Not bDongle Then
                         Return enCommunicationErrors.USM_Port_ERROR_VERIFY_FAILED
                     Else
