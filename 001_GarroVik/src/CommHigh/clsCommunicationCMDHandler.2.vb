@@ -981,12 +981,14 @@ Namespace CommHigh
 
                     strProductID = "Network Serial: " & device.Controlbox.ControlboxVersionInfo.NetworkNodeIdentification.ToString()
                     Dim strParameterfile As String = ""
+                    Dim eDeviceErrCode As enCommunicationErrors = enCommunicationErrors.OK_NoERR
                     If readParametrizationInfos(device, strParameterfile) = True Then
-                        eErrCode = uploadMetaData(device, LinkConfig, BT_UserChanged, BT_DateChanged, BT_UserCreator, BT_DateCreator)
+                        eDeviceErrCode = uploadMetaData(device, LinkConfig, BT_UserChanged, BT_DateChanged, BT_UserCreator, BT_DateCreator)
+                        eErrCode = eDeviceErrCode
                     End If
 
                     If dictCBSummary.ContainsKey(device) = False Then
-                        dictCBSummary.Add(device, New SControlboxIDDataSummary(eErrCode, strParameterfile, strProductID, LinkConfig, BT_UserChanged, BT_DateChanged, BT_UserCreator, BT_DateCreator))
+                        dictCBSummary.Add(device, New SControlboxIDDataSummary(eDeviceErrCode, strParameterfile, strProductID, LinkConfig, BT_UserChanged, BT_DateChanged, BT_UserCreator, BT_DateCreator))
                     End If
                 Next
             Else
