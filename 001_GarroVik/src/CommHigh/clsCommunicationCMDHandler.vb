@@ -207,7 +207,7 @@ Namespace CommHigh
 
             ' Two paths. An offline box needs the port opened and the bus searched, while a box
             ' that is already online only goes through the base connect.
-            If Not FirstConnectedControlboxInfo?.Controlbox?.IsOnline() Then
+            If Not If(FirstConnectedControlboxInfo?.Controlbox?.IsOnline(), False) Then
                 ' The port type picks a device class only when the caller did not name one. An
                 ' explicit class is passed through unchanged.
                 If oDetectedDeviceEnumClass = EDeviceClasses.None Then
@@ -1031,18 +1031,20 @@ Namespace CommHigh
                     ' box's version info. No extra read is made for it.
                     strNetworkSerial = "Network Serial: " & oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.NetworkNodeIdentification.ToString
                     Dim strMetaDataString As String = ""
+                    Dim oBoxErrorCode As enCommunicationErrors = 0
 
                     ' Metadata is read only when the parametrization info was read. Otherwise the
                     ' metadata strings stay empty for that box.
                     If readParametrizationInfos(oConnectedControlboxInfo, strMetaDataString) Then
-                        oErrorCode = uploadMetaData(oConnectedControlboxInfo, strLatestFilename, strUserChanged, strDateChanged, strUserCreator, strDateCreator)
+                        oBoxErrorCode = uploadMetaData(oConnectedControlboxInfo, strLatestFilename, strUserChanged, strDateChanged, strUserCreator, strDateCreator)
+                        oErrorCode = oBoxErrorCode
                     End If
 
                     ' The ContainsKey check keeps Dictionary.Add from throwing when the list holds
                     ' the same box info twice. The first entry wins.
                     If Not dictCBSummary.ContainsKey(oConnectedControlboxInfo) Then dictCBSummary.Add(
                         oConnectedControlboxInfo,
-                        New SControlboxIDDataSummary(oErrorCode, strMetaDataString, strNetworkSerial,
+                        New SControlboxIDDataSummary(oBoxErrorCode, strMetaDataString, strNetworkSerial,
                                                      strLatestFilename, strUserChanged, strDateChanged,
                                                      strUserCreator, strDateCreator))
                 Next oConnectedControlboxInfo
