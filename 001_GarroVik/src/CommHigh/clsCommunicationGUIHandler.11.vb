@@ -38,9 +38,9 @@ Partial Public Class clsCommunicationGUIHandler
 
     Friend Shared Function getInstance(oCommunicationHelper As clsCommunicationBaseHelper) As clsCommunicationGUIHandler
 
-        ' Waits at most 50 ms for the lock. Monitor.Exit runs only when TryEnter succeeded,
+        ' Waits for the lock without a time limit. Monitor.Exit runs only when TryEnter succeeded,
         ' because exiting a monitor that is not held throws SynchronizationLockException.
-        Dim bLocked As Boolean = System.Threading.Monitor.TryEnter(padlock0, 50)
+        Dim bLocked As Boolean = System.Threading.Monitor.TryEnter(padlock0, Timeout.Infinite)
         Try
             If oCommunicationHandler Is Nothing Then
                 oCommunicationHandler = New clsCommunicationGUIHandler(oCommunicationHelper)
@@ -144,9 +144,9 @@ Partial Public Class clsCommunicationGUIHandler
     Public Overloads Function initControlbox(oCCThreadHandling As enCCThreadHandling, bFastMode As Boolean, Optional oDetectedDeviceEnumClass As EnumDeviceClass = 0, Optional ByRef bBusCollisionDetected As Boolean = False) As Boolean
         Dim blnRetVal As Boolean = True
         Call pauseCCThreadIfNecessary(oCCThreadHandling)
-        ' The result of the base call is not passed on; this overload always returns True.
+        ' The result of the base call is passed on to the caller.
         SyncLock padlock
-            MyBase.initControlbox(bFastMode, oDetectedDeviceEnumClass, bBusCollisionDetected)
+            blnRetVal = MyBase.initControlbox(bFastMode, oDetectedDeviceEnumClass, bBusCollisionDetected)
         End SyncLock
         Call resumeCCThreadIfNecessary(oCCThreadHandling)
         Return blnRetVal
@@ -492,17 +492,21 @@ Partial Public Class clsCommunicationGUIHandler
 
     Public Overloads Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo), bCloseCOMPort As Boolean) As enCommunicationErrors
         Dim RetVal As enCommunicationErrors
+        Call pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
-            RetVal = disconnectControlbox(lstConnectedControlboxInfo, False)
+            RetVal = disconnectControlbox(lstConnectedControlboxInfo, bCloseCOMPort)
         End SyncLock
+        Call resumeCCThreadIfNecessary(oCCThreadHandling, enConnectionState.GotoDisconnect)
         Return RetVal
     End Function
 
     Public Overloads Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, bCloseCOMPort As Boolean) As enCommunicationErrors
         Dim RetVal As enCommunicationErrors
+        Call pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
-            RetVal = disconnectControlbox(oConnectedControlboxInfo, False)
+            RetVal = disconnectControlbox(oConnectedControlboxInfo, bCloseCOMPort)
         End SyncLock
+        Call resumeCCThreadIfNecessary(oCCThreadHandling, enConnectionState.GotoDisconnect)
         Return RetVal
     End Function
 
