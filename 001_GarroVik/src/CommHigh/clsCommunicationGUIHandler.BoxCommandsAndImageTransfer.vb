@@ -33,16 +33,18 @@ Namespace CommHigh
                 ' lambda cannot use a ByRef parameter. After the wait the local is handed to the
                 ' caller, so the caller's own dictionary is replaced, not added to.
                 Dim dictErrors As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
-                ' Wait returns False after 300000 ms (five minutes). That only ends the wait; the
-                ' task is not cancelled here. A True result means the task has finished, and its
-                ' write to iError is visible on this thread.
-                If Not Task.Run(Sub() iError = MyBase.sendIdentificationDriveCMDAllConnectedControlboxList(dictErrors, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                ' Wait returns False after 300000 ms (five minutes). The task is not cancelled, so
+                ' the lock is then held until it has finished. A True result means the task has
+                ' finished, and its write to iError is visible on this thread.
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.sendIdentificationDriveCMDAllConnectedControlboxList(dictErrors, lstConnectedControlboxInfo))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     ' -255 is the code this class returns when the five-minute wait runs out. It
-                    ' replaces any value the task had set so far.
+                    ' replaces the value the task set.
                     iError = CType(-255, enCommunicationErrors)
                 End If
-                ' This also runs after a timeout. The caller then gets whatever entries the task
-                ' had added when the wait ended, which may be none.
+                ' This also runs after a timeout. The task has finished by then, so the caller
+                ' gets all entries it added.
                 dictConnectedControlboxInfoWithErrors = dictErrors
             End SyncLock
 
@@ -68,7 +70,9 @@ Namespace CommHigh
             SyncLock padlock
                 ' This uses the same wait-and-timeout pattern as the list-wide identification
                 ' call, with no error dictionary for a single box.
-                If Not Task.Run(Sub() iError = MyBase.sendIdentificationDriveCMD(oConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.sendIdentificationDriveCMD(oConnectedControlboxInfo))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -258,7 +262,7 @@ Namespace CommHigh
 
             SyncLock padlock
                 Dim dictErrors As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
-                If Not Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                     ' This follows the single-box download pattern: the
                                     ' flash-progress check runs within the five-minute wait and
                                     ' its result replaces iError. Per-box errors collect in the
@@ -267,7 +271,9 @@ Namespace CommHigh
 
                                     ' check for messages with 'flash successful' and display them to the user
                                     iError = CalcFlashProgress(iError, _oResponseMessage) ' also checks commit response
-                                End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                                End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
                 dictConnectedControlboxInfoWithErrors = dictErrors
@@ -515,7 +521,9 @@ Namespace CommHigh
             SyncLock padlock
                 ' This uses the base overload that takes only bDongle; no control box info or
                 ' image size is passed.
-                If Not Task.Run(Sub() iError = MyBase.uploadImage(FirstConnectedControlboxInfo, bDongle)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.uploadImage(FirstConnectedControlboxInfo, bDongle))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -541,7 +549,9 @@ Namespace CommHigh
             SyncLock padlock
                 ' The base call takes the size before bDongle, the reverse of this method's
                 ' parameter order. -1 is passed unchanged when the caller omits the size.
-                If Not Task.Run(Sub() iError = MyBase.uploadImage(oConnectedControlboxInfo, iVerifyImageSize, bDongle)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.uploadImage(oConnectedControlboxInfo, iVerifyImageSize, bDongle))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -591,7 +601,9 @@ Namespace CommHigh
             SyncLock padlock
                 ' The base uploadLCL receives only the controller here. The uploadAndParseLCL
                 ' overload also passes a control box info.
-                If Not Task.Run(Sub() iError = MyBase.uploadLCL(oController, FirstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.uploadLCL(oController, FirstConnectedControlboxInfo))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
@@ -653,7 +665,9 @@ Namespace CommHigh
             SyncLock padlock
                 ' This is the same upload as uploadLCL, but aimed at the given box. Its result
                 ' decides whether parsing follows.
-                If Not Task.Run(Sub() iError = MyBase.uploadLCL(oController, oConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.uploadLCL(oController, oConnectedControlboxInfo))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
 
@@ -687,7 +701,9 @@ Namespace CommHigh
                 ' bCommit defaults to False and iVerifyImageSize to -1; both are passed on
                 ' unchanged.
                 Dim oCommitError As Communication.Base.CB.ControlBoxXCP.EXCPCommitErrors
-                If Not Task.Run(Sub() iError = MyBase.verifyImage(FirstConnectedControlboxInfo, oCommitError, bCommit, False, iVerifyImageSize)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                Dim oTask As Task = Task.Run(Sub() iError = MyBase.verifyImage(FirstConnectedControlboxInfo, oCommitError, bCommit, False, iVerifyImageSize))
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     iError = CType(-255, enCommunicationErrors)
                 End If
             End SyncLock
