@@ -40,14 +40,16 @@ Namespace CommHigh
 
 				' If the worker throws, Wait rethrows the exception wrapped in an
 				' AggregateException.
-				If Not Task.Run(Sub() oReturnError = verifyImageAllConnectedControlboxList(bCommit, bSendConnect, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oVerifyTask As Task = Task.Run(Sub() oReturnError = verifyImageAllConnectedControlboxList(bCommit, bSendConnect, dictRunResults, lstConnectedControlboxInfo))
+				If Not oVerifyTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
 					' Wait returns False after 5 minutes without stopping the worker. The caller
 					' then gets ThreadTimeout instead of the worker's result.
+					oVerifyTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
-				' This assignment also runs after a timeout, so the caller then gets whatever
-				' entries the worker had added up to that point.
+				' This assignment also runs after a timeout, but only once the worker has
+				' finished, so the caller then gets all entries the worker added.
 				dictConnectedControlboxInfoWithErrors = dictRunResults
 
 			End SyncLock
