@@ -209,7 +209,7 @@ Namespace CommHigh
             pauseCCThreadIfNecessary(oCCThreadHandling)
             Dim eReturnError As enCommunicationErrors
             SyncLock padlock
-                unsetParameter(ErrorPacketInfo, oParameterType, iParameterID, bFirstWrite, bCommit)
+                eReturnError = unsetParameter(ErrorPacketInfo, oParameterType, iParameterID, bFirstWrite, bCommit)
             End SyncLock
             resumeCCThreadIfNecessary(oCCThreadHandling, enConnectionState.Check4Alive)
 
