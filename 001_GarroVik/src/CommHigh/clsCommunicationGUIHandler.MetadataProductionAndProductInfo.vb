@@ -39,6 +39,7 @@ Namespace CommHigh
                     Dim strParamFileNameBackupCurrBMS As String = ""
                     Dim strParamFileNameControlboxCurrBMS As String = ""
                     Dim strBMSStatus As String = ""
+                    oCommunicationError = enCommunicationErrors.OK
 
                     strTypePlateString = "Network Serial: " & oCCInfo.Controlbox.ControlboxVersionInfo.NetworkNodeIdentification.ToString
 
