@@ -172,6 +172,7 @@ Namespace CommHigh
                     ' without a separate read here.
                     strIDData = "Network Serial: " & oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.NetworkNodeIdentification.ToString
                     Dim strParametrizationInfo As String = ""
+                    eErrorcode = 0
                     If readParametrizationInfos(enCCThreadHandling.PAUSEANDRESUME, oConnectedControlboxInfo, strParametrizationInfo) Then
                         eErrorcode = uploadMetaData(enCCThreadHandling.PAUSEANDRESUME, oConnectedControlboxInfo,
                                         strDateCreator, strDateChanged, strUserCreator, strUserChanged, strFilename)
@@ -493,8 +494,6 @@ Namespace CommHigh
                     Catch ex As Exception
                         eErrorCode = enCommunicationErrors.UserInput
                     End Try
-                Else
-                    eErrorCode = enCommunicationErrors.UserInput
                 End If
                 ' Each field is parsed on its own. Any failure sets UserInput, and the remaining
                 ' fields are still checked.
