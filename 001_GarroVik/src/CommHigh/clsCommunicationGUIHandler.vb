@@ -104,7 +104,7 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         ' lock.
         pauseCCThreadIfNecessary(oCCThreadHandling)
         SyncLock padlock
-            MyBase.initControlbox(bFastMode, oDetectedDeviceEnumClass, bBusCollisionDetected)
+            bSuccess = MyBase.initControlbox(bFastMode, oDetectedDeviceEnumClass, bBusCollisionDetected)
         End SyncLock
         resumeCCThreadIfNecessary(oCCThreadHandling)
         Return bSuccess
