@@ -291,7 +291,7 @@ Namespace CommHigh
         Public ReadOnly Property CTFirmwareRevision() As System.Version
             Get
                 If Me.CBVersionInfo.FirmwareVersion IsNot Nothing Then
-                    If ShowSecretLevel Then
+                    If ShowSecretLevel AndAlso Me.CBVersionInfo.FirmwareVersion.Build > -1 Then
                         ' The four-part System.Version constructor throws
                         ' ArgumentOutOfRangeException for any negative component. This branch
                         ' therefore needs a firmware version that has a build number. Example:
@@ -665,10 +665,10 @@ Namespace CommHigh
 
                 ' In every case return a string that visualizes all included controlboxes in case of a TOUCH
                 If Me.Controlbox.DeviceType = EDevice.TOUCH_OCB_30 Then
-                    ' ToString(4) is used only with the secret level shown, so the version needs
-                    ' four components there.
-                    Dim strBLE As String = CStr(IIf(ShowSecretLevel AndAlso CBVersionInfo.BLEFirmwareVersion IsNot Nothing, CBVersionInfo.BLEFirmwareVersion.ToString(4), CBVersionInfo.BLEFirmwareVersion.ToString(3)))
-                    Dim strWIFI As String = CStr(IIf(ShowSecretLevel AndAlso CBVersionInfo.WIFIFirmwareVersion IsNot Nothing, CBVersionInfo.WIFIFirmwareVersion.ToString(4), CBVersionInfo.WIFIFirmwareVersion.ToString(3)))
+                    ' ToString(4) is used only with the secret level shown and a version that has
+                    ' four components.
+                    Dim strBLE As String = If(CBVersionInfo.BLEFirmwareVersion Is Nothing, "", If(ShowSecretLevel AndAlso CBVersionInfo.BLEFirmwareVersion.Revision > -1, CBVersionInfo.BLEFirmwareVersion.ToString(4), CBVersionInfo.BLEFirmwareVersion.ToString(3)))
+                    Dim strWIFI As String = If(CBVersionInfo.WIFIFirmwareVersion Is Nothing, "", If(ShowSecretLevel AndAlso CBVersionInfo.WIFIFirmwareVersion.Revision > -1, CBVersionInfo.WIFIFirmwareVersion.ToString(4), CBVersionInfo.WIFIFirmwareVersion.ToString(3)))
                     If (Me.Controlbox.ControlboxVersionInfo.ProductVariant = EInternalProductVariant.BASIS) Then
                         ' BAS - Variant
                         strShortInfos = Me.CBShortInfoDisplayString & String.Format(" (BT: {0})", strBLE)
@@ -701,8 +701,8 @@ Namespace CommHigh
                             '' In every case return a string that visualizes all included controlboxes in case of a TOUCH
                             If Me.Controlbox.DeviceType = EDevice.TOUCH_OCB_30 Then
                                 '' R > 6.4.0 == All strings with SecretLevel only in LD
-                                Dim strBLE As String = CStr(IIf(ShowSecretLevel AndAlso CBVersionInfo.BLEFirmwareVersion IsNot Nothing, CBVersionInfo.BLEFirmwareVersion.ToString(4), CBVersionInfo.BLEFirmwareVersion.ToString(3)))
-                                Dim strWIFI As String = CStr(IIf(ShowSecretLevel AndAlso CBVersionInfo.WIFIFirmwareVersion IsNot Nothing, CBVersionInfo.WIFIFirmwareVersion.ToString(4), CBVersionInfo.WIFIFirmwareVersion.ToString(3)))
+                                Dim strBLE As String = If(CBVersionInfo.BLEFirmwareVersion Is Nothing, "", If(ShowSecretLevel AndAlso CBVersionInfo.BLEFirmwareVersion.Revision > -1, CBVersionInfo.BLEFirmwareVersion.ToString(4), CBVersionInfo.BLEFirmwareVersion.ToString(3)))
+                                Dim strWIFI As String = If(CBVersionInfo.WIFIFirmwareVersion Is Nothing, "", If(ShowSecretLevel AndAlso CBVersionInfo.WIFIFirmwareVersion.Revision > -1, CBVersionInfo.WIFIFirmwareVersion.ToString(4), CBVersionInfo.WIFIFirmwareVersion.ToString(3)))
                                 If (Me.Controlbox.ControlboxVersionInfo.ProductVariant = EInternalProductVariant.BASIS) Then
                                     '' BAS - Variant
                                     strShortInfos = Me.CBShortInfoDisplayString & String.Format(" (BT: {0})", strBLE)
@@ -725,7 +725,7 @@ Namespace CommHigh
                 End With
 
                 '' Use cached oAdaptive info that way that the caller can define whether to ask or not to ask for adaptive parameter FW version
-                strShortInfos += (New System.Text.StringBuilder(oControlBox.CustomInfo(SessionData.getBranding(Branding)))).ToString()
+                strShortInfos += If(oControlBox Is Nothing, "", (New System.Text.StringBuilder(oControlBox.CustomInfo(SessionData.getBranding(Branding)))).ToString())
                 If strShortInfos.Trim <> "" Then
                     strShortInfos += " " + CTFirmwareRevisionString()
                 Else
