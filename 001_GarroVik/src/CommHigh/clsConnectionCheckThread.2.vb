@@ -684,10 +684,11 @@ Namespace CommHigh
                                                 iRv = 0
                                             End If
                                             ' iRv is zero only when no control box took over
-                                            ' above. A positive iRv (control boxes answered, or
-                                            ' the port could not be reopened) takes the else
-                                            ' branch, so the pass ends in GotoDisconnect and the
-                                            ' next Disconnected pass rebuilds the device list.
+                                            ' above. A positive iRv takes the else branch. If the
+                                            ' control boxes took over, the pass keeps Check4Alive;
+                                            ' if the port could not be reopened, the pass ends in
+                                            ' GotoDisconnect and the next Disconnected pass
+                                            ' rebuilds the device list.
                                             If iRv = 0 AndAlso CommunicationGUIHandler.initBootloader(clsCommunicationGUIHandler.enCCThreadHandling.NONE, EnumBootloaderClass.BTL_USB_MULTIDEVICE) Then
                                                 If Not IsCBCommunicationPaused Then
                                                     Dim oSConnectedDeviceInfoList As New List(Of SConnectedDeviceInfo)
@@ -699,7 +700,7 @@ Namespace CommHigh
                                                     updateCommStatusInfo(oSConnectedDeviceInfoList)
                                                 End If
                                             Else
-                                                bDeviceNotAvailable = True
+                                                If oPreCBState <> enDeviceConnectionType.CONTROLBOX Then bDeviceNotAvailable = True
                                             End If
                                         ElseIf Not CommunicationGUIHandler.IsUSB2LogicDriveConverterConnected OrElse (CommunicationGUIHandler.FirstConnectedControlboxInfo.HasBootloaderInf AndAlso Not CommunicationGUIHandler.FirstConnectedControlboxInfo.Bootloader.BootloaderVersionInfo.MultiDeviceSupport) Then
                                             If CommunicationGUIHandler.isBootloaderAlive() Then
@@ -822,7 +823,7 @@ Namespace CommHigh
         Public Sub stopContinuousCBCallbackThread(Optional ByVal bDontStartCBCheckThread As Boolean = False)
             ExitContinuousCBCallbackThread = True
             If ContinuousCBCallbackThreadThread IsNot Nothing Then
-                While ContinuousCBCallbackThreadThread.ThreadState <> Threading.ThreadState.Stopped
+                While (ContinuousCBCallbackThreadThread.ThreadState And Threading.ThreadState.Stopped) = 0
                     Utilities.clsTools.waitMS(200)
                 End While
             End If
@@ -846,9 +847,8 @@ Namespace CommHigh
 
         Public ReadOnly Property IsContinuousCBCallbackThreadRunning As Boolean
             Get
-                ' Only Nothing or Aborted gives False. A thread that ended normally (Stopped)
-                ' still reports True.
-                If ContinuousCBCallbackThreadThread Is Nothing OrElse ContinuousCBCallbackThreadThread.ThreadState = Threading.ThreadState.Aborted Then
+                ' Nothing or a thread that is no longer alive (ended or aborted) gives False.
+                If ContinuousCBCallbackThreadThread Is Nothing OrElse Not ContinuousCBCallbackThreadThread.IsAlive Then
                     IsContinuousCBCallbackThreadRunning = False
                 Else
                     IsContinuousCBCallbackThreadRunning = True
@@ -922,7 +922,7 @@ Namespace CommHigh
                                 CommunicationGUIHandler.initControlbox(clsCommunicationGUIHandler.enCCThreadHandling.NONE, EnumDeviceClass.DEVICECLASS_CLASS_DONTCARE)
                                 Select Case CommunicationGUIHandler.getConnectedDeviceType(False)
                                     Case EnumDevice.DEVICE_BOOTLOADER
-                                        oConnectedDeviceInfo = New clsConnectedDeviceInfo(EnumDeviceOperatingMode.OPMODE_XCP, oConnectControlboxFW)
+                                        oConnectedDeviceInfo = New clsConnectedDeviceInfo(EnumDeviceOperatingMode.OPMODE_BOOTLOADER, oConnectControlboxFW)
                                         eThStatus = EnumContinuousCBCallbackState.InvokeCallbackDelegate
                                         ContinuousCBCallbackWorkingFlag = False
                                         ContinuousCBCallbackWorkingFinishedFlag = False
