@@ -1652,9 +1652,9 @@ Public Class clsConnectionCheckThread
 
     Public ReadOnly Property IsContinuousCBCallbackThreadRunning As Boolean
         Get
-            ' Requires a thread to have been created. Every state other than Aborted, including
-            ' Stopped, reads as running.
-            If ContinuousCBCallbackThreadThread.ThreadState = System.Threading.ThreadState.Aborted Then
+            ' Reads as running only while a thread exists and is alive. Without a thread, or once
+            ' it has stopped or was aborted, it reads as not running.
+            If ContinuousCBCallbackThreadThread Is Nothing OrElse Not ContinuousCBCallbackThreadThread.IsAlive Then
                 Return False
             Else
                 Return True
@@ -1775,7 +1775,7 @@ Public Class clsConnectionCheckThread
                             ' before returning or later from another thread.
                             Me.ContinuousCBCallbackMethod.Invoke()
                         Else
-                            Me.ExitContinuousCBCallbackThread = False
+                            Me.ExitContinuousCBCallbackThread = True
                         End If
                     ElseIf Me.ContinuousCBCallbackWorkingFlag And Me.ContinuousCBCallbackWorkingFinishedFlag Then
                         etContinuousCBCallbackState = EnumContinuousCBCallbackState.WaitingForDisconnectInit
