@@ -52,6 +52,7 @@ Public Class exGeneralException
     ''' <param name="strMessage">exception message</param>
     ''' <remarks></remarks>
     Public Sub New(strMessage As String)
+        MyBase.New(strMessage)
         ' Class and method stay empty strings and the communication error stays at the enum value
         ' 0.
         Me._exMessage = strMessage
@@ -65,9 +66,10 @@ Public Class exGeneralException
     ''' <param name="exInnerException">nested inner exception</param>
     ''' <remarks></remarks>
     Public Sub New(strMessage As String, ByRef exInnerException As System.Exception)
+        MyBase.New(strMessage, exInnerException)
         Me._exMessage = strMessage
-        ' The inner exception is passed ByRef but only read, and is kept only in this private
-        ' field.
+        ' The inner exception is passed ByRef but only read, and is kept in this private
+        ' field and in the base exception.
         Me._innerException = exInnerException
     End Sub
 
@@ -80,6 +82,7 @@ Public Class exGeneralException
     ''' <param name="enCommunicationError">communication error</param>
     ''' <remarks></remarks>
     Public Sub New(strMessage As String, ByRef enCommunicationError As enCommunicationErrors)
+        MyBase.New(strMessage)
         ' The error code is passed ByRef but only read here, so the caller's variable keeps its
         ' value.
         Me._exMessage = strMessage
@@ -96,6 +99,7 @@ Public Class exGeneralException
     ''' <remarks>
     ''' </remarks>
     Public Sub New(strMessage As String, strClass As String, strMethod As String)
+        MyBase.New(strMessage)
         Me._exMessage = strMessage
         ' Class and method are only stored; this class offers no getter for them, and
         ' getCommunicationError is its only accessor.
