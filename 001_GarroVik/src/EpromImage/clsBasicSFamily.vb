@@ -359,7 +359,7 @@ Namespace EpromImage
             For Each oGroup As Garrovik.ObjectData.clsFWParametergroup In slFwParametergroup.Values
                 oPayloadObject = slPayloadObjectsLCL.Item(oGroup.Order)
                 'for the index in the second loop.
-                oPayloadObject.StartAddress = iOffsetBytes
+                If Not slPayloadObjects.ContainsKey(oGroup.Order) Then oPayloadObject.StartAddress = iOffsetBytes
                 ' slPayloadObjects is the map that initPayloadData and getParameterValue read.
                 ' Each LCL group enters it once, and data elements are added per set.
                 If slPayloadObjects.ContainsKey(oGroup.Order) Then
@@ -504,7 +504,7 @@ Namespace EpromImage
                 oParamSetDef.EndAddress = iPDefEndAddress
 
                 'initialize paramset defintion metadata
-                If iPDefEndAddress <= iPsDefEndAddress Then Exit For
+                If iPDefEndAddress <= iPsDefEndAddress Then Continue For
 
                 btMetadata = getByteBlockFromByteArray(bEpromImage, iPsDefEndAddress, iPDefEndAddress)
                 oParamSetDef.MetaData = parseMetdata(ObjectData.enParameterStructureType.MultiPS, ObjectData.enMetadataScope.PARAMETERSET, btMetadata)
@@ -615,9 +615,9 @@ Namespace EpromImage
                 'save all the array sizes.
 
                 iPayloadDataArraySize(iOrderCounter) = iArraySize
-                ' Dividing the bit count by 8 gives a Double, and CType rounds it to the nearest
-                ' integer with ties to even. 24 bits give 3 bytes and 20 bits give 2.
-                oPayloadObject.BlockSize = CType(iArraySize / 8, Integer)
+                ' The bit count is rounded up to whole bytes. 24 bits give 3 bytes and 20 bits
+                ' give 3.
+                oPayloadObject.BlockSize = CType(Math.Ceiling(iArraySize / 8), Integer)
                 oPayloadObject.MaxAlignment = oGroupHelper.MaxAlignment
 
                 'Get the largest side
@@ -634,16 +634,19 @@ Namespace EpromImage
             Dim btParameterData As Byte() = New Byte(oPayloadObject.BlockSize - 1) {}
 
             ' The upper bound is inclusive, so a largest index of 2 stores records 0, 1 and 2.
+            Dim iRecordAddress As Integer = oPayloadObject.StartAddress
             For iRoundCounter As Integer = 0 To iPayloadArraySize
-                System.Array.Copy(bEpromImage, oPayloadObject.StartAddress, btParameterData, 0, oPayloadObject.BlockSize)
+                btParameterData = New Byte(oPayloadObject.BlockSize - 1) {}
+                System.Array.Copy(bEpromImage, iRecordAddress, btParameterData, 0, oPayloadObject.BlockSize)
                 oPayloadObject.addGroupData(iRoundCounter, btParameterData)
-                iEndAddress = oPayloadObject.StartAddress + oPayloadObject.BlockSize
+                iEndAddress = iRecordAddress + oPayloadObject.BlockSize
 
 
                 'Align if needed.
                 If iRoundCounter < iPayloadArraySize Then
                     iEndAddress = clsConvert.getAlignedOffset(iEndAddress, oPayloadObject.MaxAlignment)
                 End If
+                iRecordAddress = iEndAddress
             Next
 
             'get the next offset.
@@ -808,6 +811,8 @@ Namespace EpromImage
             'create new eprom Image
             bEpromImage = New Byte(Me.Firmware.EpromImageSize - 1) {}
             slFwParametergroup = New SortedList(Of Integer, clsFWParametergroup)
+            dicGroupHelper = New Dictionary(Of Integer, clsGroupHelper)
+            dicFwParamHelper = New Dictionary(Of Integer, clsFwParamHelper)
 
             'Write headlines
             Select Case oImageType
@@ -863,7 +868,10 @@ Namespace EpromImage
 
         Private Sub initMft(ByVal oPSC As Garrovik.ObjectData.clsParameterSetCollection, ByVal lstParameterSet As List(Of Garrovik.ObjectData.clsParameterSet))
             Me.createMft(Me.HardwareInfo)
-            initOffsets()
+            Dim iInitResult As enCommunicationErrors = initOffsets()
+            If iInitResult <> CType(0, enCommunicationErrors) Then
+                Throw New exGeneralException("Error: Parametergroups could not be initialised", iInitResult)
+            End If
             Me.oMft.init(oPSC, lstParameterSet, Me.HardwareInfo)
         End Sub
 
