@@ -571,14 +571,16 @@ Namespace EpromImage
 
         ''' <summary>
         ''' Builds one payload per firmware group for this set and puts local groups into the LCL
-        ''' list. Both lists are created anew on each call, and the payload index is repointed to
-        ''' the new instances.
+        ''' list. Both lists are created anew for the first set, and the payload index is repointed
+        ''' to the current instances.
         ''' </summary>
         Private Sub initPayLoad(ByVal oFirmware As clsFirmware, ByVal oParameterSet As clsParameterSet, ByVal oHwInfo As Communication.Base.DataTypes.HardwareInfo)
             Dim oPayLoad As clsPayload = Nothing
 
-            _slPayload = New SortedList(Of Integer, clsPayload)
-            _slPayloadLCL = New SortedList(Of Integer, clsPayload)
+            If oParameterSet.ID = 0 Then
+                _slPayload = New SortedList(Of Integer, clsPayload)
+                _slPayloadLCL = New SortedList(Of Integer, clsPayload)
+            End If
 
             For Each oFWParameterGroup As clsFWParametergroup In oFirmware.FWParameterGroupList(True)
                 If oFWParameterGroup.IsLocalGroup = False Then
