@@ -152,14 +152,14 @@ Namespace EpromImage
                 ' has been seen, any later non-register child raises exConfigurationException. The
                 ' container size comes from the last register child.
                 For Each I As clsFWParamCommon In FWParamCommon.FWParamCommonList()
-                    If (I.ParameterTypeEn = enParameterDataType.cArrayRegisterFwParameterCommon) Then
-                        ArrayRegFwParameterCommonContainerSize = I.Container_Size
-                        RegFwParameterCommonPreveousParameter = True
-                    End If
                     If found Then
                         If (I.ParameterTypeEn = enParameterDataType.cArrayRegisterFwParameterCommon And RegFwParameterCommonPreveousParameter = False) Or (Not (I.ParameterTypeEn = enParameterDataType.cArrayRegisterFwParameterCommon) And RegFwParameterCommonPreveousParameter = True) Then
                             Throw New exConfigurationException("Error: wrong field type for child of parameter id " & Me.FWParamCommon.ID.ToString())
                         End If
+                    End If
+                    If (I.ParameterTypeEn = enParameterDataType.cArrayRegisterFwParameterCommon) Then
+                        ArrayRegFwParameterCommonContainerSize = I.Container_Size
+                        RegFwParameterCommonPreveousParameter = True
                     End If
                     found = True
                 Next
@@ -260,6 +260,13 @@ Namespace EpromImage
                             Value = getAlignedSimpleParameterBitArray(oFWParamCommon, oBitContainer.Values(iCounter), iCounter + 1)
                         End If
 
+                        If bitSetWithOffset Then
+                            If oPrevBitArrayContainer IsNot Nothing Then
+                                lBitHelper.Add(New clsBitArrayHelper(ValueOld))
+                            End If
+                            bitSetWithOffset = False
+                            Value = getAlignedSimpleParameterBitArray(oFWParamCommon, oBitContainer.Values(iCounter), iCounter + 1)
+                        End If
                         ' The packed word is kept in ValueOld and only emitted when the run ends.
                         ValueOld = Value
                     Case enParameterDataType.CPhysCalHlpSimpleFloat
@@ -268,6 +275,10 @@ Namespace EpromImage
 
                     Case enParameterDataType.CPhysCalHlpComplex
                         ' Nested complex children are appended inline for the same element index.
+                        If oPrevBitArrayContainer IsNot Nothing Then
+                            lBitHelper.Add(New clsBitArrayHelper(ValueOld))
+                            oPrevBitArrayContainer = Nothing
+                        End If
                         lBitHelper.AddRange(getBitArrayComplexParameterRecursivly(iCounter, oBitContainer.Children))
                 End Select
 
