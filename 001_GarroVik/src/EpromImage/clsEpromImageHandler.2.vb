@@ -20,10 +20,11 @@ Namespace EpromImage
         Private Shared ReadOnly padlock As New Object()
 
         Public Shared Function getInstance() As clsEpromImageHandler
-            ' Waits at most 50 ms for the lock. Exit runs only when the lock was taken, because
+            ' Waits for the lock. Exit runs only when the lock was taken, because
             ' Monitor.Exit throws if the thread does not hold it.
-            Dim bLockTaken As Boolean = System.Threading.Monitor.TryEnter(padlock, 50)
+            Dim bLockTaken As Boolean = False
             Try
+                System.Threading.Monitor.Enter(padlock, bLockTaken)
                 If oEpromImageHandler Is Nothing Then
                     oEpromImageHandler = New clsEpromImageHandler
                 End If
@@ -250,9 +251,9 @@ Namespace EpromImage
             End If
 
             ' Builds with reduction and deletion enabled, so this call can change oPSC's metadata
-            ' and overwrites btImage. The build result is ignored, and the lengths come from the
-            ' last image object built.
-            buildEEPROMImage(oController, oFWPlatform, oPSC, btImage, True, True)
+            ' and overwrites btImage. A failed build, such as one for an unsupported platform,
+            ' returns 0.
+            If Not buildEEPROMImage(oController, oFWPlatform, oPSC, btImage, True, True) Then Return 0
 
             Dim slLoclGroupLengthList As SortedList(Of Integer, Integer) = oControlboxImage.getFWGroupLengths(oFWGroupType)
             slGroupLengthList = slLoclGroupLengthList
