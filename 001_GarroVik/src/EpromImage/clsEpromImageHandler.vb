@@ -169,7 +169,7 @@ Namespace EpromImage
             ' A missing collection returns 0 and leaves btImage and slGroupLengthList untouched.
             If oPSC Is Nothing Then Return 0
             'Sets the controlBoxImage.
-            buildEEPROMImage(oController, oFWPlatform, oPSC, btImage, True, True)
+            If Not buildEEPROMImage(oController, oFWPlatform, oPSC, btImage, True, True) Then Return 0
             Dim slGroupLengths As SortedList(Of Integer, Integer) = oControlboxImage.getFWGroupLengths(oFWGroupType)
             ' The lengths are handed back through the ByRef argument in addition to the total.
             slGroupLengthList = slGroupLengths
