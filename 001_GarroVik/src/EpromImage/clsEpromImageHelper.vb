@@ -139,11 +139,14 @@ Public Class clsEpromImageHelper
                                     oBitArray = oTempBitArray
                                 Else
                                     bField = True
+                                    oBitArray = oBitArraycontainer.BitStream
                                 End If
                             Else
                                 bField = True
+                                oBitArray = oBitArraycontainer.BitStream
                             End If
                         Else
+                            bField = oBitfieldStartParameterBitArray IsNot Nothing
                             oBitArray = oBitArraycontainer.BitStream
                         End If
                     Else
@@ -152,7 +155,7 @@ Public Class clsEpromImageHelper
 
                     ' oTempBitArray holds the accumulated container of the current run, and this
                     ' is what gets emitted when the run is closed.
-                    oTempBitArray = oBitArray
+                    If Not bField Then oTempBitArray = oBitArray
                 Case enParameterDataType.[String]
                     oBitArray = oBitArraycontainer.BitStream
                 Case enParameterDataType.Block
@@ -164,7 +167,8 @@ Public Class clsEpromImageHelper
                     Dim useAlignment As Boolean = oHardwareInfo.UseAlignment
                     bField = False
                     alBitFields.Add(New clsBitArrayHelper(oTempBitArray))
-                    oBitfieldStartFWParamCommon = oFWParamCommon
+                    oTempBitArray = oBitArray
+                    oBitfieldStartFWParamCommon = Nothing
                 End If
                 oBitfieldStartParameterBitArray = oBitArraycontainer
             Else
@@ -398,7 +402,9 @@ Public Class clsEpromImageHelper
                     Throw New exParameterdetailNotFoundException("There is no ParameterSetDetail for parameter id: " & oParameterCommon.ID.ToString & " at index: " & i.ToString)
                 End If
 
-                iValue = CType(oParameterGeneric.ParameterSetDetailList3D.GetValue(i, 0, 0), clsParameterSetDetail).FirmwareValue
+                Dim oDetail As clsParameterSetDetail = CType(oParameterGeneric.ParameterSetDetailList3D.GetValue(i, 0, 0), clsParameterSetDetail)
+                iValue = 0
+                If oDetail IsNot Nothing Then iValue = oDetail.FirmwareValue
 
                 ' Only 0 and 1 are expected. A value of 2 or more leaves the bit at its default
                 ' False, and any other nonzero value sets it.
