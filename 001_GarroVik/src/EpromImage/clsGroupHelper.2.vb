@@ -704,7 +704,7 @@ Namespace EpromImage
                                             iNewOffset += oFwComHlp.Bitcount
                                         Next
                                     Else
-                                        oFwComHlp.setOffset(iArrayIndex, iX, 0, iNewOffset + oFwComHlp.Bitcount)
+                                        oFwComHlp.setOffset(iArrayIndex, iX, 0, iNewOffset)
                                         iNewOffset += oFwComHlp.Bitcount
                                     End If
                                 Next
