@@ -106,7 +106,7 @@ Namespace EpromImage
             ' 0, 4 and 10. A repeated Order makes SortedList.Add throw ArgumentException. A
             ' repeated ID throws eOrderOfParametergroupsNotUnique. A parameter ID present in two
             ' groups makes dicFwParamHelper.Add throw. Nothing is cleared here, so a second call
-            ' on filled collections throws; build resets them first.
+            ' on filled collections throws; build and parse reset them first.
             For Each oPG As clsFWParametergroup In lstFWParameterGroups
                 'Add Parametergroup from list to sorted list
                 Me.slFwParametergroup.Add(oPG.Order, oPG)
@@ -142,6 +142,9 @@ Namespace EpromImage
             Dim eCommErr As enCommunicationErrors = enCommunicationErrors.OK
             Me.EEPROMImage = bImageData
             Me.oParamSc = oParameterSetCollection
+            Me.slFwParametergroup = New SortedList(Of Integer, clsFWParametergroup)
+            Me.dicGroupHelper = New Dictionary(Of Integer, clsGroupHelper)
+            Me.dicFwParamHelper = New Dictionary(Of Integer, clsFwParamHelper)
 
             Select Case oImageType
                 Case HardwareInfo.EFWParameterGroupType.global
@@ -177,6 +180,7 @@ Namespace EpromImage
                                 Me.initParameterSetCollectionMetaData()
 
                                 'init global payload data informations for the parametergroups
+                                Me.slPayload = New SortedList(Of Integer, clsPayload)
                                 initPayloadData(oImageType, Me.iPointerToPayloadDataStart)
 
                                 'set data in parameterset
@@ -320,9 +324,8 @@ Namespace EpromImage
                 grouphelperx = Me.dicGroupHelper(fwParamgroup.ID)
                 payloadx = Me.slPayload(fwParamgroup.Order)
                 payloadlength = grouphelperx.GroupLengthBitCount
-                ' The / operator divides in floating point, and CInt rounds to nearest with ties
-                ' to even: 64 bits give 8 bytes, 12 bits give 2.
-                payloadx.BlockSize = CInt(payloadlength / 8)
+                ' A partial byte counts as a whole byte: 64 bits give 8 bytes, 12 bits give 2.
+                payloadx.BlockSize = (payloadlength + 7) \ 8
                 payloadx.MaxAlignment = grouphelperx.MaxAlignment
                 initPayloadObject(payloadx)
                 interation = interation + 1
