@@ -153,8 +153,8 @@ Public Class clsPayload
             intLength += bData.Length
         Next
 
-        ' Hardware info must be set here; only the filled-payload constructor sets it.
-        If _oHWInfo.UseAlignment Then
+        ' Only the filled-payload constructor sets hardware info; without it no alignment is applied.
+        If _oHWInfo IsNot Nothing AndAlso _oHWInfo.UseAlignment Then
             ' Reading Length recomputes the group padding and stores it as a side effect, so it
             ' always matches the current data elements.
             GroupPaddingBytes = getGroupPaddingBytes(intLength)
@@ -203,7 +203,7 @@ Public Class clsPayload
         Dim bElementData As Byte()
 
         Dim intStartIndex As Integer = 0
-        If _oHWInfo.UseAlignment Then
+        If _oHWInfo IsNot Nothing AndAlso _oHWInfo.UseAlignment Then
             ' With alignment the array is made again with the pre-group padding in front. The
             ' leading and trailing padding bytes stay zero because a new Byte array starts zeroed.
             ReDim bData(PreGroupPaddingBytes + getPayloadLength - 1)
