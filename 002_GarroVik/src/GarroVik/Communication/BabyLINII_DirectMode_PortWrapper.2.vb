@@ -288,9 +288,9 @@ Namespace Garrovik.Communication
                     Dim availChannels As Integer = GetChannelCount()
                     Dim channelInfo As BLC_channelInfo_t = Nothing
                     Dim linChannel As Integer = FindLINChannel(channelInfo)
-                    ' Only an index above 0 is taken; otherwise ChannelNumber keeps its previous
+                    ' Only an index of 0 or above is taken; otherwise ChannelNumber keeps its previous
                     ' value.
-                    If linChannel > 0 Then
+                    If linChannel >= 0 Then
                         ChannelNumber = linChannel
                         Dim hChannel As IntPtr = GetChannelHandle(ChannelNumber)
                         ChannelHandle = hChannel
@@ -313,9 +313,9 @@ Namespace Garrovik.Communication
                             If ret < 0 Then 'This means no data was read
                                 Threading.Thread.Sleep(5) 'Sleep 5ms for translation into BabyLIN config mode
                             End If
-                        Loop
+                        Loop While ret < 0
                     End If
-                    bIsOpen = False
+                    bIsOpen = linChannel >= 0
                 Else
                     bIsOpen = False
                 End If
@@ -326,9 +326,12 @@ Namespace Garrovik.Communication
             bIsOpen = False
         Finally
         End Try
-        ' Any path that leaves the port not open drops the port handle, so later channel calls do
-        ' not use a stale handle.
+        ' Any path that leaves the port not open closes and drops the port handle, so later channel
+        ' calls do not use a stale handle.
         If Not bIsOpen Then
+            If PortHandle <> IntPtr.Zero Then
+                BLC_close(PortHandle)
+            End If
             PortHandle = IntPtr.Zero
         End If
     End Sub
@@ -353,7 +356,7 @@ Namespace Garrovik.Communication
 
     Public Sub Close() Implements IPortWrapper.Close
         Try
-            ' Errors from BLC_dmStop are swallowed so that BLC_closeAll still runs.
+            ' Errors from BLC_dmStop are swallowed so that the port is still closed.
             Try
                 If ChannelHandle <> IntPtr.Zero Then
                     BLC_dmStop(ChannelHandle)
@@ -361,11 +364,14 @@ Namespace Garrovik.Communication
             Catch ex As Exception
             Finally
             End Try
-            BLC_closeAll()
+            If PortHandle <> IntPtr.Zero Then
+                BLC_close(PortHandle)
+            End If
         Catch ex As Exception
         Finally
             ' Cleared in Finally, so later reads and writes see no channel even if closing threw.
             ChannelHandle = IntPtr.Zero
+            PortHandle = IntPtr.Zero
         End Try
         bIsOpen = False
     End Sub
@@ -386,7 +392,7 @@ Namespace Garrovik.Communication
     ''' </summary>
     Public Function Read(ByRef buffer() As Char, offset As Integer, count As Integer) As Integer Implements IPortWrapper.Read
         Dim recBuffer(count - 1) As Byte
-        Dim retVal As Integer = Read(recBuffer, offset, count)
+        Dim retVal As Integer = Read(recBuffer, 0, count)
 
         If retVal >= 0 Then
             Dim newChars() As Char = Encoding.GetChars(recBuffer)
@@ -418,7 +424,7 @@ Namespace Garrovik.Communication
     End Function
     Public Function ReadWithoutTimeout(ByRef buffer() As Char, offset As Integer, count As Integer) As Integer
         Dim recBuffer(count - 1) As Byte
-        Dim retVal As Integer = ReadWithoutTimeout(recBuffer, offset, count)
+        Dim retVal As Integer = ReadWithoutTimeout(recBuffer, 0, count)
 
         If retVal >= 0 Then
             Dim newChars() As Char = Encoding.GetChars(recBuffer)
