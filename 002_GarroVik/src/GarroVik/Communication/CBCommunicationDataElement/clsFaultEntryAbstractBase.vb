@@ -259,7 +259,7 @@ Namespace GarroVik.Communication.CBCommunicationDataElement
                         sPattern = dicFaultBaseElementPattern.Item(oVersion.Major)
                         iSnapshotNumber = oVersion.Major
                     Else
-                        sPattern = ".Item(-1), String)"
+                        sPattern = "Unknown fault entry format or no data available:"
                         iSnapshotNumber = -1
                     End If
 
