@@ -189,7 +189,7 @@ Public Class ControlBox
     ''' </summary>
     Public Overridable ReadOnly Property ReconnectAfterFirmwareFlashTimeoutMin As Integer
         Get
-            ' Overrides change both the first wait and the deadline in ReconnectAfterFlashing.
+            ' Overrides change the first wait in ReconnectAfterFlashing.
             Return C_FIRMWAREFLASH_DEFAULT_TIMEOUT_MIN
         End Get
     End Property
@@ -708,12 +708,11 @@ Public Class ControlBox
             ' checked after the pause, so the overrun can reach one pause plus one Connect call.
             If iInterval >= 0 Then Threading.Thread.Sleep(iInterval)
 
-            ' The elapsed time already includes the initial wait, and the minimum is added once
-            ' more, so the deadline is Max minus Min after the call. With the defaults of 2000 and
-            ' 6000 ms, this gives up once 4000 ms have passed since the call, so there is about
-            ' 2000 ms of retrying after the first wait. If an override makes Min equal to or
-            ' larger than Max, the first failed Connect returns -1.
-            If ((Now.Ticks - lStartTime1) \ 10000) + ReconnectAfterFirmwareFlashTimeoutMin >= ReconnectAfterFirmwareFlashTimeoutMax Then
+            ' The elapsed time already includes the initial wait, so the deadline is Max after the
+            ' call. With the defaults of 2000 and 6000 ms, this gives up once 6000 ms have passed
+            ' since the call, so there is about 4000 ms of retrying after the first wait. If an
+            ' override makes Min equal to or larger than Max, the first failed Connect returns -1.
+            If ((Now.Ticks - lStartTime1) \ 10000) >= ReconnectAfterFirmwareFlashTimeoutMax Then
                 Return -1
             End If
         End While
