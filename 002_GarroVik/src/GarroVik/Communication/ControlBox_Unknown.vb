@@ -678,19 +678,22 @@ Namespace GarroVik.Communication
 
             aDataToSend(4) = &HF ' FRAM Watchdog Address
 
-            Call TransferData(aDataToSend, 5, Nothing, -1)
+            Call TransferData(aDataToSend, 5, Nothing, 0)
             ' for the watchdog nothing is going to be returned
 
             ShowVerboseDebugMessage("WatchdogReset(): INFO: START WAITING UNTIL THE BOX IS REBOOTED.", iDebugLevel:=0)
 
             ' we will wait for 5000ms until the box is up and running again
             Dim lStartTime As Long = Now.Ticks
+            Dim bWentOffline As Boolean = False
             ' Polls IsAlive for up to 5000 ms and returns OK with count 1 on the first probe that
-            ' reads a version. A failing probe takes a little over 200 ms (two attempts at 100
+            ' reads a version after a probe has failed. A failing probe takes a little over 200 ms (two attempts at 100
             ' ms), so roughly 25 probes fit in the window.
             Do Until ((Now.Ticks - lStartTime) \ 10000&) >= 5000&
                 ' after executing the watchdog reset, it is still resonding some ms - wait here until the device goes offline
-                If IsAlive() Then
+                If Not IsAlive() Then
+                    bWentOffline = True
+                ElseIf bWentOffline Then
                     ShowVerboseDebugMessage("WatchdogReset(): INFO: BOX IS NOW REBOOTED.", iDebugLevel:=0)
                     Return New SCommunicationError(ECommunicationError.ERR_COMM_OK, 1) ' device performs a reboot so no data will ever arrive at the reply at
                 End If
