@@ -619,6 +619,7 @@ Partial Public MustInherit Class DORTERIOVirtualHandset
         ' ----------------------------------------------------------------------------------------
         ' - Create command
         Dim bCmd() As Byte = CType(CMD_MoveToHeightMin(iMotorGroup).Clone(), Byte())
+        bCmd(bCmd.Length - 1) = CByte(0)
 
         ' The position goes high byte first, as in SendMoveToPosition: 1000 gives 03 E8.
         bCmd(4) = CByte(((iPositionInPulses And &HFF00) >> 8))
@@ -656,6 +657,7 @@ Partial Public MustInherit Class DORTERIOVirtualHandset
         ' ----------------------------------------------------------------------------------------
         ' - Create command
         Dim bCmd() As Byte = CType(CMD_MoveToHeightAutomaticMin(iMotorGroup).Clone(), Byte())
+        bCmd(bCmd.Length - 1) = CByte(0)
 
         bCmd(4) = CByte(((iPositionInPulses And &HFF00) >> 8))
         bCmd(5) = CByte((iPositionInPulses And &HFF))
