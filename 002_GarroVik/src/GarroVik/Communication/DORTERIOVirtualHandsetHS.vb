@@ -362,9 +362,9 @@ Namespace GarroVik.Communication
                             ' Bit 0x80 of each segment byte is its decimal point. DecodeDigit
                             ' masks that bit out, so a digit decodes the same with or without its
                             ' point.
-                            Display.DecimalPoint1 = (aCommand(2) And &H80) <> 0
+                            Display.DecimalPoint100 = (aCommand(2) And &H80) <> 0
                             Display.DecimalPoint10 = (aCommand(3) And &H80) <> 0
-                            Display.DecimalPoint100 = (aCommand(4) And &H80) <> 0
+                            Display.DecimalPoint1 = (aCommand(4) And &H80) <> 0
                             Display.DecimalPoint1000 = False
                             If Display.DecimalPoint1 Then
                                 ShowVerboseDebugMessage("CalculateHandsetDisplay(): CMD show seg 3-dig -> FAIL", -1)
@@ -375,10 +375,10 @@ Namespace GarroVik.Communication
                             ShowVerboseDebugMessage("CalculateHandsetDisplay(): CMD show seg 4-dig", -1)
                             Dim sRaw As String = DecodeDigit(aCommand(2)) & DecodeDigit(aCommand(3)) & DecodeDigit(aCommand(4)) & DecodeDigit(aCommand(5))
                             Display.RawDisplayText = PostProcessHandsetDisplay(sRaw)
-                            Display.DecimalPoint1 = (aCommand(2) And &H80) <> 0
-                            Display.DecimalPoint10 = (aCommand(3) And &H80) <> 0
-                            Display.DecimalPoint100 = (aCommand(4) And &H80) <> 0
-                            Display.DecimalPoint1000 = (aCommand(5) And &H80) <> 0
+                            Display.DecimalPoint1000 = (aCommand(2) And &H80) <> 0
+                            Display.DecimalPoint100 = (aCommand(3) And &H80) <> 0
+                            Display.DecimalPoint10 = (aCommand(4) And &H80) <> 0
+                            Display.DecimalPoint1 = (aCommand(5) And &H80) <> 0
 
                         End If
 
@@ -813,6 +813,10 @@ Namespace GarroVik.Communication
                         ' more data. Nothing is decoded from it in this event.
                         If aDataReceived.Length >= 5 Then
                             If bNib0 = &H9 And bNib1 >= 4 And bNib1 <= 6 Then
+
+                                If i + 1 < aDataReceived.Length AndAlso aDataReceived(i + 1) = &H80 Then
+                                    bNib1 = CByte(bNib1 - 1)
+                                End If
 
                                 '' CHECKSUM: Calculate and compare (XOR).
                                 If i + bNib1 < aDataReceived.Length Then
