@@ -305,7 +305,7 @@ Namespace GarroVik.Communication.EpromImage
         ''' </summary>
         Private Shared Function ParseOverallCRC(ByVal oEEPROMImage As Byte(), ByVal iPointerToOverAllCRC As Integer) As Integer
             Dim iResult As Integer = 0
-            If CheckByteLimits(oEEPROMImage, iPointerToOverAllCRC, C_OVERALLCRC_BYTES) Then
+            If iPointerToOverAllCRC >= 0 AndAlso CheckByteLimits(oEEPROMImage, iPointerToOverAllCRC, C_OVERALLCRC_BYTES) Then
                 iResult = ConvertByteArray2Int32(oEEPROMImage, iPointerToOverAllCRC, C_OVERALLCRC_BYTES)
             Else
                 iResult = -1
