@@ -191,7 +191,7 @@ Namespace GarroVik.Communication
         ''' overload.
         ''' </summary>
         Private Overloads Function ScaleToPCFunction(ByVal parameter As SParameterDefinition, ByVal dictAllFWValues As Dictionary(Of Integer, Int64)) As Decimal
-            Dim dValueToScale As Decimal = CLng(IIf(dictAllFWValues.ContainsKey(parameter.ParameterID), dictAllFWValues(parameter.ParameterID), 0))
+            Dim dValueToScale As Decimal = CLng(If(dictAllFWValues.ContainsKey(parameter.ParameterID), dictAllFWValues(parameter.ParameterID), 0L))
 
             Select Case parameter.ParameterID
                 Case 7192
