@@ -54,7 +54,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
             If Not ResponsibiltyFilter.ContainsKey(oVersion) Then parseResponsibilityFilter(oVersion)
             ' False only when at most one tag remains and it is "N/A" or empty.
             Return ResponsibiltyFilter.ContainsKey(oVersion) AndAlso ResponsibiltyFilter(oVersion) IsNot Nothing AndAlso (ResponsibiltyFilter(oVersion).Count > 1 OrElse
-                                                  (Not ResponsibiltyFilter(oVersion).Contains("N/A") AndAlso Not ResponsibiltyFilter(oVersion).Contains("")))
+                                                  (ResponsibiltyFilter(oVersion).Count = 1 AndAlso Not ResponsibiltyFilter(oVersion).Contains("N/A") AndAlso Not ResponsibiltyFilter(oVersion).Contains("")))
         End Get
     End Property
     Public Function getResponsibilityFilterList(oVersion As Version) As List(Of String) Implements IFactoryParameter.getResponsibilityFilterList
