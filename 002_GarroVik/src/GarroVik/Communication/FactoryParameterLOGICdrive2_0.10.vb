@@ -937,7 +937,7 @@ Namespace GarroVik.Communication
                 oParameterSetDef.HelpTextEnglish = "Gain for current sense amplifier"
                 oParameterSetDef.HelpTextGerman = "Gain for current sense amplifier"
                 oParameterSetDef.PCOrder = iInstance
-                oParameterSetDef.InputControl = EnumInputControl.TEXTBOX
+                oParameterSetDef.InputControl = EnumInputControl.COMBOBOX
                 oParameterSetDef.EnableComboboxValueInput = False
                 oParameterSetDef.ComboboxElements = New List(Of [Enum]) From {CType(EnumCSAGainValues.Gain_10, [Enum]), CType(EnumCSAGainValues.Gain_20, [Enum])}
                 oParameterSetDef.Unit = ""
@@ -2280,7 +2280,7 @@ Namespace GarroVik.Communication
                 oParameterSetDef.Bitoffset = 0
                 oParameterSetDef.Min = 0
                 oParameterSetDef.Max = 100
-                oParameterSetDef.Scaling = 0
+                oParameterSetDef.Scaling = -7
                 oParameterSetDef.Multiplier = 0
                 oParameterSetDef.ACL = EnumAccessControl.READ_WRITE
                 oParameterSetDef.CustomerVisibility = EnumAccessControl.NO_ACCESS
