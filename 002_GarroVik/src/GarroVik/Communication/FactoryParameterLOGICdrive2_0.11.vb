@@ -1017,7 +1017,7 @@ Namespace GarroVik.Communication
                     .HelpTextEnglish = "Gain for current sense amplifier"
                     .HelpTextGerman = "Gain for current sense amplifier"
                     .PCOrder = 90
-                    .InputControl = EnumInputControl.TEXTBOX
+                    .InputControl = EnumInputControl.COMBOBOX
                     .EnableComboboxValueInput = False
                     .ComboboxElements = New List(Of [Enum])() From {
                         EnumCSAGainValues.Gain_10,
@@ -1750,7 +1750,7 @@ Namespace GarroVik.Communication
                     .GroupNameGerman = ""
                     .HelpTextEnglish = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE)."
                     .HelpTextGerman = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE)."
-                    .PCOrder = 122
+                    .PCOrder = 121
                     .InputControl = EnumInputControl.COMBOBOX
                     .EnableComboboxValueInput = False
                     .EnableComboboxValueEnter = True
@@ -2520,7 +2520,7 @@ Namespace GarroVik.Communication
                     .Bitoffset = 0
                     .Min = 0
                     .Max = 100
-                    .Scaling = 0
+                    .Scaling = -7
                     .Multiplier = 0
                     .ACL = EnumAccessControl.READ_WRITE
                     .CustomerVisibility = EnumAccessControl.NO_ACCESS
