@@ -191,9 +191,9 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 
                                 Else
                                     ' --- Calculation
-                                    Dim oResult As Object = oParameter.ConvertFunctionToFW(oParameter, oParameterValuePC, dictMergePCParameter)
-                                    ' In this fallback the converter gets dictMergePCParameter,
-                                    ' which may be Nothing, rather than dictCalculatedParameter.
+                                    Dim oResult As Object = oParameter.ConvertFunctionToFW(oParameter, oParameterValuePC, dictCalculatedParameter)
+                                    ' In this fallback the converter gets dictCalculatedParameter,
+                                    ' which holds the precalculated base values.
                                     oParameterValueFW = CLng(oResult)
                                 End If
                                 ShowVerboseDebugMessage("Factory Parameter: " & oParameter.TextEnglish & " | " & oParameter.Description & " (ID: " & oParameter.ParameterID & " S: " & oParameter.Scaling & " M: " & oParameter.Multiplier & " S/B/O/P: " & oParameter.SignedEn.ToString & "/" & oParameter.Bitcount & "/" & oParameter.Bitoffset & "/" & oParameter.NumericPrecision & ") Calculated FWValue:  -> " & oParameterValueFW.ToString & " = 0x" & Hex(oParameterValueFW), 0, False)
@@ -286,7 +286,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
                                     oParameterValueFW = CLng(oParameterValuePC)
                                     ShowVerboseDebugMessage("Factory Parameter: " & oParameter.TextEnglish & " | " & oParameter.Description & " (ID: " & oParameter.ParameterID & " - not formula detected - ", -1, False)
                                 Else
-                                    Dim oResult As Object = oParameter.ConvertFunctionToFW(oParameter, oParameterValuePC, dictMergePCParameter)
+                                    Dim oResult As Object = oParameter.ConvertFunctionToFW(oParameter, oParameterValuePC, dictCalculatedParameter)
                                     oParameterValueFW = CLng(oResult)
                                 End If
                             Else
