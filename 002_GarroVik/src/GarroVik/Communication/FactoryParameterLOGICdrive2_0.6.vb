@@ -1689,7 +1689,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
             oParam.HelpTextEnglish = "Gain for current sense amplifier"
             oParam.HelpTextGerman = "Gain for current sense amplifier"
             oParam.PCOrder = 90
-            oParam.InputControl = EnumInputControl.TEXTBOX
+            oParam.InputControl = EnumInputControl.COMBOBOX
             oParam.EnableComboboxValueInput = False
             oParam.ComboboxElements = New List(Of System.Enum) From {EnumCSAGainValues.Gain_10, EnumCSAGainValues.Gain_20}
             oParam.Unit = ""
