@@ -1381,7 +1381,7 @@ Namespace GarroVik.Communication
                     .ComboboxElements = New List(Of [Enum])
                     .Unit = "Vs/Rev"
                     .NumericPrecision = 5
-                    .DefaultValue = 1.8817
+                    .DefaultValue = 0.18817
                 End With
                 parameterSet_V1_0_0.Add(sortKey, parameter)
                 sortKey = 77
