@@ -1445,7 +1445,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 			sParam.HelpTextEnglish = "Gain for current sense amplifier"
 			sParam.HelpTextGerman = "Gain for current sense amplifier"
 			sParam.PCOrder = 90
-			sParam.InputControl = EnumInputControl.TEXTBOX
+			sParam.InputControl = EnumInputControl.COMBOBOX
 			sParam.EnableComboboxValueInput = False
 			sParam.ComboboxElements = New List(Of [Enum])
 			sParam.ComboboxElements.Add(EnumCSAGainValues.Gain_10)
@@ -2023,7 +2023,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 			sParam.GroupNameGerman = ""
 			sParam.HelpTextEnglish = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE)."
 			sParam.HelpTextGerman = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE)."
-			sParam.PCOrder = 122
+			sParam.PCOrder = 121
 			' Like the charge-current entry, this combobox receives its choices from the loop
 			' after the set is built.
 			sParam.InputControl = EnumInputControl.COMBOBOX
@@ -2386,7 +2386,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 			sParam.Bitoffset = 0
 			sParam.Min = 0
 			sParam.Max = 100
-			sParam.Scaling = 0
+			sParam.Scaling = -7
 			sParam.Multiplier = 0
 			sParam.ACL = EnumAccessControl.READ_WRITE
 			sParam.CustomerVisibility = EnumAccessControl.NO_ACCESS
