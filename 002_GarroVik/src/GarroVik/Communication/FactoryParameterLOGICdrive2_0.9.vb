@@ -1502,7 +1502,7 @@ Namespace GarroVik.Communication
 
 
                 ' 8 bits at byte 100, range 10-20, default 20. ComboboxElements lists Gain_10 and
-                ' Gain_20 although InputControl is TEXTBOX. ID 7158 appears in four base-FW ID
+                ' Gain_20, offered in a combobox. ID 7158 appears in four base-FW ID
                 ' lists.
                 PSetDef.Add(90, New SParameterDefinition With { _
                                    .ParameterID = BUILD_NUMBER + 58, _
@@ -1528,7 +1528,7 @@ Namespace GarroVik.Communication
                                    .HelpTextEnglish = "Gain for current sense amplifier", _
                                    .HelpTextGerman = "Gain for current sense amplifier", _
                                    .PCOrder = 90, _
-                                   .InputControl = EnumInputControl.TEXTBOX, _
+                                   .InputControl = EnumInputControl.COMBOBOX, _
                                    .EnableComboboxValueInput = False, _
                                     .ComboboxElements = New List(Of [Enum]) From {EnumCSAGainValues.Gain_10, EnumCSAGainValues.Gain_20}, _
                                    .Unit = "", _
@@ -2135,7 +2135,7 @@ Namespace GarroVik.Communication
                                    .GroupNameGerman = "", _
                                    .HelpTextEnglish = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE).", _
                                    .HelpTextGerman = "Discharge current of the bridge driver. The current is determined from bdrvIdischargeTrimSelector and divided by have if half range is selected (bdrvIdischargeFullRange == FALSE).", _
-                                   .PCOrder = 122, _
+                                   .PCOrder = 121, _
                                    .InputControl = EnumInputControl.COMBOBOX, _
                                    .EnableComboboxValueInput = False, _
                                    .EnableComboboxValueEnter = True, _
