@@ -281,7 +281,7 @@ Namespace GarroVik.Communication
                 ' Unspecified signedness gets the unsigned lower bound of 0.
                 Case EnumSigned.NOT_SPECIFIED
                     intFWMinValue = 0
-                    intFWMaxValue = (1 << iBitCount) - 1
+                    intFWMaxValue = (1L << iBitCount) - 1
             End Select
             CalcPCMinMaxOfFWDataDefinition(oParameter, intFWMaxValue, intFWMinValue, decMinValue, decMaxValue)
         End Sub
