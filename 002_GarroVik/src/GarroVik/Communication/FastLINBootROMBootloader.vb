@@ -389,11 +389,11 @@ Namespace Garrovik.Communication
 
             Select Case NVM_Device_Size
                 Case EnumNVMSizes.NVM_SIZE_36kB
-                    iReturnValue = EnumNVM_DFLASH_Size.NVM_DATAFLASH_SIZE_36kB
+                    iReturnValue = CInt(EnumNVMSizes.NVM_SIZE_36kB) * 1024 - CInt(EnumNVM_CFLASH_LinearSize.NVM_CODEFLASH_SIZE_36kB)
                 Case EnumNVMSizes.NVM_SIZE_64kB
-                    iReturnValue = EnumNVM_DFLASH_Size.NVM_DATAFLASH_SIZE_64kB
+                    iReturnValue = CInt(EnumNVMSizes.NVM_SIZE_64kB) * 1024 - CInt(EnumNVM_CFLASH_LinearSize.NVM_CODEFLASH_SIZE_64kB)
                 Case EnumNVMSizes.NVM_SIZE_128kB
-                    iReturnValue = EnumNVM_DFLASH_Size.NVM_DATAFLASH_SIZE_128kB
+                    iReturnValue = CInt(EnumNVMSizes.NVM_SIZE_128kB) * 1024 - CInt(EnumNVM_CFLASH_LinearSize.NVM_CODEFLASH_SIZE_128kB)
                 Case Else
                     iReturnValue = 0
             End Select
@@ -619,7 +619,7 @@ Namespace Garrovik.Communication
             ReDim aReadExpectedFirst(0)
             ' The test byte goes out through TransferRawPacket with the 100 ms timeout in force.
             ' It is sent again on each raw attempt until one byte is read or the attempts run out.
-            iNumBytesRead = TransferRawPacket(New Byte() {C_TESTBYTE}, 1, aReadBytes, 1)
+            iReadFirst = TransferRawPacket(New Byte() {C_TESTBYTE}, 1, aReadBytes, 1)
 
             If iReadFirst >= 0 Then
                 'Try to read expectedBytes bytes from port
@@ -708,12 +708,13 @@ Namespace Garrovik.Communication
                 iRetVal = -100
             End If
             'Exit if any error, more detailed error in first iRetVal byte
-            If iRetVal <= 0 Then Exit For
+            If iRetVal <> 4 Then Exit For
+            iStartAddress += CS_PAGE_100TP_PAGE_SIZE
 
         Next
 
-        ' Stops at the first result of 0 or less and returns it; otherwise returns the last page's
-        ' result.
+        ' Stops at the first result other than a pass (4) and returns it; otherwise returns the
+        ' last page's result.
         Return iRetVal
     End Function
     ''' <summary>
@@ -802,7 +803,7 @@ Namespace Garrovik.Communication
 
         aModeAData = aData
 
-        If CInt(oOptionByte) = 0 AndAlso aModeAData Is Nothing Then Return -4
+        If CInt(oOptionByte) = 0 AndAlso aModeAData IsNot Nothing Then Return -4
 
         ' This is the whole-page count of the data before any realignment.
         If CInt(oOptionByte) <> 0 AndAlso aModeAData IsNot Nothing Then iChecksumIndex = aModeAData.Length \ CS_PAGE_100TP_PAGE_SIZE
@@ -2139,6 +2140,7 @@ Namespace Garrovik.Communication
                                 ' Downstream length checks such as Length = 6 or 129 then reject
                                 ' the over-long reply.
                                 aPacketToReceive = aFullPacketToReceive
+                                Exit For
                             Else
                                 aPacketToReceive = New Byte(iBytesAlreadyReceived - 1) {}
                                 Array.Copy(aFullPacketToReceive, aPacketToReceive, iBytesAlreadyReceived)
