@@ -37,7 +37,7 @@ Namespace Garrovik.Communication
             Return IsAlive(EControlTypeID.HSC_LAZ, False)
         End Function
 
-        Public Overrides Function GetVersion(ByRef SVersionInfo As IControlBox.StructVersionInfo) As Integer
+        Public Overrides Function GetVersion(ByRef SVersionInfo As IControlBox.StructVersionInfo) As SCommunicationError
             Return GetVersion(EControlTypeID.HSC_LAZ, SVersionInfo, False, False)
         End Function
 
