@@ -710,7 +710,7 @@ Public Interface IControlBox
             Me.ConfigVersion = oConfigVersion
         End Sub
         Public Overrides Function ToString() As String
-            Return "ProdType: " & Me.InternalProductType.ToString() & " FW-Rev. " & Me.FWVersion.ToString() & " Config-Rev. " & Me.ConfigVersion.ToString()
+            Return "ProdType: " & Me.InternalProductType.ToString() & " FW-Rev. " & Convert.ToString(Me.FWVersion) & " Config-Rev. " & Convert.ToString(Me.ConfigVersion)
         End Function
     End Structure
 
