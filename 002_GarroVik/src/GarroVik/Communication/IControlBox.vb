@@ -285,9 +285,9 @@ Namespace GarroVik.Communication
                 ' Nothing; New(True) sets them to "".
                 sbuilder.AppendLine("DeviceName:" & New String(Chr(9), 2) & DeviceName.ToString())
                 sbuilder.AppendLine("DisplayName:" & New String(Chr(9), 2) & DisplayName.ToString())
-                ' IIf evaluates both branches, so CustomStationID.ToString runs on both sides; an
-                ' empty value prints as "-".
-                sbuilder.AppendLine("CustomStationID:" & New String(Chr(9), 2) & IIf((CustomStationID.ToString <> ""), CustomStationID.ToString(), "-"))
+                ' IIf evaluates both branches, so CustomStationID is read on both sides without a
+                ' member call; a value that is Nothing or empty prints as "-".
+                sbuilder.AppendLine("CustomStationID:" & New String(Chr(9), 2) & IIf((CustomStationID <> ""), CustomStationID, "-"))
                 sbuilder.AppendLine("Branding:" & New String(Chr(9), 3) & Branding.ToString())
                 sbuilder.AppendLine("ProductLine:" & New String(Chr(9), 2) & ProductLine.ToString())
                 sbuilder.AppendLine("ProductType:" & New String(Chr(9), 2) & ProductType.ToString())
