@@ -1,7 +1,7 @@
 Namespace Garrovik.Communication
 
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Always)>
-    Public Interface IMultiDeviceControlbox
+    Partial Public Interface IMultiDeviceControlbox
 
 #Region "Enumerations"
 
