@@ -348,6 +348,8 @@ Namespace Garrovik.Communication
                         For iX = 0 To aChecksumBytes.Length - 1
                             aLengthValue(aLengthValue.Length - 1 - iX) = aChecksumBytes(iX)
                         Next
+                    Else
+                        Array.Copy(aChecksumBytes, 0, aLengthValue, 0, aChecksumBytes.Length)
                     End If
             End Select
 
@@ -435,7 +437,7 @@ Namespace Garrovik.Communication
                                      ByRef aDataToReceive() As Byte, _
                                      ByVal iDataBytesToReceive As Int32) As Int32
 
-            Return TransferData(oBootloaderCommand, aDataToSend, 0, aDataToSend.Length, iDataPageSizeOrDataBytesToSend, oEndian, aDataToReceive, iDataBytesToReceive)
+            Return TransferData(oBootloaderCommand, aDataToSend, 0, iDataPageSizeOrDataBytesToSend, oEndian, aDataToReceive, iDataBytesToReceive)
         End Function
 
         Friend Function TransferData(ByVal oBootloaderCommand As enBootloaderCommands, _
@@ -454,7 +456,7 @@ Namespace Garrovik.Communication
                                      ByRef aDataToReceive() As Byte) As Int32
             ' Sends the whole array from offset 0 and takes the reply length from
             ' aDataToReceive.Length.
-            Return TransferData(oBootloaderCommand, aDataToSend, 0, aDataToSend.Length, iDataPageSizeToSend, oEndian, aDataToReceive, aDataToReceive.Length)
+            Return TransferData(oBootloaderCommand, aDataToSend, 0, aDataToSend.Length, 0, oEndian, aDataToReceive, aDataToReceive.Length)
         End Function
 
 #Region " Basic protocol functions, Firmware "
@@ -552,7 +554,7 @@ Namespace Garrovik.Communication
                     iError = -15
                 End Try
 
-                If (iError >= 0) And (oBootloaderInfo.SWVersion >= New System.Version("1.3.0")) Then
+                If (iError >= 0) And (oBootloaderInfo.SWVersion >= New System.Version("1.3.0")) And (aBytesRec.Length > 7) Then
                     '[Write reset_v timout is byte 7]
                     Try
                         ' Byte 7 is scaled by TIMEOUT_PARAMETER_COMMIT. For example, byte 7 = 10
