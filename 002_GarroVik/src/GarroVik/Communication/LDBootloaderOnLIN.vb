@@ -159,15 +159,15 @@ Namespace GarroVik.Communication
 
             ' A negative result from the LIN read is reported as BootloaderUnknownCommand, not as
             ' a timeout.
-            If DirectCast(Serial, ISharedPortWrapperLIN).Read(aPacketToReceive, 0, iBytesToReceive) < 0 Then
+            Dim iBytesRead As Integer = DirectCast(Serial, ISharedPortWrapperLIN).Read(aPacketToReceive, 0, iBytesToReceive)
+            If iBytesRead < 0 Then
                 Return New SCommunicationError(ECommunicationError.BootloaderUnknownCommand)
             End If
 
-            ' Success depends only on the buffer's length, not on the count Read returned. A
-            ' preallocated buffer reports Success with its full length, and only a zero-length
-            ' buffer yields TimeOutResponse.
-            If aPacketToReceive.Length > 0 Then
-                Return New SCommunicationError(ECommunicationError.Success, aPacketToReceive.Length)
+            ' Success depends on the count Read returned. Only a complete, non-empty reply reports
+            ' Success with that count; no reply or a partial one yields TimeOutResponse.
+            If iBytesRead > 0 AndAlso iBytesRead >= iBytesToReceive Then
+                Return New SCommunicationError(ECommunicationError.Success, iBytesRead)
             Else
                 Return New SCommunicationError(ECommunicationError.TimeOutResponse)
             End If
