@@ -224,11 +224,12 @@ Namespace GarroVik.Communication
                         (iLEN_HexBinNumber + CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal)) + CMDBL_HEADER_LENGTH) + _
                         CInt(IIf(iDataPageSizeOrDataBytesToSendFinal > 6, Math.Ceiling((iDataPageSizeOrDataBytesToSendFinal - 6) / 8) + CMDBL_HEADER_LENGTH, 0))
 
-                        ' Adds 2 page-number bytes and 2 CRC bytes. For a 512-byte page this gives
+                        ' Adds 2 page-number bytes and 2 CRC bytes to at least 6 data bytes, so a
+                        ' short page still gets a last frame for the CRC. For a 512-byte page this gives
                         ' 516, so the frame count is Ceiling(516 / 8) + 1 = 66. That is 1 command
                         ' frame, 1 frame with the page number and 6 bytes, 63 full frames, and a
                         ' last frame with 2 bytes plus the CRC.
-                        iDataPageSizeOrDataBytesToSendFinal = iDataPageSizeOrDataBytesToSendFinal + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
+                        iDataPageSizeOrDataBytesToSendFinal = Math.Max(iDataPageSizeOrDataBytesToSendFinal, 6) + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
 
                     Case enBootloaderCommands.CMD_BOOTLOADER_WRITE_PAGE
                         iTotalPayloadLength = _
@@ -236,7 +237,7 @@ Namespace GarroVik.Communication
                         (iLEN_HexBinNumber + CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal)) + CMDBL_HEADER_LENGTH) + _
                         CInt(IIf(iDataPageSizeOrDataBytesToSendFinal > 6, Math.Ceiling((iDataPageSizeOrDataBytesToSendFinal - 6) / 8) + CMDBL_HEADER_LENGTH, 0))
 
-                        iDataPageSizeOrDataBytesToSendFinal = iDataPageSizeOrDataBytesToSendFinal + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
+                        iDataPageSizeOrDataBytesToSendFinal = Math.Max(iDataPageSizeOrDataBytesToSendFinal, 6) + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
 
                     Case enBootloaderCommands.CMD_BOOTLOADER_WRITE_APP_HEADER
                         iTotalPayloadLength =
@@ -244,7 +245,7 @@ Namespace GarroVik.Communication
                             (iLEN_HexBinNumber + CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal)) + CMDBL_HEADER_LENGTH) + _
                             CInt(IIf(iDataPageSizeOrDataBytesToSendFinal > 6, Math.Ceiling((iDataPageSizeOrDataBytesToSendFinal - 6) / 8) + CMDBL_HEADER_LENGTH, 0))
 
-                        iDataPageSizeOrDataBytesToSendFinal = iDataPageSizeOrDataBytesToSendFinal + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
+                        iDataPageSizeOrDataBytesToSendFinal = Math.Max(iDataPageSizeOrDataBytesToSendFinal, 6) + (iLEN_HexBinNumber + iLEN_OneCheckSumCRC16)
 
                     ' INFO and READY keep the caller's size here. With nothing to send, this gives
                     ' exactly one frame.
@@ -360,15 +361,14 @@ Namespace GarroVik.Communication
 
                             iDataBytesToReceive = 0
                         ElseIf iNumberOfTransmittingPacketsCount = 1 Then
-                            ' At this point the value still holds the frame-0 length. With a
-                            ' command of at least one byte this is 6 or more, so frame 1 takes 6
-                            ' data bytes. Together with the 2 page-number bytes, that fills the 8
+                            ' Frame 1 takes up to 6 data bytes. Together with the 2 page-number
+                            ' bytes, a full frame fills the 8
                             ' data bytes of a frame.
-                            iDataPageSizeOrDataBytesToSendFinal = iLEN_HexBinNumber + CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal)) + CMDBL_HEADER_LENGTH
+                            iDataPageSizeOrDataBytesToSendFinal = iLEN_HexBinNumber + Math.Min(6, iDataPageSizeOrDataBytesToSend) + CMDBL_HEADER_LENGTH
                             iDataBytesToReceive = 0
                         Else
                             ' Later frames take up to 8 of the remaining page bytes. The count
-                            ' uses iCurrentByteOffsetToSend, which already includes the 6 bytes
+                            ' uses iCurrentByteOffsetToSend, which already includes the bytes
                             ' sent in frame 1.
                             iDataPageSizeOrDataBytesToSendFinal = CInt(IIf(iDataPageSizeOrDataBytesToSend - iCurrentByteOffsetToSend >= 8, 8, iDataPageSizeOrDataBytesToSend - iCurrentByteOffsetToSend)) + CMDBL_HEADER_LENGTH
 
@@ -404,10 +404,10 @@ Namespace GarroVik.Communication
                             End Select
 
                         ElseIf iNumberOfTransmittingPacketsCount = 1 Then
-                            ' The length byte of frame 1 is 2 + 6 = 8.
-                            Buffer.BlockCopy(BitConverter.GetBytes(CType((iLEN_HexBinNumber + CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal))), Byte)), 0, aDataTransfer, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1)
+                            ' The length byte of frame 1 is 2 plus its data bytes, 8 for a full frame.
+                            Buffer.BlockCopy(BitConverter.GetBytes(CType((iLEN_HexBinNumber + Math.Min(6, iDataPageSizeOrDataBytesToSend)), Byte)), 0, aDataTransfer, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1)
                             Buffer.BlockCopy(aReadAdress, 0, aDataTransfer, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1, aReadAdress.Length)
-                                iCurrentByteOffsetToSend = CInt(IIf(iDataPageSizeOrDataBytesToSendFinal >= 6, 6, 6 - iDataPageSizeOrDataBytesToSendFinal))
+                                iCurrentByteOffsetToSend = Math.Min(6, iDataPageSizeOrDataBytesToSend)
                                 Buffer.BlockCopy(aDataToSend, iDataOffsetToSend, aDataTransfer, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + aReadAdress.Length, iCurrentByteOffsetToSend)
 
                                  ' Payload Checksum Command length + iCurrentByteOffsetToSend
