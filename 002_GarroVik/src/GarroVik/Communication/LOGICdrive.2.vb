@@ -241,7 +241,7 @@ Namespace Garrovik.Communication
                             End If
                             ' Double.ToString drops trailing zeros, so 300 with two decimal places
                             ' shows as 3, not 3.00.
-                            sDisp = dNumber.ToString
+                            sDisp = dNumber.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                             ' Is everything ok, write result to message in real DORTERIO
                             GoTo SetDisplayOk
@@ -252,7 +252,7 @@ Namespace Garrovik.Communication
                     If Not (aCmd.Length = 8) Then
                         iRetVal = -5 ' Invalid input
                     Else
-                        Dim iChecksum As Byte = aCmd(6)
+                        Dim iChecksum As Byte = aCmd(7)
                         Dim iCalcChecksum As Byte = 0
                         For i As Integer = 0 To aCmd.Length - 2
                             iCalcChecksum = CByte((CInt(iCalcChecksum) + aCmd(i)) And &HFF)
