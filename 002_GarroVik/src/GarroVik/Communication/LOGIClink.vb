@@ -232,7 +232,7 @@ Namespace GarroVik.Communication
             Dim bAlive As Boolean
             Try
                 If LOGIClinkPortWrapper.InterfaceFound = False Then
-                    If LOGIClinkPortWrapper.IsOpen = True Then
+                    If LOGIClinkPortWrapper.IsOpen = False Then
                         LOGIClinkPortWrapper.Open()
                     End If
                 End If
