@@ -90,7 +90,7 @@ Public Class LOGIClinkVirtualHandset
             st = LOGIClink.Connect(ll_intf.LL_HS, adress)
             LOGIClink.SetOnHandSetCallbacks()
 
-            bConnected = True
+            bConnected = (st = 0)
             ' A zero status maps to ucx_NONE. Any other status is wrapped as LOGIClinkError
             ' carrying the raw ll_status_t.
             Return If(st = 0, New SCommunicationError(ECommunicationError.ucx_NONE), _
