@@ -695,6 +695,20 @@ Namespace GarroVik.Communication
                         ' positions stay aligned with the table.
                         e00 = e00 + 1
                     Next
+                Else
+                    Dim e00 As Integer = 0
+                    For Each SParId As KeyValuePair(Of EPowerConverterLOGICdriveEEPROM_ID, SParameterID) In Me.lstEEPROMParameterID
+                        ' This form holds only parameter and production entries, in table order.
+                        If (SParId.Value.Kind = EParameterKind.Parameter) Or (SParId.Value.Kind = EParameterKind.ProductionData) Then
+                            If (SParId.Value.Kind = EParameterKind.Parameter) Or (bOverrideProduction = True) Then
+                                iStatus = Write(aWriteData(e00), SParId.Key, aWriteData(e00).Length, False)
+                                If iStatus.IsError Then
+                                    Return iStatus
+                                End If
+                            End If
+                            e00 = e00 + 1
+                        End If
+                    Next
                 End If
                 ' This is the status of the last write sent, so its byte count covers that entry
                 ' only, not the whole table.
