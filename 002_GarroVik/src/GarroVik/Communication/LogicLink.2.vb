@@ -153,7 +153,7 @@ Namespace Garrovik.Communication
       'Verbindungsaufbau starten
       With Me.LOGIClinkPortWrapper
         If Not .InterfaceFound Then
-          If .IsOpen Then .Open()
+          If Not .IsOpen Then .Open()
           'Verbindung testen, erst nachdem die Verbindung als Offline gekennzeichnet wurde
           '(Mechanismus, um die Verbindung nicht bei jedem Aufruf testen zu müssen)
         End If
@@ -258,7 +258,7 @@ Namespace Garrovik.Communication
       SVersionInfo.DeviceName = DeviceName
       SVersionInfo.DisplayName = DeviceName
       SVersionInfo.DeviceType = "LOGIClink-Unit"
-      SVersionInfoInternal.ProductVariant = enInternalProductVariant.STANDARD
+      SVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
       SVersionInfo.ProductLine = oProductLine
       SVersionInfo.FirmwarePlatformType = oFWPlatform
       SVersionInfo.Endianess = IControlBox.enEndian.LittleEndian
