@@ -472,8 +472,8 @@ Public Class LogicPower
 
         lstEEPROMParameterID = dicEEPROMParameter.Item(key:=oVersion)
 
-        ' Only a list holding all 22 entries for table 1.0.0 leads to transfers. A list of 17
-        ' passes this check but sends nothing and returns the init result, 0.
+        ' A list holding all 22 entries for table 1.0.0 also clears the error entries. A list of 17
+        ' holds no error entries and writes only the parameter and production entries.
         If (aWriteData.Count = GetEEPROMParameterSize(bErrorCodes:=True)) Then
             bWriteAllParameters = True
         ElseIf (aWriteData.Count = GetEEPROMParameterSize(bErrorCodes:=False)) Then
@@ -482,7 +482,6 @@ Public Class LogicPower
             Return -1
         End If
 
-        If (bWriteAllParameters = True) Then
             Dim j As Integer = 0
 
             For Each kvp As KeyValuePair(Of EPowerConverterLogicDriveEEPROM_ID, SParameterID) In lstEEPROMParameterID
@@ -493,7 +492,7 @@ Public Class LogicPower
                     If (iRet < 0) Then
                         Return iRet
                     End If
-                ElseIf (lstEEPROMParameterID(kvp.Key).Kind = EParameterKind.ErrorCode) Then
+                ElseIf (lstEEPROMParameterID(kvp.Key).Kind = EParameterKind.ErrorCode And bWriteAllParameters = True) Then
                     Dim ErrorCodes(0 To lstEEPROMParameterID(kvp.Key).Size - 1) As Byte
                     For i As Integer = 0 To lstEEPROMParameterID(kvp.Key).Size - 1
                         ErrorCodes(i) = &H0
@@ -503,11 +502,12 @@ Public Class LogicPower
                         Return iRet
                     End If
                 End If
-                ' j advances for every entry, including skipped ones, so aWriteData(j) always
-                ' matches the table position.
-                j += 1
+                ' j advances for every entry held in the list, including skipped ones, so
+                ' aWriteData(j) always matches the table position.
+                If (bWriteAllParameters = True Or lstEEPROMParameterID(kvp.Key).Kind <> EParameterKind.ErrorCode) Then
+                    j += 1
+                End If
             Next
-        End If
         ' On success this is the result of the last write. For table 1.0.0 the final entry is two
         ' bytes wide, so it is 2.
         Return iRet
