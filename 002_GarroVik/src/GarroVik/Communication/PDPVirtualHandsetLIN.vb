@@ -97,6 +97,7 @@ Namespace GarroVik.Communication
             ' Switching to LIN_Slave follows a successful Open, and its error is returned as is.
             s = oPort.SwitchMode(oPort, ISharedPortWrapperLIN.enumLINType.LIN_Slave)
             If s.IsError = True Then
+                oPort.Close()
                 Return s
             End If
 
@@ -109,10 +110,13 @@ Namespace GarroVik.Communication
 
             For Each bPid As Byte In ReceivePID
 
-                ' Stops at the first failing filter and returns its error. Filters set before it
-                ' remain in place.
+                ' Stops at the first failing filter and returns its error. Filters, handler and
+                ' port are released through Disconnect first.
                 s = oPort.SetFilter(bPid)
-                If s.IsError = True Then Exit For
+                If s.IsError = True Then
+                    Disconnect()
+                    Exit For
+                End If
 
             Next
 
