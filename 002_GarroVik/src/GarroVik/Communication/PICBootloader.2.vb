@@ -1275,8 +1275,8 @@ Namespace Garrovik.Communication
 
             Select Case oBootloaderArea
                 Case enFlashMemoryArea.EXCLUDE_BOOTLOADER
-                    If (lngAddress2Read >= oBootloaderInfo.StartBootAddress) And (lngAddress2Read <= oBootloaderInfo.EndBootAddress) Then
-                        lngAddress2Read = oBootloaderInfo.EndBootAddress + 1
+                    If (lngAddress2Read >= oBootloaderInfo.StartBootAddress) And (lngAddress2Read < oBootloaderInfo.EndBootAddress) Then
+                        lngAddress2Read = oBootloaderInfo.EndBootAddress
                         Continue Do
                     End If
                 Case enFlashMemoryArea.BOOTLOADER_ONLY
@@ -1296,9 +1296,9 @@ Namespace Garrovik.Communication
                 Case enMCU_Model.MCU_MODEL_PIC32
                     If (oBootloaderInfo.DeviceDB.EndFlash - lngAddress2Read) <= iBytes2Read Then
                         iBytes2Read = oBootloaderInfo.DeviceDB.EndFlash - lngAddress2Read
-                        iFlashWordsToRead = iBytes2Read / oBootloaderInfo.DeviceDB.BytePerWordFlash
-                        lngFlashAddress = lngAddress2Read Or &H80000000
                     End If
+                    iFlashWordsToRead = iBytes2Read / oBootloaderInfo.DeviceDB.BytePerWordFlash
+                    lngFlashAddress = lngAddress2Read Or &H80000000
 
                 Case Else
                     'PIC16, PIC18
@@ -1312,7 +1312,7 @@ Namespace Garrovik.Communication
             iBytesRead = ReadFlashMemory(lngFlashAddress, iFlashWordsToRead, btarFlashBytes)
 
             If (iBytesRead > 0) Then
-                Array.Copy(btarFlashBytes, 0, btarFlashData, CInt(oBootloaderInfo.DeviceDB.StartFlash + lngAddress2Read), iBytesRead)
+                Array.Copy(btarFlashBytes, 0, btarFlashData, CInt(lngAddress2Read - oBootloaderInfo.DeviceDB.StartFlash), iBytesRead)
                 lngAddress2Read = Me.IncrementFlashAddressByBytes(oBootloaderInf, lngAddress2Read, iBytes2Read)
                 iBytesRead = 0
             Else
@@ -1347,14 +1347,14 @@ Namespace Garrovik.Communication
                 If iSize > 196596 Then
                     iResult = 196596
                 Else
-                    iResult = (iSize / UNDEF_FLASH_WIDTH_PIC24_DIVISOR) * UNDEF_FLASH_WIDTH_PIC24_DIVISOR
+                    iResult = (iSize \ UNDEF_FLASH_WIDTH_PIC24_DIVISOR) * UNDEF_FLASH_WIDTH_PIC24_DIVISOR
                 End If
 
             Case enMCU_Model.MCU_MODEL_PIC32
                 If iSize > &H3FFF0 Then
                     iResult = &H3FFF0
                 Else
-                    iResult = (iSize / 4) * 4
+                    iResult = (iSize \ 4) * 4
                 End If
 
             Case Else
@@ -1558,6 +1558,8 @@ Namespace Garrovik.Communication
                     iBlocks2Erase -= 1
                 End If
 
+                If iBlocks2Erase <= 0 Then Exit While
+
             End If
 
             If iBlocks2Erase > 0 Then
@@ -1584,10 +1586,11 @@ Namespace Garrovik.Communication
                     End While
 
                     If (bExcludeBootloaderArea) AndAlso (lngFlashAddress >= oBootloaderInfo.StartBootAddress) And (lngFlashAddress <= oBootloaderInfo.EndBootAddress) Then
+                        lngCurrentFlashAddress -= oBootloaderInfo.DeviceDB.EraseFlashBlockSize * iBlocks2Erase
                         Continue While
                     End If
 
-                    iResult = WriteFlashMemory(lngFlashAddress, btarFlashBytes.ToArray, iBlocks)
+                    iResult = WriteFlashMemory(lngCurrentFlashAddress - (oBootloaderInfo.DeviceDB.EraseFlashBlockSize * iBlocks2Erase), btarFlashBytes.ToArray, iBlocks)
                 End If
 
                 If (iResult < 0) Then
@@ -1666,7 +1669,7 @@ Namespace Garrovik.Communication
         If (oBootloaderInfo.StartBootAddress = 0) Then
             iResult = WriteFlashMemory(oBootloaderInf, oBootloaderInfo.EndBootAddress, btarFlashData, oBootloaderInfo.EndBootAddress, oBootloaderInfo.DeviceDB.EndFlash - oBootloaderInfo.EndBootAddress, btarMacData)
         ElseIf (oBootloaderInfo.EndBootAddress = oBootloaderInfo.DeviceDB.EndFlash) Then
-            iResult = WriteFlashMemory(oBootloaderInf, 0, btarFlashData, 0, oBootloaderInfo.DeviceDB.EndFlash - oBootloaderInfo.StartBootAddress, btarMacData)
+            iResult = WriteFlashMemory(oBootloaderInf, 0, btarFlashData, 0, oBootloaderInfo.StartBootAddress, btarMacData)
         ElseIf (oBootloaderInfo.StartBootAddress > 0) And (oBootloaderInfo.EndBootAddress < oBootloaderInfo.DeviceDB.EndFlash) Then
             iResult = WriteFlashMemory(oBootloaderInf, 0, btarFlashData, 0, oBootloaderInfo.StartBootAddress, btarMacData)
             If (iResult >= 0) Then iResult = WriteFlashMemory(oBootloaderInf, oBootloaderInfo.EndBootAddress, btarFlashData, oBootloaderInfo.EndBootAddress, oBootloaderInfo.DeviceDB.EndFlash - oBootloaderInfo.EndBootAddress, btarMacData)
@@ -1707,7 +1710,7 @@ Namespace Garrovik.Communication
             lstFlashBytes.Add(&H0)
         End If
 
-        If (iOffset < 0) Or (iLength > btarFlashData.Length) Then
+        If (iOffset < 0) Or ((iOffset + iLength) > btarFlashData.Length) Then
             Return (-199)
         End If
 
