@@ -830,6 +830,7 @@ Namespace GarroVik.Communication
 						If iBytesRead = iExpectedBytesToBeRead Then
 							If btarBytesToReceive(0) = CTRL_STX_START_OF_TEXT Then
 								' Cleanup of previous errors
+								bReceiveTransferTimeout = False
 								ShowVerboseDebugMessage("SendReadSTXEcho(): Received STX", 1)
 								Exit For
 							Else
@@ -839,6 +840,9 @@ Namespace GarroVik.Communication
 								ElseIf iSyncBytesReceived = WAIT_THREAD_SLEEP_TIME Then
 									ShowVerboseDebugMessage("SendReadSTXEcho(): Expected STX, received junk: (further messages suppressed)", 0)
 								ElseIf iSyncBytesReceived > WAIT_THREAD_SLEEP_TIME + 15 Then
+									Return New SCommunicationError(ECommunicationError.eeBL_ERROR_NO_EXPECTED_ECHO)
+								End If
+								If iSyncTryout = iReceiveTryoutsForSync Then
 									Return New SCommunicationError(ECommunicationError.eeBL_ERROR_NO_EXPECTED_ECHO)
 								End If
 							End If
@@ -1745,13 +1749,13 @@ Namespace GarroVik.Communication
 				
 				Select Case oBootloaderArea
 					
-					' Addresses from StartBootAddress through EndBootAddress are not read and stay
-					' zero in the buffer.
+					' Addresses from StartBootAddress up to, but not including, EndBootAddress are
+					' not read and stay zero in the buffer.
 					Case PICBootloader.enFlashMemoryArea.EXCLUDE_BOOTLOADER
 						' Do NOT overwrite Bootloader
-						If (((lngReadAddress >= oPICBootloaderInfo.StartBootAddress) And (lngReadAddress <= oPICBootloaderInfo.EndBootAddress))) Then
+						If (((lngReadAddress >= oPICBootloaderInfo.StartBootAddress) And (lngReadAddress < oPICBootloaderInfo.EndBootAddress))) Then
 							' Do not read bootloader flash memory section
-							lngReadAddress = oPICBootloaderInfo.EndBootAddress + 1
+							lngReadAddress = oPICBootloaderInfo.EndBootAddress
 							Continue While
 						End If
 						
@@ -2214,7 +2218,7 @@ Namespace GarroVik.Communication
 				' length and the address step.
 				lstAggregatedData.Add(CByte(&H0))
 			End If
-			If iOffset < 0 Or iLength > btarFlashData.Length Then
+			If iOffset < 0 Or iOffset + iLength > btarFlashData.Length Then
 				Return New SCommunicationError(ECommunicationError.eeBL_ERROR_WRITE_UNALIGNED_DATA)
 			End If
 			Dim lngWriteFlashAddress As Int64 = lngFlashWriteStartAddress
