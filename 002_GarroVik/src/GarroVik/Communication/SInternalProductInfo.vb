@@ -140,8 +140,9 @@ Public Structure SInternalProductInfo
             'convert _InternalProductType to 2 Byte hex
             Dim result_InternalProductTypeHex As String
 
-            ' On a little-endian machine BitConverter gives the low byte first. The array is cut
-            ' to two bytes, so only the low 16 bits show: a stored &H3402 returns "0234".
+            ' On a little-endian machine BitConverter gives the low byte first, so the bytes are
+            ' read in reverse. The array is cut to two bytes, so only the low 16 bits show: a
+            ' stored &H234 returns "0234".
             Dim source_sArrHex As String = ""
 
             'get bytes from integer data type
@@ -151,7 +152,7 @@ Public Structure SInternalProductInfo
             ReDim Preserve temp_bArr(C_INTERNAL_OLD_PRODUCT_TYPE_SIZE - 1)
 
             Try
-                For i_hp = 0 To temp_bArr.Length - 1
+                For i_hp = temp_bArr.Length - 1 To 0 Step -1
                     source_sArrHex = source_sArrHex + Format(temp_bArr(i_hp), "X2")
                 Next
 
@@ -169,7 +170,7 @@ Public Structure SInternalProductInfo
 
         Set(value As String)
             ' Accepts up to four hex characters, padded on the left. "234" becomes "0234" and is
-            ' stored byte-swapped as &H3402, which the getter turns back into "0234".
+            ' stored as &H234, which the getter turns back into "0234".
             Me.Invalid = Not checkHexString(value)
             If Not Me.Invalid Then Me.Invalid = CInt(Val("&h" & value)) > 65535
 
@@ -177,8 +178,8 @@ Public Structure SInternalProductInfo
                 Try
                     value = value.PadLeft(4, "0"c)
 
-                    'convert to little endian
-                    Me._InternalProductType = CType(CInt(Val("&h" & value.Substring(2, 2) & value.Substring(0, 2))), enInternalProductType)
+                    'convert to integer value
+                    Me._InternalProductType = CType(CInt(Val("&h" & value)), enInternalProductType)
 
                 Catch ex As Exception
                     Me.Invalid = True
