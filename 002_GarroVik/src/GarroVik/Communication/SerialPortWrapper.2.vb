@@ -318,15 +318,19 @@ Public Class SerialPortWrapper : Implements IPortWrapper
 
         End Get
         Private Set(ByVal value As EnumErrorType)
-            oReceivedErrorType = value
+            SyncLock (oErrorLock)
+                oReceivedErrorType = value
+            End SyncLock
         End Set
     End Property
     Private oReceivedErrorType As EnumErrorType = EnumErrorType.None
+    Private oErrorLock As Object = New Object()
 
     Sub ErrorReceived1(ByVal sender As Object, _
                  ByVal e As SerialErrorReceivedEventArgs) _
     Handles oSerialNet.ErrorReceived
 
+        SyncLock (oErrorLock)
         Select Case e.EventType
             Case SerialError.Frame
                 ' Flags accumulate until the next Write call resets them to None. SerialPort
@@ -346,6 +350,7 @@ Public Class SerialPortWrapper : Implements IPortWrapper
                 Me.ReceivedError = Me.ReceivedError Or EnumErrorType.TXFull
                 Console.WriteLine("Output buffer full.")
         End Select
+        End SyncLock
 
     End Sub
 
@@ -455,17 +460,20 @@ Public Class SerialPortWrapper : Implements IPortWrapper
         Try
 
 
-            Dim objCOMPorts As New ManagementObjectSearcher("root\CIMV2", _
+            Using objCOMPorts As New ManagementObjectSearcher("root\CIMV2", _
                   "SELECT * FROM Win32_SerialPort")
+            Using oResults As ManagementObjectCollection = objCOMPorts.Get()
 
             ' If the Query returns results, proceed.
-            For Each obj As Management.ManagementObject In objCOMPorts.Get()
+            For Each obj As Management.ManagementObject In oResults
                 sName = obj.Item("DeviceID").ToString
                 ' DeviceID "COM12" minus its first three characters gives key 12. The SortedList
                 ' orders ports numerically, so COM2 comes before COM10. A duplicate number or a
                 ' non-numeric suffix throws, which ends the scan with the ports found so far.
                 dictComPorts.Add(CInt(sName.Remove(0, 3)), sName)
             Next
+            End Using
+            End Using
 
 
         Catch ex As Management.ManagementException
@@ -511,10 +519,11 @@ Public Class SerialPortWrapper : Implements IPortWrapper
 
             ' Use WMI to determine if the port is USB based or not
 
-            Dim objCOMPorts As New ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'")
+            Using objCOMPorts As New ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'")
+            Using oResults As ManagementObjectCollection = objCOMPorts.Get()
 
             ' If the Query returns results, proceed.
-            For Each obj As Management.ManagementObject In objCOMPorts.Get()
+            For Each obj As Management.ManagementObject In oResults
                 ' Upper-casing makes the "USB" test and the "(COMn)" suffix test case-insensitive.
                 Dim sName As String = CType(obj.Item("Name"), String).ToUpper
 
@@ -537,6 +546,8 @@ Public Class SerialPortWrapper : Implements IPortWrapper
                 End If
 
             Next
+            End Using
+            End Using
 
         Catch ex As Management.ManagementException
         Catch ex As Exception
