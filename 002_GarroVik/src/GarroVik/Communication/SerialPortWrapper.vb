@@ -665,11 +665,12 @@ Public Class SerialPortWrapper
 
         Try
             ' Grab data about all serial ports on this computer
-            Dim oSerialPortSearcher As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_SerialPort")
+            Using oSerialPortSearcher As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_SerialPort")
+            Using oSerialPorts As ManagementObjectCollection = oSerialPortSearcher.Get()
 
             ' Grab the device id for each particular serial port found
 
-            For Each oObject As ManagementObject In oSerialPortSearcher.Get()
+            For Each oObject As ManagementObject In oSerialPorts
                 sPort = oObject("DeviceID").ToString
                 ' Keyed by the number after the three-letter "COM" prefix, so "COM10" becomes 10
                 ' and sorts after "COM2". A DeviceID without a number after the prefix, or a
@@ -677,6 +678,8 @@ Public Class SerialPortWrapper
                 ' ports found so far.
                 alCOM.Add(CInt(sPort.Remove(0, 3)), sPort)
             Next oObject
+            End Using
+            End Using
 
         Catch oManagement As ManagementException
             ShowVerboseDebugMessage(oManagement, _
@@ -728,8 +731,9 @@ Public Class SerialPortWrapper
         Try
             Dim asGetPortNames() As String = SerialPort.GetPortNames()
             ' Only names that SerialPort.GetPortNames also reports can be matched below.
-            Dim oSearcher = New ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'")
-            For Each oObject As ManagementObject In oSearcher.Get
+            Using oSearcher As New ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'")
+            Using oResults As ManagementObjectCollection = oSearcher.Get()
+            For Each oObject As ManagementObject In oResults
                 ' Upper-cased so "usb" matches in any case and the "(COMn)" suffix compare below
                 ' ignores case.
                 Dim sName As String = CStr(oObject("Name")).ToUpper()
@@ -752,6 +756,8 @@ Public Class SerialPortWrapper
                     Next     ' s
                 End If
             Next     ' oObject
+            End Using
+            End Using
 
         Catch oManagement As ManagementException
             ShowVerboseDebugMessage(oManagement, _
@@ -904,9 +910,9 @@ Public Class SerialPortWrapper
     ''' <remarks></remarks>
     Public Function ReadExisting() As Byte()
 
-        ' Text decoded by the port's Encoding is encoded again as ASCII, so any char above 127
-        ' comes back as "?" (63).
-        Dim a = System.Text.Encoding.ASCII.GetBytes(Me.oSerialNet.ReadExisting())
+        ' The bytes already received are returned as they are, without any text encoding.
+        Dim a(Me.oSerialNet.BytesToRead - 1) As Byte
+        ReDim Preserve a(Me.oSerialNet.Read(a, 0, a.Length) - 1)
 
         Try
             Return a
@@ -1084,10 +1090,10 @@ Public Class SerialPortWrapper
         '
         ' reason: slave replies quite fast, the function is often
         '         returning before slave was replied.
-        Thread.Sleep(Me.ReadTimeout)
+        Thread.Sleep(Math.Max(0, Me.ReadTimeout))
         ' Read can wait up to ReadTimeout again after the Sleep, so a call can take about twice
-        ' ReadTimeout; 500 ms gives up to about 1000 ms. With ReadTimeout at -1 (infinite), Sleep
-        ' never returns. The count returned may be less than ReadCount.
+        ' ReadTimeout; 500 ms gives up to about 1000 ms. With ReadTimeout at -1 (infinite), the
+        ' Sleep is skipped and Read waits for data. The count returned may be less than ReadCount.
         Return Me.Read(ReadBuffer, ReadOffset, ReadCount)
     End Function
 
