@@ -233,7 +233,7 @@ Namespace Garrovik.Communication
             SVersionInfo.SendAddress = {}
             SVersionInfo.ReceiveAddress = {}
             SVersionInfo.NetworkNodeIdentification = New IControlBox.SNetworkNodeIdentification
-            svSpecialVersionInfo.CANDevice = False
+            SVersionInfo.CANDevice = False
 
             SVersionInfo.DeviceClass = EnumDeviceClass.TestDevices
 
@@ -248,11 +248,11 @@ Namespace Garrovik.Communication
             SVersionInfo.DisplayName = sDeviceTypeName
 
             SVersionInfo.DeviceType = "TE-Control-Unit"
-            svSpecialVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
+            SVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
             SVersionInfo.ProductLine = EnumProductLine.UNKNOWN
             SVersionInfo.FirmwarePlatformType = EnumFWPlatformType.UNKNOWN
             'Bei Burndevice nicht gemessen, denke es ist little... 
-            svSpecialVersionInfo.Endianess = IControlBox.enEndian.LittleEndian
+            SVersionInfo.Endianess = IControlBox.enEndian.LittleEndian
 
             SVersionInfo.AdditionalInfo = ""
             SVersionInfo.ModuleSupport = False
