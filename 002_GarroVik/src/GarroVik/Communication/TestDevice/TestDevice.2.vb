@@ -515,8 +515,7 @@ Namespace Garrovik.Communication.TestDevice
         End If
       Next
 
-      Call Comm.GetConnectedDevice(Communication.EnumDeviceClass.DEVICE_CLASS_CONTROLBOX, False, Nothing)
-      Comm.ControlBox.Connect()
+      If (ConnectInternal() < 0) Then Return -100 'connect failed
 
 
       Dim uzProductInfoHardwareVersion As Byte() = New Byte(16 \ 2 - 1) {}
@@ -675,7 +674,10 @@ Namespace Garrovik.Communication.TestDevice
 
       'Positions
       Dim CalibDataEE(10 - 1) As Byte
-      If Comm.ControlBox.Read(IControlBox.EnumDataLocation.RAM, CalibDataEE, &H45, 10) < 0 Then Return -20 'Error reading the actuator positions
+      If Comm.ControlBox.Read(IControlBox.EnumDataLocation.RAM, CalibDataEE, &H45, 10) < 0 Then
+        Call DisconnectInternal()
+        Return -20 'Error reading the actuator positions
+      End If
 
       ' pNum_of_channels must be between 0 and 5. The position buffer and dRet both hold only five
       ' values.
@@ -1009,9 +1011,15 @@ Namespace Garrovik.Communication.TestDevice
         iRet = Comm.ControlBox.Read(uzData, 0, ImageSize)
         If iRet = ImageSize Then
           'Great! now save data into file
-          Dim IStream As New System.IO.FileStream(aImagePath, IO.FileMode.Create)
-          IStream.Write(uzData, 0, uzData.Length)
-          IStream.Close()
+          Try
+            Using IStream As New System.IO.FileStream(aImagePath, IO.FileMode.Create)
+              IStream.Write(uzData, 0, uzData.Length)
+              IStream.Close()
+            End Using
+          Catch ex As Exception
+            Call DisconnectInternal()
+            Throw
+          End Try
           'Success so set iRet to 0 at the end
         Else
           iRet = -1
@@ -1050,7 +1058,7 @@ Namespace Garrovik.Communication.TestDevice
         ' checked.
         iRet = Comm.ControlBox.BeginParameterDownload() 'stop the image checks
         If (iRet = 0) Then
-          Dim AFile As New System.IO.FileStream(aImagePath, IO.FileMode.Open)
+          Using AFile As New System.IO.FileStream(aImagePath, IO.FileMode.Open)
           ' A file whose length differs from the device's image size is rejected with -5 before
           ' anything is written.
           If AFile.Length = iHdrLengthstr Then        'check if the lengths of the header and the image are equal
@@ -1090,6 +1098,7 @@ Namespace Garrovik.Communication.TestDevice
           Else                        'failure
             iRet = -5
           End If
+          End Using
         Else                          'failure
           iRet = -6
         End If
@@ -1098,10 +1107,8 @@ Namespace Garrovik.Communication.TestDevice
       End If
 
 
-      If (iRet = 1) Then
-        If (DisconnectInternal() < 0) Then  'disconnect failed  
-          Return -110
-        End If
+      If (DisconnectInternal() < 0) Then  'disconnect failed  
+        Return -110
       Else
         ' The failure codes are -7 for the size read, -6 when the download is refused, -5 for a
         ' length mismatch, -4 for a short write, -3 for a short readback, -1 for a mismatch and -2
