@@ -1017,7 +1017,7 @@ Success:
             Dim sData = New Byte(2047) {}
             SError = Comm.ControlBox.Read(IControlBox.enumDataLocation.IOregRead, sData, 49, 2, Nothing)
             If SError.IsError = False Then
-                If SError.AffectedDataBytesOrElements = 1 Then
+                If SError.AffectedDataBytesOrElements = 2 Then
                     iNumberOfPowerOffs = sData(0)
                 Else
                     SError = New SCommunicationError(ECommunicationError.DataMismatch)
@@ -1251,7 +1251,7 @@ Success:
                     If SError.IsError = False Then
                         ' The file must be exactly as long as the length reported by the device.
                         ' Otherwise InvalidParameter is returned and nothing is written.
-                        Dim aStream As New IO.FileStream(aImagePath, IO.FileMode.Open)
+                        Using aStream As New IO.FileStream(aImagePath, IO.FileMode.Open)
 
                         If aStream.Length <> aLen Then
                             SError = New SCommunicationError(ECommunicationError.TestDevice_Exception_InvalidParameter)
@@ -1289,6 +1289,7 @@ Success:
                                 End If
                             End If
                         End If
+                        End Using
 
                     End If
 
@@ -1296,9 +1297,11 @@ Success:
 
             End If
 
-            ' The disconnect happens here only on success. After an error this method does not
-            ' call DisconnectInternal.
-            If SError.IsError = False Then
+            ' On failure the disconnect result is discarded so the caller sees the original
+            ' error.
+            If SError.IsError Then
+                DisconnectInternal()
+            Else
                 SError = DisconnectInternal()
             End If
 
