@@ -133,9 +133,9 @@ Namespace GarroVik.Communication
                 Me.oSerialPort.Write(aPacketToSend, 0, iBytesToSend)
                 'receive first bytes 0xFF CMD / ERR LEN or ERR
                 '(1) Wait until the port has in minimum 2 bytes
-                WaitForBytesReceived(iOverheadBytes)
+                If WaitForBytesReceived(iOverheadBytes) < 0 Then Return New SCommunicationError(ECommunicationError.INVALID_RESPONSE)
                 '(2) Read in minimum 2 bytes, to check if its no error
-                Me.oSerialPort.Read(aReceiveHead, 0, 2)
+                If Me.oSerialPort.Read(aReceiveHead, 0, 2) < 2 Then Return New SCommunicationError(ECommunicationError.INVALID_RESPONSE)
 
                 'First byte is always 0xFF
                 If aReceiveHead(1) = 254 Then
@@ -158,7 +158,7 @@ Namespace GarroVik.Communication
                     ' iBytesToReceive counts the whole reply, including the two head bytes already
                     ' read, so only the remainder is still awaited.
                     Dim iBytesToRead As Integer = iBytesToReceive - iOverheadBytes          '@CR083150
-                    WaitForBytesReceived(iBytesToRead)
+                    If WaitForBytesReceived(iBytesToRead) < 0 Then Return New SCommunicationError(ECommunicationError.INVALID_RESPONSE)
 
 
                     ' ReDim Preserve keeps the two head bytes already read, so the returned array
@@ -167,7 +167,7 @@ Namespace GarroVik.Communication
                     ReDim Preserve aReceiveHead(iBytesToReceive - 1)
 
 
-                    Me.oSerialPort.Read(aReceiveHead, 2, iBytesToRead)
+                    If Me.oSerialPort.Read(aReceiveHead, 2, iBytesToRead) < iBytesToRead Then Return New SCommunicationError(ECommunicationError.INVALID_RESPONSE)
                     aPacketToReceive = aReceiveHead
                     oPacketInfo.PacketType = ControlBox.EnumPacketType.DATA_PACKET
                     Return New SCommunicationError(ECommunicationError.OK, aReceiveHead.Length)
