@@ -400,9 +400,7 @@ namespace GarroVik.Communication.Base.DataTypes.Fault
                     }
                     else
                     {
-                        // This fallback text differs from the "Unknown fault entry format" text
-                        // used by the other cases.
-                        sResult = ".Item(-1), String)";
+                        sResult = "Unknown fault entry format or no data available:";
                         iSnapshotNumber = -1;
                     }
                     break;
