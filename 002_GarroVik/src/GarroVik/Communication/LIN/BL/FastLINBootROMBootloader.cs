@@ -349,7 +349,7 @@ namespace GarroVik.Communication.LIN.BL
 
         public int NVM_DataFlash_Size
         {
-            get { return DataFlashValue(); }
+            get { return (int)this.NVM_Device_Size * 1024 - NVM_CodeFlash_Size; }
         }
 
         public int NVM_DataFlash_Starting_Address
@@ -563,7 +563,7 @@ namespace GarroVik.Communication.LIN.BL
             return iRetVal;
         }
 
-        /// <summary>Checksum check of each whole 128-byte page of aData from iStartAddress; stops at the first result of 0 or less.</summary>
+        /// <summary>Checksum check of each whole 128-byte page of aData from iStartAddress; stops at the first result other than a pass (4).</summary>
         internal int ChecksumNVMPageCheck(int iStartAddress, int iNumberOfPages, byte[] aData)
         {
             int iRetVal = 0;
@@ -580,7 +580,8 @@ namespace GarroVik.Communication.LIN.BL
                 {
                     iRetVal = -100;
                 }
-                if (iRetVal <= 0) break;
+                if (iRetVal != 4) break;
+                iStartAddress += CS_PAGE_100TP_PAGE_SIZE;
             }
             return iRetVal;
         }
@@ -1441,6 +1442,7 @@ namespace GarroVik.Communication.LIN.BL
                             if (iBytesAlreadyReceived >= iBytesToReceive)
                             {
                                 aPacketToReceive = aFullPacketToReceive;
+                                break;
                             }
                             else
                             {
