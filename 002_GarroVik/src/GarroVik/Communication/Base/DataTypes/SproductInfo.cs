@@ -241,14 +241,11 @@ namespace GarroVik.Communication.Base.DataTypes
             return oSb.ToString();
         }
 
-        /// <summary>
-        /// FWVersion or ConfigVersion being null throws here, while ToFullString tolerates null.
-        /// </summary>
         public override string ToString()
         {
             return "ProdType: " + this.InternalProductType.ToString()
-                    + " FW-Rev. " + this.FWVersion.ToString()
-                    + " Config-Rev. " + this.ConfigVersion.ToString();
+                    + " FW-Rev. " + this.FWVersion?.ToString()
+                    + " Config-Rev. " + this.ConfigVersion?.ToString();
         }
     }
 
