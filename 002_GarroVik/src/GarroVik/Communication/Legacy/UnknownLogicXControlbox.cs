@@ -282,9 +282,11 @@ namespace GarroVik.Communication.Legacy
             byte[] aSend = { 0x15, 0x80, 0x00, 0x15, 0x0F };
             TransferData(aSend, 5, new byte[0], 0);
             DateTime dtTime = DateTime.Now;
+            bool bWentOffline = false;
             while ((DateTime.Now - dtTime).TotalMilliseconds < 5000)
             {
-                if (IsAlive()) return 1;
+                if (!IsAlive()) bWentOffline = true;
+                else if (bWentOffline) return 1;
             }
             return -1;
         }
