@@ -423,10 +423,14 @@ Namespace Garrovik.Communication
 
       Dim dtTime As DateTime = Now()
 
+      Dim bWentOffline As Boolean = False
       ' Polls IsAlive for up to 5 s. Each check can take roughly 200 ms with IsAlive's settings,
-      ' so the loop may run slightly over. Returns 1 once the unit answers, -1 otherwise.
+      ' so the loop may run slightly over. Returns 1 once the unit answers again after a failed
+      ' check, -1 otherwise.
       While (Now.Ticks - dtTime.Ticks) \ 10000 < 5000
-        If (Me.IsAlive()) Then
+        If Not Me.IsAlive() Then
+          bWentOffline = True
+        ElseIf bWentOffline Then
           Return 1
         End If
       End While
