@@ -558,9 +558,9 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
                             string PlainDisplayText = DecodeDigit(aReceived[2]) + DecodeDigit(aReceived[3]) + DecodeDigit(aReceived[4]);
                             oDisplayBuffer.RawDisplayText = PostProcessHandsetDisplay(PlainDisplayText);
                             // Bit 7 of each digit byte carries that digit's decimal point.
-                            oDisplayBuffer.DecimalPoint1 = (aReceived[2] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint100 = (aReceived[2] & 0x80) != 0;
                             oDisplayBuffer.DecimalPoint10 = (aReceived[3] & 0x80) != 0;
-                            oDisplayBuffer.DecimalPoint100 = (aReceived[4] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint1 = (aReceived[4] & 0x80) != 0;
                             oDisplayBuffer.DecimalPoint1000 = false;
 
                             if (oDisplayBuffer.DecimalPoint1)
@@ -575,10 +575,10 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
                             string PlainDisplayText = DecodeDigit(aReceived[2]) + DecodeDigit(aReceived[3]) + DecodeDigit(aReceived[4]) + DecodeDigit(aReceived[5]);
                             oDisplayBuffer.RawDisplayText = PostProcessHandsetDisplay(PlainDisplayText);
 
-                            oDisplayBuffer.DecimalPoint1 = (aReceived[2] & 0x80) != 0;
-                            oDisplayBuffer.DecimalPoint10 = (aReceived[3] & 0x80) != 0;
-                            oDisplayBuffer.DecimalPoint100 = (aReceived[4] & 0x80) != 0;
-                            oDisplayBuffer.DecimalPoint1000 = (aReceived[5] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint1000 = (aReceived[2] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint100 = (aReceived[3] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint10 = (aReceived[4] & 0x80) != 0;
+                            oDisplayBuffer.DecimalPoint1 = (aReceived[5] & 0x80) != 0;
                         }
 
                         break;
@@ -1038,6 +1038,11 @@ namespace GarroVik.Communication.VirtualHandset.DORTERIO
                             {
                                 if ((Length >= 4) && (Length <= 6))
                                 {
+                                    if (i + 1 < ReceivedData.Length && ReceivedData[i + 1] == 0x80)
+                                    {
+                                        Length--;
+                                    }
+
                                     if (i + Length < ReceivedData.Length)
                                     {
                                         byte crc = ReceivedData[i + Length];
