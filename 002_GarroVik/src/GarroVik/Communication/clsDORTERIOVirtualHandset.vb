@@ -348,6 +348,9 @@ Public Class clsDORTERIOVirtualHandset
                         If DORTERIOCompanyCode = DORTERIO_COMPANY_CODE _
                         And CmdLen >= MIN_RECEIVED_DORTERIO_CMD_LENGTH - 1 _
                         And CmdLen <= MAX_RECEIVED_DORTERIO_CMD_LENGTH - 1 Then
+                            If i + 1 < ReceivedData.Length AndAlso ReceivedData(i + 1) = &H80 Then
+                                CmdLen = CByte(CmdLen - 1)
+                            End If
                             'Check if command could be completed with incoming data still in read buffer
                             If i + CmdLen < ReceivedData.Length Then
                                 'Command can be completed with data currently in buffer, so do CRC check
@@ -947,9 +950,9 @@ Continue1:
                         ' no letter, digit or '-' remains, which changes how the decimal points
                         ' are laid out below.
                         Display.RawDisplayText = PostProcessHandsetDisplay(strDisplayString)
-                        Display.DecimalPoint1 = CBool(IIf(ReceivedCommand(2) And &H80, True, False))
+                        Display.DecimalPoint100 = CBool(IIf(ReceivedCommand(2) And &H80, True, False))
                         Display.DecimalPoint10 = CBool(IIf(ReceivedCommand(3) And &H80, True, False))
-                        Display.DecimalPoint100 = CBool(IIf(ReceivedCommand(4) And &H80, True, False))
+                        Display.DecimalPoint1 = CBool(IIf(ReceivedCommand(4) And &H80, True, False))
                         ' A three-character text has no thousands point, so a flag left over from
                         ' a four-digit frame is cleared.
                         Display.DecimalPoint1000 = False
@@ -961,10 +964,10 @@ Continue1:
                                          DecodeDigit(ReceivedCommand(4)) &
                                          DecodeDigit(ReceivedCommand(5))
                         Display.RawDisplayText = PostProcessHandsetDisplay(strDisplayString)
-                        Display.DecimalPoint1 = CBool(IIf(ReceivedCommand(2) And &H80, True, False))
-                        Display.DecimalPoint10 = CBool(IIf(ReceivedCommand(3) And &H80, True, False))
-                        Display.DecimalPoint100 = CBool(IIf(ReceivedCommand(4) And &H80, True, False))
-                        Display.DecimalPoint1000 = CBool(IIf(ReceivedCommand(5) And &H80, True, False))
+                        Display.DecimalPoint1000 = CBool(IIf(ReceivedCommand(2) And &H80, True, False))
+                        Display.DecimalPoint100 = CBool(IIf(ReceivedCommand(3) And &H80, True, False))
+                        Display.DecimalPoint10 = CBool(IIf(ReceivedCommand(4) And &H80, True, False))
+                        Display.DecimalPoint1 = CBool(IIf(ReceivedCommand(5) And &H80, True, False))
                     End If
                 Case &H12
                     'set display content / use
