@@ -962,9 +962,8 @@ namespace GarroVik.Communication.LIN.ParameterImage
                 parseResponsibilityFilter(oVersion);
             }
 
-            // True for more than one entry, or for a list containing neither "N/A" nor "". An
-            // empty list therefore counts as having a filter.
-            return ResponsibiltyFilter.ContainsKey(oVersion) && ResponsibiltyFilter[oVersion] != null && (ResponsibiltyFilter[oVersion].Count > 1 || !ResponsibiltyFilter[oVersion].Contains("N/A") && !ResponsibiltyFilter[oVersion].Contains(""));
+            // True for more than one entry, or for a single entry that is neither "N/A" nor "".
+            return ResponsibiltyFilter.ContainsKey(oVersion) && ResponsibiltyFilter[oVersion] != null && (ResponsibiltyFilter[oVersion].Count > 1 || ResponsibiltyFilter[oVersion].Count == 1 && !ResponsibiltyFilter[oVersion].Contains("N/A") && !ResponsibiltyFilter[oVersion].Contains(""));
         }
 
         /// <summary>
