@@ -41,7 +41,7 @@ Namespace Garrovik.Communication
             Return IsAlive(EControlTypeID.HS_Touch, Not Me.IsCANDevice)
         End Function
 
-        Public Overrides Function GetVersion(ByRef SVersionInfo As IControlBox.StructVersionInfo) As Integer
+        Public Overrides Function GetVersion(ByRef SVersionInfo As IControlBox.StructVersionInfo) As SCommunicationError
             Return GetVersion(EControlTypeID.HS_Touch, SVersionInfo, Me.IsCANDevice, True)
         End Function
 
