@@ -11,7 +11,7 @@ Namespace GarroVik.Communication
         ''' step at the end, so those definition fields apply on top of the special conversion.
         ''' </summary>
         Private Function ScaleToPCFunction(ByVal parameter As SParameterDefinition, ByVal dictAllFWValues As Dictionary(Of Integer, Int64)) As Decimal
-            Dim PCValue As Decimal = CLng(IIf(dictAllFWValues.ContainsKey(parameter.ParameterID), dictAllFWValues.Item(parameter.ParameterID), 0))
+            Dim PCValue As Decimal = CLng(If(dictAllFWValues.ContainsKey(parameter.ParameterID), dictAllFWValues.Item(parameter.ParameterID), 0L))
             Select Case parameter.ParameterID
                 Case 7192   'ChargeCurrentA
                     ' Both the raw value (7192) and its sign flag (7193) must be in the payload,
