@@ -1421,7 +1421,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
             oParam.ComboboxElements = New List(Of System.Enum)
             oParam.Unit = "Vs/Rev"
             oParam.NumericPrecision = 5
-            oParam.DefaultValue = 1.8817D
+            oParam.DefaultValue = 0.18817D
             oSortedParameters.Add(iParameter, oParam)
 
             '<Parameter 77> StartingCurrent
