@@ -1292,7 +1292,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 			sParam.ComboboxElements = New List(Of [Enum])
 			sParam.Unit = "Vs/Rev"
 			sParam.NumericPrecision = 5
-			sParam.DefaultValue = 1.8817
+			sParam.DefaultValue = 0.18817
 			oParameterSetDefinition.Add(76, sParam)
 
 			sParam = New SParameterDefinition
