@@ -1419,7 +1419,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                     ComboboxElements = new List<Enum>() { },
                     Unit = "Vs/Rev",
                     NumericPrecision = 5,
-                    DefaultValue = 1.8817M
+                    DefaultValue = 0.18817M
                 });
 
             #endregion
