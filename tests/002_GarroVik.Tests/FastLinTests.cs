@@ -123,6 +123,30 @@ namespace GarroVik.Communication.Tests
         }
 
         [Fact]
+        public void DataFlashEndsAfterItsFourKilobytes()
+        {
+            var oBootloader = new FastLINBootROMBootloader(new ScriptedPort());
+            Assert.Equal(0x1101FFFF, oBootloader.NVM_End_Address);
+        }
+
+        [Fact]
+        public void PageChecksumCheckStopsAtAFailedPageAndMovesOnPerPage()
+        {
+            var oPort = new ScriptedPort();
+            byte[] aPass = { 0x50, 0x00, 0, 0, 0, 0 };
+            aPass[5] = FastLINBootROMBootloader.CalculateXORChecksum(aPass, 0, 5);
+            byte[] aFail = { 0x50, 0x80, 0, 0, 0, 0 };
+            aFail[5] = FastLINBootROMBootloader.CalculateXORChecksum(aFail, 0, 5);
+            oPort.Replies.Enqueue(aPass);
+            oPort.Replies.Enqueue(aFail);
+            oPort.Replies.Enqueue(aPass);
+            var oBootloader = new FastLINBootROMBootloader(oPort);
+            Assert.Equal(6, oBootloader.ChecksumNVMPageCheck(0x11000000, 3, new byte[384]));
+            Assert.Equal(2, oPort.Written.Count);
+            Assert.NotEqual(oPort.Written[0], oPort.Written[1]);
+        }
+
+        [Fact]
         public void DownloadSendsHeaderDataAndEndBlocks()
         {
             var oPort = new ScriptedPort();
