@@ -257,9 +257,8 @@ namespace GarroVik.Communication.Accessory
             bool firstResult;
             try
             {
-                // The port is reopened only when it reports being open while no interface has been
-                // found.
-                if (!this.LOGIClinkPortWrapper.InterfaceFound && this.LOGIClinkPortWrapper.IsOpen)
+                // The port is opened only when it is closed and no interface has been found.
+                if (!this.LOGIClinkPortWrapper.InterfaceFound && !this.LOGIClinkPortWrapper.IsOpen)
                 {
                     this.LOGIClinkPortWrapper.Open();
                 }
