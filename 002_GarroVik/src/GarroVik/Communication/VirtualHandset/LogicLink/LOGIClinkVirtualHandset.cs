@@ -105,11 +105,11 @@ namespace GarroVik.Communication.VirtualHandset.LogicLink
             //connect to link and init object
             if (btAdress.Length != 0)
             {
-                // The callbacks are set and the object is marked connected even when the connect
-                // call fails, so a later Disconnect still calls into the library.
+                // The callbacks are set even when the connect call fails; the object counts as
+                // connected only when the connect succeeded.
                 iStatus = LOGIClink.Connect(ll_intf.INTF_USB, btAdress);
                 LOGIClink.SetOnHandSetCallbacks();
-                bConnected = true;
+                bConnected = iStatus == ll_status_t.LLSuccess;
                 if (iStatus != ll_status_t.LLSuccess)
                 {
                     return new SCommunicationError(ECommunicationError.LOGIClINK_CONNECT_ERROR, new SCommunicationError.SErrorSpecifier<ll_status_t>(iStatus));
