@@ -138,8 +138,7 @@ namespace GarroVik.Communication.VirtualHandset.PDP
         public override SCommunicationError Connect(String ComPort)
         {
             // Connects to ComPort as a LIN slave and registers a receive filter for each receive
-            // PID. Returns the first error met, and a filter failure leaves the filters already
-            // set in place.
+            // PID. Returns the first error met; a filter failure disconnects first.
             SCommunicationError oError = new SCommunicationError();
 
             ShowAndLogDebugMessage("Connect()", EDebugLevel.INFORMATION);
@@ -164,7 +163,11 @@ namespace GarroVik.Communication.VirtualHandset.PDP
 
             oError = oPort.SwitchMode(ELINType.LIN_Slave);
 
-            if (oError.IsError) return oError;
+            if (oError.IsError)
+            {
+                oPort.Close();
+                return oError;
+            }
             // Slave Freischaltung
             Thread.Sleep(500);
 
@@ -178,7 +181,11 @@ namespace GarroVik.Communication.VirtualHandset.PDP
             {
                 oError = oPort.SetFilter(id);
 
-                if (oError.IsError) break;
+                if (oError.IsError)
+                {
+                    Disconnect();
+                    break;
+                }
             }
 
             return oError;
