@@ -1267,7 +1267,7 @@ namespace GarroVik.Communication.UART.TestDevice
                     {
                         // FileMode.Open throws if the file is missing, and that exception is not
                         // caught here.
-                        FileStream ssourcefile = new FileStream(aImagePath, FileMode.Open);
+                        using FileStream ssourcefile = new FileStream(aImagePath, FileMode.Open);
 
                         // The file must be exactly as long as the image size the box reports; any
                         // other length gives OUT_OF_RANGE.
@@ -1334,10 +1334,7 @@ namespace GarroVik.Communication.UART.TestDevice
                 }
             }
 
-            if (!SResult.IsError)
-            {
-                SResult = DisconnectInternal(true);
-            }            
+            if (SResult.IsError) DisconnectInternal(true); else SResult = DisconnectInternal(true);
 
             return SResult;
         }
