@@ -722,6 +722,21 @@ namespace GarroVik.Communication.CAN.Accessory
                         i++;
                     }
                 }
+                else
+                {
+                    // This form holds only the parameter and production entries, in table order.
+                    int i = 0;
+                    foreach (KeyValuePair<EPowerConverterLOGICdriveEEPROM_ID, SParameterID> pair in lstEEPROMParameterID)
+                    {
+                        if (pair.Value.Kind != EParameterKind.Parameter && pair.Value.Kind != EParameterKind.ProductionData) continue;
+                        if (pair.Value.Kind == EParameterKind.Parameter || bOverrideProduction)
+                        {
+                            EReturnValue = Write(aWriteData[i], pair.Key, aWriteData[i].Length, false);
+                            if (EReturnValue.IsError) break;
+                        }
+                        i++;
+                    }
+                }
 
                 return EReturnValue;
             }
