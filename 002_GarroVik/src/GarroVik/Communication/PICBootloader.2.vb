@@ -582,6 +582,7 @@ Namespace Garrovik.Communication
                     End If
 
                     If aData(0) = EControlCharaters.CTRL_STX_START_OF_TEXT Then
+                        bEchoTimeout = False
                         Exit For
                     Else
                         iDataBytesReadErrors += 1
