@@ -573,6 +573,7 @@ namespace GarroVik.Communication.Base.BL
                         {
                             if (aBytesToReceive[0] == CTRL_STX_START_OF_TEXT)
                             {
+                                bReceiveTransferTimeout = false;
                                 Debug(1, "SendReadSTXEcho(): Received STX");
                                 break;
                             }
@@ -582,6 +583,10 @@ namespace GarroVik.Communication.Base.BL
                                 Debug(0, "SendReadSTXEcho(): Expected STX, received junk");
                             }
                             else if (iSyncBytesReceived > WAIT_THREAD_SLEEP_TIME + 15)
+                            {
+                                return new SCommunicationError(ECommunicationError.BL_ERROR_NO_EXPECTED_ECHO);
+                            }
+                            if (iSyncTryout == iReceiveTryoutsForSync)
                             {
                                 return new SCommunicationError(ECommunicationError.BL_ERROR_NO_EXPECTED_ECHO);
                             }
@@ -1187,9 +1192,9 @@ namespace GarroVik.Communication.Base.BL
                 long lngAddressToRead = lngReadAddress;
                 if (oBootloaderArea == enFlashMemoryArea.EXCLUDE_BOOTLOADER)
                 {
-                    if (lngReadAddress >= oPIC.StartBootAddress && lngReadAddress <= oPIC.EndBootAddress)
+                    if (lngReadAddress >= oPIC.StartBootAddress && lngReadAddress < oPIC.EndBootAddress)
                     {
-                        lngReadAddress = oPIC.EndBootAddress + 1;
+                        lngReadAddress = oPIC.EndBootAddress;
                         continue;
                     }
                 }
@@ -1532,7 +1537,7 @@ namespace GarroVik.Communication.Base.BL
                 lstAggregatedData.Add(0x00);
                 lstAggregatedData.Add(0x00);
             }
-            if (iOffset < 0 || iLength > aFlashData.Length)
+            if (iOffset < 0 || iOffset + iLength > aFlashData.Length)
             {
                 return new SCommunicationError(ECommunicationError.BL_ERROR_WRITE_UNALIGNED_DATA);
             }
