@@ -40,6 +40,7 @@ namespace GarroVik.Communication.Wrapper.UART
         private SerialPort oSerialNet;
         private Stream oBaseStream;
         private EErrorTypes oReceivedErrorType;
+        private readonly object oErrorLock = new object();
 
         #endregion
 
@@ -478,7 +479,7 @@ namespace GarroVik.Communication.Wrapper.UART
         public EErrorTypes ReceivedError
         {
             get {return oReceivedErrorType;}
-            private set { oReceivedErrorType = value; }
+            private set { lock (oErrorLock) oReceivedErrorType = value; }
         }
 
         /// <summary>
@@ -488,6 +489,7 @@ namespace GarroVik.Communication.Wrapper.UART
         /// </summary>
         public void ErrorReceived1(object sender, SerialErrorReceivedEventArgs e)
         {
+            lock (oErrorLock)
             switch (e.EventType)
             {
                 case SerialError.Frame:
@@ -655,8 +657,9 @@ namespace GarroVik.Communication.Wrapper.UART
             string SUSBSerialDeviceCOM = "";
             try
             {
-                ManagementObjectSearcher searcherCOMSerialPorts = new ManagementObjectSearcher("root\\CIMV2", "SELECT * FROM Win32_SerialPort");
-                foreach (ManagementObject objCOMSerialPort in searcherCOMSerialPorts.Get())
+                using ManagementObjectSearcher searcherCOMSerialPorts = new ManagementObjectSearcher("root\\CIMV2", "SELECT * FROM Win32_SerialPort");
+                using ManagementObjectCollection oCOMSerialPorts = searcherCOMSerialPorts.Get();
+                foreach (ManagementObject objCOMSerialPort in oCOMSerialPorts)
                 {
                     SUSBSerialDeviceCOM = Convert.ToString(objCOMSerialPort["DeviceID"].ToString());
                     // DeviceID is expected to look like "COM12". The first three characters are
@@ -709,8 +712,9 @@ namespace GarroVik.Communication.Wrapper.UART
                 // The query looks for Plug-and-Play entities of the ports device class. Only
                 // entries whose upper-cased name contains "USB" and ends with "(COMn)" for a port
                 // that SerialPort.GetPortNames() lists are taken.
-                ManagementObjectSearcher searcherUSBSerialPorts = new ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'");
-                foreach (ManagementObject objUSBSerialPort in searcherUSBSerialPorts.Get())
+                using ManagementObjectSearcher searcherUSBSerialPorts = new ManagementObjectSearcher("Select * from Win32_PnPEntity Where ClassGuid='{4D36E978-E325-11CE-BFC1-08002BE10318}'");
+                using ManagementObjectCollection oUSBSerialPorts = searcherUSBSerialPorts.Get();
+                foreach (ManagementObject objUSBSerialPort in oUSBSerialPorts)
                 {
                     String sSerialDeviceName = Convert.ToString(Convert.ToString(objUSBSerialPort["Name"]).ToUpper());
                     if (sSerialDeviceName.Contains("USB"))
@@ -849,9 +853,9 @@ namespace GarroVik.Communication.Wrapper.UART
 
         public byte[] ReadExisting()
         {
-            // The received text is converted back to bytes as ASCII. Characters outside 0..127
-            // become '?' whatever Encoding the port uses.
-            var returnValue = Encoding.ASCII.GetBytes(oSerialNet.ReadExisting());
+            // The bytes already received are returned as they are, without any text encoding.
+            var returnValue = new byte[oSerialNet.BytesToRead];
+            Array.Resize(ref returnValue, oSerialNet.Read(returnValue, 0, returnValue.Length));
 
             try
             {
@@ -966,8 +970,8 @@ namespace GarroVik.Communication.Wrapper.UART
             Write(WriteBuffer, WriteOffset, WriteCount);
             // Waits one full ReadTimeout in milliseconds before reading, so a 500 ms timeout adds
             // a fixed 500 ms to every exchange. If ReadTimeout is SerialPort.InfiniteTimeout (-1),
-            // Thread.Sleep(-1) blocks forever.
-            Thread.Sleep(ReadTimeout);
+            // the wait is skipped and Read waits for data.
+            Thread.Sleep(Math.Max(0, ReadTimeout));
             iBytesRead = Read(out ReadBuffer, ReadOffset, ReadCount);
 
             return iBytesRead;
