@@ -438,9 +438,9 @@ Namespace EpromImage
                     oGroupHelper = dicGroupHelper.Item(item.Key).Item(oFWParametergroup.ID)
                     oPayload = slPayload.Item(item.Key).Item(oFWParametergroup.Order)
                     iBits4Bytes = oGroupHelper.GroupLengthBitCount
-                    ' The bit count is expected to be a whole number of bytes: 96 bits give a
-                    ' 12-byte block.
-                    oPayload.BlockSize = iBits4Bytes / 8
+                    ' A partial byte counts as a whole byte: 96 bits give a 12-byte block, 92
+                    ' bits too.
+                    oPayload.BlockSize = (iBits4Bytes + 7) \ 8
                     oPayload.MaxAlignment = oGroupHelper.MaxAlignment
 
                     initPayloadObject(oPayload)
