@@ -571,9 +571,9 @@ Public Class clsLogicDriveFamily
                 oGHLCL = dicGroupHelper(kvpFW.Key)(FwParamGroup.ID)
                 opayoadLCL = slPayload(kvpFW.Key)(FwParamGroup.Order)
                 iCurrentPayloadLengthLCL = oGHLCL.GroupLengthBitCount
-                ' The bit count is divided by 8 to get the block size in bytes, so 80 bits give a
-                ' 10-byte block.
-                opayoadLCL.BlockSize = iCurrentPayloadLengthLCL / 8
+                ' The bit count is rounded up to whole bytes, so 80 bits give a 10-byte block and
+                ' 76 bits too.
+                opayoadLCL.BlockSize = (iCurrentPayloadLengthLCL + 7) \ 8
                 opayoadLCL.MaxAlignment = oGHLCL.MaxAlignment
                 initPayloadObject(opayoadLCL)
                 iPayloadCountGlobal += 1
