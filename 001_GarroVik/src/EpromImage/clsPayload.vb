@@ -130,7 +130,7 @@ Public Class clsPayload
         Next
 
         'if the HW-Info uses alignment, the element group size must be aligned
-        If _oHWInfo.UseAlignment Then
+        If _oHWInfo IsNot Nothing AndAlso _oHWInfo.UseAlignment Then
             ' Every Length read recomputes the group padding and stores it, so it always matches
             ' the current data.
             GroupPaddingBytes = getGroupPaddingBytes(intLength)
@@ -173,7 +173,7 @@ Public Class clsPayload
     Public Function getPayloadObjectAsByteArray() As Byte()
         Dim bytPayload(getPayloadLength() - 1) As Byte
         Dim intOffset As Integer = 0
-        If _oHWInfo.UseAlignment Then
+        If _oHWInfo IsNot Nothing AndAlso _oHWInfo.UseAlignment Then
             ' PreGroupPaddingBytes is not counted in Length. Here it is added in front as zero
             ' bytes, and the data starts after it. Trailing group padding also stays zero.
             ReDim bytPayload(PreGroupPaddingBytes + getPayloadLength() - 1)
