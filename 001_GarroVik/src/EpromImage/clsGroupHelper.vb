@@ -649,7 +649,7 @@ Public Class clsGroupHelper
                                         iOffsetCopy += oFwComHlp.Bitcount
                                     Next
                                 Else
-                                    oFwComHlp.setOffset(iArrayIndex, iMulIndex, 0, iOffsetCopy + oFwComHlp.Bitcount)
+                                    oFwComHlp.setOffset(iArrayIndex, iMulIndex, 0, iOffsetCopy)
                                     iOffsetCopy += oFwComHlp.Bitcount
                                 End If
                             Next
@@ -683,7 +683,7 @@ Public Class clsGroupHelper
                                         iOffsetCopy += oFwComHlp.Bitcount
                                     Next
                                 Else
-                                    oFwComHlp.setOffset(iArrayIndex, iMulIndex, 0, iOffsetCopy + oFwComHlp.Bitcount)
+                                    oFwComHlp.setOffset(iArrayIndex, iMulIndex, 0, iOffsetCopy)
                                     iOffsetCopy += oFwComHlp.Bitcount
                                 End If
                             Next
