@@ -32,4 +32,11 @@ Public Class IDDataTests
         Assert.True(strPlatform = CType(3, GarroVik.FlashTool.DataTypes.EFWPlatformType).ToString() OrElse strPlatform = "NOT DEFINED: 3", strPlatform)
     End Sub
 
+    <Fact>
+    Public Sub ActuatorChannelWithoutSpeedIsShownAsDash()
+        ' channel 1: raw 320 (5.00); channel 2: the all-ones marker of a channel without speed
+        Dim lines = Parse(ECBIDData.Actuator1GroupCurrentSpeed, New Byte() {&H40, 1, &HFF, &HFF, 0, 0, 0, 0, 0, 0}).Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("Chan 2: -", lines(1))
+    End Sub
+
 End Class
