@@ -230,7 +230,7 @@ Namespace CommHigh
                                     ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo) As (enCommunicationErrors, SCommunicationError)
       Dim iEpromSize As Integer = 0
       oCommBase.GetGlobalParameterImageSize(oConnectedControlboxInfo, bReadEpromSizeFromCB, iEpromSize)
-      If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize <> iEpromSize Then
+      If iEpromSize > 0 AndAlso oCommBase.GetEPROMImageSize = iEpromSize Then
         Return (enCommunicationErrors.OK, New SCommunicationError(0))
       Else
         Return (enCommunicationErrors.COMM_ERR_CANCELLED, New SCommunicationError(ECommunicationError.ERR_EPROM_SIZE))
