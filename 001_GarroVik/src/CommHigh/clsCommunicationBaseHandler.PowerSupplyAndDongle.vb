@@ -652,14 +652,14 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 End If
 
                 'Charset is ascii! (default in bsl)
-                oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.UTF8.GetString(btData, iCount, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(New Char() {Chr(0)})
+                oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btData, iCount, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_DISPLAYEDCBNAME_SIZE
 
                 oParsedDongleData.Branding = CType(clsConvert.convertByteArray2Int32(btData, iCount, 2, False), enBranding)
                 iCount += 2
 
                 'Charenset is ascii! (default in bsl)
-                oParsedDongleData.FileName = System.Text.Encoding.UTF8.GetString(btData, iCount, C_DONGLEDATA_FILENAME_SIZE).Trim(New Char() {Chr(0)})
+                oParsedDongleData.FileName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btData, iCount, C_DONGLEDATA_FILENAME_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_FILENAME_SIZE
                 oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.UTF8.GetString(btData, iCount, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE
