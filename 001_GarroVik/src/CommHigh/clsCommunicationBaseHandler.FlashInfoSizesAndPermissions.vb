@@ -427,8 +427,8 @@ Namespace CommHigh
                                 eProductType = EInternalProductType.NotDefined
                         End Select
 
-                        If eProductType <> EInternalProductType.NotDefined AndAlso GetType(EInternalProductType).GetField(eProductType.ToString).IsDefined(GetType(GenericProductTypeAttribute), False) Then
-                            'DO Nothing
+                        If eProductType <> EInternalProductType.NotDefined AndAlso [Enum].IsDefined(GetType(EInternalProductType), eProductType) AndAlso GetType(EInternalProductType).GetField(eProductType.ToString).IsDefined(GetType(GenericProductTypeAttribute), False) Then
+                            bIsGenericProductType = True
                         End If
 
                     Case enParameterContextType.PRODUCT_VARIANT_TYPE
