@@ -41,6 +41,19 @@ Public Class SimBoxConnectionTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub ToggleClosesThePortAndOpensItAgain()
+        Assert.Equal(0, oCmd.OpenCOMPort())
+        oCmd.SetAll().ToggleCOMPortOpenClose()
+        Assert.False(oCmd.CommHandler.IsCOMPortOpen)
+        ' a port the busy check finds in use is closed once more before the toggle opens it
+        For i As Integer = 1 To 2
+            If oCmd.CommHandler.IsCOMPortOpen Then Exit For
+            oCmd.SetAll().ToggleCOMPortOpenClose()
+        Next
+        Assert.True(oCmd.CommHandler.IsCOMPortOpen)
+    End Sub
+
+    <Fact>
     Public Sub ConnectedBoxIsAliveUntilItFallsSilent()
         Assert.True(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
         Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.SetFirst().ConnectControlbox().OverallResult.Item1)
