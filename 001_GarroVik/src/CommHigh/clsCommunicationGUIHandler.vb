@@ -464,23 +464,23 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         Return eResult
     End Function
 
-    ''' <summary>
-    ''' Neither the check thread nor the port is touched here. The handling and bCloseCOMPort
-    ''' arguments are not passed on, so callers must pause or resume the thread themselves.
-    ''' </summary>
     Public Overloads Function disconnectControlboxAllConnectedControlboxList(oCCThreadHandling As enCCThreadHandling, bCloseCOMPort As Boolean, Optional lstConnectedControlboxInfo As List(Of clsConnectedControlboxInfo) = Nothing) As enCommunicationErrors
+        pauseCCThreadIfNecessary(oCCThreadHandling)
         Dim eResult As enCommunicationErrors
         SyncLock padlock
-            eResult = MyBase.disconnectControlboxAllConnectedControlboxList(False, lstConnectedControlboxInfo)
+            eResult = MyBase.disconnectControlboxAllConnectedControlboxList(bCloseCOMPort, lstConnectedControlboxInfo)
         End SyncLock
+        resumeCCThreadIfNecessary(oCCThreadHandling, enConnectionState.GotoDisconnect)
         Return eResult
     End Function
 
     Public Overloads Function disconnectControlbox(oCCThreadHandling As enCCThreadHandling, oConnectedControlboxInfo As clsConnectedControlboxInfo, bCloseCOMPort As Boolean) As enCommunicationErrors
+        pauseCCThreadIfNecessary(oCCThreadHandling)
         Dim eResult As enCommunicationErrors
         SyncLock padlock
-            eResult = MyBase.disconnectControlbox(oConnectedControlboxInfo, False)
+            eResult = MyBase.disconnectControlbox(oConnectedControlboxInfo, bCloseCOMPort)
         End SyncLock
+        resumeCCThreadIfNecessary(oCCThreadHandling, enConnectionState.GotoDisconnect)
         Return eResult
     End Function
 
