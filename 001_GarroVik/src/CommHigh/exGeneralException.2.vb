@@ -22,16 +22,19 @@ Public Class exGeneralException
     Dim _enCommunicationError As enCommunicationErrors = 0
 
     Public Sub New(ByVal strMessage As String)
+        MyBase.New(strMessage)
         _exMessage = strMessage
     End Sub
 
     Public Sub New(ByVal strMessage As String, _
                   ByRef exInnerException As Exception)
+        MyBase.New(strMessage, exInnerException)
         _exMessage = strMessage
         _innerException = exInnerException
     End Sub
 
     Public Sub New(ByVal strMessage As String, ByRef enCommunicationError As enCommunicationErrors)
+        MyBase.New(strMessage)
         _exMessage = strMessage
         _enCommunicationError = enCommunicationError
     End Sub
@@ -41,6 +44,7 @@ Public Class exGeneralException
     ''' </summary>
     Public Sub New(ByVal strMessage As String, _
                    ByVal strClass As String, ByVal strMethod As String)
+        MyBase.New(strMessage)
         'class
         'Method
         _exMessage = strMessage
