@@ -520,7 +520,7 @@ quickEnd:
                     'The firmware object already holds the target PSC, refer to it
                     oParameterSetCollection = oFirmware.ActiveParameterSetCollection
                 Else
-                    intLastError = enCommunicationErrors.USM_Generic_Error
+                    Return enCommunicationErrors.USM_Generic_Error
                 End If
             Else
                 ' Unknown firmware families return before any parsing.
@@ -538,7 +538,7 @@ quickEnd:
             End If
 
             If intLastError = enCommunicationErrors.OK Then
-                Dim strDateTime As String = Now.ToString("yyyy-MM-dd HH: mm : ss")
+                Dim strDateTime As String = Now.ToString("yyyy-MM-dd HH:mm:ss")
 
                 ' The new BasicS/LOGICdrive collection is recalculated, limit checked and given rule
                 ' observers for each set before it replaces the firmware's collection.
