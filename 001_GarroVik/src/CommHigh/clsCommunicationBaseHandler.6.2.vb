@@ -504,7 +504,7 @@ Namespace CommHigh
                 If oController.createNewCleanPSC(oFirmware, False) Then
                     oParameterSetCollection = oFirmware.ActiveParameterSetCollection
                 Else
-                    eError = enCommunicationErrors.ERR_UNKNOWN
+                    Return enCommunicationErrors.ERR_UNKNOWN
                 End If
             Else
                 Return enCommunicationErrors.ERR_UNKNOWN
