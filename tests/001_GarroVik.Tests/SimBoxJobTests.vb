@@ -64,4 +64,16 @@ Public Class SimBoxJobTests : Implements IDisposable
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GuiHandlerReportsAnInitWithNoBoxOnTheBus()
+        SimLinBus.Attach()
+        Dim oHandler = New clsCommHigh(New GarroVik.clsSessionData()).CommunicationGUIHandler
+        oHandler.COMPort = "LIN1"
+        Try
+            Assert.False(oHandler.initControlbox(clsCommunicationGUIHandler.enCCThreadHandling.NONE, False, EDeviceClasses.XCPOnLINDevices))
+        Finally
+            oHandler.disconnectControlbox(clsCommunicationGUIHandler.enCCThreadHandling.NONE, True)
+        End Try
+    End Sub
+
 End Class
