@@ -47,6 +47,7 @@ Namespace CommHigh
                     ' The port must be open before the alive check and the flash, because both use
                     ' CBCommunicationObject.
                     Call InitControlboxOpenPort(False, 0, False)
+                    CommData.Flasher(iIndex).CBCommunicationObject = CBCommunicationObject
                 End If
                 Call CheckCBIsAlive(oConnectedControlboxInfo, False)
 
