@@ -389,6 +389,10 @@ Partial Public Class CommBase
                                 Call Me.setRelaisAndMosfetChannelPin(False, oRelaisMosfetAddresses)
                             End If
                         End Try
+
+                        If mError.Item2.IsError Then
+                            Exit For
+                        End If
                     Next
                 Catch ex As Exception
                     ' Any exception, including an invalid channel string, becomes UnknownError and
