@@ -431,7 +431,7 @@ Namespace CommHigh
 
             ' A connected device whose product type is marked GenericProductTypeAttribute accepts
             ' any parameter context, so the product type and variant checks below are skipped.
-            If GetType(EInternalProductType).GetField(oConnectedControlboxInfo.Controlbox?.ControlboxVersionInfo.InternalProductType.ToString()).IsDefined(GetType(GenericProductTypeAttribute), False) Then
+            If GetType(EInternalProductType).GetField(If(oConnectedControlboxInfo.Controlbox?.ControlboxVersionInfo.InternalProductType.ToString(), ""))?.IsDefined(GetType(GenericProductTypeAttribute), False) Then
                 bIsGenericOrEmpty = True
             End If
 
