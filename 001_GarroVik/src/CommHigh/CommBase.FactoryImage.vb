@@ -172,7 +172,7 @@ Partial Public Class CommBase
                     Dim bMessageError = False
                     ' A BitArray built from one Integer has 32 bits, and bit i stands for the flag
                     ' value 1 << i.
-                    Dim oCurrentBitArray As Collections.BitArray = New BitArray(New Integer() {CInt(nCommitIssues)})
+                    Dim oCurrentBitArray As Collections.BitArray = New BitArray(New Integer() {BitConverter.ToInt32(BitConverter.GetBytes(nCommitIssues), 0)})
                     For i As Integer = 0 To oCurrentBitArray.Length - 1
                         If oCurrentBitArray(i) = True Then
                             Select Case CType(1 << i, EXCPCommitErrors)
