@@ -661,9 +661,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 'Charenset is ascii! (default in bsl)
                 oParsedDongleData.FileName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btData, iCount, C_DONGLEDATA_FILENAME_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_FILENAME_SIZE
-                oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.UTF8.GetString(btData, iCount, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(New Char() {Chr(0)})
+                oParsedDongleData.ParameterizationInfoUserPC = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btData, iCount, C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_PARAMETERIZATIONINFO_USERPC_SIZE
-                oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.UTF8.GetString(btData, iCount, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(New Char() {Chr(0)})
+                oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(btData, iCount, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(New Char() {Chr(0)})
                 iCount += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
 
                 oParsedDongleData.ValidByte = CType(clsConvert.convertByteArray2Int32(btData, iCount, 1, False), Byte)
