@@ -250,6 +250,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         Dim bytarDongleData() As Byte
 
         bytarDongleData = DongleDataImage
+        If bytarDongleData Is Nothing OrElse bytarDongleData.Length < iLengthOfDataToWrite Then Return enCommunicationErrors.ReadWriteError
 
         If Not (oConnectedControlboxInfo.IsControlboxInitialized And Me.IsCOMPortOpen) Then Return enCommunicationErrors.ReadWriteError
 
