@@ -212,11 +212,12 @@ Namespace CommHigh
                         faultEntries.Add(oFaultEntry)
                     End If
                 End If
+            Else
+                Return False
             End If
 
-            ' This is also reached after a failed count read. Such a failure replaces FaultEntries
-            ' with an empty list and still returns True. The early False returns above keep
-            ' whatever FaultEntries held before.
+            ' A failed count read returns False above. The early False returns keep whatever
+            ' FaultEntries held before.
             oConnectedControlboxInfo.FaultEntries = faultEntries
             Return retValue
 
