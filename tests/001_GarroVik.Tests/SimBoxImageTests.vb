@@ -65,6 +65,15 @@ Public Class SimBoxImageTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub MetadataReadErrorsReachTheCallersDictionary()
+        Dim dictMetadata As Dictionary(Of clsConnectedControlboxInfo, List(Of GarroVik.ObjectData.clsMetadataElement)) = Nothing
+        Dim dictErrors As New Dictionary(Of clsConnectedControlboxInfo, GarroVik.enCommunicationErrors)
+        SimLinBus.Attach()
+        Assert.NotEqual(GarroVik.enCommunicationErrors.OK, oHandler.readMetadataAllConnectedControlboxList(dictMetadata, dictErrors))
+        Assert.Single(dictErrors)
+    End Sub
+
+    <Fact>
     Public Sub S0ResetAndRestartReachTheBox()
         Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.sendS0ResetCMDAllConnectedControlboxList())
         Assert.Equal(1, oBox.S0Resets)
