@@ -125,15 +125,17 @@ Namespace CommHigh
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
             SyncLock padlock
-                If Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                 ' Delegates to the base task for the first connected box. The
                                 ' thread handling is done only in this method.
                                 oCommErr = verifyAdaptiveImage(FirstConnectedControlboxInfo, aDataVerify, bCommit)
-                            End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
+                            End Sub)
+                If oTask.Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
-                    ' The task is not cancelled, so the verify may still complete after
-                    ' TimeoutError is returned.
+                    oTask.Wait()
+                    ' The task is not cancelled, so TimeoutError is returned once the verify
+                    ' has finished.
                     oCommErr = enCommunicationErrors.TimeoutError
                 End If
             End SyncLock
@@ -989,15 +991,17 @@ Namespace CommHigh
 
             SyncLock padlock
 
-                If Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                 ' Delegates to the base task for the first connected box. The
                                 ' thread handling is done only in this method.
                                 oCommErr = verifyFactoryImage(aDataVerify, bCommit)
-                            End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
+                            End Sub)
+                If oTask.Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
-                    ' The task is not cancelled, so the verify may still complete after
-                    ' TimeoutError is returned.
+                    oTask.Wait()
+                    ' The task is not cancelled, so TimeoutError is returned once the verify
+                    ' has finished.
                     oCommErr = enCommunicationErrors.TimeoutError
                 End If
             End SyncLock
