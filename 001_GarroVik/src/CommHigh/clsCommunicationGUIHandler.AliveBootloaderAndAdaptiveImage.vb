@@ -602,16 +602,18 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
             ' The transfer runs as a task so that the wait can be bounded: 300000 ms is 5 minutes.
             ' When Wait returns False, the result is replaced by ThreadSynchronizationTimeout.
             ' Wait only stops waiting and does not cancel the task. An exception from the transfer
-            ' is rethrown by Wait wrapped in an AggregateException. padlock is held for the whole
-            ' wait, so every other locked call in this class can wait up to the same 5 minutes.
-            If (Not Task.Run(Sub()
+            ' is rethrown by Wait wrapped in an AggregateException. padlock is held until the task
+            ' has finished, so every other locked call in this class waits as long.
+            Dim oTask As Task = Task.Run(Sub()
                                  ' iRet is a local, so the lambda assigns it through its closure.
                                  ' The box comes first in the argument list, which cannot convert
                                  ' to enCCThreadHandling. The call therefore binds to the overload
                                  ' without a thread-handling argument and does not recurse into
                                  ' this method.
                                  iRet = downloadAdaptiveImage(FirstConnectedControlboxInfo, aDataWrite)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
         End SyncLock
@@ -698,9 +700,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         SyncLock padlock
             ' The same 5-minute limit applies here. These parameters are ByVal, so the lambda can
             ' use them directly.
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = downloadAdaptiveImage(oConnectedControlboxInfo, aDataWrite, bCommit, bBeginParameterDownload)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
         End SyncLock
@@ -787,15 +791,17 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
             ' A ByRef parameter cannot be used inside a lambda. The task fills this local
             ' dictionary instead, and it is handed to the ByRef argument afterwards.
             Dim dict As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = downloadAdaptiveImageAllConnectedControlboxList(aDataWrite, bSendConnect, dict, lstConnectedControlboxInfo)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
 
             ' This replaces whatever dictionary the caller passed in; that dictionary is never
-            ' read or filled. The assignment also runs after a timeout, with the entries that had
-            ' been added when Wait returned.
+            ' read or filled. The assignment also runs after a timeout, with all entries the
+            ' finished task added.
             dictConnectedControlboxInfoWithErrors = dict
         End SyncLock
 
@@ -883,9 +889,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
             Dim dict As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
             ' This follows the same pattern as downloadAdaptiveImageAllConnectedControlboxList.
             ' The single 300000 ms limit covers both the download and the verify.
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = downloadVerifyAdaptiveImageAllConnectedControlboxList(aDataWrite, bSendConnect, dict, lstConnectedControlboxInfo)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
 
@@ -932,9 +940,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         SyncLock padlock
             ' The write to the first connected box runs under the same 5-minute limit as the
             ' downloads.
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = writeAdaptiveDataToCB(FirstConnectedControlboxInfo, aDataWrite, bBeginParameterDownload)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 ' The return type here is Integer, not enCommunicationErrors, so a timeout is
                 ' reported as -99 rather than ThreadSynchronizationTimeout. Callers that test for
                 ' the timeout must check for -99.
@@ -985,9 +995,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
 
         SyncLock padlock
             Dim dict As New Dictionary(Of clsConnectedControlboxInfo, Integer)
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = writeAdaptiveDataToCBAllConnectedControlboxList(aDataWrite, bBeginParameterDownload, dict, lstConnectedControlboxInfo)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 ' This uses the same -99 timeout value as writeAdaptiveDataToCB.
                 ' dictConnectedControlboxInfo receives the local dictionary afterwards, for the
                 ' same ByRef-in-lambda reason as the download methods.
@@ -1058,9 +1070,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         SyncLock padlock
             ' The upload gets the same 300000 ms limit whatever intEPROMImageSize is. An image
             ' that needs longer returns ThreadSynchronizationTimeout.
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = uploadAdaptiveImage(FirstConnectedControlboxInfo, intEPROMImageSize)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
         End SyncLock
@@ -1106,9 +1120,11 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
         SyncLock padlock
             ' This works the same as the upload above, but for the given box instead of the first
             ' one.
-            If (Not Task.Run(Sub()
+            Dim oTask As Task = Task.Run(Sub()
                                  iRet = uploadAdaptiveImage(oConnectedControlboxInfo, intEPROMImageSize)
-                             End Sub).Wait(TimeSpan.FromMilliseconds(300000))) Then
+                             End Sub)
+            If (Not oTask.Wait(TimeSpan.FromMilliseconds(300000))) Then
+                oTask.Wait()
                 iRet = enCommunicationErrors.ThreadSynchronizationTimeout
             End If
         End SyncLock
