@@ -77,7 +77,9 @@ Namespace CommHigh
 
 			SyncLock padlock
 
-				If Not Task.Run(Sub() oReturnError = verifyImage(oConnectedControlboxInfo, bCommit, bDongle, iVerifyImageSize)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = verifyImage(oConnectedControlboxInfo, bCommit, bDongle, iVerifyImageSize))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -98,7 +100,9 @@ Namespace CommHigh
 			SyncLock padlock
 
 				' This one-box download goes through the same 5 minute limit as the list variant.
-				If Not Task.Run(Sub() oReturnError = downloadSingleParameter(FirstConnectedControlboxInfo, lstSingleParameterParameterization, oParameterType, bCommit, bVerify)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = downloadSingleParameter(FirstConnectedControlboxInfo, lstSingleParameterParameterization, oParameterType, bCommit, bVerify))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -122,7 +126,9 @@ Namespace CommHigh
 				' It replaces the caller's ByRef dictionary even on timeout.
 				Dim dictRunResults As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
-				If Not Task.Run(Sub() oReturnError = downloadSingleParameterAllConnectedControlboxList(lstSingleParameterParameterization, bCommit, oParameterType, bVerify, bSendConnect, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = downloadSingleParameterAllConnectedControlboxList(lstSingleParameterParameterization, bCommit, oParameterType, bVerify, bSendConnect, dictRunResults, lstConnectedControlboxInfo))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -151,7 +157,9 @@ Namespace CommHigh
 				' rather than Nothing.
 				Dim tmpSingleParameterList As New List(Of KeyValuePair(Of Integer, Byte()))
 
-				If Not Task.Run(Sub() oReturnError = uploadSingleParameter(tmpErrorPacketInfo, FirstConnectedControlboxInfo, lstParameterList, oParameterType, tmpSingleParameterList)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = uploadSingleParameter(tmpErrorPacketInfo, FirstConnectedControlboxInfo, lstParameterList, oParameterType, tmpSingleParameterList))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -184,7 +192,9 @@ Namespace CommHigh
 
 				' The worker takes the error packet as its last argument, unlike the first
 				' position in this method's signature.
-				If Not Task.Run(Sub() oReturnError = uploadSingleParameterAllConnectedControlboxList(tmpErrorPacketInfo, lstParameterList, oParameterType, tmpSingleParameterList, bSendConnect, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = uploadSingleParameterAllConnectedControlboxList(tmpErrorPacketInfo, lstParameterList, oParameterType, tmpSingleParameterList, bSendConnect, dictRunResults, lstConnectedControlboxInfo))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -216,7 +226,9 @@ Namespace CommHigh
 
 			SyncLock padlock
 
-				If Not Task.Run(Sub() oReturnError = verifySingleParameter(FirstConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = verifySingleParameter(FirstConnectedControlboxInfo, lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -240,7 +252,9 @@ Namespace CommHigh
 				' replaced, not merged.
 				Dim dictRunResults As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
-				If Not Task.Run(Sub() oReturnError = verifySingleParameterAllConnectedControlboxList(lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = verifySingleParameterAllConnectedControlboxList(lstSingleParameterList, bCommit, bFirstDeviceAccess, oParameterType, dictRunResults, lstConnectedControlboxInfo))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -267,7 +281,9 @@ Namespace CommHigh
 			SyncLock padlock
 
 				' The commit uses the same 5 minute limit as the long transfers.
-				If Not Task.Run(Sub() oReturnError = commitSingleParameter(FirstConnectedControlboxInfo, oParameterType)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = commitSingleParameter(FirstConnectedControlboxInfo, oParameterType))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
@@ -291,7 +307,9 @@ Namespace CommHigh
 				' a timeout.
 				Dim dictRunResults As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
 
-				If Not Task.Run(Sub() oReturnError = commitSingleParameterAllConnectedControlboxList(oParameterType, bSendConnect, dictRunResults, lstConnectedControlboxInfo)).Wait(TimeSpan.FromMilliseconds(300000)) Then
+				Dim oTask As Task = Task.Run(Sub() oReturnError = commitSingleParameterAllConnectedControlboxList(oParameterType, bSendConnect, dictRunResults, lstConnectedControlboxInfo))
+				If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+					oTask.Wait()
 					oReturnError = enCommunicationErrors.ThreadTimeout
 				End If
 
