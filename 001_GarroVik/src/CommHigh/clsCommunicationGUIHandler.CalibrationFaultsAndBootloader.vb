@@ -209,14 +209,16 @@ Namespace CommHigh
                 ' Wait gives up after 300000 ms (5 minutes) and returns False, which turns the
                 ' result into OperationTimeout. If the upload throws, Wait rethrows it wrapped in
                 ' an AggregateException, and the connection check is then not resumed here.
-                If Not Task.Run(
+                Dim oTask As Task = Task.Run(
                     Sub()
                         oReturn = MyBase.uploadAndGenerateDiagnosisData(oController, FirstConnectedControlboxInfo, oDiagnosisDataTemp)
-                    End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     oReturn = enCommunicationErrors.OperationTimeout
                 End If
                 ' This is assigned on success and on timeout alike, so after OperationTimeout the
-                ' caller gets whatever the temporary object holds at that moment.
+                ' caller gets what the finished upload left in the temporary object.
                 oDiagnosisData = oDiagnosisDataTemp
 
             End SyncLock
@@ -234,10 +236,12 @@ Namespace CommHigh
                 ' the lambda below.
                 Dim dictDiagnosisDataTemp As New Dictionary(Of clsConnectedControlboxInfo, clsDiagnosisDataFile)
                 Dim dictErrorsTemp As New Dictionary(Of clsConnectedControlboxInfo, enCommunicationErrors)
-                If Not Task.Run(
+                Dim oTask As Task = Task.Run(
                     Sub()
                         oReturn = MyBase.uploadAndGenerateDiagnosisDataAllConnectedControlboxList(oController, dictDiagnosisDataTemp, dictErrorsTemp, lstConnectedControlboxInfo)
-                    End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     oReturn = enCommunicationErrors.OperationTimeout
                 End If
                 dictDiagnosisData = dictDiagnosisDataTemp
@@ -262,9 +266,11 @@ Namespace CommHigh
             SyncLock padlock
                 ' The lambda replaces the pre-built dictionary with the base result, so the
                 ' pre-built one is only the value if the lambda never assigns it.
-                If Not Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                     dictReturn = MyBase.getCBIDData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo:=lstConnectedControlboxInfo)
-                                End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                                End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     ' On timeout the caller gets an empty dictionary rather than Nothing, so "no
                     ' boxes answered" and "timed out" look the same.
                     dictReturn = New Dictionary(Of clsConnectedControlboxInfo, List(Of IDataElement))
@@ -280,9 +286,11 @@ Namespace CommHigh
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
-                If Not Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                     lstReturn = MyBase.getFaultEntriesData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
-                                End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                                End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     ' On timeout an empty list is returned rather than Nothing.
                     lstReturn = New List(Of IDataElement)
                 End If
@@ -297,9 +305,11 @@ Namespace CommHigh
 
             pauseCCThreadIfNecessary(oCCThreadHandling)
             SyncLock padlock
-                If Not Task.Run(Sub()
+                Dim oTask As Task = Task.Run(Sub()
                                     lstReturn = MyBase.getFaultEntriesData(bReadOut, bIgnoreSecurity, lstConnectedControlboxInfo)
-                                End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                                End Sub)
+                If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                    oTask.Wait()
                     ' On timeout an empty list is returned rather than Nothing.
                     lstReturn = New List(Of IDataElement)
                 End If
