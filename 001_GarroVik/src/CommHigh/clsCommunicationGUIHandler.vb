@@ -390,14 +390,16 @@ Partial Public NotInheritable Class clsCommunicationGUIHandler
             Dim strConfigVersionLocal As String = ""
             ' A ByRef parameter cannot be used inside a lambda, so the config version goes through
             ' a local copy. On the 300000 ms (5 min) timeout an empty hardware version is
-            ' returned, while the task keeps running in the background.
-            If Not Task.Run(
+            ' returned once the task has finished.
+            Dim oTask As Task = Task.Run(
                 Sub()
                     strHardwareVersion = MyBase.readAndGetConnectedControlboxVersionInfo(FirstConnectedControlboxInfo, strConfigVersionLocal)
-                End Sub).Wait(TimeSpan.FromMilliseconds(300000)) Then
+                End Sub)
+            If Not oTask.Wait(TimeSpan.FromMilliseconds(300000)) Then
+                oTask.Wait()
                 strHardwareVersion = ""
             End If
-            ' After a timeout this is whatever the local holds at that moment, which may be empty.
+            ' After a timeout this is what the finished task left in the local, which may be empty.
             strConfigVersion = strConfigVersionLocal
         End SyncLock
         resumeCCThreadIfNecessary(oCCThreadHandling)
