@@ -214,7 +214,7 @@ namespace GarroVik.Communication.CAN.BL
                         {
                             Math.Ceiling((iLength - 6) / 8d);
                         }
-                        iLength = iLength + iCMDInitLength + iCMDChecksum;
+                        iLength = Math.Max(iLength, 6) + iCMDInitLength + iCMDChecksum;
                         break;
                     case EBootloaderCommand.CMD_BOOTLOADER_WRITE_PAGE:
                         _ = CMD_BOOTLOADER_WRITE_PAGE.Length;
@@ -222,7 +222,7 @@ namespace GarroVik.Communication.CAN.BL
                         {
                             Math.Ceiling((iLength - 6) / 8d);
                         }
-                        iLength = iLength + iCMDInitLength + iCMDChecksum;
+                        iLength = Math.Max(iLength, 6) + iCMDInitLength + iCMDChecksum;
                         break;
                     case EBootloaderCommand.CMD_BOOTLOADER_WRITE_APP_HEADER:
                         _ = CMD_BOOTLOADER_WRITE_APP_HEADER.Length;
@@ -230,7 +230,7 @@ namespace GarroVik.Communication.CAN.BL
                         {
                             Math.Ceiling((iLength - 6) / 8d);
                         }
-                        iLength = iLength + iCMDInitLength + iCMDChecksum;
+                        iLength = Math.Max(iLength, 6) + iCMDInitLength + iCMDChecksum;
                         break;
                     case EBootloaderCommand.CMD_BOOTLOADER_READY:
                         _ = CMD_BOOTLOADER_READY.Length;
@@ -350,10 +350,8 @@ namespace GarroVik.Communication.CAN.BL
                             else if (iSWRetry == 1) //Initialization
                             {
                                 // The initialization frame carries the 2-byte page number and up
-                                // to 6 data bytes. iLength here still holds the header frame
-                                // length computed in iteration 0, so the data byte count depends
-                                // on that value and not on the page size.
-                                iLength = iCMDInitLength + (iLength >= 6 ? 6 : 6 - iLength) + iCMDHeadLength;
+                                // to 6 data bytes.
+                                iLength = iCMDInitLength + Math.Min(6, iDataPageSizeOrDataBytesToSend) + iCMDHeadLength;
                                 iDataBytesToReceive = 0;
                             }
                             else //Payload
@@ -408,13 +406,13 @@ namespace GarroVik.Communication.CAN.BL
                                 //Header for initial parameters
                                 //2 = initialization, subtype for initialization = page number in bytes
                                 //pagenum in bytes is calculated into btarCheckSumLong already so use it to get its length
-                                Buffer.BlockCopy(BitConverter.GetBytes(Convert.ToInt16(Convert.ToByte(iCMDInitLength + (iLength >= 6 ? 6 : 6 - iLength)))), 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1);
+                                Buffer.BlockCopy(BitConverter.GetBytes(Convert.ToInt16(Convert.ToByte(iCMDInitLength + Math.Min(6, iDataPageSizeOrDataBytesToSend)))), 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1);
                                 Buffer.BlockCopy(btarCheckSumLong, 0, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1, btarCheckSumLong.Length);
                                 // totalBytesWritten is reset here because the initialization frame
                                 // is the first one to carry page data. Later payload frames
                                 // continue from this offset, so it must be set before the payload
                                 // frames run.
-                                totalBytesWritten = (iLength >= 6 ? 6 : 6 - iLength); //for beginning it's not 6 so it has to be set new in case it is smaller than 6
+                                totalBytesWritten = Math.Min(6, iDataPageSizeOrDataBytesToSend); //for beginning it's not 6 so it has to be set new in case it is smaller than 6
                                 Buffer.BlockCopy(aDataToSend, iDataOffsetToSend, btarTransmitData, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + btarCheckSumLong.Length, totalBytesWritten);
                                 Buffer.BlockCopy(BitConverter.GetBytes(Convert.ToUInt16(CalculateAdditionalCheckSum(btarTransmitData, btarTransmitData.Length - 1))), 0, btarTransmitData, CMD_MAGICNUMBER.Length +
                                                                                                                                                                 CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length +
