@@ -198,17 +198,17 @@ Public Class LDCANBootloader : Inherits UnknownLDBootloader
                     ' 260, and Ceiling(260 / 8) = 33 data packets plus the command packet makes
                     ' 34. Packet 1 carries 6 page bytes, packets 2 to 32 carry 8 each, and packet
                     ' 33 carries the last 2 bytes plus the CRC.
-                    iDataPageSizeOrDataBytesToSend += iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
+                    iDataPageSizeOrDataBytesToSend = Math.Max(iDataPageSizeOrDataBytesToSend, 6) + iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
                 Case enBootloaderCommands.CMD_BOOTLOADER_WRITE_PAGE
                     iDataBytesTotalToSend = CMD_BOOTLOADER_WRITE_PAGE.Length + iProtocolOverheadBytesCAN +
                                                      (iCANMessageMaxDataBytesToSend + CInt(IIf(iDataPageSizeOrDataBytesToSend >= 6, 6, 6 - iDataPageSizeOrDataBytesToSend)) + iProtocolOverheadBytesCAN) +
                                                      CInt(IIf(iDataPageSizeOrDataBytesToSend > 6, Math.Ceiling((iDataPageSizeOrDataBytesToSend - 6) / 8) + iProtocolOverheadBytesCAN, 0))
-                    iDataPageSizeOrDataBytesToSend += iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
+                    iDataPageSizeOrDataBytesToSend = Math.Max(iDataPageSizeOrDataBytesToSend, 6) + iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
                 Case enBootloaderCommands.CMD_BOOTLOADER_WRITE_APP_HEADER
                     iDataBytesTotalToSend = CMD_BOOTLOADER_WRITE_APP_HEADER.Length + iProtocolOverheadBytesCAN +
                                                      (iCANMessageMaxDataBytesToSend + CInt(IIf(iDataPageSizeOrDataBytesToSend >= 6, 6, 6 - iDataPageSizeOrDataBytesToSend)) + iProtocolOverheadBytesCAN) +
                                                      CInt(IIf(iDataPageSizeOrDataBytesToSend > 6, Math.Ceiling((iDataPageSizeOrDataBytesToSend - 6) / 8) + iProtocolOverheadBytesCAN, 0))
-                    iDataPageSizeOrDataBytesToSend += iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
+                    iDataPageSizeOrDataBytesToSend = Math.Max(iDataPageSizeOrDataBytesToSend, 6) + iCANMessageMaxDataBytesToSend + iCANMessageMaxDataAdditionalCRCBytesToSend
                 Case enBootloaderCommands.CMD_BOOTLOADER_READY
                     iDataBytesTotalToSend = CMD_BOOTLOADER_READY.Length + iProtocolOverheadBytesCAN
                 Case Else
@@ -319,12 +319,9 @@ Public Class LDCANBootloader : Inherits UnknownLDBootloader
                                 ' stays in force for the whole command, including that reply.
                                 iDataBytesToReceive = 0
                             Case 1
-                                ' Here the variable still holds packet 0's length (command length
-                                ' plus 5). With a command of at least one byte, the first data
-                                ' packet therefore always carries 2 page-number bytes and 6 page
-                                ' bytes, giving a length byte of 8. The later index and length
-                                ' calculations for this packet see 13 and pick 6 the same way.
-                                iDataPageSizeOrDataBytesToSend = iCANMessageMaxDataBytesToSend + CInt(IIf(iDataPageSizeOrDataBytesToSend >= 6, 6, 6 - iDataPageSizeOrDataBytesToSend)) + iProtocolOverheadBytesCAN
+                                ' The first data packet carries 2 page-number bytes and up to 6
+                                ' page bytes, giving a length byte of 8 for a full packet.
+                                iDataPageSizeOrDataBytesToSend = iCANMessageMaxDataBytesToSend + Math.Min(6, iDataPageSizeOrDataBytesToSendBackup) + iProtocolOverheadBytesCAN
                                 iDataBytesToReceive = 0
                             Case Else
                                 ' Page bytes still to send, capped at 8. The last packet gets 2
@@ -363,10 +360,10 @@ Public Class LDCANBootloader : Inherits UnknownLDBootloader
                                     Buffer.BlockCopy(BitConverter.GetBytes(CUShort(CalculateAdditionalCheckSum(aDataPackage, aDataPackage.Length - 1))), 0, aDataPackage, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + CMD_BOOTLOADER_WRITE_APP_HEADER.Length, 1)
                             End Select
                         ElseIf i = 1 Then
-                            Buffer.BlockCopy(BitConverter.GetBytes(CShort(CByte(iCANMessageMaxDataBytesToSend + CInt(IIf(iDataPageSizeOrDataBytesToSend >= 6, 6, 6 - iDataPageSizeOrDataBytesToSend))))), 0, aDataPackage, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1)
+                            Buffer.BlockCopy(BitConverter.GetBytes(CShort(CByte(iCANMessageMaxDataBytesToSend + Math.Min(6, iDataPageSizeOrDataBytesToSendBackup)))), 0, aDataPackage, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length, 1)
                             Buffer.BlockCopy(aDataToSendCommandBytes, 0, aDataPackage, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1, aDataToSendCommandBytes.Length)
 
-                            iDataPageSendIndex = CInt(IIf(iDataPageSizeOrDataBytesToSend >= 6, 6, 6 - iDataPageSizeOrDataBytesToSend))
+                            iDataPageSendIndex = Math.Min(6, iDataPageSizeOrDataBytesToSendBackup)
                             Buffer.BlockCopy(aDataToSend, iDataOffsetToSend, aDataPackage, CMD_MAGICNUMBER.Length + CMD_BOOTLOADER_CAN_TRANSMIT_ID.Length + 1 + aDataToSendCommandBytes.Length, iDataPageSendIndex)
 
                             'calculate additional checksum of data packet
