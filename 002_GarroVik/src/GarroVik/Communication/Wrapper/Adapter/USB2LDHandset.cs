@@ -140,7 +140,7 @@ namespace GarroVik.Communication.Wrapper.Adapter
                 WaitForBytesReceived(viMinApplicationByteReceive);
 
                 //Read Leading characters
-                oSerialPort.Read(out viBytesReceived, 0, 2);
+                if (oSerialPort.Read(out viBytesReceived, 0, 2) < 2) return new SCommunicationError(ECommunicationError.INVALID_RESPONSE);
 
                 // Error Message vom TransceiverAdapter    
                 if (viBytesReceived[1] == 0xFE)
@@ -161,12 +161,12 @@ namespace GarroVik.Communication.Wrapper.Adapter
                 // the rest is read.
                 Array.Resize(ref viBytesReceived, iBytesToReceive);
                 byte[] viRemainingBytes;
-                oSerialPort.Read(out viRemainingBytes, 2, iBytesToReceive - 2);
+                if (oSerialPort.Read(out viRemainingBytes, 2, iBytesToReceive - 2) < iBytesToReceive - 2) return new SCommunicationError(ECommunicationError.INVALID_RESPONSE);
                 Array.Copy(viRemainingBytes, 2, viBytesReceived, 2, iBytesToReceive - 2);
                 aPacketToReceive = viBytesReceived;
                 vsPacketInfo.PacketType = EPacketType.DATA_PACKET;
 
-                // The count is the length of the buffer, not the number of bytes actually read.
+                // The count is the length of the buffer, which the reads above filled.
                 return new SCommunicationError(ECommunicationError.NONE, viBytesReceived.Length);
             }
             catch (Exception e)
