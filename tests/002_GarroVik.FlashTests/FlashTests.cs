@@ -1,5 +1,11 @@
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using ControlBoxSim;
+using GarroVik.Communication.Base.DataTypes;
+using GarroVik.Communication.CAN.BL;
+using GarroVik.Communication.Wrapper.Base;
+using GarroVik.Communication.Wrapper.Interfaces;
 using Xunit;
 
 // the example program serves its simulated box on one pseudo-terminal link at a time
@@ -164,6 +170,47 @@ namespace GarroVik.Communication.FlashTests
             string image = output.Substring(output.IndexOf("image CRC ") + 10, 4);
             Assert.Contains("flash CRC " + image, output);
             Assert.Equal(0, code);
+        }
+
+        /// <summary>The adapter's CAN frames (0x42, ID, length, data, checksum) handed to the bootloader stand-in, its answers sent back as frames.</summary>
+        private sealed class CanFramePort : DummyPortWrapper, IPortWrapper
+        {
+            public readonly SimLDBootloader Bootloader = new SimLDBootloader(0x1017, 2, 16);
+            private readonly List<byte> received = new List<byte>();
+            private readonly Queue<byte> rx = new Queue<byte>();
+            public new bool IsOpen => true;
+            public new int BytesToRead => rx.Count;
+            public new void DiscardInBuffer() => rx.Clear();
+
+            public new void Write(byte[] buffer, int offset, int count)
+            {
+                if (buffer[offset] != 0x42) return;   // the adapter's own wake-up command
+                for (int i = 0; i < buffer[offset + 3]; i++) received.Add(buffer[offset + 4 + i]);
+                int used = Bootloader.Take(received, out byte[] answer);
+                received.RemoveRange(0, used);
+                if (answer == null) return;
+                byte[] frame = { 0x42, 0x00, 0x10, (byte)answer.Length, answer[0], 0 };
+                frame[5] = SimSerialPort.Checksum(frame, 5);
+                foreach (byte b in frame) rx.Enqueue(b);
+            }
+
+            public new int Read(out byte[] buffer, int offset, int count)
+            {
+                buffer = new byte[offset + count];
+                int n = 0;
+                while (n < count && rx.Count > 0) buffer[offset + n++] = rx.Dequeue();
+                return n;
+            }
+        }
+
+        [Fact]
+        public void PageShorterThanOneFrameIsWrittenWithItsCrc()
+        {
+            var port = new CanFramePort();
+            var bootloader = new LDCANBootloader(port);
+            SCommunicationError error = bootloader.WriteSinglePage(new byte[] { 1, 2, 3, 4 }, EEndian.LittleEndian, 4, 2);
+            Assert.False(error.IsError, error.ToString());
+            Assert.Equal(new byte[] { 1, 2, 3, 4 }, new[] { port.Bootloader.Flash[8], port.Bootloader.Flash[9], port.Bootloader.Flash[10], port.Bootloader.Flash[11] });
         }
     }
 }
