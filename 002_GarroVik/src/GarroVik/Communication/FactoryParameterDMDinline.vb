@@ -1050,7 +1050,7 @@ Namespace GarroVik.Communication
                 tmpSparam.HelpTextEnglish = "Gain for current sense amplifier"
                 tmpSparam.HelpTextGerman = "Gain for current sense amplifier"
                 tmpSparam.PCOrder = 90
-                tmpSparam.InputControl = EnumInputControl.TEXTBOX
+                tmpSparam.InputControl = EnumInputControl.COMBOBOX
                 tmpSparam.EnableComboboxValueInput = False
                 tmpSparam.ComboboxElements = New List(Of [Enum]) From {EnumCSAGainValues.Gain_10, EnumCSAGainValues.Gain_20}
                 tmpSparam.Unit = ""

@@ -915,7 +915,7 @@ Namespace GarroVik.Communication
                                                             .HelpTextEnglish = "Gain for current sense amplifier",
                                                             .HelpTextGerman = "Gain for current sense amplifier",
                                                             .PCOrder = 90,
-                                                            .InputControl = EnumInputControl.TEXTBOX,
+                                                            .InputControl = EnumInputControl.COMBOBOX,
                                                             .EnableComboboxValueInput = False,
                                                             .ComboboxElements = New List(Of System.Enum) From {
                                                                 EnumCSAGainValues.Gain_10,

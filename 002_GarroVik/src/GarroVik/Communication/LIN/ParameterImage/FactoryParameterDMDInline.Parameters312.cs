@@ -895,7 +895,7 @@ public partial class FactoryParameterDMDInline : FactoryParameterDMS
             HelpTextEnglish = @"Gain for current sense amplifier",
             HelpTextGerman = @"Gain for current sense amplifier",
             PCOrder = 90,	
-            InputControl = EInputControl.TEXTBOX,
+            InputControl = EInputControl.COMBOBOX,
             EnableComboboxValueInput = false,	// Items from ComboboxElements can be selected by ComboBox only. No manual input allowed.
             ComboboxElements = new List<Enum>() { 
                 ECSAGainValue.Gain_10,

@@ -912,9 +912,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             para.HelpTextEnglish = "Gain for current sense amplifier";
             para.HelpTextGerman = "Gain for current sense amplifier";
             para.PCOrder = 90;
-            // A TEXTBOX is set even though combobox elements are filled in. With value input
-            // disabled, the elements serve as the allowed set and are not shown as a drop-down.
-            para.InputControl = EInputControl.TEXTBOX;
+            para.InputControl = EInputControl.COMBOBOX;
             para.EnableComboboxValueInput = false;
             para.ComboboxElements = new List<Enum>(new Enum[]
             {

@@ -771,8 +771,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             tempParameter.SignedEn = ESigned.UNSIGNED;
             tempParameter.Bitcount = 8;
             tempParameter.Bitoffset = 0;
-            // The limits allow 10 to 20, the two gains listed below. The input is a textbox and
-            // combobox value input is disabled, so the listed members serve only as references.
+            // The limits allow 10 to 20, the two gains listed below.
             tempParameter.Min = 10;     //Min Value to use max Option
             tempParameter.Max = 20;     //Max Value to force Correct option, decimal Value
             tempParameter.Scaling = 0;  //Scaling Factor
@@ -788,7 +787,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             tempParameter.HelpTextEnglish = "Gain for current sense amplifier";
             tempParameter.HelpTextGerman = "Gain for current sense amplifier";
             tempParameter.PCOrder = 90;
-            tempParameter.InputControl = EInputControl.TEXTBOX;
+            tempParameter.InputControl = EInputControl.COMBOBOX;
             tempParameter.EnableComboboxValueInput = false;
             tempParameter.ComboboxElements = new List<System.Enum>() { ECSAGainValue.Gain_10, ECSAGainValue.Gain_20 };
             tempParameter.Unit = "";

@@ -1668,7 +1668,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                 HelpTextGerman = "Gain for current sense amplifier",
 
                 PCOrder = 90,
-                InputControl = EInputControl.TEXTBOX,
+                InputControl = EInputControl.COMBOBOX,
                 EnableComboboxValueInput = false,
                 ComboboxElements = new List<Enum>() {
                     ECSAGainValue.Gain_10,

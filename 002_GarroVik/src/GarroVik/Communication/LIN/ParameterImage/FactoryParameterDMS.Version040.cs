@@ -1409,7 +1409,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             _lstParameter.HelpTextEnglish = "Gain for current sense amplifier";
             _lstParameter.HelpTextGerman = "Gain for current sense amplifier";
             _lstParameter.PCOrder = 90;
-            _lstParameter.InputControl = EInputControl.TEXTBOX;
+            _lstParameter.InputControl = EInputControl.COMBOBOX;
             _lstParameter.EnableComboboxValueInput = false;
             _lstParameter.ComboboxElements = new List<Enum>() { ECSAGainValue.Gain_10, ECSAGainValue.Gain_20 };
             _lstParameter.Unit = "";

@@ -1688,9 +1688,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             tmpTopBranch.HelpTextEnglish = "Gain for current sense amplifier";
             tmpTopBranch.HelpTextGerman = "Gain for current sense amplifier";
             tmpTopBranch.PCOrder = 90;
-            // A TEXTBOX although it carries combobox elements; the elements are not offered while
-            // InputControl is TEXTBOX.
-            tmpTopBranch.InputControl = EInputControl.TEXTBOX;
+            tmpTopBranch.InputControl = EInputControl.COMBOBOX;
             tmpTopBranch.EnableComboboxValueInput = false;
             tmpTopBranch.ComboboxElements = new List<System.Enum> { ECSAGainValue.Gain_10, ECSAGainValue.Gain_20 };
             tmpTopBranch.Unit = "";

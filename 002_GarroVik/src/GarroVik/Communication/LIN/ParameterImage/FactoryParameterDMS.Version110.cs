@@ -1533,9 +1533,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             parameter.HelpTextEnglish = "Gain for current sense amplifier";
             parameter.HelpTextGerman = "Gain for current sense amplifier";
             parameter.PCOrder = 90;
-            // The input control is a TEXTBOX although combobox elements are supplied.
-            // EnableComboboxValueInput is set false.
-            parameter.InputControl = EInputControl.TEXTBOX;
+            parameter.InputControl = EInputControl.COMBOBOX;
             parameter.EnableComboboxValueInput = false;
             parameter.ComboboxElements = new List<Enum> { ECSAGainValue.Gain_10, ECSAGainValue.Gain_20 };
             parameter.Unit = "";

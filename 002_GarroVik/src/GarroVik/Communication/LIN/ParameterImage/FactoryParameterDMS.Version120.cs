@@ -1607,7 +1607,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                     HelpTextEnglish = @"Gain for current sense amplifier",
                     HelpTextGerman = @"Gain for current sense amplifier",
                     PCOrder = 90,
-                    InputControl = EInputControl.TEXTBOX,
+                    InputControl = EInputControl.COMBOBOX,
                     EnableComboboxValueInput = false,
                     ComboboxElements = new List<Enum>() {
                          ECSAGainValue.Gain_10,

@@ -1075,7 +1075,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7250.HelpTextEnglish = @"Gain for current sense amplifier";
             d7250.HelpTextGerman = @"Gain for current sense amplifier";
             d7250.PCOrder = 90;
-            d7250.InputControl = EInputControl.TEXTBOX;
+            d7250.InputControl = EInputControl.COMBOBOX;
             d7250.EnableComboboxValueInput = false;
             d7250.ComboboxElements = new List<Enum>() { ECSAGainValue.Gain_10, ECSAGainValue.Gain_20 };
             d7250.Unit = "";

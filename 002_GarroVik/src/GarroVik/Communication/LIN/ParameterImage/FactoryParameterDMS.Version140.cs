@@ -1110,9 +1110,7 @@ public partial class FactoryParameterDMS
         oParameter.HelpTextGerman = @"Gain for current sense amplifier";
         oParameter.PCOrder = 90;
 
-        oParameter.InputControl = EInputControl.TEXTBOX;     //  Textbox, Combobox, Checkbox
-        // Input control is TEXTBOX, so the combobox settings in this entry do not apply to this
-        // TEXTBOX.
+        oParameter.InputControl = EInputControl.COMBOBOX;     //  Textbox, Combobox, Checkbox
         oParameter.EnableComboboxValueInput = false;
         oParameter.ComboboxElements = new List<Enum>()
         {
