@@ -320,11 +320,11 @@ Public Class UnknownCBXXControlbox
         aWriteData(0) = 255
         aWriteData(1) = 255
 
-        ' The EEPROM is filled with &HFF in 1024 two-byte writes. The first result other than 2
+        ' The EEPROM is filled with &HFF in 1024 two-byte writes. The first result other than 0
         ' stops the loop and is passed back.
         For iCount = 0 To EEPROM_SIZE - 1 Step 2
             iErrorCode = Write(aWriteData, iCount, 2)
-            If iErrorCode <> 2 Then Return iErrorCode
+            If iErrorCode <> 0 Then Return iErrorCode
         Next
 
         Return EEPROM_SIZE
@@ -338,7 +338,7 @@ Public Class UnknownCBXXControlbox
 
         For iCount = 0 To EEPROM_SIZE - 1 Step 2
             iErrorCode = Read(aReadData, iCount, 2)
-            If iErrorCode = 2 Then Array.Copy(aReadData, 0, aImage, iCount, 2) Else Return iErrorCode
+            If iErrorCode = 0 Then Array.Copy(aReadData, 0, aImage, iCount, 2) Else Return iErrorCode
         Next
 
         ' The caller's buffer is replaced only after all 2048 bytes have been read, so a failure
@@ -439,6 +439,7 @@ Public Class UnknownCBXXControlbox
         ' Stops at the first negative result. An empty array returns 0, since iRetValue starts at
         ' 0.
         For Each currentByte As Byte In aWriteData
+            If bCurrentByte >= iBytesToWrite Then Exit For
             iRetValue = WriteEEPROMSingleByte(lAddress + bCurrentByte, currentByte)
             If iRetValue < 0 Then Exit For
             bCurrentByte += 1
@@ -520,7 +521,7 @@ Public Class UnknownCBXXControlbox
         SVersionInfo.SendAddress = New Byte() {}
         SVersionInfo.ReceiveAddress = New Byte() {}
         SVersionInfo.NetworkNodeIdentification = Nothing    'version 1.0.0.76
-        sReceivedVersionInfo.CANDevice = False
+        SVersionInfo.CANDevice = False
         SVersionInfo.DeviceClass = EnumDeviceClass.CBXxDevices
 
         'Save firmware version without dll subversion
@@ -533,12 +534,12 @@ Public Class UnknownCBXXControlbox
         SVersionInfo.DeviceName = strControllerName
         SVersionInfo.DisplayName = strControllerName
         SVersionInfo.DeviceType = "Control-Unit"
-        sReceivedVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
+        SVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
         SVersionInfo.ProductLine = EnumProductLine.OFFICE   'version 1.0.0.65
         SVersionInfo.FirmwarePlatformType = EnumFWPlatformType.OFFICE   'version 1.0.0.80
         SVersionInfo.AdditionalInfo = ""
         SVersionInfo.MFChannels = 0
-        sReceivedVersionInfo.PWMChannels = 0        'version 1.0.0.81
+        SVersionInfo.PWMChannels = 0        'version 1.0.0.81
         SVersionInfo.SensorEnabled = False  'version 1.0.0.71
         SVersionInfo.ModuleSupport = False  'version 1.0.0.71
         SVersionInfo.BLEFirmwareVersion = New Version(0, 0, 0, 0)
@@ -677,7 +678,7 @@ Public Class UnknownCBXXControlbox
         Dim iReturnBytes As Integer
 
         'Address is lower byte
-        aRawPacket(0) = lngEepromaddress
+        aRawPacket(0) = CByte(lngEepromaddress And &HFF)
         aRawPacket(1) = 255
 
         iReturnBytes = Me.TransferRawPacket(aRawPacket, 2, aRawPacketResponse, 1)
@@ -695,11 +696,11 @@ Public Class UnknownCBXXControlbox
         Dim aRawPacketResponse(1) As Byte
 
         'Address is lower byte
-        aRawPacket(0) = lngEepromaddress
+        aRawPacket(0) = CByte(lngEepromaddress And &HFF)
         aRawPacket(1) = btData
 
         'Write
-        If Me.TransferRawPacket(aRawPacket, 2, aRawPacketResponse, 2) = 2 AndAlso Not (aRawPacketResponse(0) = 255 And aRawPacketResponse(1) = 255) Then
+        If Me.TransferRawPacket(aRawPacket, 2, aRawPacketResponse, 2) <> 2 OrElse Not (aRawPacketResponse(0) = 255 And aRawPacketResponse(1) = 255) Then
             Return -1
         End If
 
