@@ -796,7 +796,7 @@ Namespace GarroVik.Communication
 
             'Return error (if occured) and number of bytes read from memory unit.
             If bReadSuccess Then
-                Return (New SCommunicationError(ECommunicationError.OK, oReturnError.AffectedDataBytesOrElements))
+                Return (New SCommunicationError(ECommunicationError.OK, iNumberOfBytesProcessed))
             Else
                 Return (New SCommunicationError(ECommunicationError.E_28519))
             End If
