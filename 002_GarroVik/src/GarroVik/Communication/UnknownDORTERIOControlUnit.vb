@@ -395,7 +395,7 @@ Namespace GarroVik.Communication
                 ' A unit that answers the old HSTOUCH query and also both new HSTOUCH2 and
                 ' HSTOUCHGD queries is not counted as alive.
                 If oControlyTypeID = EControlTypeID.HSTOUCH AndAlso sVersion IsNot Nothing AndAlso GetVersionSimple(EControlTypeID.HSTOUCH2) IsNot Nothing AndAlso GetVersionSimple(EControlTypeID.HSTOUCHGD) IsNot Nothing Then
-                    Return False 'Werkzeugbox!
+                    sVersion = Nothing 'Werkzeugbox!
                 End If
 
             End If
