@@ -338,8 +338,8 @@ Namespace Garrovik.Communication
 
             Application.DoEvents()
 
-            ' Any positive byte count leads to parsing.
-            If iBytesReceived > 0 Or (iBytesReceived = CMD_BOOTLOADER_ERROR.Length AndAlso UnknownBootloader.ConvertByteArray2Int(btarInfoData, , iBytesReceived) = UnknownBootloader.ConvertByteArray2Int(CMD_BOOTLOADER_ERROR, , CMD_BOOTLOADER_ERROR.Length)) Then
+            ' Any positive byte count leads to parsing, unless the reply is the one-byte error.
+            If iBytesReceived > 0 AndAlso Not (iBytesReceived = CMD_BOOTLOADER_ERROR.Length AndAlso UnknownBootloader.ConvertByteArray2Int(btarInfoData, , iBytesReceived) = UnknownBootloader.ConvertByteArray2Int(CMD_BOOTLOADER_ERROR, , CMD_BOOTLOADER_ERROR.Length)) Then
                 oBootloaderInfo.SWVersion = New Version(btarInfoData(0), btarInfoData(1), 0)
                 ' From version 1.3.0 on, bytes 2 and 3 hold the model code directly.
                 If oBootloaderInfo.SWVersion >= New Version("1.3.0") Then
@@ -634,12 +634,6 @@ Namespace Garrovik.Communication
 
             ReDim btReceived(CMD_BOOTLOADER_WRITE_PAGE.Length - 1)
 
-            ' Zero length means up to the last whole page: data length minus start offset minus
-            ' one page. This is measured before the start is aligned.
-            If iLength = 0 Then
-                iLength = btarFlashData.Length - iCurrPageOffset - iPageSize
-            End If
-
             ' Aligns the start down to a page boundary, so offset 300 with page size 256 becomes
             ' 256. iPageSize must not be 0, because Mod by zero throws.
             Dim iStartOffsetRemainder As Integer = iCurrPageOffset Mod iPageSize
@@ -649,6 +643,12 @@ Namespace Garrovik.Communication
                 Else
                     iCurrPageOffset = 0
                 End If
+            End If
+
+            ' Zero length means up to the last whole page: data length minus start offset minus
+            ' one page. This is measured after the start is aligned.
+            If iLength = 0 Then
+                iLength = btarFlashData.Length - iCurrPageOffset - iPageSize
             End If
 
             Dim iCurrByteOffset As Integer = 0
