@@ -971,7 +971,7 @@ Namespace Garrovik.Communication
       SVersionInfo.SendAddress = New Byte() {}
       SVersionInfo.ReceiveAddress = New Byte() {}
       SVersionInfo.NetworkNodeIdentification = New IControlBox.SNetworkNodeIdentification()
-      CVI_DeviceAdditionalInfo.CANDevice = False
+      SVersionInfo.CANDevice = False
 
       SVersionInfo.DeviceClass = Communication.EnumDeviceClass.LogicXDevices
       ' GetVersionExtended yields two or three dot-separated numbers, which Version accepts.
@@ -983,13 +983,13 @@ Namespace Garrovik.Communication
       SVersionInfo.DeviceName = sBoxName
       SVersionInfo.DisplayName = sBoxName
       SVersionInfo.DeviceType = "Control-Unit"
-      CVI_DeviceAdditionalInfo.ProductVariant = enInternalProductVariant.STANDARD
+      SVersionInfo.ProductVariant = enInternalProductVariant.STANDARD
       SVersionInfo.ProductLine = Communication.EnumProductLine.OFFICE
       SVersionInfo.FirmwarePlatformType = Communication.EnumFWPlatformType.OFFICE
       SVersionInfo.AdditionalInfo = ""
 
       SVersionInfo.MFChannels = 0
-      CVI_DeviceAdditionalInfo.PWMChannels = 0
+      SVersionInfo.PWMChannels = 0
 
       SVersionInfo.SensorEnabled = False
       SVersionInfo.ModuleSupport = False
