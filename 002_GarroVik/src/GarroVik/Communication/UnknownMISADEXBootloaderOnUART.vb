@@ -434,8 +434,8 @@ Namespace GarroVik.Communication
             Call ShowVerboseDebugMessage("Timings W: " & intFlashTimeoutWrite.ToString & _
                                           " R:" & intFlashTimeoutRead.ToString, 2)
 
-            Me.Serial.ReadTimeout = intFlashTimeoutWrite
-            Me.Serial.WriteTimeout = intFlashTimeoutRead
+            Me.Serial.ReadTimeout = intFlashTimeoutRead
+            Me.Serial.WriteTimeout = intFlashTimeoutWrite
 
             ' The cached fields are updated too, so later padding sleeps use the new write
             ' timeout.
