@@ -409,8 +409,8 @@ Namespace GarroVik.Communication
                 },
                 {enInternalProductVariant.COMPACT_SINGLE_HALL, New List(Of SDeviceDisplay)() From
                 {
-                    New SDeviceDisplay(Communication.EnumDevice.SMARTneoV2, 1, SMARTneoSgaV2.C_CONTROLBOX_1_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER),
-                    New SDeviceDisplay(Communication.EnumDevice.SMARTneoV2, 2, SMARTneoSgaV2.C_CONTROLBOX_2_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER)
+                    New SDeviceDisplay(Communication.EnumDevice.SMARTneoSgaV2, 1, SMARTneoSgaV2.C_CONTROLBOX_1_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER),
+                    New SDeviceDisplay(Communication.EnumDevice.SMARTneoSgaV2, 2, SMARTneoSgaV2.C_CONTROLBOX_2_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER)
                 }
                 }
             }
@@ -474,10 +474,10 @@ Namespace GarroVik.Communication
                             ' platform and product line. This mapping is kept apart from
                             ' SupportedDevices, so a new device has to be entered in both.
                             Select Case sCBPrdInfo.DeviceType
-                                Case EnumDevice.COMPACT_2, EnumDevice.COMPACT_3, EnumDevice.SMART_2, EnumDevice.SMART_2_KB, EnumDevice.SMARTneoV2, EnumDevice.SMARTneoProV2, EnumDevice.SMARTneoKBV2, EnumDevice.SMARTneoKBProV2, EnumDevice.SMARTneoSgaV2, EnumDevice.SMARTneo3G, EnumDevice.CBCKB, EnumDevice.BasicS, EnumDevice.SMARTneo, EnumDevice.SMARTneoKB, EnumDevice.SMARTneoPro, EnumDevice.SMARTneoKBPro, EnumDevice.SMARTneoSga, EnumDevice.VICI_ABF
+                                Case EnumDevice.COMPACT_2, EnumDevice.COMPACT_3, EnumDevice.SMART_2, EnumDevice.SMART_2_KB, EnumDevice.SMARTneoV2, EnumDevice.SMARTneoProV2, EnumDevice.SMARTneoKBV2, EnumDevice.SMARTneoKBProV2, EnumDevice.SMARTneoSgaV2, EnumDevice.SMARTneo3G, EnumDevice.CBCKB, EnumDevice.BasicS, EnumDevice.SMARTneo, EnumDevice.SMARTneoKB, EnumDevice.SMARTneoPro, EnumDevice.SMARTneoKBPro, EnumDevice.SMARTneoSga
                                     enPlatformType = EnumFWPlatformType.OFFICE
                                     enProductLine = EnumProductLine.OFFICE
-                                Case EnumDevice.FLEXBasic, EnumDevice.FLEXComfort, EnumDevice.CBCLAZBOY, EnumDevice.LIBERTY
+                                Case EnumDevice.FLEXBasic, EnumDevice.FLEXComfort, EnumDevice.CBCLAZBOY, EnumDevice.LIBERTY, EnumDevice.VICI_ABF
                                     enPlatformType = EnumFWPlatformType.HOME_CARE
                                     enProductLine = EnumProductLine.HOME_CARE
                                 Case EnumDevice.SIMPLICITYframe
