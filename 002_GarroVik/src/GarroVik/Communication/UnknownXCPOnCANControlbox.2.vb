@@ -411,8 +411,8 @@ Namespace Garrovik.Communication
               bAddress = True
             End If
 
-            ' bCheckSum marks a length byte that differs from iDataBytesToReceive, not a checksum
-            ' mismatch.
+            ' bCheckSum marks a length byte that differs from iDataBytesToReceive, or a trailing
+            ' checksum mismatch found below.
             If aReceive(3) = iDataBytesToReceive Then
               bCheckSum = False
             Else
@@ -427,10 +427,12 @@ Namespace Garrovik.Communication
 
         If bUserProtocol = False And bCheckSum = False And bTimeout = False And bAddress = False Then
           ' The payload is copied only when the trailing checksum matches, and aDataToReceive must
-          ' hold aReceive(3) bytes. A mismatch sets no flag, so the packet is sent again on the
+          ' hold aReceive(3) bytes. A mismatch sets bCheckSum, so the packet is sent again on the
           ' next pass. After the copy, intReadBytes drops from iReceiveLength to
           ' iDataBytesToReceive.
-          If CalculateCheckSum(aReceive, aReceive.Length - 1) = aReceive(aReceive.Length - 1) Then
+          If CalculateCheckSum(aReceive, aReceive.Length - 1) <> aReceive(aReceive.Length - 1) Then
+            bCheckSum = True
+          Else
             ' Successful reception of a packet with a user protocol
             Array.Copy(aReceive, 4, aDataToReceive, 0, CInt(aReceive(3)))
             ' Decrement by header und user command
@@ -692,12 +694,14 @@ Namespace Garrovik.Communication
             oResult = IMultiDeviceControlbox.EnumCANError.DUPLICATE_TX_ADDRESS_ERROR
             Return -250
           End If
-          ' The RX address is likewise compared only with the previous entry in send-address
-          ' order.
-          If oSlaveAdress.aSlaveAdress(2) = aStoreSTxID(intStoreCounter).aSlaveAdress(2) And oSlaveAdress.aSlaveAdress(3) = aStoreSTxID(intStoreCounter).aSlaveAdress(3) Then
-            oResult = IMultiDeviceControlbox.EnumCANError.DUPLICATE_RX_ADDRESS_ERROR
-            Return -251
-          End If
+          ' The RX address is compared with every earlier entry, because equal RX addresses need
+          ' not be adjacent in send-address order.
+          For intPrevCounter As Integer = 0 To intStoreCounter - 1
+            If aStoreSTxID(intPrevCounter).aSlaveAdress(2) = aStoreSTxID(intStoreCounter).aSlaveAdress(2) And aStoreSTxID(intPrevCounter).aSlaveAdress(3) = aStoreSTxID(intStoreCounter).aSlaveAdress(3) Then
+              oResult = IMultiDeviceControlbox.EnumCANError.DUPLICATE_RX_ADDRESS_ERROR
+              Return -251
+            End If
+          Next
           oSlaveAdress = aStoreSTxID(intStoreCounter)
         End If
       Next
