@@ -20,7 +20,7 @@ Public Class UnknownXCPOnLIN
         Me.New(oSerialInterfaceInstance, C_CONTROLBOX_ENUM, "Unknown")
     End Sub
     Protected Sub New(ByVal oSerialInterfaceInstance As Garrovik.Communication.IPortWrapper, ByVal oCBType As Communication.EnumDevice, ByVal sCBName As String)
-        MyBase.New(UnknownXCPOnCANControlbox.C_DEVICECLASS_TYPE, oCBType, sCBName)
+        MyBase.New(UnknownXCPOnLIN.C_DEVICECLASS_TYPE, oCBType, sCBName)
         Me.oSerial = oSerialInterfaceInstance
         Dim inVariants As New Dictionary(Of enInternalProductVariant, List(Of SDeviceDisplay))
         '' supported devices: enumeration of devices with the same product line, fw platform and variant of software
@@ -91,7 +91,7 @@ Public Class UnknownXCPOnLIN
     End Property
     Public Overrides ReadOnly Property SupportedBootloader() As EnumBootloaderClass
         Get
-            Return UnknownXCPOnCANControlbox.SupportedBootloaderStatic
+            Return UnknownXCPOnLIN.SupportedBootloaderStatic
         End Get
     End Property
     Public Overloads Shared ReadOnly Property SupportedBootloaderStatic() As EnumBootloaderClass
