@@ -751,7 +751,7 @@ Namespace GarroVik.Communication
                         Me.ShowVerboseDebugMessage("Write: " & stopper.ElapsedMilliseconds.ToString, -1)
                     End If
 
-                    ' A negative write count is only logged. The loop then moves on to the next
+                    ' A negative write count is logged. The loop then moves on to the next
                     ' attempt without reading.
                     If iBytesWrittenTemp < 0 Then
 
@@ -822,7 +822,8 @@ Namespace GarroVik.Communication
                 Next
 
                 ' Outcomes rank as follows: a read error first, then a negative XCP response, then
-                ' a timeout, then an unexpected data frame, and finally OK with the bytes read.
+                ' a timeout, then an unexpected data frame, then a failed last write, and finally
+                ' OK with the bytes read.
                 If oCommErrorRead.IsError Then
                     Return oCommErrorRead
                 ElseIf bWasErrorMessage Then
@@ -831,6 +832,8 @@ Namespace GarroVik.Communication
                     Return New SCommunicationError(ECommunicationError.ERROR_TIMEOUT)
                 ElseIf bTooMuchDataReceivedTemp Then
                     Return New SCommunicationError(ECommunicationError.ERROR_WAS_DATA_MSG, oCommErrorRead.AffectedDataBytesOrElements)
+                ElseIf iBytesWrittenTemp < 0 Then
+                    Return New SCommunicationError(ECommunicationError.FAILED)
                 Else
                     Return New SCommunicationError(ECommunicationError.OK, iBytesReadTemp)
                 End If
@@ -1428,16 +1431,18 @@ Namespace GarroVik.Communication
             Dim result As New SCommunicationError(ECommunicationError.OK)
             Dim infoPacket As SErrorPacket = oPacketInfo
             ' VB lambdas cannot use ByRef parameters, so the arrays and the packet info go through
-            ' locals and are copied back afterwards. On a 200 ms timeout the transfer keeps
-            ' running in the background on the same port. Whatever the locals hold at that moment
-            ' is returned.
+            ' locals and are copied back afterwards. On a 200 ms timeout the transfer is still
+            ' awaited, so the port is free again, and ERROR_TIMEOUT is returned with whatever the
+            ' locals hold then.
             Dim bytesToSend() As Byte = aPacketToSend
             Dim bytesToReceive() As Byte = aPacketToReceive
-            If Not Task.Run(
+            Dim oTransfer As Task = Task.Run(
                 Sub()
                     result = Me.TransferRawPacketInternal(bytesToSend, iBytesToSend, bytesToReceive, iBytesToReceive, infoPacket)
-                End Sub).Wait(TimeSpan.FromMilliseconds(200)) Then
+                End Sub)
+            If Not oTransfer.Wait(TimeSpan.FromMilliseconds(200)) Then
 
+                oTransfer.Wait()
                 result = New SCommunicationError(ECommunicationError.ERROR_TIMEOUT)
             End If
             oPacketInfo = infoPacket
@@ -1735,9 +1740,7 @@ Namespace GarroVik.Communication
             Dim oComError As SCommunicationError = New SCommunicationError(ECommunicationError.OK)
 
             Try
-                If (Me.oFactoryParameter IsNot Nothing OrElse _
-                    Me.dictMergeFWParam Is Nothing OrElse _
-                    Me.dictMergeFWParam.Count = 0) Then
+                If (Me.oFactoryParameter IsNot Nothing) Then
 
                     Dim aData() As Byte = {}
                     ' The image is rebuilt with the merged values, downloaded to factory address
@@ -2687,6 +2690,8 @@ Namespace GarroVik.Communication
                 Else
                     oCommunicationError = New SCommunicationError(ECommunicationError.ERROR_TIMEOUT)
                 End If
+            Else
+                oCommunicationError = New SCommunicationError(ECommunicationError.FAILED)
             End If
 
 
