@@ -167,14 +167,19 @@ Namespace GarroVik.Communication
             Dim oRet As New List(Of String)
             ' WMI lists serial ports whose PNP device ID holds both the vendor and the product ID.
             ' An empty list comes back when none is attached.
-            Dim oSearch As ManagementObjectSearcher = New ManagementObjectSearcher("root\CIMV2",
+            Using oSearch As ManagementObjectSearcher = New ManagementObjectSearcher("root\CIMV2",
                                  "SELECT * FROM Win32_SerialPort WHERE PNPDeviceID LIKE '%VID_2E77%' AND PNPDeviceID LIKE '%" & C_USNIFF_PID & "%'")
-            For Each oUSniff As ManagementObject In oSearch.Get
-                Dim sDeviceID As String = oUSniff("DeviceID").ToString
-                ' DeviceID has the form COMn. Dropping the first 3 characters gives USNIFFn, e.g.
-                ' COM5 gives USNIFF5.
-                oRet.Add(C_PORTNAME_PREFIX & sDeviceID.Remove(0, 3))
-            Next
+                Using oResults As ManagementObjectCollection = oSearch.Get
+                    For Each oUSniff As ManagementObject In oResults
+                        Using oUSniff
+                            Dim sDeviceID As String = oUSniff("DeviceID").ToString
+                            ' DeviceID has the form COMn. Dropping the first 3 characters gives USNIFFn, e.g.
+                            ' COM5 gives USNIFF5.
+                            oRet.Add(C_PORTNAME_PREFIX & sDeviceID.Remove(0, 3))
+                        End Using
+                    Next
+                End Using
+            End Using
             Return oRet
         End Function
 
