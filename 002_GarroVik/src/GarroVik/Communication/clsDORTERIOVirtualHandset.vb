@@ -494,7 +494,7 @@ Continue1:
         arrMotorGroupBytes = BitConverter.GetBytes(CInt(enMotorGroups))
         'Take bit value from enumeration to select request motor groups
         arrMoveCmd = New Byte() {&H94, &H53, arrMotorGroupBytes(1), arrMotorGroupBytes(0), 0}
-        For idx As Integer = 1 To arrMoveCmd.Length - 2
+        For idx As Integer = 0 To arrMoveCmd.Length - 2
             arrMoveCmd(arrMoveCmd.Length - 1) = arrMoveCmd(arrMoveCmd.Length - 1) Xor arrMoveCmd(idx)
         Next
         Return SendHandsetCommand(arrMoveCmd)
@@ -507,7 +507,7 @@ Continue1:
         arrMotorGroupBytes = BitConverter.GetBytes(CInt(enMotorGroups))
         'Take bit value from enumeration to select request motor groups
         arrMoveCmd = New Byte() {&H94, &H54, arrMotorGroupBytes(1), arrMotorGroupBytes(0), 0}
-        For idx As Integer = 1 To arrMoveCmd.Length - 2
+        For idx As Integer = 0 To arrMoveCmd.Length - 2
             arrMoveCmd(arrMoveCmd.Length - 1) = arrMoveCmd(arrMoveCmd.Length - 1) Xor arrMoveCmd(idx)
         Next
         Return SendHandsetCommand(arrMoveCmd)
