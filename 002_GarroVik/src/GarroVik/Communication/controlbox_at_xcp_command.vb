@@ -76,10 +76,10 @@ Partial Public Class ControlBox
         End Property
 
         Public Overrides Function ToString() As String
-            ' A default packet has RawDataPacket Nothing, which makes BitConverter.ToString throw;
-            ' the catch then returns an empty string instead of text.
+            ' A default packet has RawDataPacket Nothing; it is shown as empty data, so the
+            ' packet type and error code still appear in the text.
             Try
-                Return "ErrorPacket: " & PacketType.ToString & ": " & ErrorCode.ToString & " Data: " & BitConverter.ToString(RawDataPacket)
+                Return "ErrorPacket: " & PacketType.ToString & ": " & ErrorCode.ToString & " Data: " & BitConverter.ToString(If(RawDataPacket, New Byte() {}))
 
             Catch ex As Exception
                 Return ""
