@@ -48,8 +48,10 @@ Module AppRestarterModule
         Catch ex As System.ComponentModel.Win32Exception
             ' Also raised when the user declines the elevation prompt.
             MsgBox("Could not start process: " & vbCrLf & strExePath & vbCrLf & "File not found or insufficient user rights!")
+            Environment.Exit(1)
         Catch ex As System.Exception
             MsgBox("General error occured while starting process: " & vbCrLf & strExePath & vbCrLf & "(" & ex.Message & ")")
+            Environment.Exit(1)
         End Try
     End Sub
 
