@@ -341,7 +341,7 @@ Module StartModule
 						' Only the measurement path disconnects explicitly. All paths end in
 						' ExitProcess.
 						oNamedPipeClient.Disconnect()
-					Else
+					ElseIf iResultState = enCommunicationErrors.OK Then
 						iResultState = enCommunicationErrors.SERVER_CONNECTION_ERROR
 					End If
 
@@ -466,8 +466,8 @@ Module StartModule
 		' If DTServer is running and pipe is open, than the connect request should return immediately
 		bConfigRunning = oNamedPipeClient.Connect()
 		' The retry count is the timeout in 500 ms steps. 30000 gives 60 tries and 5000 gives 10.
-		' A timeout below 500 gives 500 tries.
-		Dim iNPRetries As Integer = CInt(IIf(iTimeout >= iNPTimeout, CInt(iTimeout / iNPTimeout), iNPTimeout))
+		' A timeout below 500 gives one try.
+		Dim iNPRetries As Integer = CInt(IIf(iTimeout >= iNPTimeout, CInt(iTimeout / iNPTimeout), 1))
 
 		If Not bConfigRunning Then
 			' We wait until messagepipe of DTServer is opend 
