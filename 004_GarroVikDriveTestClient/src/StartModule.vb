@@ -538,7 +538,7 @@ Module StartModule
 
 	''' <summary>
 	''' Retries Connect every 500 ms. The number of tries is iTimeout / 500, rounded by CInt, e.g.
-	''' 30000 gives 60 tries and 1250 gives 2. A timeout below 500 yields 500 tries, not fewer. An
+	''' 30000 gives 60 tries and 1250 gives 2. A timeout below 500 yields a single try. An
 	''' echo round trip is required only when a retry connects; a first Connect that succeeds
 	''' returns True without one.
 	''' </summary>
@@ -548,7 +548,7 @@ Module StartModule
 		Dim iConnectTryInterval As Integer = 500
 		bReturn = oNamedPipeClient.Connect
 		Dim iConnectTryCount As Integer = CInt(IIf(iTimeout >= iConnectTryInterval, _
-											CInt(iTimeout / iConnectTryInterval), iConnectTryInterval))
+											CInt(iTimeout / iConnectTryInterval), 1))
 
 		If Not bReturn Then
 			For i As Integer = 0 To iConnectTryCount - 1 Step 1
