@@ -2,6 +2,7 @@ Imports Microsoft.Win32.SafeHandles
 Imports System.Text
 Imports System.IO
 Imports System.Threading
+Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' Pipe client. Connect opens the pipe and starts a background read thread. Both events are
@@ -37,7 +38,7 @@ Public Class clsNamedPipeClient
     End Sub
 
     Protected Overrides Sub Finalize()
-        Dispose()
+        Dispose(False)
     End Sub
 
     Public ReadOnly Property Connected() As Boolean
@@ -74,7 +75,7 @@ Public Class clsNamedPipeClient
             If (oSafeHandle.IsInvalid = False) Then Exit Do
 
             ' Any failure other than all instances being busy ends Connect at once with False.
-            If (GetLastError() <> 231) Then Return False     ' Pipe busy
+            If (Marshal.GetLastWin32Error() <> 231) Then Return False     ' Pipe busy
 
             ' All pipe instances are busy, so wait a limited time.
             If (WaitNamedPipe(strNamedPipeName, (2500)) = False) Then
@@ -134,6 +135,8 @@ Public Class clsNamedPipeClient
                 oReadThread = Nothing
             End Try
         End If
+
+        bConnected = False
 
         CleanUpRessources()
 
@@ -204,6 +207,7 @@ Public Class clsNamedPipeClient
             ' ends the connection and raises the event once.
             If bytes_read = 0 Then
                 ' An error occured or the pipe has been closed by the remote server
+                CleanUpRessources()
                 RaiseEvent eServerDisconnectedEvent()
                 Exit While
             End If
@@ -270,7 +274,7 @@ Public Class clsNamedPipeClient
     Protected Overridable Sub Dispose(disposing As Boolean)
         ' disposedValue makes repeated calls do nothing. Finalize also comes through here.
         If Not Me.disposedValue Then
-            Disconnect()
+            If disposing Then Disconnect()
         End If
         Me.disposedValue = True
     End Sub
