@@ -2,6 +2,7 @@ Imports Microsoft.Win32.SafeHandles
 Imports System.Threading
 Imports System.Text
 Imports System.IO
+Imports System.Runtime.InteropServices
 
 
 ''' <summary>
@@ -162,7 +163,9 @@ Public Class clsNamedPipeServer
             End If
 
             ' If ConnectNamedPipe failed we do not want see another connect atempt of the same kind
-            If (ConnectNamedPipe(oSafeHandle, IntPtr.Zero) = 0) Then
+            ' 535 (ERROR_PIPE_CONNECTED) means a client attached before the call, which is a success.
+            If (ConnectNamedPipe(oSafeHandle, IntPtr.Zero) = 0) AndAlso (Marshal.GetLastWin32Error() <> 535) Then
+                oSafeHandle.Close()
                 Exit While
             End If
 
@@ -314,7 +317,14 @@ Public Class clsNamedPipeServer
         Dim oBuffer() As Byte = New ASCIIEncoding().GetBytes(strMessage)
         ' Returns how many clients the write reached. A failure on one client does not stop
         ' the others.
-        For Each oClient As clsNamedPipeClient In lstClients
+        Dim aClients() As clsNamedPipeClient
+        Dim oListLockTaken As Boolean = Monitor.TryEnter(lstClients, 50)
+        Try
+            aClients = lstClients.ToArray()
+        Finally
+            If oListLockTaken = True Then Monitor.Exit(lstClients)
+        End Try
+        For Each oClient As clsNamedPipeClient In aClients
             Try
                 Dim oLockTaken As Boolean = Monitor.TryEnter(oClient, 50)
                 Try
