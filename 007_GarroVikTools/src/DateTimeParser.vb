@@ -36,12 +36,14 @@ Public Class DateTimeParser
                                                                                                                    End Function))
 
 
+        input = System.Text.RegularExpressions.Regex.Replace(input, "@(AM|PM)$", " $1", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+
         ' Kombinieren der verschiedenen Formate
         Dim fullFormats As String() = format.SelectMany(Function(x) timeFormats.Select(Function(y) $"{x}{strSeparator}{y}")).ToArray()
 
         Dim result As Date = Nothing
         Try
-            ' Only input that had two or more tokens contains the separator. A single token, even
+            ' Only input that had two or more tokens, not counting a trailing AM/PM marker, contains the separator. A single token, even
             ' a lone date, is tried against the time formats only.
             If input.Contains("@") Then
                 ' Ausprobieren mit kombinierten Formaten
