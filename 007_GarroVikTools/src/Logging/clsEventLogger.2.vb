@@ -14,11 +14,11 @@ Public Class clsEventLogger
     End Sub
 
     ''' <summary>
-    ''' Sets the field directly. oEventLog.Source is assigned only through the Name property setter.
+    ''' Sets the name through the Name property setter, which also assigns oEventLog.Source.
     ''' </summary>
     Public Sub New(strName As String)
         Me.New()
-        Me._strName = strName
+        Me.Name = strName
     End Sub
 
     Public Sub New(strName As String, loglevel As enLogType)
