@@ -273,19 +273,22 @@ Public Class clsHandledExceptionReport
 
         If oLog.LogType <= DisplayDialogLevel Or bOverrideDisplayDialogLevel Then
             If (strWhatHappened = "") = False Then
-                Dim iconToUse As MessageBoxIcon
-                ' The icon comes from the log type. A type not listed leaves iconToUse as
+                Dim iconToUse As MessageBoxIcon = Icon
+                ' The Icon argument is used unless it is MessageBoxIcon.None; then the icon comes
+                ' from the log type. A type not listed leaves iconToUse as
                 ' MessageBoxIcon.None (0), which showDialogInternal shows with the error image.
-                Select Case oLog.LogType
-                    Case enLogType.ERROR
-                        iconToUse = MessageBoxIcon.Error
-                    Case enLogType.DEBUG
-                        iconToUse = MessageBoxIcon.Question
-                    Case enLogType.WARNING
-                        iconToUse = MessageBoxIcon.Exclamation
-                    Case enLogType.INFORMATION
-                        iconToUse = MessageBoxIcon.Information
-                End Select
+                If Icon = MessageBoxIcon.None Then
+                    Select Case oLog.LogType
+                        Case enLogType.ERROR
+                            iconToUse = MessageBoxIcon.Error
+                        Case enLogType.DEBUG
+                            iconToUse = MessageBoxIcon.Question
+                        Case enLogType.WARNING
+                            iconToUse = MessageBoxIcon.Exclamation
+                        Case enLogType.INFORMATION
+                            iconToUse = MessageBoxIcon.Information
+                    End Select
+                End If
                 If Not oException Is Nothing Then
                     showDialog(strWhatHappened, strHowUserAffected, strWhatUserCanDo, oException, strTitle, Buttons, iconToUse)
                 Else
@@ -432,7 +435,14 @@ Public Class clsHandledExceptionReport
                 objUserError.btn3.TabIndex = 0
         End Select
 
-        Return objUserError.ShowDialog()
+        Dim result As DialogResult
+        Try
+            result = objUserError.ShowDialog()
+        Finally
+            If objUserError.PictureBox1.Image IsNot Nothing Then objUserError.PictureBox1.Image.Dispose()
+            objUserError.Dispose()
+        End Try
+        Return result
     End Function
 
     Private Shared Sub getExceptionScreenshot()
