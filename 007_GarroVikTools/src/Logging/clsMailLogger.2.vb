@@ -167,7 +167,7 @@ Public Class clsMailLogger
 	''' </summary>
 	Protected Overrides Sub doLog(Of T As clsGeneralLog)(ByVal log As T)
 
-		' ThreadHandler takes no parameters, so the entry reaches it through this field.
+		' The latest entry is also kept in this field; ThreadHandler receives its own entry on Start.
 		oLog = log
 
 
@@ -182,12 +182,14 @@ Public Class clsMailLogger
         oThread.IsBackground = True
 
         oThread.Name = "SendLoggingMail"
-        oThread.Start()
+        oThread.Start(log)
 
     End Sub
 
 
-    Private Sub ThreadHandler()
+    Private Sub ThreadHandler(ByVal entry As Object)
+
+        Dim oLog As ILog = DirectCast(entry, ILog)
 
         Dim mailSender As New Utilities.clsSimpleMail.SMTPClient
         mailSender.Server = Me.Server
