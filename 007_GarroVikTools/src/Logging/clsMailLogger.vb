@@ -16,6 +16,8 @@ Public Class clsMailLogger
   ''' ThreadStart takes no argument, so the entry reaches ThreadHandler through this field.
   ''' </summary>
   Private oLog As ILog
+  Private ReadOnly _oLogLock As New Object
+  Private ReadOnly _oLogTaken As New AutoResetEvent(False)
 
   Private _blnEmailIncludeScreenshot As Boolean
   Private _strScreenshotFullPath As String
@@ -139,18 +141,20 @@ Public Class clsMailLogger
   ''' Credentials are always set, even when they are empty strings.
   ''' </summary>
   Protected Sub doLogNormal(ByVal log As ILog)
-    Dim msg As New MailMessage
+    Using msg As New MailMessage
     msg.From = New MailAddress(strFrom)
     ' MailAddressCollection.Add accepts several addresses separated by commas.
     msg.To.Add(Recipient)
     msg.Subject = String.Format("Log Notification - {0},  Type:{1} Status:{2}", log.Application, log.LogType.ToString, log.Status.ToString)
     msg.Body = log.ToString
 
-    Dim client As New SmtpClient(strServer, Port)
+    Using client As New SmtpClient(strServer, Port)
     Dim cred As New NetworkCredential(AuthUser, AuthPassword)
     client.UseDefaultCredentials = False
     client.Credentials = cred
     client.Send(msg)
+    End Using
+    End Using
   End Sub
 
   Public Property UseStandardMailMode() As Boolean
@@ -166,8 +170,6 @@ Public Class clsMailLogger
   ''' The background thread does not block the caller, and its send errors are swallowed.
   ''' </summary>
   Protected Overrides Sub doLog(Of T As ILog)(ByVal log As T)
-    oLog = log
-
     If UseStandardMailMode Then
       doLogNormal(log)
     Else
@@ -176,13 +178,19 @@ Public Class clsMailLogger
       ' lost when the application exits.
       oThread.IsBackground = True
       oThread.Name = "SendLoggingMail"
-      oThread.Start()
+      SyncLock _oLogLock
+        oLog = log
+        oThread.Start()
+        _oLogTaken.WaitOne()
+      End SyncLock
     End If
 
 
   End Sub
 
   Private Sub ThreadHandler()
+    Dim oLog As ILog = Me.oLog
+    _oLogTaken.Set()
 
     Dim client As New clsSimpleMail.SMTPClient
 
