@@ -43,8 +43,9 @@ Public Class clsXMLLogger
 
     If File.Exists(strFilename) Then
       ' readFile returns an empty logfile on any read or parse error. An unreadable file is then
-      ' overwritten with only this entry.
+      ' left as it is and this entry is not written.
       logfile = clsXmlLogFileSerializer.readFile(FileName)
+      If logfile Is Nothing OrElse logfile.Logs Is Nothing Then Return
     End If
 
     If logfile Is Nothing Then
@@ -77,11 +78,11 @@ Public Class clsXMLLogger
 
       Dim logfile As clsXMLLogfile = Nothing
 
-      ' readFile never throws and returns a logfile whose Logs is Nothing on error. This can
-      ' therefore return Nothing instead of an empty list.
+      ' readFile never throws and returns a logfile whose Logs is Nothing on error. An empty
+      ' list is returned in that case.
       If File.Exists(strFilename) Then
         logfile = clsXmlLogFileSerializer.readFile(FileName)
-        Return logfile.Logs
+        If logfile IsNot Nothing AndAlso logfile.Logs IsNot Nothing Then Return logfile.Logs
       End If
 
     Catch
