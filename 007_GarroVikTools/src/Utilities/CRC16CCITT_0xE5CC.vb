@@ -67,11 +67,9 @@ Public Class CRC16CCITT_0xE5CC
     End Function
 
     Private Sub calculate()
-        ' table(x) is read once before the loop, so an empty array throws IndexOutOfRangeException
-        ' and Nothing throws NullReferenceException. x and text_length are UInt16, so 65536 or
-        ' more bytes overflow them; with VB's default overflow checks this throws
-        ' OverflowException.
-        Dim x As UInt16 = 0
+        ' Nothing throws NullReferenceException at table.Length. text_length is UInt16, so for
+        ' 65536 or more bytes it wraps and holds the length modulo 65536.
+        Dim x As Integer = 0
 
         'Initialize the values for good_crc so that the 'good' crc will be generated
         'when a sequence is properly checked, and 'bad' if not. This is an idiomatic use
@@ -85,7 +83,7 @@ Public Class CRC16CCITT_0xE5CC
         'Looping through the text, calculating the 'good' crc as I go. When we reach
         'the end of the sequence, break out of the loop.
 
-        Dim ch As Byte = table(x)
+        Dim ch As Byte
         Do While x < table.Length
             ch = table(CInt(x))
             update_good_crc(ch)
@@ -93,7 +91,7 @@ Public Class CRC16CCITT_0xE5CC
             update_bad_crc(ch)
 
             x += 1
-            text_length += 1
+            text_length = CUShort((text_length + 1) And &HFFFF)
         Loop
 
         'The specific variables can be reset, but they are easy to understand as they are.
