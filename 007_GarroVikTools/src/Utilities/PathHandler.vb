@@ -285,7 +285,7 @@ Public MustInherit Class PathHandler
         If String.IsNullOrEmpty(targetLocation) Then Throw New ArgumentNullException("targetLocation")
 
         ' The base location must be an absolute path
-        If Not IO.Path.IsPathRooted(baseLocation) Then Return baseLocation
+        If Not IO.Path.IsPathRooted(baseLocation) Then Return targetLocation
 
         ' If the target location is relative, then while it is relative to another location, it's already relative to this one
         If Not IO.Path.IsPathRooted(targetLocation) Then Return targetLocation
@@ -295,7 +295,7 @@ Public MustInherit Class PathHandler
         If String.Compare(IO.Path.GetPathRoot(baseLocation), IO.Path.GetPathRoot(targetLocation), True) <> 0 Then Return targetLocation
 
         ' Identical paths resolve to the current directory
-        If String.Compare(baseLocation, targetLocation, True) = 0 Then Return "."
+        If String.Compare(baseLocation.TrimEnd("\"c), targetLocation.TrimEnd("\"c), True) = 0 Then Return "."
 
         ' Start with no relative path
         Dim relativeResult As String = "."
@@ -452,7 +452,7 @@ Public MustInherit Class PathHandler
         End If
 
         'shorten the path only, if the original path is longer than the desired length
-        If strValue.Length >= intLength And intEndIndex_Int > 0 Then
+        If strValue.Length > intLength And intEndIndex_Int > 0 Then
 
             'iEllipseStrLength and iEllipseStartStrCut and iEllipseEndStrCut have to have the same proportions
             Dim intEllipseStrLength_Int As Integer = strElipsisCharacters.Length
@@ -488,10 +488,10 @@ Public MustInherit Class PathHandler
         strTargetString = strTargetString.Substring(0, strTargetString.Length - 2) & ChrW(1) & strTargetString.Substring(strTargetString.Length - 2)
 
         Do While (TextRenderer.MeasureText(strTargetString, oTargetFont).Width > intTargetWidth)
-            ' Remove one character on each side of the marker.
+            ' Remove one character on each side of the marker, while that side still has one.
             Dim parts() As String = Split(strTargetString, ChrW(1))
             parts(0) = parts(0).Substring(0, parts(0).Length - 1)
-            parts(1) = parts(1).Substring(1)
+            If parts(1).Length > 0 Then parts(1) = parts(1).Substring(1)
             strTargetString = parts(0) & ChrW(1) & parts(1)
         Loop
 
