@@ -103,10 +103,11 @@ Namespace Utilities
 
 				'User permissions igang
 				For Each rule As FileSystemAccessRule In colRules
-					' Every rule for the user's own SID is applied here. Flags are only ever set
+					' Every rule for the user's own SID that applies to this path itself is applied
+					' here. Flags are only ever set
 					' to True, so the order of the rules does not matter. Deny is not resolved
 					' against allow here; the getters do that.
-					If _principal.User.Equals(rule.IdentityReference) Then
+					If _principal.User.Equals(rule.IdentityReference) AndAlso (rule.PropagationFlags And PropagationFlags.InheritOnly) <> PropagationFlags.InheritOnly Then
 						If AccessControlType.Deny.Equals(rule.AccessControlType) Then
 							'AppendData
 							If Me.hasAccessControlRight(FileSystemRights.AppendData, rule) Then
@@ -316,7 +317,7 @@ Namespace Utilities
 						' Group rules feed the same flags as user rules. A deny through any group
 						' overrides an allow through the user's own entry, and a deny on the user
 						' overrides an allow through a group.
-						If oUserGroup.Equals(rule.IdentityReference) Then
+						If oUserGroup.Equals(rule.IdentityReference) AndAlso (rule.PropagationFlags And PropagationFlags.InheritOnly) <> PropagationFlags.InheritOnly Then
 							If AccessControlType.Deny.Equals(rule.AccessControlType) Then
 								'AppendData
 								If Me.hasAccessControlRight(FileSystemRights.AppendData, rule) Then
