@@ -108,7 +108,7 @@ Public Class clsComparableEnumBaseType(Of V As IComparable(Of V))
     ''' breaks ties. oOther must not be Nothing.
     ''' </summary>
     Public Overloads Function CompareTo(oOther As clsComparableEnumBaseType(Of V)) As Integer
-        CompareTo = 0
+        CompareTo = CompareToKey(oOther.Key)
         If CompareToKey(oOther.Key) = 0 Then
             CompareTo = CompareToName(oOther.Name)
         End If
@@ -200,12 +200,14 @@ Public MustInherit Class clsEnumBaseType(Of T, U As {clsEnumBaseType(Of T, U), I
     End Sub
 
     ''' <summary>
-    ''' EnumsDict is still Nothing here unless a derived override supplies it, because the
-    ''' auto-property is assigned only by later calls.
+    ''' EnumsDict and EnumValues are created here when still Nothing, unless a derived override
+    ''' supplies them.
     ''' </summary>
     Public Sub New(strNewName As String, oNewValue As T)
         Name = strNewName
         Key = oNewValue
+        If EnumsDict Is Nothing Then EnumsDict = New Dictionary(Of String, T)
+        If EnumValues Is Nothing Then EnumValues = New List(Of clsEnumBaseType(Of T, U))
         If EnumsDict.ContainsKey(strNewName) = False Then
             EnumsDict.Add(strNewName, oNewValue)
         Else
@@ -351,7 +353,7 @@ Public MustInherit Class clsByteEnumShared(Of V As IComparable(Of Byte))
     End Function
 
     Public Overloads Function CompareTo(oOther As clsEnumBaseTypeShared(Of Byte, clsByteEnumShared(Of V))) As Integer Implements IComparable(Of clsEnumBaseTypeShared(Of Byte, clsByteEnumShared(Of V))).CompareTo
-        CompareTo = 0
+        CompareTo = CompareToKey(oOther.Key)
         If CompareToKey(oOther.Key) = 0 Then
             CompareTo = CompareToName(oOther.Name)
         End If
