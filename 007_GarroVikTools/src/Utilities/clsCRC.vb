@@ -194,7 +194,7 @@ Namespace Utilities
       ' iLength must not exceed aData.Length. An iLength of 0 returns &HFFFF.
       For i = 0 To iLength - 1
         ' The index uses the CRC's low byte, and the high byte is shifted down.
-        uCrc16 = aCRC16_CCITT_Table(uCrc16 And 255 Xor aData(i)) Xor (uCrc16 And 65280) >> 8
+        uCrc16 = aCRC16_CCITT_Table_XCP_SAMPLE_IMPLEMENTATION(uCrc16 And 255 Xor aData(i)) Xor (uCrc16 And 65280) >> 8
 
       Next i
 
