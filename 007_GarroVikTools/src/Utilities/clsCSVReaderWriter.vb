@@ -9,6 +9,7 @@ Namespace Utilities
         Private strDelimiter As String
         Private lstCache As List(Of String)
         Private intLineCounter As Integer = 0
+        Private bWritten As Boolean = False
 
 #Region " Constructor "
         Public Sub New(ByVal strFilePath As String)
@@ -84,9 +85,9 @@ Namespace Utilities
         ' accessor for any code calling to see if the cache requires flushing to disk
         Public ReadOnly Property NeedsFlush() As Boolean
             Get
-                ' True when cached lines sit past the last saved index, e.g. Count 6 and
-                ' LineCounter 4 after an addToCache gives 4 < 5.
-                Return LineCounter < Cache.Count - 1
+                ' True when cached lines sit at or past the next unsaved index, e.g. Count 6 and
+                ' LineCounter 5 after an addToCache gives 5 < 6.
+                Return LineCounter < Cache.Count
             End Get
         End Property
         ' adds a line of CSV values to cache
@@ -112,16 +113,18 @@ Namespace Utilities
         Private Sub saveFile()
 
             'Only write the lines that are due to be written
-            Dim stOutput As New StreamWriter(FilePath, Append)
-            ' With Append False the StreamWriter truncates the file, so each save replaces its
-            ' contents; True adds to the end.
+            Using stOutput As New StreamWriter(FilePath, Append OrElse bWritten)
+            ' With Append False the first save truncates the file and later saves add to the
+            ' end; True always adds to the end.
+            bWritten = True
             For L As Integer = LineCounter To Cache.Count - 1
                 stOutput.WriteLine(Cache.Item(L))
             Next
-            ' Keeps the index of the last cached line, e.g. three cached lines leave LineCounter
-            ' at 2.
-            LineCounter = Cache.Count - 1
+            ' Keeps the index of the next unsaved line, e.g. three cached lines leave LineCounter
+            ' at 3.
+            LineCounter = Cache.Count
             stOutput.Close()
+            End Using
         End Sub
 
         ' empties the cache to a file
@@ -132,13 +135,16 @@ Namespace Utilities
             ' On any write error the cache is kept and False is returned; it is cleared only after
             ' every line was written.
             Try
-                Dim stOutput As New StreamWriter(FilePath, Append)
+                Using stOutput As New StreamWriter(FilePath, Append OrElse bWritten)
+                bWritten = True
                 For L As Integer = LineCounter To Cache.Count - 1
                     stOutput.WriteLine(Cache.Item(L))
                 Next
-                ' LineCounter keeps its value here; only the Cache setter resets it.
+                ' The cache is emptied, so saving restarts from its first line.
                 Cache.Clear()
+                LineCounter = 0
                 stOutput.Close()
+                End Using
                 blnFlush = True
             Catch ex As Exception
                 blnFlush = False
@@ -155,9 +161,9 @@ Namespace Utilities
                 sbBuild.Append(Convert.ToString(value(i)) & Delimiter)
             Next
             Dim strResult As String = sbBuild.ToString
-            ' TrimEnd strips every trailing delimiter character, so trailing empty values vanish
-            ' too: ("a", "", "") becomes "a".
-            If strResult.EndsWith(Delimiter) Then strResult = strResult.TrimEnd(Delimiter.ToCharArray)
+            ' Only the one final delimiter is removed, so trailing empty values stay:
+            ' ("a", "", "") becomes "a,,".
+            If strResult.EndsWith(Delimiter) Then strResult = strResult.Substring(0, strResult.Length - Delimiter.Length)
             Return strResult
         End Function
 
