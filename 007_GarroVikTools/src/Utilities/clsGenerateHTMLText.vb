@@ -491,7 +491,7 @@ Namespace Utilities
 						' A color that was never set is Color.Empty, for which
 						' ColorTranslator.ToHtml returns an empty string.
 						sbTemp.Insert(0, "<span style = " & Chr(34) & "Color: " & ColorTranslator.ToHtml(Me.ForeColor) &
-						"; Background-Color: " & ColorTranslator.ToHtml(Me.BackColor) & "; font-size: " & Me.Font.Size & "pt; font-family: " &
+						"; Background-Color: " & ColorTranslator.ToHtml(Me.BackColor) & "; font-size: " & Me.Font.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) & "pt; font-family: " &
 						Me.Font.Name & Chr(34) & ">")
 						sbTemp.Append("</span>")
 					'******************************************************************************************************************
@@ -516,7 +516,7 @@ Namespace Utilities
 						' the font's own unit.
 						sbTemp.Insert(0, "<body bgcolor = " & ColorTranslator.ToHtml(Me.BackColor) & ">" & "<font color = " &
 																ColorTranslator.ToHtml(Me.ForeColor) & " POINT-SIZE = " & Me.Font.SizeInPoints &
-																"pt" & " face = " & Me.Font.Name & ">")
+																"pt" & " face = " & Chr(34) & Me.Font.Name & Chr(34) & ">")
 						sbTemp.Append("</font>" & "</body>")
 				End Select
 			End If
@@ -618,11 +618,7 @@ Namespace Utilities
 						' follows this object's Font, not the cell.
 						sbTemp.Append("<FONT SIZE=" & Chr(34) & Me.TableFontSize & Chr(34) & " FACE=" & Chr(34) & Me.Font.Name & Chr(34) & ">")
 						Dim sbTempRow As New System.Text.StringBuilder
-						If oTableRows(iRow).IsHeaderCell Then
-							sbTempRow.Append(oTableRows(iRow).Value.ToString & "</TH>")
-						Else
-							sbTempRow.Append(oTableRows(iRow).Value.ToString & "</TD>")
-						End If
+						sbTempRow.Append(oTableRows(iRow).Value.ToString)
 						If oTableRows(iRow).Style_Bold Then
 							sbTempRow.Insert(0, "<b>")
 							sbTempRow.Append("</b>")
@@ -638,6 +634,12 @@ Namespace Utilities
 						If oTableRows(iRow).Style_Strikeout Then
 							sbTempRow.Insert(0, "<s>")
 							sbTempRow.Append("</s>")
+						End If
+						sbTempRow.Append("</FONT>")
+						If oTableRows(iRow).IsHeaderCell Then
+							sbTempRow.Append("</TH>")
+						Else
+							sbTempRow.Append("</TD>")
 						End If
 						sbTemp.Append(sbTempRow)
 					Next
@@ -664,21 +666,24 @@ Namespace Utilities
 			' Alle Script-Bereiche unangetastet übernehmen
 			' das heißt beim einsetzen der Zeilenumbrüche nicht beachten
 			With strHTML.ToLower
-				' Searching a lowercased copy lets "<SCRIPT" and "</Script>" match too. Adding 10
-				' to the position of the nine-character closing tag puts the resume point past
-				' that tag.
+				' Searching a lowercased copy lets "<SCRIPT" and "</Script>" match too. Adding 9
+				' to the position of the nine-character closing tag puts the resume point just
+				' past that tag.
 				iScriptStartIndex = .IndexOf("<script")
-				iScriptEndIndex = .IndexOf("</script>") + 10
+				iScriptEndIndex = .IndexOf("</script>")
+				If iScriptEndIndex >= 0 Then iScriptEndIndex += 9
 			End With
-			For i As Integer = 0 To strHTML.Length - 1
+			Dim i As Integer = 0
+			Do While i < strHTML.Length
 				' Inside a script block the loop jumps to the block's end and looks for the next
 				' block, so line breaks in script code are left as they are.
 				If iScriptStartIndex >= 0 And iScriptEndIndex >= 0 AndAlso i > iScriptStartIndex AndAlso
 					iScriptEndIndex < strHTML.Length Then
 					With strHTML.ToLower
-						i = iScriptEndIndex
+						i = iScriptEndIndex - 1
 						iScriptStartIndex = .IndexOf("<script", iScriptEndIndex)
-						iScriptEndIndex = .IndexOf("</script>", iScriptEndIndex) + 10
+						iScriptEndIndex = .IndexOf("</script>", iScriptEndIndex)
+						If iScriptEndIndex >= 0 Then iScriptEndIndex += 9
 					End With
 				Else
 					' Every control character, including CR, LF and tab, becomes "<br>", and i
@@ -687,10 +692,13 @@ Namespace Utilities
 					If Char.IsControl(strHTML(i)) Then
 						strHTML = strHTML.Remove(i, 1)
 						strHTML = strHTML.Insert(i, "<br>")
+						If iScriptStartIndex > i Then iScriptStartIndex += 3
+						If iScriptEndIndex > i Then iScriptEndIndex += 3
 						i = i + 3
 					End If
 				End If
-			Next
+				i += 1
+			Loop
 			Return strHTML
 		End Function
 
