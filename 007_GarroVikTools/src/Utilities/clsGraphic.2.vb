@@ -32,6 +32,9 @@ Public Class clsGraphic
     Private Declare Function ReleaseDC Lib "user32" ( _
     ByVal hwnd As Integer, ByVal hdc As Integer) As Integer
 
+    Private Declare Function DestroyIcon Lib "user32" ( _
+    ByVal hIcon As IntPtr) As Boolean
+
     Private Declare Auto Function BitBlt Lib "gdi32.dll" _
     (ByVal hdcDest As IntPtr, ByVal nXDest As Integer, _
     ByVal nYDest As Integer, ByVal nWidth As Integer, _
@@ -65,6 +68,7 @@ Public Class clsGraphic
         oGraphics.ReleaseHdc(destDC)
         ' The screen DC is released after the bitmap DC, in reverse order of acquisition.
         ReleaseDC(0, sourceDC)
+        oGraphics.Dispose()
 
         ' ImageFormat.Png.ToString gives "Png", so strFormat is "png".
         Dim strFormat As String = oImageFormat.ToString.ToLower
@@ -80,6 +84,7 @@ Public Class clsGraphic
             oBitmap.Save(strFilename, oImageFormat)
         End If
 
+        oBitmap.Dispose()
         ' Returns the name actually written, including any appended extension.
         Return strFilename
 
@@ -204,14 +209,14 @@ Public Class clsGraphic
     End Function
 
     ''' <summary>
-    ''' ToArgb is widened to Long. The result is always opaque, because the Long overloads rebuild
+    ''' The Win32 BGR value is widened to Long. The result is always opaque, because the Long overloads rebuild
     ''' the colour with FromArgb(red, green, blue).
     ''' </summary>
     Public Shared Function getDarkerColorCalculated(ByVal C As Drawing.Color, Optional ByVal Factor As Integer = 1) As Drawing.Color
-        Return getDarkerColorCalculated(C.ToArgb, Factor)
+        Return getDarkerColorCalculated(ColorTranslator.ToWin32(C), Factor)
     End Function
     Public Shared Function getLighterColorCalculated(ByVal C As Drawing.Color, Optional ByVal Factor As Integer = 1) As Drawing.Color
-        Return getLighterColorCalculated(C.ToArgb, Factor)
+        Return getLighterColorCalculated(ColorTranslator.ToWin32(C), Factor)
     End Function
 
     Public Shared Function getLighterColorCalculated(ByVal C As Long, Optional ByVal Factor As Integer = 1) As Drawing.Color
@@ -294,10 +299,14 @@ Public Class clsGraphic
     End Sub
 
     Public Shared Function convertImageToIcon(ByVal oImg As Drawing.Image) As Drawing.Icon
-        Dim bmp As New Bitmap(oImg)
-        ' GetHicon creates an unmanaged icon handle. Icon.FromHandle does not own it, so disposing
-        ' the Icon does not free that handle.
-        Return Icon.FromHandle(bmp.GetHicon)
+        Using bmp As New Bitmap(oImg)
+            ' GetHicon creates an unmanaged icon handle. Icon.FromHandle does not own it, so disposing
+            ' the Icon does not free that handle.
+            Dim hIcon As IntPtr = bmp.GetHicon
+            Dim oIcon As Icon = CType(Icon.FromHandle(hIcon).Clone, Icon)
+            DestroyIcon(hIcon)
+            Return oIcon
+        End Using
     End Function
 
     Public Shared Function convertImageToBase64String(ByVal image As Image, ByVal format As System.Drawing.Imaging.ImageFormat) As String
@@ -321,7 +330,10 @@ Public Class clsGraphic
         ' Image.FromStream throw ArgumentException.
         Dim ms As MemoryStream = New MemoryStream(Convert.FromBase64String(base64))
         ' Convert byte[] to Image
-        Dim oImage As Image = Image.FromStream(ms)
+        Dim oImage As Image
+        Using oSource As Image = Image.FromStream(ms)
+            oImage = New Bitmap(oSource)
+        End Using
         ms.Close()
         Return oImage
 
@@ -363,7 +375,7 @@ Public Class clsGraphic
         Dim Buffer As IntPtr = Marshal.AllocHGlobal(Size)
 
         ' Copy the data to unmanaged memory.
-        Marshal.StructureToPtr(Source, Buffer, True)
+        Marshal.StructureToPtr(Source, Buffer, False)
 
         ' Copy the data back to managed storage.
         Marshal.Copy(Buffer, bytes, 0, Size)
@@ -496,8 +508,10 @@ Public Class clsGraphic
                 Dim p As Color = bmp.GetPixel(i, 0)
                 If p.R <> 255 Then Exit For
             Next
+            g2.Dispose()
         End If
 
+        bmp.Dispose()
         Return width
     End Function
 
