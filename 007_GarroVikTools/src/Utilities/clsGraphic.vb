@@ -26,6 +26,10 @@ Public Class clsGraphic
     Private Shared Function BitBlt(ByVal hdcDest As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean
     End Function
 
+    <DllImport("user32.dll", SetLastError:=True)>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
     ''' <summary>
     ''' Captures the primary screen and always saves it as PNG, adding ".png" when the name lacks
     ''' that exact extension. Returns the name actually written. The check is case-sensitive, so
@@ -60,6 +64,8 @@ Public Class clsGraphic
             Case Else : bmpScreenshot.Save(strFilename, eFormat)
         End Select
 
+        gfxScreenshot.Dispose()
+        bmpScreenshot.Dispose()
         Return strFilename
     End Function
 
@@ -113,6 +119,8 @@ Public Class clsGraphic
         ' Each GetHdc is paired with ReleaseHdc before its Graphics can be used again.
         ControlGraphics.ReleaseHdc(ControlDC)
         MemoryGraphics.ReleaseHdc(MemoryDC)
+        ControlGraphics.Dispose()
+        MemoryGraphics.Dispose()
     End Function
 
     Public Shared Function getDarkerColor(ByVal C As Color, ByVal iPercOfDark As Integer) As Color
@@ -230,7 +238,13 @@ Public Class clsGraphic
     ''' </summary>
     Public Shared Function convertImageToIcon(ByVal oImg As Image) As Icon
         Dim bmpTeste As Bitmap = New Bitmap(oImg)
-        Return System.Drawing.Icon.FromHandle(bmpTeste.GetHicon)
+        Dim hIcon As IntPtr = bmpTeste.GetHicon
+        Dim icoTemp As Icon = System.Drawing.Icon.FromHandle(hIcon)
+        Dim icoRet As Icon = CType(icoTemp.Clone(), Icon)
+        icoTemp.Dispose()
+        DestroyIcon(hIcon)
+        bmpTeste.Dispose()
+        Return icoRet
     End Function
 
     ''' <summary>
@@ -251,7 +265,6 @@ Public Class clsGraphic
     Public Shared Function convertImageFromBase64String(ByVal base64 As String) As Image
         Dim ms As New System.IO.MemoryStream(Convert.FromBase64String(base64))
         Dim retImage As Image = Image.FromStream(ms)
-        ms.Close()
         Return retImage
     End Function
 
@@ -286,7 +299,7 @@ Public Class clsGraphic
         Dim size As Integer = Marshal.SizeOf(Source)
         Dim Buffer(size - 1) As Byte
         Dim pointer = Marshal.AllocHGlobal(size)
-        Marshal.StructureToPtr(Source, pointer, True)
+        Marshal.StructureToPtr(Source, pointer, False)
         Marshal.Copy(pointer, Buffer, 0, size)
         Marshal.FreeHGlobal(pointer)
 
@@ -396,7 +409,9 @@ Public Class clsGraphic
                 w -= 1
                 If bmp.GetPixel(i, 0).R <> 255 Then Exit For
             Next
+            gr.Dispose()
         End If
+        bmp.Dispose()
 
         Return w
     End Function
