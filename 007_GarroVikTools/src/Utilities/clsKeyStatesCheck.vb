@@ -69,9 +69,9 @@ Namespace Utilities
 
     Public Shared Function getLockState(ByVal oControlkey As System.Windows.Forms.Keys) As enLightState
         Update()
-        ' The whole byte is compared with 1. A lock key that is toggled and held at the same
-        ' moment (129) reads Off.
-        Return (CType(IIf(keyState(CInt(oControlkey)) = CByte(1), enLightState.On, enLightState.Off), enLightState))
+        ' Only the low bit, the toggle state, is tested. A lock key that is toggled and held at
+        ' the same moment (129) reads On.
+        Return (CType(IIf((keyState(CInt(oControlkey)) And CByte(1)) = CByte(1), enLightState.On, enLightState.Off), enLightState))
     End Function
 
 #End Region
