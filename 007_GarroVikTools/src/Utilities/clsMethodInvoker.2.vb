@@ -112,7 +112,7 @@ Namespace Utilities
                 Dim oMethodInfo As MethodInfo
                 If arTypes Is Nothing OrElse arTypes.Length = 0 Then
                     ' type 參數陣列為 null 或沒有任何 type 則搜尋無參數傳入的函數
-                    oMethodInfo = oType.GetMethod(sMethodName)
+                    oMethodInfo = oType.GetMethod(sMethodName, Type.EmptyTypes)
                 Else
                     ' The exact parameter types pick one overload.
                     oMethodInfo = oType.GetMethod(sMethodName, arTypes)
