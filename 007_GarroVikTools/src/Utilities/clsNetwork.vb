@@ -76,10 +76,11 @@ Namespace Utilities
                 Dim oUrl As New Uri(strRemoteAddress)
 #Enable Warning BC42016 ' Conversion from 'String' to 'Uri' 
 
-                Dim oPing As New NetworkInformation.Ping()
-                ' Only IPStatus.Success counts. Timeouts, unreachable hosts and ping exceptions
-                ' all end as False.
-                Return oPing.Send(oUrl.Host, intTimeout).Status = IPStatus.Success
+                Using oPing As New NetworkInformation.Ping()
+                    ' Only IPStatus.Success counts. Timeouts, unreachable hosts and ping exceptions
+                    ' all end as False.
+                    Return oPing.Send(oUrl.Host, intTimeout).Status = IPStatus.Success
+                End Using
 
             Catch oEx As Exception
                 bReturn = False
@@ -164,6 +165,9 @@ Namespace Utilities
                     bReturn = True
                 End Using
 
+            Catch exWeb As WebException
+                If exWeb.Response IsNot Nothing Then exWeb.Response.Close()
+                bReturn = False
             Catch ex As Exception
                 bReturn = False
             End Try
