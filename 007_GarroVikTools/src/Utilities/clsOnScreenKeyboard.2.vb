@@ -60,8 +60,9 @@ Public Class clsOnScreenKeyboard
 
     Public Shared Sub hide()
 
-        ' 132 = SWP_HIDEWINDOW (128) Or SWP_NOZORDER (4). This needs a prior show(), because
-        ' oOskProcess is Nothing until then.
+        ' 132 = SWP_HIDEWINDOW (128) Or SWP_NOZORDER (4). Without a prior show(), oOskProcess is
+        ' Nothing and there is no window to hide.
+        If oOskProcess Is Nothing Then Return
         SetWindowPos(oOskProcess.MainWindowHandle, 1, 0, My.Computer.Screen.WorkingArea.Height - 350, My.Computer.Screen.WorkingArea.Width, 350, 132)
     End Sub
 
@@ -73,6 +74,7 @@ Public Class clsOnScreenKeyboard
             End If
 
             ' Clearing the field makes the next show() start a new process.
+            oOskProcess.Dispose()
             oOskProcess = Nothing
         End If
 
