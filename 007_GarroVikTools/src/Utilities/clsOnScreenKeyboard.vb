@@ -65,8 +65,13 @@ Namespace Utilities
         ''' </summary>
         Public Shared Sub show()
 
-            ' Only the first call starts the process. Later calls just show the existing window
-            ' again and place it.
+            If oOskProcess IsNot Nothing AndAlso oOskProcess.HasExited Then
+                oOskProcess.Dispose()
+                oOskProcess = Nothing
+            End If
+
+            ' Only the first call, or a call after osk was closed, starts the process. Later calls
+            ' just show the existing window again and place it.
             If oOskProcess Is Nothing Then
                 oOskProcess = New Process()
                 ' Redirecting output requires UseShellExecute to be False; otherwise Start throws.
@@ -123,6 +128,7 @@ Namespace Utilities
                 oOskProcess.Kill()
             End If
 
+            oOskProcess.Dispose()
             ' Cleared so that the next show starts a new process.
             oOskProcess = Nothing
 
