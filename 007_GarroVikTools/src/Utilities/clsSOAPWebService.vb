@@ -58,10 +58,14 @@ Public Class clsSOAPWebService
 
         'create your request and message
         ws = createRequest()
-        Dim strData As String = createMessage()
+        Try
+            Dim strData As String = createMessage()
 
-        'get your response into a string
-        strResponse = ws.UploadString(PostURL, "POST", strData)
+            'get your response into a string
+            strResponse = ws.UploadString(PostURL, "POST", strData)
+        Finally
+            ws.Dispose()
+        End Try
 
         Return getResponseAsXML(strResponse)
     End Function
@@ -80,9 +84,13 @@ Public Class clsSOAPWebService
         'create your request and message
         Dim ws As WebClient
         ws = createRequest()
-        Dim strData As String = createMessage()
-        'get your response into a string
-        Return ws.UploadString(PostURL, "POST", strData)
+        Try
+            Dim strData As String = createMessage()
+            'get your response into a string
+            Return ws.UploadString(PostURL, "POST", strData)
+        Finally
+            ws.Dispose()
+        End Try
     End Function
 
     Private Function getResponseAsXML(ByVal Response As String) As XmlDocument
