@@ -106,6 +106,10 @@ Namespace Utilities
         ''' on a designer surface (such as in this app!)
         ''' </summary>
         Private oISite As ISite = Nothing
+        ''' <summary>
+        ''' Returned by findChild when a nested object on the searched path is Nothing
+        ''' </summary>
+        Private Shared ReadOnly oMissingOwner As New Object
 
 #End Region
 
@@ -133,6 +137,11 @@ Namespace Utilities
         ''' </summary>
         Public Sub setBaseList(ByRef list As IList)
             ' Replacing the list keeps the property cache, filter and sort state as they were.
+            If Me.oIBindingList IsNot Nothing Then
+                RemoveHandler Me.oIBindingList.ListChanged, AddressOf Me.SourceChanged
+                Me.oIBindingList = Nothing
+                Me.bSupportsBinding = False
+            End If
             Me.oIBaseList = list
 
             If TypeOf Me.BaseList Is IBindingList Then
@@ -194,9 +203,9 @@ Namespace Utilities
         ''' </summary>
         Public ReadOnly Property IsReadOnly() As Boolean Implements System.Collections.IList.IsReadOnly
             Get
-                ' This is reported to binding consumers regardless of the wrapped list. Add,
-                ' Insert, Remove and the Item setter still forward to BaseList.
-                Return True
+                ' This reports the wrapped list's value, and True while no list is set. Add, Insert,
+                ' Remove and the Item setter forward to BaseList.
+                Return Me.oIBaseList Is Nothing OrElse Me.oIBaseList.IsReadOnly
             End Get
         End Property
         ''' <summary>
@@ -251,8 +260,12 @@ Namespace Utilities
         ''' <param name="oValue">The <c>Object</c> to add to the collection.</param>
         Public Function Add(ByVal oValue As Object) As Integer Implements System.Collections.IList.Add
             ' While filtered, BaseList is the filtered ArrayList, so the item is added there and
-            ' not to the wrapped list. Insert and Remove behave the same way.
-            Return Me.BaseList.Add(oValue)
+            ' also to the wrapped list. Insert and Remove act on BaseList alone.
+            Dim intIndex As Integer = Me.BaseList.Add(oValue)
+            If Me.bIsFiltered Then
+                Me.oIBaseList.Add(oValue)
+            End If
+            Return intIndex
         End Function
         ''' <summary>
         ''' Clears the collection of all items
@@ -329,18 +342,21 @@ Namespace Utilities
 
                 ' An item not found in BaseList leaves every list unchanged.
                 If intIndex >= 0 Then
-                    'remove the item
-                    Me.oIBaseList.Remove(obj)
-
                     If Me.bIsFiltered Then
                         ' intIndex came from BaseList, which is alFilteredList while filtered, so
                         ' this removes the same item from the filtered view.
                         Me.alFilteredList.RemoveAt(intIndex)
                     End If
 
-                    'calculate the shadow array index
-                    intIndex = CType(IIf(Me.SortDirection = ListSortDirection.Ascending, index, Me.slSortedList.Count - index - 1), Integer)
-                    Me.slSortedList.RemoveAt(intIndex)
+                    'remove the item
+                    Me.oIBaseList.Remove(obj)
+
+                    'the shadow array is stored in display order
+                    intIndex = index
+                    ' A binding source re-sorts through SourceChanged.
+                    If Not Me.bSupportsBinding Then
+                        Me.slSortedList.RemoveAt(intIndex)
+                    End If
                 End If
             Else
                 'just handle the removal
@@ -355,7 +371,10 @@ Namespace Utilities
                 End If
             End If
 
-            RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemDeleted, intIndex))
+            ' A binding source reports the deletion through SourceChanged.
+            If Not Me.bSupportsBinding Then
+                RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemDeleted, intIndex))
+            End If
         End Sub
         ''' <summary>
         ''' Returns an <c>IEnumerator</c> that can iterate through the list.
@@ -498,14 +517,14 @@ Namespace Utilities
                     Case FilterOperandEnum.Equals
                         ' Object.Equals is type-aware: a boxed Integer 5 is not equal to a Long 5
                         ' or to the string "5", so the compare value must have the property's
-                        ' exact type. A property value of Nothing makes oVal.Equals throw outside
-                        ' any Try, and the whole call fails.
-                        If oVal.Equals(oCompareValue) Then
+                        ' exact type. A property value of Nothing equals only a compare value of
+                        ' Nothing.
+                        If Object.Equals(oVal, oCompareValue) Then
                             oFilteredList.Add(oItem)
                         End If
 
                     Case FilterOperandEnum.NotEquals
-                        If Not oVal.Equals(oCompareValue) Then
+                        If Not Object.Equals(oVal, oCompareValue) Then
                             oFilteredList.Add(oItem)
                         End If
 
@@ -596,13 +615,13 @@ Namespace Utilities
                     Select Case oFilterEnum
                         Case FilterOperandEnum.Equals
                             ' The same comparison rules as addToFilteredList apply: Equals is
-                            ' type-aware, and a Nothing property value throws here.
-                            If oObjValue.Equals(oCompareValue) Then
+                            ' type-aware, and a Nothing property value equals only a Nothing compare value.
+                            If Object.Equals(oObjValue, oCompareValue) Then
                                 Me.alFilteredList.Add(oListItem)
                             End If
 
                         Case FilterOperandEnum.NotEquals
-                            If Not oObjValue.Equals(oCompareValue) Then
+                            If Not Object.Equals(oObjValue, oCompareValue) Then
                                 Me.alFilteredList.Add(oListItem)
                             End If
 
@@ -1108,11 +1127,19 @@ Namespace Utilities
                     Return obj
                 ElseIf isSortableType(oMethodInfo.ReturnType) AndAlso isNestedType(oMethodInfo.ReturnType) Then
                     ' The nested getter is invoked on the live object. A nested value of Nothing
-                    ' makes obj.GetType in the recursive call throw NullReferenceException.
-                    Dim retObject As Object = findChild(oPropInfo.GetGetMethod.Invoke(obj, Nothing), oProperty, strFullPropertyName, recursiveName & oPropInfo.Name & ".")
+                    ' on the searched path yields oMissingOwner, so the value reads as Nothing.
+                    Dim oChild As Object = oPropInfo.GetGetMethod.Invoke(obj, Nothing)
 
-                    If retObject IsNot Nothing Then 'we found it, pass it back up the chain
-                        Return retObject
+                    If oChild Is Nothing Then
+                        If strFullPropertyName.StartsWith(recursiveName & oPropInfo.Name & ".", StringComparison.Ordinal) Then
+                            Return oMissingOwner
+                        End If
+                    Else
+                        Dim retObject As Object = findChild(oChild, oProperty, strFullPropertyName, recursiveName & oPropInfo.Name & ".")
+
+                        If retObject IsNot Nothing Then 'we found it, pass it back up the chain
+                            Return retObject
+                        End If
                     End If
                 End If
             Next
@@ -1146,7 +1173,9 @@ Namespace Utilities
                 'The initial object is a sub-class, the flattened list returns only the root object, so the properties need reformating.
                 Dim propObj As Object = Me.findChild(obj, oProperty, strFullPropertyName)
 
-                If propObj IsNot Nothing Then
+                If propObj Is oMissingOwner Then
+                    Return Nothing
+                ElseIf propObj IsNot Nothing Then
                     Return oProperty.GetValue(propObj)
                 Else
                     'The property needs reformating.
@@ -1169,6 +1198,9 @@ Namespace Utilities
         End Property
 
         Sub Dispose() Implements System.IDisposable.Dispose
+            If Me.oIBindingList IsNot Nothing Then
+                RemoveHandler Me.oIBindingList.ListChanged, AddressOf Me.SourceChanged
+            End If
             RaiseEvent Disposed(Me, EventArgs.Empty)
         End Sub
 
@@ -1298,10 +1330,10 @@ Namespace Utilities
 
         Private Sub SourceChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
             ' Without a sort the source event is forwarded unchanged, so its indexes are source
-            ' positions. While sorted, any change other than an add rebuilds slSortedList and
-            ' reports Reset.
+            ' positions. While sorted, any change other than an add with a sort property and no
+            ' filter rebuilds slSortedList and reports Reset.
             If Me.IsSorted Then
-                If e.ListChangedType = ListChangedType.ItemAdded Then
+                If e.ListChangedType = ListChangedType.ItemAdded AndAlso Not Me.bIsFiltered AndAlso Me.oSortByPropertyDescriptor IsNot Nothing Then
                     'a new object????
                     Dim objKey As Object
 
@@ -1323,7 +1355,7 @@ Namespace Utilities
                         Me.slSortedList.Insert(0, New ListItem(objItem, Me.BaseList.Item(e.NewIndex)))
                     End If
 
-                    RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, Me.slSortedList.Count - 1))
+                    RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, CType(IIf(Me.SortDirection = ComponentModel.ListSortDirection.Ascending, Me.slSortedList.Count - 1, 0), Integer)))
 
                 Else
                     'just re-sort
@@ -1383,7 +1415,10 @@ Namespace Utilities
                 ' obj must be a ListItem, otherwise the cast throws.
                 Dim rhs As Object = CType(obj, ListItem).Key
 
-                If TypeOf Me.Key Is IComparable Then
+                If Me.Key Is Nothing Then
+                    ' A Nothing key sorts before any other key.
+                    Return CType(IIf(rhs Is Nothing, 0, -1), Integer)
+                ElseIf TypeOf Me.Key Is IComparable Then
                     ' Keys of mixed types, for example Integer and String, make the built-in
                     ' CompareTo throw ArgumentException, which ArrayList.Sort reports as
                     ' InvalidOperationException.
