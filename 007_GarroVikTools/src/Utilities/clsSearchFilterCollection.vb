@@ -13,6 +13,9 @@ Public Class clsSearchFilterCollection
 
     Private htPropertyHashTable As New Hashtable
 
+    ' types being walked by hashProperties
+    Private alHashTypes As New ArrayList
+
     ' internal list of the BaseList
     Private oIBindingList As IBindingList
 
@@ -67,6 +70,11 @@ Public Class clsSearchFilterCollection
         ''' </summary>
         Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             Dim objectToCompare As Object = CType(obj, ListItem).Key
+            If Key() Is Nothing Then
+                If objectToCompare Is Nothing Then Return 0
+                Return -1
+            End If
+            If objectToCompare Is Nothing Then Return 1
             If TypeOf Key() Is IComparable Then
                 Return (CType(Key(), IComparable)).CompareTo(objectToCompare)
             End If
@@ -140,6 +148,11 @@ Public Class clsSearchFilterCollection
     ''' none, so changes made to it directly are not seen here.
     ''' </summary>
     Public Sub setBaseList(ByRef list As IList)
+        If Not oIBindingList Is Nothing Then
+            RemoveHandler oIBindingList.ListChanged, AddressOf SourceChanged
+            oIBindingList = Nothing
+            bSupportsBinding = False
+        End If
         oIBaseList = list
 
         If TypeOf (Me.BaseList) Is IBindingList Then
@@ -274,20 +287,23 @@ Public Class clsSearchFilterCollection
             intIndex = BaseList.IndexOf(oObject)
 
             If intIndex >= 0 Then
-                BaseList.Remove(oObject)
-
                 If bIsFiltered Then
                     alFilteredList.RemoveAt(intIndex)
                 End If
 
+                oIBaseList.Remove(oObject)
+
                 ' note: there is (possibly, by bug) no way to map to sortedIndex (except
                 ' perhaps by way of  GetEnumerator, thus, assumed sortedIndex = index
-                intIndex = IIf(SortDirection() = ListSortDirection.Ascending, index, slSortedList.Count - index - 1)
-                slSortedList.RemoveAt(intIndex)
+                intIndex = index
+                ' A bound source has already resorted through SourceChanged
+                If Not bSupportsBinding Then
+                    slSortedList.RemoveAt(intIndex)
+                End If
             End If
         Else
             Dim oObject As Object = BaseList.Item(intIndex)
-            BaseList.Remove(oObject)
+            oIBaseList.Remove(oObject)
 
             If bIsFiltered Then
                 BaseList.RemoveAt(intIndex)
@@ -357,12 +373,12 @@ Public Class clsSearchFilterCollection
             Select Case oFilterEnum
                 Case FilterOperandEnum.Equals
 
-                    If oValue.Equals(oCompareValue) Then
+                    If Object.Equals(oValue, oCompareValue) Then
                         oFilteredList.Add(oObject)
                     End If
 
                 Case FilterOperandEnum.NotEquals
-                    If Not oValue.Equals(oCompareValue) Then
+                    If Not Object.Equals(oValue, oCompareValue) Then
                         oFilteredList.Add(oObject)
                     End If
 
@@ -422,12 +438,12 @@ Public Class clsSearchFilterCollection
 
                         ' Comparison uses the value's own Equals, so types must match: an Integer
                         ' 5 is not equal to a Long 5 or the string "5".
-                        If oValue.Equals(oCompareValue) Then
+                        If Object.Equals(oValue, oCompareValue) Then
                             alFilteredList.Add(oObject)
                         End If
 
                     Case FilterOperandEnum.NotEquals
-                        If Not oValue.Equals(oCompareValue) Then
+                        If Not Object.Equals(oValue, oCompareValue) Then
                             alFilteredList.Add(oObject)
                         End If
 
@@ -692,6 +708,7 @@ Public Class clsSearchFilterCollection
     End Function
 
     Private Sub hashProperties(ByVal itemType As Type, ByVal oPropertyHash As Hashtable)
+        alHashTypes.Clear()
         hashProperties(String.Empty, itemType, oPropertyHash)
     End Sub
 
@@ -701,10 +718,11 @@ Public Class clsSearchFilterCollection
         Dim oPropertyCollection As PropertyDescriptorCollection = TypeDescriptor.GetProperties(itemType)
         Dim oPropertyDescriptor As PropertyDescriptor
         Dim strPropertyName As String
+        alHashTypes.Add(itemType)
         For Each oPropertyDescriptor In oPropertyCollection
-            ' A property of the same type as the one being walked would recurse forever, so the
-            ' whole table build fails instead.
-            If oPropertyDescriptor.PropertyType Is itemType Then
+            ' A property of a type already being walked, here or further up, would recurse
+            ' forever, so the whole table build fails instead.
+            If oPropertyDescriptor.PropertyType Is itemType OrElse alHashTypes.Contains(oPropertyDescriptor.PropertyType) Then
                 ' needs to insure that no infinite loop results,
                 ' e.g. an employee that has for a property a supervisor
                 ' that is an employee, etc.
@@ -728,6 +746,7 @@ Public Class clsSearchFilterCollection
                 End If
             End If
         Next
+        alHashTypes.Remove(itemType)
     End Sub
 
     Private Function isSortableType(ByVal oType As Type) As Boolean
@@ -785,6 +804,10 @@ Public Class clsSearchFilterCollection
     ''' </summary>
     Private Function findChild(ByVal obj As Object, ByVal oProperty As PropertyDescriptor, ByVal strFullPropertyName As String, ByVal recursiveName As String) As Object
 
+        If obj Is Nothing Then
+            Return Nothing
+        End If
+
         Dim propertyCollection() As System.Reflection.PropertyInfo
         propertyCollection = obj.GetType.GetProperties()
 
@@ -839,15 +862,16 @@ Public Class clsSearchFilterCollection
     Private Sub SourceChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
         ' While sorted, an added item is not placed by key: it goes to the end of an ascending
         ' view or the front of a descending one, and its key is read straight from the descriptor,
-        ' not through getValue. Any other change rebuilds the whole sort and raises Reset.
+        ' not through getValue. Any other change, or an add while filtered or with no sort
+        ' property, rebuilds the whole sort and raises Reset.
         If IsSorted Then
-            If e.ListChangedType = ListChangedType.ItemAdded Then
+            If e.ListChangedType = ListChangedType.ItemAdded AndAlso Not bIsFiltered AndAlso Not oSortByPropertyDescriptor Is Nothing Then
                 If Me.SortDirection = ListSortDirection.Ascending Then
                     slSortedList.Add(New ListItem(oSortByPropertyDescriptor.GetValue(BaseList(e.NewIndex)), BaseList(e.NewIndex)))
                 Else
                     slSortedList.Insert(0, New ListItem(oSortByPropertyDescriptor.GetValue(BaseList(e.NewIndex)), BaseList(e.NewIndex)))
                 End If
-                RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, slSortedList.Count - 1))
+                RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, IIf(Me.SortDirection = ListSortDirection.Ascending, slSortedList.Count - 1, 0)))
             Else
                 doSort()
             End If
@@ -872,6 +896,9 @@ Public Class clsSearchFilterCollection
     Private oISite As ISite = Nothing
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If Not oIBindingList Is Nothing Then
+            RemoveHandler oIBindingList.ListChanged, AddressOf SourceChanged
+        End If
         RaiseEvent Disposed(Me, EventArgs.Empty)
     End Sub
 
