@@ -69,6 +69,7 @@ Public NotInheritable Class clsSingleInstanceMutex
         End Try
 
 
+        If Not mutex Is Nothing Then mutex.Close()
         mutex = Nothing
 
     End Sub
