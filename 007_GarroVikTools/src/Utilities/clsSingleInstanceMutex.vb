@@ -104,6 +104,9 @@ Namespace Utilities
             Catch oException As Exception
             End Try
 
+            If oMutex IsNot Nothing Then
+                oMutex.Close()
+            End If
             oMutex = Nothing
 
         End Sub
