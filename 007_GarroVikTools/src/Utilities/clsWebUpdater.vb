@@ -185,6 +185,9 @@ Public Class clsWebUpdater
 
         End If
 
+        ''Status der aktuellen Datei festhalten
+        If Not Me.oActualManifestEntry Is Nothing Then Me.oActualManifestEntry.IsDownloaded = (e.Error Is Nothing AndAlso Not e.Cancelled)
+
         ''Invoke completed Delegate
         If Not Me.dAsynDownloadCompleted Is Nothing Then
 
@@ -278,6 +281,9 @@ Public Class clsWebUpdater
 
                         ''Asynchronen Download verwenden
                         Try
+
+                            ''Asyn-Download-Error für diese Datei zurückstellen
+                            Me.bAsyncDownloadError = False
 
                             ''Hier kommt ein Sync-File hin:
                             Me.oWebClient.DownloadFileAsync(newUri.Uri, strTargetFilename)
