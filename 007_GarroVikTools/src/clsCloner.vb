@@ -71,7 +71,9 @@ Public Class clsCloner
         oCloneObject = oTargetType.Assembly.CreateInstance(oTargetType.FullName)
 
         ''Feststellen, welche Fields die Source-Klasse hat
-        oFields = oSourceType.GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        Dim oCurrentType As Type = oSourceType
+        Do While oCurrentType IsNot Nothing
+        oFields = oCurrentType.GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
 
         For Each oField As FieldInfo In oFields
 
@@ -88,6 +90,9 @@ Public Class clsCloner
             End If
 
         Next
+
+        oCurrentType = oCurrentType.BaseType
+        Loop
 
         Return oCloneObject
 
