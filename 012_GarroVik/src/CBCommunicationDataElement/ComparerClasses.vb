@@ -88,7 +88,7 @@ Namespace CBCommunicationDataElement
                 Return 1
             End If
 
-            Dim C_SUB_DELIM_STRINGS() As String = {"d", "day", "days"}
+            Dim C_SUB_DELIM_STRINGS() As String = {"days", "day", "d"}
             Dim C_DELIMS() As String = {":", ".", ","}
 
             'X:"31d 20:13:48"
@@ -108,6 +108,10 @@ Namespace CBCommunicationDataElement
             ' Days are compared as integers, so "9" sorts before "31".
             If Not sXValues(0).Equals(sYValues(0)) Then
                 Return CType(sXValues(0), Integer).CompareTo(CType(sYValues(0), Integer))
+            End If
+
+            If sXValues.Length < 2 OrElse sYValues.Length < 2 Then
+                Return sXValues.Length.CompareTo(sYValues.Length)
             End If
 
             '0    1     2
