@@ -257,7 +257,7 @@ Namespace CBCommunicationDataElement
                                 ' An R marks a repeated block.
                                 If sFormattedData.Substring(intFormatStop, intRangeEnd - intFormatStop + 1).IndexOf("R") >= 0 Then
                                     bIsLoop = True
-                                    intLoopCounter = sFormattedData.Substring(intFormatStop, intRangeEnd - intFormatStop + 1).IndexOf("R")
+                                    intLoopCounter = intFormatStop + sFormattedData.Substring(intFormatStop, intRangeEnd - intFormatStop + 1).IndexOf("R")
                                     intLoopCount = CInt(sFormattedData.Substring(intLoopCounter + 1, intRangeEnd - intLoopCounter - 1))
                                 End If
                                 bHexOutputInternal = sFormattedData.Substring(intFormatStop, intRangeEnd - intFormatStop + 1).IndexOf("H") >= 0
@@ -277,6 +277,7 @@ Namespace CBCommunicationDataElement
                                 If sStart <> "?" AndAlso sLen <> "?" Then
                                     intStart = CInt(sStart)
                                     intLen = CInt(sLen)
+                                    bInvertResult = False
                                 Else
                                     bInvertResult = True
                                 End If
