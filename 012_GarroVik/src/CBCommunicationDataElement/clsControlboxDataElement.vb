@@ -406,7 +406,7 @@ Namespace CBCommunicationDataElement
                             ' repeat mode; the number after "R" caps the repetitions.
                             If sFormattedValues.Substring(iStartPos, iEndPos - iStartPos + 1).IndexOf("R") >= 0 Then
                                 bUseResultFormulars = True
-                                iRepeatByte = sFormattedValues.Substring(iStartPos, iEndPos - iStartPos + 1).IndexOf("R")
+                                iRepeatByte = iStartPos + sFormattedValues.Substring(iStartPos, iEndPos - iStartPos + 1).IndexOf("R")
                                 iRepeatByteEnd = CInt(sFormattedValues.Substring(iRepeatByte + 1, iEndPos - iRepeatByte - 1))
                             End If
                             ' "H" is assumed to sit right after "{", since the start index skips
@@ -428,6 +428,7 @@ Namespace CBCommunicationDataElement
                             If sFromByte <> "?" AndAlso sToByte <> "?" Then
                                 iFromByte = CInt(sFromByte)
                                 iToByte = CInt(sToByte)
+                                bUseParsedFormular = False
                             Else
                                 bUseParsedFormular = True
                             End If
@@ -608,6 +609,7 @@ Namespace CBCommunicationDataElement
                                         ' Replace swaps every identical copy of this placeholder
                                         ' text for the collected group output at once.
                                         sFormattedValues = sFormattedValues.Replace(sFormattedValues.Substring(iStartPos, iEndPos - iStartPos + 1), sSubFormattedText)
+                                        sSubFormattedText = ""
                                     Else
                                         ' Restore the text saved before the formula was removed,
                                         ' so the next repetition finds the same placeholder and
