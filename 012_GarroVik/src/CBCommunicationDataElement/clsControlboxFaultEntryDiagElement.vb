@@ -146,9 +146,8 @@ Namespace CBCommunicationDataElement
 
                         oFaultEntryDetailElement.RawData = barData
                     Else
-                        ' When the detail length is 0 or less, the base element is given the whole
-                        ' buffer again and the detail element gets no raw data.
-                        oFaultEntryBaseElement.RawData = Me._btar
+                        ' When the detail length is 0 or less, the detail element gets no bytes.
+                        oFaultEntryDetailElement.RawData = New Byte() {}
                     End If
                 End If
             Else
