@@ -21,6 +21,10 @@ Namespace CBCommunicationDataElement
             ' "3" and "04:05:06".
             Dim oOneDays() As String = sOne.Replace(" ", "").Split(sDays, StringSplitOptions.RemoveEmptyEntries)
             Dim oTwoDays() As String = sTwo.Replace(" ", "").Split(sDays, StringSplitOptions.RemoveEmptyEntries)
+            If oOneDays.Length = 1 AndAlso oOneDays(0).IndexOfAny(New Char() {":"c, "."c, ","c}) >= 0 Then oOneDays = New String() {"0", oOneDays(0)}
+            If oTwoDays.Length = 1 AndAlso oTwoDays(0).IndexOfAny(New Char() {":"c, "."c, ","c}) >= 0 Then oTwoDays = New String() {"0", oTwoDays(0)}
+            If oOneDays.Length = 1 Then oOneDays = New String() {oOneDays(0), String.Empty}
+            If oTwoDays.Length = 1 Then oTwoDays = New String() {oTwoDays(0), String.Empty}
 
             If oOneDays.Length = 0 And oTwoDays.Length > 0 Then Return -1
             If oTwoDays.Length = 0 Then Return 1
@@ -33,9 +37,10 @@ Namespace CBCommunicationDataElement
 
             ' A time part with fewer than three fields sorts before a complete one.
             If oOneTimes.Length < 3 And oTwoTimes.Length >= 3 Then Return -1
-            If oTwoTimes.Length < 3 Then Return 1
+            If oTwoTimes.Length < 3 And oOneTimes.Length >= 3 Then Return 1
+            If oOneTimes.Length < 3 Then Return 0
 
-            Dim bNegative As Boolean = CInt(oOneDays(0)) < 0 Or CInt(oTwoDays(0)) < 0
+            Dim bNegative As Boolean = oOneDays(0).StartsWith("-") Or oTwoDays(0).StartsWith("-")
 
             Dim iCompare As Integer = 0
             iCompare = CInt(oOneDays(0)).CompareTo(CInt(oTwoDays(0)))
@@ -43,6 +48,7 @@ Namespace CBCommunicationDataElement
             If iCompare = 0 Then iCompare = CInt(oOneTimes(0)).CompareTo(CInt(oTwoTimes(0)))
             If iCompare = 0 Then iCompare = CInt(oOneTimes(1)).CompareTo(CInt(oTwoTimes(1)))
             If iCompare = 0 Then iCompare = CInt(oOneTimes(2)).CompareTo(CInt(oTwoTimes(2)))
+            If bNegative Then iCompare = -iCompare
             Return iCompare
 
         End Function
