@@ -932,6 +932,18 @@ Namespace Comparer
                     Return intPSDataCount
                 End Get
             End Property
+
+            ''' <summary>
+            ''' Number of combined data columns of the source: one for a chain, otherwise one per
+            ''' parameter set.
+            ''' </summary>
+            Private Function getSourceDataColumnCount() As Integer
+                Dim lstSrc As List(Of clsComparerCollectionElement) = ComparerCollectionElementList_Src
+                If (lstSrc.Count > 0) AndAlso (lstSrc(0).Firmware.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock) Then
+                    Return 1
+                End If
+                Return lstSrc.Count
+            End Function
             Public Function isCCLTCustomer() As Boolean
                 Return isCCLTCustomer(SessionData.Customer)
             End Function
@@ -1300,7 +1312,7 @@ Namespace Comparer
                 End If
 
                 If ((bShowCombinedPSForSingleTargetFWInterlock) And (Not bDiffFile)) Then
-                    intRealCount += 1
+                    intRealCount += getSourceDataColumnCount()
                     intRealCount += ComparerCollectionElementList_Tgt.Count
                 Else
                     intRealCount += ParameterSetCount
@@ -1496,7 +1508,7 @@ Namespace Comparer
 
                 ' Uses the mode stored by createNewEDGV.
                 If ((bShowCombinedPSFWInterlock) And (Not bDiffFile)) Then
-                    intRealCount += 1
+                    intRealCount += getSourceDataColumnCount()
                     intRealCount += ComparerCollectionElementList_Tgt.Count
                 Else
                     intRealCount += ParameterSetCount
