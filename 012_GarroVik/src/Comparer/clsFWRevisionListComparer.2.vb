@@ -283,6 +283,17 @@ Namespace Comparer
                 iIDX += 1
             Next
 
+            ' The groups filled above also hold differences between targets and of dropped targets,
+            ' so the reported groups are built afresh from the source against each kept target.
+            lstComparerPCGroups = New List(Of clsFWRevisionComparerAbstract.clsComparerGroup)
+            lstComparerPCGroups = createPCParameterGroupComparer(oComparerCollection, Nothing)
+            Dim oFWRevSourceDiff As New clsFWRevListElement(SourceFirmware, oComparerCollection, lstComparerPCGroups, oComparerCollection.ComparerCollectionElementList_Src)
+            For Each oFWRevKept As clsFWRevListElement In hsFWRevisions
+                If oFWRevKept IsNot oFWRevSource Then
+                    gFWRevListElementComparer.Equals(oFWRevSourceDiff, oFWRevKept)
+                End If
+            Next
+
             oComparerCollection.ComparerPCGroupsList = lstComparerPCGroups
 
             Dim lstResult As New List(Of clsFirmware)()
