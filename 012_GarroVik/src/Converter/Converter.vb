@@ -53,9 +53,13 @@ Namespace Converter
 
         Public Property SourceFirmware As clsFirmware
             Get
-                ' Returns the endpoint of the stored source revision rather than the revision
-                ' itself, so all conversions here read from the endpoint.
-                Return Me._oSourceFirmwareRev.FWInterlockEndpoint
+                ' Returns the endpoint of the stored source revision when it has one, and the
+                ' revision itself otherwise.
+                If Not Me._oSourceFirmwareRev.FWInterlockEndpoint Is Nothing Then
+                    Return Me._oSourceFirmwareRev.FWInterlockEndpoint
+                Else
+                    Return Me._oSourceFirmwareRev
+                End If
             End Get
             Set(value As clsFirmware)
                 Me._oSourceFirmwareRev = value
@@ -282,14 +286,12 @@ Namespace Converter
                 '----------------------------- Begin Source ------------------------------
                 If oCurrentSrcFirmware.ParameterStructureTypeEn = FWInterlock Then
                     Dim [continue] As Boolean = False
-                    Dim oCurrentFirmware As clsFirmware = oCurrentSrcFirmware
+                    Dim oCurrentFirmware As clsFirmware = oFirmwareInputLayer_Src
                     Do
                         oSourcePS = oCurrentFirmware.ActiveParameterSetCollection.ParameterSetList(0)
-                        ' oCurrentSrcFirmware is not reset between target parameters. Once a
-                        ' parameter is found in a precursor layer, later searches start from that
-                        ' layer rather than from the endpoint. oSourcePS likewise keeps the last
-                        ' parameter set inspected here, and the removal pass after the main loop
-                        ' walks that set.
+                        ' Each target parameter is searched from the input layer down, and
+                        ' oCurrentSrcFirmware keeps the layer where it was found. The removal
+                        ' pass after the main loop walks the input source set.
                         oParamGenericSrc = oSourcePS.get_PC_FWParameterGenericHT(oParamGeneric_Target.PCParameterCommonID)
                         If oParamGenericSrc IsNot Nothing Then
                             oCurrentSrcFirmware = oCurrentFirmware
@@ -578,7 +580,7 @@ Namespace Converter
             ' removals.
             If oTargetPSInputLayer Is oTargetPS Then
                 '' to keep track of the Parameters, which arenot available in the Target-PS (FW->Remove)
-                For Each oParamGeneric_Target As clsFirmwareParameterGeneric In oSourcePS.getHashtableOfPC_FWParameterGeneric.Values
+                For Each oParamGeneric_Target As clsFirmwareParameterGeneric In oSourcePSInputLayer.getHashtableOfPC_FWParameterGeneric.Values
                     If oFirmware_Tgt.ParameterStructureTypeEn = FWInterlock Then
                         Dim [continue] As Boolean = False
                         Dim oCurrentFirmware As clsFirmware = oFirmware_Tgt
