@@ -196,6 +196,7 @@ Namespace Converter
                     Dim iMax As Integer
                     ' ! in case of special row limitation parsing may be possible without a valid SourceParameter
                     iMax = CInt(IIf(Me.SourceParameter.Count > 0, Me.SourceParameter.Count, 1))
+                    If iMax > Me.arSeparated3DRulesLimitation.Length Then ReDim Preserve Me.arSeparated3DRulesLimitation(iMax - 1)
                     Me.arSeparated3DRulesLimitation(iMax - 1) = New String(2) {}
                     For iDef As Integer = 0 To iMax - 1
                         Dim arDefinition As String() = New String(2) {}
