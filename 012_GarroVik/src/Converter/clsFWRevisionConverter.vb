@@ -55,9 +55,13 @@ Namespace Converter
 
         Public Property SourceFirmware As ObjectData.clsFirmware
             Get
-                ' Always returns the source's interlock endpoint, with no fallback to the source
-                ' itself as TargetFirmware has; this is Nothing when the source has no endpoint.
-                Return _oSourceFirmwareRev.FWInterlockEndpoint
+                ' Returns the source's interlock endpoint, or the source itself when it has no
+                ' endpoint, as TargetFirmware does.
+                If _oSourceFirmwareRev.FWInterlockEndpoint IsNot Nothing Then
+                    Return _oSourceFirmwareRev.FWInterlockEndpoint
+                Else
+                    Return _oSourceFirmwareRev
+                End If
             End Get
             Set(value As ObjectData.clsFirmware)
                 _oSourceFirmwareRev = value
