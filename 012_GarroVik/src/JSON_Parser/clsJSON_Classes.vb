@@ -183,6 +183,9 @@ Public Class FieldDescription
             Return m_AllowedEnum
         End Get
         Set(value As List(Of AllowedEnum))
+            If value Is Nothing AndAlso Not bEnumsUsedAsFlag Then
+                Exit Property
+            End If
             m_AllowedEnum = value
             ' Flag Signalisieren damit Enum abgelehnt wird.
             bEnumsUsedAsFlag = True
@@ -459,8 +462,8 @@ Public Class RootObject
     Private m_ParameterVersion As String
 
     ''' <summary>
-    ''' Nothing until Groups is set. Reading Groups or iterating DictionaryGroups before that fails
-    ''' on the Nothing dictionary.
+    ''' Nothing until Groups is set. Reading Groups before that returns an empty list; iterating
+    ''' DictionaryGroups before that fails on the Nothing dictionary.
     ''' </summary>
     Private dicGroups As Dictionary(Of String, List(Of Parameter))
 
@@ -520,6 +523,9 @@ Public Class RootObject
     ''' </summary>
     Private Function ConcertDicGroupToClass() As List(Of Group)
         Dim lstGroups As New List(Of Group)
+        If dicGroups Is Nothing Then
+            Return lstGroups
+        End If
         For Each g As KeyValuePair(Of String, List(Of Parameter)) In dicGroups
             lstGroups.Add(New Group(g.Key, g.Value))
         Next
