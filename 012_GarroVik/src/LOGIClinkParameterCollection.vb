@@ -273,7 +273,7 @@ Public Class LOGIClinkParameterCollection
         End If
 
         ' Kein Parameter setzen.
-        llp.ParameterNotSet = False
+        llp.ParameterNotSet = (aValue.Length = 0)
         Return 0
 
       End If
@@ -815,7 +815,7 @@ Public Class LOGIClinkParameterCollection
     Next
 
     ' ACL parameters are attached after the regular ones, into their rule groups.
-    For Each llp As LOGIClinkParameter In Me.liACLParameters
+    For Each llp As LOGIClinkParameter In If(Me.liACLParameters, New List(Of LOGIClinkParameter)())
       If llp.GroupID <> -1 Then
         Dim lltnPara As LOGIClinkTreeNode
         If Me.tnParameterTreeNode.ContainsID(llp.GroupID) Then
