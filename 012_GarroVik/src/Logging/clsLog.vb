@@ -417,7 +417,7 @@ Namespace Logging
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        <clsFieldDescriptor("L_Identifier", GetType(Integer), -1, False, enTableNames.Log, False)>
+        <clsFieldDescriptor("L_Identifier", GetType(String), "", False, enTableNames.Log, False)>
         Public Overrides Property Identifier() As String
             Get
                 Return strID

@@ -363,7 +363,7 @@ CREATE TABLE IF NOT EXISTS log (
   `L_Date` DATETIME NULL,
   `L_Status` INT NULL,
   `L_Type` INT NULL,
-  `L_Identifier` INT NULL,
+  `L_Identifier` TEXT NULL,
   `L_Message` TEXT NULL,
   `L_Details` TEXT NULL,
   `L_Environment` TEXT NULL,
