@@ -105,9 +105,8 @@ Public Property ID() As Integer
 
     Public ReadOnly Property AreLCLSupported As Boolean
         Get
-            ' The threshold differs from IsEndpoint: an LCL ID of 0 gives True here, while a
-            ' target ID of 0 counts as none.
-            Return FK_LCL_FirmwareID >= 0
+            ' The threshold matches IsEndpoint: an LCL ID of 0 or any negative ID counts as none.
+            Return FK_LCL_FirmwareID > 0
         End Get
     End Property
 
