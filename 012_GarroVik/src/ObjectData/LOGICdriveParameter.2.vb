@@ -164,12 +164,8 @@ Public Class LOGICdriveParameter
                     Exit Sub
                 End If
                 iNewValue = CInt(TextFieldControl.Text())
-                ' A typed value equal to the fallback's value is not written to the group. With no
-                ' flagged entry and no entry of 0, this means a typed 0 leaves the group
-                ' unchanged.
-                If iIndexBackup.iValue <> iNewValue Then
-                    Call CalcGroup(CInt((TextFieldControl.Text())))
-                End If
+                ' A typed value that matches no entry is written to the group as it is.
+                Call CalcGroup(iNewValue)
             End If
         Finally
             AddHandler ComboBox.SelectedIndexChanged, AddressOf changeIndex
@@ -235,8 +231,11 @@ Public Class LOGICdriveParameter
                 Exit Sub
             End If
             sHexValue = Hex(CInt(sTextValue))
-            ' Hex gives no leading zeros, so a group value too small to reach this parameter's
-            ' digits leaves the displays unchanged here, whereas ChangeText pads instead.
+            ' Hex gives no leading zeros, so a small group value is left-padded with zeros, as in
+            ' ChangeText, to still yield this parameter's digits.
+            Do Until sHexValue.Length >= CInt(Me.iBitSignificance / 4) + Me.DataSize
+                sHexValue = sHexValue.Insert(0, "0")
+            Loop
             If sHexValue.Length < CInt(Me.iBitSignificance / 4) + Me.DataSize Then
                 Exit Sub
             End If
