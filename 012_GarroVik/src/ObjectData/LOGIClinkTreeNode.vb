@@ -110,7 +110,7 @@ Public Class LOGIClinkTreeNode
     Get
       If Me.GroupElement Then
         For Each oSubNode As LOGIClinkTreeNode In liNodes
-          If (oSubNode.liParameters IsNot Nothing AndAlso oSubNode.liParameters.Count = 0) OrElse (oSubNode.liNodes Is Nothing AndAlso oSubNode.liNodes.Count > 0) Then
+          If (oSubNode.liParameters IsNot Nothing AndAlso oSubNode.liParameters.Count = 0) OrElse (oSubNode.liNodes IsNot Nothing AndAlso oSubNode.liNodes.Count > 0) Then
             Return False
           End If
         Next
@@ -709,12 +709,13 @@ Public Class LOGIClinkTreeNode
   ''' </summary>
   Private Sub cbSelectAll_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
     If cbSelectAll.Tag Is Nothing Then
+      Dim bSelect As Boolean = CType(sender, CheckBox).Checked
       For Each oPara As LOGIClinkParameter In LiUniqParameters
         If oPara.PanelVisible Then
-          oPara.SetSelectedCheckBox(CType(sender, CheckBox).Checked)
+          oPara.SetSelectedCheckBox(bSelect)
         End If
       Next
-      EnableUpDownload(cbSelectAll.Checked)
+      EnableUpDownload(bSelect)
     ElseIf cbSelectAll.Tag IsNot Nothing AndAlso cbSelectAll.Tag.GetType Is GetType(List(Of CheckBox)) Then
       For Each cbGroupSelect As CheckBox In CType(cbSelectAll.Tag, List(Of CheckBox))
         RemoveHandler cbGroupSelect.CheckedChanged, AddressOf cbGroupSelectUpdateSelectAll_CheckChange
