@@ -313,9 +313,11 @@ Namespace ObjectData
                 If sNewValue.Length Then
                     Dim sHexValue As String = Hex(CInt(sNewValue))
 
-                    ' Unlike in ChangeText, the hex text is not padded here. When it has fewer
-                    ' digits than the field's top nibble, the method returns and the combobox and
-                    ' value text stay as they were.
+                    ' As in ChangeText, the hex text is left-padded with zeros so a field lying
+                    ' above the highest non-zero digit reads as 0.
+                    Do Until sHexValue.Length >= CInt(iBitSignificance / 4) + DataSize
+                        sHexValue = sHexValue.Insert(0, "0")
+                    Loop
                     If Not sHexValue.Length >= CInt(iBitSignificance / 4) + DataSize Then Return
 
                     sHexValue = StrReverse(sHexValue)
