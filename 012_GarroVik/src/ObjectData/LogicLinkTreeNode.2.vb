@@ -396,11 +396,11 @@ Public Class LogicLinkTreeNode
         End If
 
         If liParameters.Count > 0 Then
-            If dicAllParameters.ContainsKey(sGroupName) Then
-                ' A second group with the same key gets one underscore appended. A third would
-                ' reach Dictionary.Add with an existing key, which throws ArgumentException.
+            While dicAllParameters.ContainsKey(sGroupName)
+                ' Each further group with the same key gets one more underscore appended until
+                ' the key is free.
                 sGroupName = sGroupName & "_"
-            End If
+            End While
             ' The node's own list is stored, not a copy, so the overview and the plain view share
             ' the same parameter objects.
             dicAllParameters.Add(sGroupName, liParameters)
@@ -545,7 +545,7 @@ Public Class LogicLinkTreeNode
                     ' both Tags.
                     DirectCast(cbGroupSelection.Tag, List(Of LogicLinkParameter)).Add(oPara)
                     oPara.Tag = cbGroupSelection
-                    AddHandler oPara._SelectedChange, AddressOf LLParameterUdpateGrouSelect
+                    AddHandler oPara._SelectedChange, AddressOf LLParameterUdpateGrouSelect_Change
 
                     bLeftView = Not bLeftView
                 End If
@@ -585,9 +585,10 @@ Public Class LogicLinkTreeNode
         ' A Tag of Nothing means the plain view: every visible parameter of this node takes the
         ' new state.
         If cbSelectAll.Tag Is Nothing Then
+            Dim bChecked As Boolean = DirectCast(sender, CheckBox).Checked
             For Each oPara As LogicLinkParameter In liParameters
                 If oPara.PanelVisible Then
-                    oPara.SetSelectedCheckBox(DirectCast(sender, CheckBox).Checked)
+                    oPara.SetSelectedCheckBox(bChecked)
                 End If
             Next
         ElseIf cbSelectAll.Tag IsNot Nothing AndAlso cbSelectAll.Tag.GetType() = GetType(List(Of CheckBox)) Then
@@ -744,6 +745,7 @@ Public Class LogicLinkTreeNode
             End If
         End If
         bValid = liInvalidControl.Count = 0
+        btDownload.Enabled = bValid
         RaiseEvent _ValidUpdate(bValid)
     End Sub
 
