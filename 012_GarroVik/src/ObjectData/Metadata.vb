@@ -362,6 +362,8 @@ Public Class clsMetadataElement
                             ' This removes ".lpf" including the dot (the check is case-sensitive).
                             ' For example, "a.lpf" has length 5, and 5 - 3 - 1 = 1 gives "a".
                             strReducedValue = OrigValue.Substring(0, OrigValue.Length - "lpf".Length - 1)
+                        Else
+                            strReducedValue = OrigValue
                         End If
                         ' An ellipsis is added only if the name without the extension is still too
                         ' long.
