@@ -207,7 +207,7 @@ Namespace ObjectData
                 oListmember.TextFieldControl._InputDataType = item.eType
                 oListmember.TextFieldControl._MaxValue = item.iMax
                 oListmember.TextFieldControl._MinValue = item.iMin
-                oListmember.TextFieldControl.Text = Math.Min(Math.Max(item.iMin, item.iDefaultValue), item.iDefaultValue)
+                oListmember.TextFieldControl.Text = Math.Min(Math.Max(item.iMin, item.iDefaultValue), item.iMax)
 
                 ' For a language other than German or English the caption text stays empty.
                 If Me.eLanguage = clsCultureSettings.enLanguage.German Then
@@ -295,13 +295,13 @@ Namespace ObjectData
             iErrorOffset = -1
             For Each item In Me
                 bVisible = False
-                If Not item.Eligibility = EnumUserRights.Invisible Then
+                If item.Eligibility <= iSafe Then
                     bVisible = True
                 End If
                 If item.ParameterTypEnum = EnumParameterType.Parameter Then
                     iPosition = iCnt * 25 + 50
                     iCnt += 1
-                    DrawParamaterLine(paParameterPanel, item, iPosition, bVisible)
+                    DrawParamaterLine(paParameterPanel, item, iPosition, Not bVisible)
                 End If
             Next
             iErrorOffset = iPosition + 30
