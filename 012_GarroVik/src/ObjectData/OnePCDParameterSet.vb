@@ -329,7 +329,7 @@ Namespace ObjectData
             For Each EachParameter As LOGICdriveParameter In Me
                 bLockIt = False
 
-                If EachParameter.Eligibility <> EnumUserRights.Invisible Then
+                If EachParameter.Eligibility > iSafe Then
                     bLockIt = True
                 End If
 
