@@ -280,7 +280,7 @@ Namespace ObjectData
                     iOldMaxLength = TextRenderer.MeasureText(oVar.ToString, oProdBox.ComboBox.Font).Width
                 End If
             Next
-            oProdBox.ComboBox.DropDownWidth = iOldMaxLength
+            If iOldMaxLength > 0 Then oProdBox.ComboBox.DropDownWidth = iOldMaxLength
 
             ' Selecting the first entry keeps the box from showing nothing after Clear. With an
             ' empty list, no selection is set.
