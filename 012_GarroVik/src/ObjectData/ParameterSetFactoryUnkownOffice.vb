@@ -55,7 +55,7 @@ Namespace ObjectData
                     iWidth = TextRenderer.MeasureText(oProdVariant.ToString, VariantParameter.ComboBox.Font).Width
                 End If
             Next
-            VariantParameter.ComboBox.DropDownWidth = iWidth
+            If iWidth > 0 Then VariantParameter.ComboBox.DropDownWidth = iWidth
             ' Each rebuild selects the first entry, so an earlier variant choice is not kept even
             ' if the new list contains it. With an empty list nothing is selected.
             If VariantParameter.ComboBox.Items.Count > 0 Then VariantParameter.ComboBox.SelectedIndex = 0
