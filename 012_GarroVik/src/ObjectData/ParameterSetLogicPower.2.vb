@@ -151,7 +151,7 @@ Public Class ParameterSetLogicPower
             "Cooling Constant Indoor Air" _
             , "Abkühl Konstante Innenluft" _
             , "" _
-            , enInputDataType.UInt8 _
+            , enInputDataType.UInt16 _
             , 1200 _
             , 100 _
             , 20000 _
@@ -346,15 +346,15 @@ Public Class ParameterSetLogicPower
             , True))
 
         ' Calc1To10 is passed as the last argument. The default and the maximum are computed with
-        ' it in opposite directions. The default is Calc1To10(7, True): 7 / 10 = 0.7, which rounds
-        ' to 1. The maximum is Calc1To10(&HFFFF): 65535 * 10 = 655350. The Nothing, False and -1
+        ' it in the same direction. The default is Calc1To10(7): 7 * 10 = 70.
+        ' The maximum is Calc1To10(&HFFFF): 65535 * 10 = 655350. The Nothing, False and -1
         ' only fill the positions before the delegate.
         liParameterSet.Add(New sParameterSet( _
             "Respawn Time" _
             , "Respawn Time" _
             , "ms" _
             , enInputDataType.UInt16 _
-            , CInt(Calc1To10(7, True)) _
+            , CInt(Calc1To10(7)) _
             , 0 _
             , CInt(Calc1To10(&HFFFF)) _
             , EnumUserRights.Invisible _
