@@ -77,7 +77,7 @@ Public Class clsBuildListHelper
             Dim intTmpIndexBuild As Integer = intBuildNr
 
             For Each oTmpHW As IBuildNr In slBuilds.Values
-                If oTmpHW.BuildNr <= intBuildNr And intTmpIndexBuild >= oTmpHW.BuildNr Then
+                If oTmpHW.BuildNr <= intBuildNr Then
                     intTmpIndexBuild = oTmpHW.BuildNr
                     oBuild = oTmpHW
                 End If
@@ -86,8 +86,8 @@ Public Class clsBuildListHelper
             If Not oBuild Is Nothing Then
                 Return oBuild
             ElseIf slBuilds.Count >= 1 Then
-                oBuild = slBuilds(0)
-                Return slBuilds(0)
+                oBuild = slBuilds.Values(0)
+                Return slBuilds.Values(0)
             Else
                 If Not Not oBuild Is Nothing Then
                     Garrovik.Tools.Logging.clsHandledExceptionReport.logLog(Of Garrovik.Logging.clsLog)("BuildNr not defined -> clsBuildListHelper -> BuildNr: " & intBuildNr)
