@@ -460,7 +460,7 @@ Public Class clsControlbox
 
             If arstr.Length >= 1 Then
                 intCurrentMain = CInt(arstr(0))
-                intCurrentSub = CInt(arstr(1))
+                intCurrentSub = If(arstr.Length > 1, CInt(arstr(1)), 0)
 
                 If intCurrentMain > intMaxMain Then
                     intMaxMain = intCurrentMain
@@ -496,7 +496,7 @@ Public Class clsControlbox
 
             If arstr.Length >= 1 Then
                 intCurrentMain = CInt(arstr(0))
-                intCurrentSub = CInt(arstr(1))
+                intCurrentSub = If(arstr.Length > 1, CInt(arstr(1)), 0)
 
                 If intCurrentMain > intMaxMain AndAlso oFirm.Released Then
                     intMaxMain = intCurrentMain
