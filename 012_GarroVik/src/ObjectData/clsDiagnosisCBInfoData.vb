@@ -123,6 +123,7 @@ Namespace ObjectData
                 ' appends "1 255". If RawData is Nothing, the loop throws a
                 ' NullReferenceException.
                 Dim blnFirstElement As Boolean = True
+                sNonParsedValues = ""
 
                 For Each b As Byte In RawData
                     sNonParsedValues += IIf(blnFirstElement, "", " ") & b.ToString
