@@ -699,7 +699,7 @@ Public Class clsDiagnosisDataFile
             Dim FWVersion As Version
 
             Try
-                FWVersion = New Version(Me.FWRevision)
+                FWVersion = clsConvert.getParsedVersion(Me.FWRevision, 3)
                 strReturn += "Firmware: " & vbTab & vbTab & FWVersion.ToString(3) & vbNewLine
             Catch ex As Exception
 
