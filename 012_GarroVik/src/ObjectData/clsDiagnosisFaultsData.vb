@@ -161,6 +161,7 @@ Public Class clsDiagnosisFaultsData
     Public Overrides ReadOnly Property NonParsedValue As String
         Get
             Dim blFirst As Boolean = True
+            sNonParsedValues = ""
 
             For Each bt In RawData
                 ' Each byte is appended in decimal with single spaces between them. For example,
