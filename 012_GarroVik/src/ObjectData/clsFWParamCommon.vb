@@ -180,7 +180,7 @@ Public Class clsFWParamCommon
         End Get
         Set(value As Char)
             ' SignedChr and SignedEn set each other. The inequality checks end the exchange as
-            ' soon as the getter reports the matching value. The match is case-sensitive: only "S"
+            ' soon as the stored char matches. The match is case-sensitive: only "S"
             ' and "U" map to a sign, and any other char gives NOT_SPECIFIED.
             o.chrSigned = value
             Select Case value.ToString
@@ -214,16 +214,16 @@ Public Class clsFWParamCommon
             o.oSignedEn = value
             Select Case value
                 Case enSigned.SIGNED
-                    If o.SignedChr <> "S" Then
+                    If o.chrSigned <> "S" Then
                         o.SignedChr = "S"c
                     End If
                 Case enSigned.UNSIGNED
-                    If o.SignedChr <> "U" Then
+                    If o.chrSigned <> "U" Then
                         o.SignedChr = "U"c
                     End If
                 Case Else
                     ' NOT_SPECIFIED and any unmapped enum value are stored as a single space char.
-                    If o.SignedChr.ToString <> " " Then
+                    If o.chrSigned.ToString <> " " Then
                         o.SignedChr = " "c
                     End If
             End Select
@@ -731,7 +731,7 @@ Public Class clsFWParamCommon
                 For Each fwParam As clsFWParamCommon In o.lstFWParamCommon
                     strXmlParameter = fwParam.getXmlStruct(strStruct)
                     If Not strStruct.Contains(strXmlParameter) Then
-                        strStruct &= strXmlParameter
+                        strStruct = strXmlParameter
                     End If
                 Next
             Else
