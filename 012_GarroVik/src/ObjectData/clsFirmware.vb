@@ -1490,7 +1490,8 @@ Namespace ObjectData
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Sub removeParameterSetCollection(ByVal oParameterSetCollection As clsParameterSetCollection)
-            Call clearParameterSetCollectionList()
+            Me.lstParametersetcollection.Remove(oParameterSetCollection)
+            If Me.oActiveParameterSetCollection Is oParameterSetCollection Then Me.oActiveParameterSetCollection = Nothing
         End Sub
 
         Public Function getParameterSetOfAllPSCList() As List(Of clsParameterSet)
@@ -2509,6 +2510,7 @@ Namespace ObjectData
                     ElseIf Me.IsFWInterlockBase Then 'If not found in precursor probably was removed in final FW
                         Return Me.getAllDynamicLimitsListInternal()
                     ElseIf Not Me.IsFWInterlockBase Then 'If not found in final and not in base; may be found in the intermediate states
+                        myList.AddRange(Me.getAllDynamicLimitsListInternal())
                         myList.AddRange(Me.FWInterlockPrecursor.getAllDynamicLimitsList(bLimit2CurrentFWRev))
                         Return myList
                     Else
@@ -3022,7 +3024,7 @@ Namespace ObjectData
             oFWClone.dictFWInterlockEndpoint = New Dictionary(Of Integer, clsFirmware)
             oFWClone.dictFWInterlockPrecursor = New Dictionary(Of Integer, clsFirmware)
             oFWClone.dictFWInterlockSuccessor = New Dictionary(Of Integer, clsFirmware)
-            Me.dictFWInterlockExtededParameterBlockList = New Dictionary(Of Integer, List(Of clsExtendedParameterBlock))
+            oFWClone.dictFWInterlockExtededParameterBlockList = New Dictionary(Of Integer, List(Of clsExtendedParameterBlock))
             ' The LCL references are cleared so that the clone does not point into the source
             ' chain.
             oFWClone.oFWInterlockCurrentLCL = Nothing
