@@ -617,7 +617,7 @@ Namespace ObjectData
 		<clsFieldDescriptor("Type", GetType(Char), "S"c, False, enTableNames.BigFlatTable, False)>
 		Public Property DatatypeChar As Char
 			Get
-				DatatypeChar = chrDatatype
+				DatatypeChar = chrDatatype.GetValueOrDefault()
 			End Get
 			Set(value As Char)
 				chrDatatype = value
@@ -707,7 +707,7 @@ Namespace ObjectData
 		<clsFieldDescriptorUserfriendlyExtended("Bitcount", 8, GetType(Integer), "", "FWParameter type", enDisplayRegion.Right, False, "", "", 0, 0, False)>
 		Public Property Bitcount As Integer
 			Get
-				Bitcount = intBitcount
+				Bitcount = intBitcount.GetValueOrDefault()
 			End Get
 			Set(value As Integer)
 				intBitcount = value
@@ -719,7 +719,7 @@ Namespace ObjectData
 		<clsFieldDescriptorUserfriendlyExtended("Bitoffset", 9, GetType(Integer), "", "FWParameter type", enDisplayRegion.Right, False, "", "", 0, 0, False)>
 		Public Property Bitoffset As Integer
 			Get
-				Bitoffset = intBitoffset
+				Bitoffset = intBitoffset.GetValueOrDefault()
 			End Get
 			Set(value As Integer)
 				intBitoffset = value
