@@ -269,13 +269,13 @@ Namespace ObjectData
         Public Function getDefaultValueAsObject() As Object
             Dim ojType = Me.DefaultValueType
             If ojType Is GetType(Boolean) Then
-                Return Me.o.DefaultValueBool.ToString
+                Return Me.o.DefaultValueBool
             End If
             If ojType Is GetType(Byte) Then
-                Return Me.o.DefaultValueByte.ToString
+                Return Me.o.DefaultValueByte
             End If
             If ojType Is GetType(Decimal) Then
-                Return Me.o.DefaultValueDec.ToString
+                Return Me.o.DefaultValueDec
             End If
             Return Me.o.strDefaultValue
         End Function
