@@ -242,6 +242,10 @@ Namespace ObjectData
                 ' falls back to 0.0.0.
                 Try
                     Me.oParameterVersion = New System.Version(value)
+                    ' A missing build part is taken as 0.
+                    If Me.oParameterVersion.Build < 0 Then
+                        Me.oParameterVersion = New System.Version(Me.oParameterVersion.Major, Me.oParameterVersion.Minor, 0)
+                    End If
                 Catch ex As Exception
                     Me.oParameterVersion = New System.Version(0, 0, 0)
                 End Try
