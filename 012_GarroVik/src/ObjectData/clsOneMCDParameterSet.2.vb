@@ -59,6 +59,8 @@ Public Class clsOneMCDParameterSet
     Private oUploadImage As Image = Nothing
     Private oDownloadImage As Image = Nothing
 
+    Private oWarningToolTip As New ToolTip()
+
     Public Sub New(iSafe As Integer,
                    eKind As EnumParameterKind,
                    eLanguage As clsCultureSettings.enLanguage,
@@ -702,6 +704,7 @@ Public Class clsOneMCDParameterSet
         Me.paParameterPanel.BackColor = System.Drawing.Color.FromArgb(255, 255, 192)
         Me.paParameterPanel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.paParameterPanel.AutoScroll = True
+        RemoveHandler Me.paParameterPanel.Click, AddressOf paParameterPanel_Click
         AddHandler Me.paParameterPanel.Click, AddressOf paParameterPanel_Click
 
 
@@ -753,6 +756,7 @@ Public Class clsOneMCDParameterSet
             Me.paHeadPanel.BackColor = System.Drawing.Color.FromArgb(255, 255, 192)
             Me.paHeadPanel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
             Me.paHeadPanel.AutoScroll = True
+            RemoveHandler Me.paHeadPanel.Click, AddressOf paHeadPanel_Click
             AddHandler Me.paHeadPanel.Click, AddressOf paHeadPanel_Click
         End If
     End Sub
@@ -765,6 +769,8 @@ Public Class clsOneMCDParameterSet
         Dim iCount As Integer = 0
 
         Dim bLockIt As Boolean
+
+        Me.oWarningToolTip.RemoveAll()
 
         ' Header rows are the leading rows whose DataSize values add up to iHeadSize. The loop
         ' stops only on an exact match, so the leading sizes must sum to iHeadSize exactly. For
@@ -872,7 +878,7 @@ Public Class clsOneMCDParameterSet
 
             ' Locked or write-protected fields are disabled. Special mode enables write-protected
             ' fields but not locked ones.
-            If iLockIt Or (item.WriteProtectionEnum = EnumWriteProtection.Yes And Not bTemp And Not bSpezialModeParameterize) Then
+            If iLockIt Or (item.WriteProtectionEnum = EnumWriteProtection.Yes And Not Me.bOverride And Not bSpezialModeParameterize) Then
                 item.TextFieldControl.Enabled = False
             Else
                 item.TextFieldControl.Enabled = True
@@ -895,7 +901,7 @@ Public Class clsOneMCDParameterSet
         ' WriteProtectionEnum is 0.
         If item.WriteProtectionEnum = 0 Then
             Dim _lblWarning As New Label
-            Dim temp As New ToolTip()
+            Dim temp As ToolTip = Me.oWarningToolTip
 
             pPanel.Controls.Add(_lblWarning)
 
@@ -1080,7 +1086,7 @@ Public Class clsOneMCDParameterSet
                 ' casts round halves to even, so 2.5 becomes 2.
                 Select Case oItem.DataSize
                     Case EnumDataSize.Bit8
-                        iTemp = CShort(dTemp)
+                        iTemp = CSByte(dTemp)
                     Case EnumDataSize.Bit16
                         iTemp = CShort(dTemp)
                     Case EnumDataSize.Bit32
@@ -1104,7 +1110,7 @@ Public Class clsOneMCDParameterSet
 
                 Select Case oItem.DataSize
                     Case EnumDataSize.Bit8
-                        tTemp = CUShort(dTemp)
+                        tTemp = CByte(dTemp)
                     Case EnumDataSize.Bit16
                         tTemp = CUShort(dTemp)
                     Case EnumDataSize.Bit32
@@ -1139,7 +1145,7 @@ Public Class clsOneMCDParameterSet
 
                 Select Case oItem.DataSize
                     Case EnumDataSize.Bit8
-                        iTemp = aArray(0)
+                        iTemp = If(aArray(0) > 127, CInt(aArray(0)) - 256, CInt(aArray(0)))
                     Case EnumDataSize.Bit16
                         iTemp = BitConverter.ToInt16(aArray, 0)
                     Case EnumDataSize.Bit32
@@ -1218,7 +1224,7 @@ Public Class clsOneMCDParameterSet
                     Case EnumDataSize.Bit8
                         iValue = CUShort(sValue)
                     Case EnumDataSize.Bit16
-                        iValue = CUInt(sValue)
+                        iValue = CUShort(sValue)
                     Case EnumDataSize.Bit32
                         If CUInt(sValue) > UInteger.MaxValue Then Throw New Exception("Unable to Convert Parameter!")
                         iValue = CUInt(sValue)
