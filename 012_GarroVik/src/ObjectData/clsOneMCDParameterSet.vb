@@ -149,6 +149,8 @@ Namespace ObjectData
         Dim oUploadImage As Image = Nothing
         Dim oDownloadImage As Image = Nothing
 
+        Dim oWriteProtectedToolTip As New ToolTip
+
 #End Region
 
 #Region "Constructors"
@@ -650,13 +652,13 @@ Namespace ObjectData
 
                             ' convert display value from int back to coded value and check for min./max. limitations and assure physical ranges only
                             x = oItemX.sConvertFunction(oItemX.iDefaultValue, False)
-                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, x), x).ToString
+                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, x), oListmember.TextFieldControl._MaxValue).ToString
                         Else
                             oListmember.TextFieldControl._MaxValue = oItemX.iMax
                             oListmember.TextFieldControl._MinValue = oItemX.iMin
 
                             ' convert display value from int back to coded value and check for min./max. limitations and assure physical ranges only
-                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, oItemX.iDefaultValue), oItemX.iDefaultValue)
+                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, oItemX.iDefaultValue), oListmember.TextFieldControl._MaxValue)
                         End If
 
                         tfMother = oListmember.TextFieldControl
@@ -808,7 +810,7 @@ Namespace ObjectData
 
                             ' convert display value from int back to coded value and check for min./max. limitations and assure physical ranges only
                             x = oItemX.sConvertFunction(oItemX.iDefaultValue, False)
-                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, x), x).ToString
+                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, x), oListmember.TextFieldControl._MaxValue).ToString
 
                             oListmember.BorderControl.Text = "( " + oListmember.TextFieldControl._MinValue.ToString + " - " + oListmember.TextFieldControl._MaxValue.ToString + " )"
                         Else
@@ -816,7 +818,7 @@ Namespace ObjectData
                             oListmember.TextFieldControl._MinValue = oItemX.iMin
 
                             ' convert display value from int back to coded value and check for min./max. limitations and assure physical ranges only
-                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, oItemX.iDefaultValue), oItemX.iDefaultValue)
+                            oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, oItemX.iDefaultValue), oListmember.TextFieldControl._MaxValue)
 
                             oListmember.BorderControl.Text = "( " & oItemX.iMin & " - " & oItemX.iMax & " )"
                         End If
@@ -930,6 +932,7 @@ Namespace ObjectData
             Me.paParameterPanel.AutoScroll = True
 
             ' "Grab" focus when clicked to get the Grid rid from the Header-shifting
+            RemoveHandler Me.paParameterPanel.Click, AddressOf Me.paParameterPanel_Click
             AddHandler Me.paParameterPanel.Click, AddressOf Me.paParameterPanel_Click
 
             ' Draw the Override Protection optionally
@@ -986,6 +989,7 @@ Namespace ObjectData
                 Me.paHeadPanel.AutoScroll = True
 
                 ' "Grab" focus when clicked to get the Grid rid from the Header-shifting
+                RemoveHandler Me.paHeadPanel.Click, AddressOf Me.paHeadPanel_Click
                 AddHandler Me.paHeadPanel.Click, AddressOf Me.paHeadPanel_Click
 
             End If
@@ -1006,6 +1010,8 @@ Namespace ObjectData
             Dim iLockIt As Boolean
 
             Dim oItem As LOGICdriveParameter
+
+            oWriteProtectedToolTip.RemoveAll()
 
             Do
                 oItem = Item(iHeadNumber)
@@ -1125,10 +1131,10 @@ Namespace ObjectData
             pPanel.Controls.Add(item.TextControl)
 
             ' Items whose WriteProtectionEnum equals 0 get a red "!" next to their label, with the
-            ' write-protected tooltip. A new Label and ToolTip are created on every draw.
+            ' write-protected tooltip. A new Label is created on every draw, sharing one ToolTip.
             If item.WriteProtectionEnum = 0 Then
                 Dim oLabelWriteProtectedHint As New Label
-                Dim oToolTip As New ToolTip
+                Dim oToolTip As ToolTip = oWriteProtectedToolTip
                 pPanel.Controls.Add(oLabelWriteProtectedHint)
                 oLabelWriteProtectedHint.Text = "!"
                 oLabelWriteProtectedHint.ForeColor = Color.Red
