@@ -262,9 +262,9 @@ Namespace ObjectData
                                 Return strValue
                         End Select
                     Case enCalcDirection.FW_FROM_PC_PARAMETERS
-                        o.strArithmeticalOperator = getScaleOperator(o.decScaling.ToString, oCalcDirectionEnum)
+                        o.strArithmeticalOperator = getScaleOperator(o.decScaling.ToString, enCalcDirection.FW_FROM_PC_PARAMETERS)
                     Case enCalcDirection.PC_FROM_FW_PARAMETERS
-                        o.strArithmeticalOperator = getScaleOperator(o.decScaling.ToString, oCalcDirectionEnum)
+                        o.strArithmeticalOperator = getScaleOperator(o.decScaling.ToString, enCalcDirection.PC_FROM_FW_PARAMETERS)
                     Case Else
                         Return strValue
                 End Select
@@ -338,7 +338,8 @@ Namespace ObjectData
             'String ermitteln
             'Auf "?" prüfen und auflösen
             Dim localstrFormula As String = strSourceFormula
-            strFormulaResolved = ""
+            o.strFormulaResolved = ""
+            o.intArgPos = 0
             ' A missing or empty argument list takes the simple single-parameter path below.
             If lstArguments IsNot Nothing AndAlso lstArguments.Count > 0 Then 'Argumente vorhanden
 
@@ -347,12 +348,15 @@ Namespace ObjectData
                 If o.intArgPos > -1 Then '? noch in Formel
                     Select Case o.MappingTypeEnum
                         Case enCalcDirection.NOT_SPECIFIED, enCalcDirection.ONE_TO_ONE
-                            ' In this branch the "?" position is looked up but not used for
-                            ' splicing. Argument values are appended one after another in front of
-                            ' the formula text.
+                            ' In this branch each argument value replaces the next "?". Values
+                            ' beyond the last "?" are appended one after another.
                             For Each oArg As clsPCFWMappingArguments In lstArguments
                                 o.intArgPos = -1
                                 o.intArgPos = localstrFormula.IndexOf("?")
+                                If o.intArgPos > -1 Then
+                                    o.strFormulaResolved &= localstrFormula.Substring(0, o.intArgPos)
+                                    localstrFormula = localstrFormula.Substring(o.intArgPos + 1)
+                                End If
                                 Select Case oCalcDirectionEnum
                                     Case enCalcDirection.PC_FROM_FW_PARAMETERS 'Berechnung von Formel aus parseScaling
                                         ' Here the argument ID is the firmware parameter. In the
@@ -366,7 +370,7 @@ Namespace ObjectData
                                         clsHandledExceptionReport.logLog(New clsLog(enLogType.ERROR, enLogStatus.Error, "Calculation definition error", "Direction for calculation not specified", True), "", "", "", "ConfigTool has encountered a problem", Nothing, False, False, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, "")
                                 End Select
                             Next
-                            ' The formula text, with any "?" still in it, follows all argument
+                            ' The formula text after the last replaced "?" follows all argument
                             ' values.
                             o.strFormulaResolved &= localstrFormula
                         Case enCalcDirection.FW_FROM_PC_PARAMETERS, enCalcDirection.PC_FROM_FW_PARAMETERS
@@ -395,6 +399,7 @@ Namespace ObjectData
                                     localstrFormula = localstrFormula.Substring(1, localstrFormula.Length - 1)
                                 Else
                                     o.strFormulaResolved &= localstrFormula
+                                    localstrFormula = ""
                                 End If
                             Next
                             ' Appends the text that follows the last consumed "?".
