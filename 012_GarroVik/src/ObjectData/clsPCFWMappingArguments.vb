@@ -112,7 +112,7 @@ Namespace ObjectData
         End Sub
 
         Public Function getArgumentType() As Type
-            Return o._oArgumentType
+            Return _oArgumentType
         End Function
 
         Public Function getArgument() As Object
