@@ -264,7 +264,7 @@ Namespace ObjectData
 
          ' A customer whose role cannot be resolved gets False, but the device-type check is still
          ' evaluated.
-         Return ret And Me.isVisible4ControlboxType()
+         Return ret And Me.isVisible4ControlboxType4Role(oSecRole)
       End Function
       Public Function isParameterFWIndependentVisible4SecurityRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
          Dim ret As Boolean = False
@@ -274,7 +274,7 @@ Namespace ObjectData
             ret = System.Array.IndexOf(strarSecVisible, oSecurityRole.ID.ToString) > -1
          End If
 
-         Return ret And Me.isVisible4ControlboxType()
+         Return ret And Me.isVisible4ControlboxType4Role(oSecurityRole)
       End Function
 
       ''' <summary>
@@ -311,7 +311,7 @@ Namespace ObjectData
             ret = Me.isParameterFWIndependentEditable4SecurityRole(oSecRole)
          End If
 
-         Return ret And Me.isEditable4ControlboxType()
+         Return ret And Me.isEditable4ControlboxType4Role(oSecRole)
       End Function
 
       Public Function isParameterFWIndependentEditable4SecurityRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -322,7 +322,7 @@ Namespace ObjectData
             ret = System.Array.IndexOf(strarSecEditable, oSecurityRole.ID.ToString) > -1
          End If
 
-         Return ret And Me.isEditable4ControlboxType()
+         Return ret And Me.isEditable4ControlboxType4Role(oSecurityRole)
       End Function
 
       Private ReadOnly Property IsFWIndependentEditable As Boolean
@@ -349,6 +349,15 @@ Namespace ObjectData
 
       Private Function isVisible4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
          Return isVisible4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
+      End Function
+
+      Private Function isVisible4ControlboxType4Role(ByVal oSecurityRole As clsSecurityrole) As Boolean
+         Dim oCB As clsControlbox = SessionData.getControlbox()
+         If oCB IsNot Nothing Then
+            Return Me.isVisible4ControlboxType(oCB, oSecurityRole)
+         Else
+            Return True
+         End If
       End Function
 
       Private Function isVisible4ControlboxType(ByVal oControlboxType As Communication.Communication.EnumDevice, ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -382,6 +391,15 @@ Namespace ObjectData
 
       Private Function isEditable4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
          Return isEditable4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
+      End Function
+
+      Private Function isEditable4ControlboxType4Role(ByVal oSecurityRole As clsSecurityrole) As Boolean
+         Dim oCB As clsControlbox = SessionData.getControlbox()
+         If oCB IsNot Nothing Then
+            Return Me.isEditable4ControlboxType(oCB, oSecurityRole)
+         Else
+            Return True
+         End If
       End Function
 
       Private Function isEditable4ControlboxType(ByVal oControlboxType As Communication.Communication.EnumDevice, ByVal oSecurityRole As clsSecurityrole) As Boolean
