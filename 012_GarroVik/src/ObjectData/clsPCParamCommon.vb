@@ -84,11 +84,11 @@ Public Class clsPCParamCommon
             If bReplaceUnitExponent Then
                 strUnit = value
                 If strUnit.Contains("^2") Then
-                    ' Chr 178 and 179 are the superscript two and three in the Windows code pages.
-                    strUnit = strUnit.Replace("^2", Chr(178))
+                    ' ChrW 178 and 179 are the superscript two and three in Unicode.
+                    strUnit = strUnit.Replace("^2", ChrW(178))
                 End If
                 If strUnit.Contains("^3") Then
-                    strUnit = strUnit.Replace("^3", Chr(179))
+                    strUnit = strUnit.Replace("^3", ChrW(179))
                 End If
             Else
                 strUnit = value
@@ -206,8 +206,8 @@ Public Class clsPCParamCommon
 
     Public ReadOnly Property ParameterName() As String
         Get
-            ' A Helper's short text takes priority over the name passed to the constructor. After
-            ' toXML has run, Helper is never Nothing.
+            ' A Helper's short text takes priority over the name passed to the constructor. toXML
+            ' leaves Helper as it found it.
             If oHelper IsNot Nothing Then
                 Return oHelper.Shorttext
             ElseIf strParametername <> "" Then
@@ -260,9 +260,9 @@ Public Class clsPCParamCommon
         If oSecurityRole IsNot Nothing Then
             bReturn = Me.isParameterFWIndependentVisible4SecurityRole(oSecurityRole)
         End If
-        ' The role comes from the customer, but the device-type check reads
-        ' SessionData.SecurityRole, not this role. "And" evaluates both sides.
-        Return bReturn And isVisible4ControlboxType()
+        ' The role comes from the customer, and the device-type check uses this same role.
+        ' "And" evaluates both sides.
+        Return bReturn And isVisible4ControlboxTypeForRole(oSecurityRole)
     End Function
 
     Public Function isParameterFWIndependentVisible4SecurityRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -272,7 +272,7 @@ Public Class clsPCParamCommon
             ' example, "3,7" admits roles 3 and 7.
             bReturn = Array.IndexOf(strarSecVisible, oSecurityRole.ID.ToString) > -1
         End If
-        Return bReturn And isVisible4ControlboxType()
+        Return bReturn And isVisible4ControlboxTypeForRole(oSecurityRole)
     End Function
 
     Private ReadOnly Property IsFWIndependentVisible As Boolean
@@ -294,7 +294,7 @@ Public Class clsPCParamCommon
         If oSecurityRole IsNot Nothing Then
             bReturn = Me.isParameterFWIndependentEditable4SecurityRole(oSecurityRole)
         End If
-        Return bReturn And isEditable4ControlboxType()
+        Return bReturn And isEditable4ControlboxTypeForRole(oSecurityRole)
     End Function
 
     Public Function isParameterFWIndependentEditable4SecurityRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -304,7 +304,7 @@ Public Class clsPCParamCommon
         If oSecurityRole IsNot Nothing Then
             bReturn = Array.IndexOf(strarSecEditable, oSecurityRole.ID.ToString) > -1
         End If
-        Return bReturn And isEditable4ControlboxType()
+        Return bReturn And isEditable4ControlboxTypeForRole(oSecurityRole)
     End Function
 
     Private ReadOnly Property IsFWIndependentEditable As Boolean
@@ -333,6 +333,14 @@ Public Class clsPCParamCommon
 
     Private Function isVisible4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
         Return isVisible4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
+    End Function
+
+    Private Function isVisible4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
+        Dim oControlbox As clsControlbox = SessionData.getControlbox
+        If oControlbox IsNot Nothing Then
+            Return isVisible4ControlboxType(oControlbox, oSecurityRole)
+        End If
+        Return True
     End Function
 
     Private Function isVisible4ControlboxType(ByVal oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice,
@@ -373,6 +381,14 @@ Public Class clsPCParamCommon
         Return isEditable4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
     End Function
 
+    Private Function isEditable4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
+        Dim oControlbox As clsControlbox = SessionData.getControlbox
+        If oControlbox IsNot Nothing Then
+            Return isEditable4ControlboxType(oControlbox, oSecurityRole)
+        End If
+        Return True
+    End Function
+
     Private Function isEditable4ControlboxType(ByVal oControlboxType As Global.GarroVik.Communication.Base.DataTypes.EDevice,
                                                ByVal oSecurityRole As clsSecurityrole) As Boolean
         If SessionData.IsDiagnosticsModeActive Then Return False
@@ -406,12 +422,18 @@ Public Class clsPCParamCommon
     Public Function toXML() As String Implements SQLDBXMLStore.ISerializationInterface.toXML
         Dim oBuilder As New Text.StringBuilder
 
-        ' Assigns the Helper permanently, not only for this call. From then on, ParameterName
-        ' reads from this Helper.
-        If Helper Is Nothing Then
+        ' Assigns an empty Helper only while the parameter itself is serialized.
+        Dim bNoHelper As Boolean = Helper Is Nothing
+        If bNoHelper Then
             Helper = New clsHelper
         End If
-        oBuilder.Append(SQLDBXMLStore.clsXmlHelper.getXmlStringFromObject(Of clsPCParamCommon)(Me))
+        Try
+            oBuilder.Append(SQLDBXMLStore.clsXmlHelper.getXmlStringFromObject(Of clsPCParamCommon)(Me))
+        Finally
+            If bNoHelper Then
+                Helper = Nothing
+            End If
+        End Try
 
         Dim oHelperBuilder As New Text.StringBuilder
         ' SortedList enumerates in language enum order, so help texts are written in that order.
