@@ -781,7 +781,7 @@ Namespace ObjectData
                 ' firmware-independent rule in PCParamCommon decides. Role IDs match as exact
                 ' strings, so "3, 4" does not match role 4 because of the space.
                 If Not bIsVisible Then
-                    If (Me.IsVisibleOverriden) AndAlso (Array.IndexOf(strarSecVisible_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isVisible4ControlboxType) Then
+                    If (Me.IsVisibleOverriden) AndAlso (Array.IndexOf(o.strarSecVisible_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isVisible4ControlboxType) Then
                         bIsVisible = True
                     ElseIf Not Me.IsVisibleOverriden Then
                         bIsVisible = PCParamCommon.isParameterFWIndependentVisible4SecurityRole(oSecurityRole)
@@ -838,7 +838,7 @@ Namespace ObjectData
             If (oSecurityRole IsNot Nothing) Then
                 ' Same override pattern as visibility. The LD flag IsAlwaysVisibleAndEditable is
                 ' not consulted for editing.
-                If (Me.IsEditableOverriden) AndAlso (Array.IndexOf(strarSecEditable_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isEditable4ControlboxType) Then
+                If (Me.IsEditableOverriden) AndAlso (Array.IndexOf(o.strarSecEditable_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isEditable4ControlboxType) Then
                     bIsEditable = True
                 ElseIf Not Me.IsEditableOverriden Then
                     bIsEditable = PCParamCommon.isParameterFWIndependentEditable4SecurityRole(oSecurityRole)
@@ -1614,7 +1614,7 @@ Namespace ObjectData
 
             'Sollte nicht notwendig sein, wenn alle Datenbankwerte korrekt geladen werden
             If Not (o.arDefaultValue3D.GetLength(0) = o.intArraySize) And Not (o.arDefaultValue3D.GetLength(1) = o.intArraySize_X) And Not (o.arDefaultValue3D.GetLength(2) = o.intArraySize_Y) Then
-                ReDim Preserve o.arDefaultValue3D(o.intArraySize - 1, o.intArraySize_X - 1, o.intArraySize_Y - 1)
+                o.arDefaultValue3D = getResizedDefaultValueArray(o.arDefaultValue3D, o.intArraySize, o.intArraySize_X, o.intArraySize_Y)
             End If
 
             intNewArrayX = 0
@@ -1655,6 +1655,18 @@ Namespace ObjectData
 
         End Sub
 
+
+        Private Shared Function getResizedDefaultValueArray(ByVal arOld(,,) As clsPCDefaultValue, ByVal iSize As Integer, ByVal iSizeX As Integer, ByVal iSizeY As Integer) As clsPCDefaultValue(,,)
+            Dim arNew(,,) As clsPCDefaultValue = New clsPCDefaultValue(iSize - 1, iSizeX - 1, iSizeY - 1) {}
+            For i As Integer = 0 To Math.Min(arOld.GetLength(0), iSize) - 1
+                For j As Integer = 0 To Math.Min(arOld.GetLength(1), iSizeX) - 1
+                    For k As Integer = 0 To Math.Min(arOld.GetLength(2), iSizeY) - 1
+                        arNew(i, j, k) = arOld(i, j, k)
+                    Next
+                Next
+            Next
+            Return arNew
+        End Function
 
         Public Sub addDefaultValue3DList(ByVal oDefaultValueList As ArrayList)
             Dim intX As Integer = 0
