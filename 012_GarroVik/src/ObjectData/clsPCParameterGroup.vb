@@ -111,7 +111,7 @@ Public Class clsPCParameterGroup
     <clsFieldDescriptor("FK_Param_defID", GetType(Integer), -1, False, enTableNames.PCParameterGroup, True)> _
     Public Property FKParam_defID() As Integer
         Get
-            Return intParamdefID
+            Return intParamdefID.GetValueOrDefault(-1)
         End Get
         Set(ByVal value As Integer)
             intParamdefID = value
@@ -272,13 +272,13 @@ Public Class clsPCParameterGroup
     ''' visible generic counts. Child groups are asked only when the direct parameters gave False.
     ''' </summary>
     Public Function isAnyParameterVisible(oFW As clsFirmware, oCustomer As clsCustomer) As Boolean
-        Dim bHasVisibleSubElements As Boolean = True
+        Dim bHasVisibleSubElements As Boolean = False
 
         For Each opcc As clsPCParamCommon In lstPCParameterCommon
 
             If oFW.IsPCParamCommInParameterFirmwareMappingHTOfPCCommID(opcc.ID, True, False) Then
 
-                If Not IsLocalGroup Then
+                If Not IsLocalGroup OrElse oCustomer Is Nothing OrElse (oCustomer.ShowLCLEnum <> enLCLDisplay.Disable AndAlso oCustomer.ShowLCLEnum <> enLCLDisplay.Permission) Then
                     bHasVisibleSubElements = True
                     Exit For
                 End If
