@@ -80,9 +80,9 @@ Namespace ObjectData
 #Region "Constructors"
         Public Sub New()
             Me.oMetadata = New clsMetadata()
-            ' The local time of creation as a long time string. It is set only here and read
+            ' A new GUID string, different for every instance. It is set only here and read
             ' through UniqueString.
-            Me.strUnique = System.DateTime.Now.ToLongTimeString
+            Me.strUnique = System.Guid.NewGuid().ToString()
             Me.dicFWParameterGenericFW = New Dictionary(Of Integer, clsFirmwareParameterGeneric)
             Me.dicFWParameterGenericPC = New Dictionary(Of Integer, clsFirmwareParameterGeneric)
 
@@ -652,7 +652,7 @@ clsFieldDescriptorCloneElement(True, False)>
             For Each oFWPG As clsFWParametergroup In oFW.FWParameterGroupListLCL
                 For Each oFWPF As clsFWParamCommon In oFWPG.FWParameterList
                     If oFWPF.ParameterTypeEn <> enParameterDataType.COMPLEX Then
-                        ' Goes only one level into COMPLEX parameters, and only over the local
+                        ' Walks nested COMPLEX parameters recursively, and only over the local
                         ' groups. A missing ID in the FW lookup table throws KeyNotFoundException.
                         For Each oPSD As clsParameterSetDetail In Me.dicFWParameterGenericFW(oFWPF.ID).ParameterSetDetailList3D
                             ' Each detail is notified in the FW-to-PC direction, so PC-side values
@@ -661,12 +661,28 @@ clsFieldDescriptorCloneElement(True, False)>
                         Next
                     Else
                         For Each oFWPFSub As clsFWParamCommon In oFWPF.FWParamCommonList
+                            If oFWPFSub.ParameterTypeEn = enParameterDataType.COMPLEX Then
+                                Me.recalculateParameterListRecursivly(oFWPFSub.FWParamCommonList)
+                                Continue For
+                            End If
                             For Each oPSD As clsParameterSetDetail In Me.dicFWParameterGenericFW(oFWPFSub.ID).ParameterSetDetailList3D
                                 oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
                             Next
                         Next
                     End If
                 Next
+            Next
+        End Sub
+
+        Private Sub recalculateParameterListRecursivly(lstFWParameter As List(Of clsFWParamCommon))
+            For Each oFWPF As clsFWParamCommon In lstFWParameter
+                If oFWPF.ParameterTypeEn = enParameterDataType.COMPLEX Then
+                    Me.recalculateParameterListRecursivly(oFWPF.FWParamCommonList)
+                Else
+                    For Each oPSD As clsParameterSetDetail In Me.dicFWParameterGenericFW(oFWPF.ID).ParameterSetDetailList3D
+                        oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
+                    Next
+                End If
             Next
         End Sub
 
@@ -843,8 +859,9 @@ clsFieldDescriptorCloneElement(True, False)>
 
             ' MemberwiseClone copies fields by reference, so the clone shares the lookup
             ' dictionaries, helper tables, difference lists, source sets and SessionData with this
-            ' set. Only the metadata element list is rebuilt below.
+            ' set. Only the metadata is rebuilt below.
             Dim oRet As clsParameterSet = Me.MemberwiseClone()
+            oRet.Metadata = New clsMetadata()
             oRet.Metadata.MetadataList = lstMetadataDeepCopy
 
             Return oRet
