@@ -906,6 +906,7 @@ Public Class clsParameterSet
         ' clone reference object
         Dim oNewMyClass As clsParameterSet = CType(MemberwiseClone(), clsParameterSet)
         ' add cloned data
+        oNewMyClass.Metadata = New clsMetadata
         oNewMyClass.Metadata.MetadataList = oNewMetadataList
         Return oNewMyClass
     End Function
