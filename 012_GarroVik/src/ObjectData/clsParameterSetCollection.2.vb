@@ -671,13 +671,15 @@ Namespace ObjectData
                 For Each M As clsMetadataElement In Me.Metadata.MetadataList
                     lstMetaData.Add(M.Clone)
                 Next
+                oClone.oMetadata = New clsMetadata
                 oClone.Metadata.MetadataList = lstMetaData
             End If
             ' The clone's extended block calls go through the firmware reference it shares with
             ' this instance.
             If Me.HasFWInterlockExtendedParameterBlock Then
+                Dim lstExtendedParameterBlock As New List(Of clsExtendedParameterBlock)(Me.FWInterlockExtendedParameterBlockList)
                 oClone.clearFWInterlockExtendedParameterBlockList()
-                For Each oExtendedParameterBlock As clsExtendedParameterBlock In Me.FWInterlockExtendedParameterBlockList
+                For Each oExtendedParameterBlock As clsExtendedParameterBlock In lstExtendedParameterBlock
                     oClone.addFWInterlockExtendedParameterBlock(oExtendedParameterBlock.Clone)
                 Next
             End If
