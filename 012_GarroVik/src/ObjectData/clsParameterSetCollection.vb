@@ -789,8 +789,10 @@ Namespace ObjectData
             ' MemberwiseClone copies every field by reference, including the firmware object,
             ' SessionData and the local metadata object.
             Dim oPSC As clsParameterSetCollection = MemberwiseClone()
+            oPSC.ParameterContext = New Dictionary(Of enParameterContextType, SEncodedPValue)(ParameterContext)
 
             If Metadata.AreMetadataAvailable Then
+                oPSC.oMetadata = New clsMetadata
                 Dim lstMetadataElements As New List(Of clsMetadataElement)
                 For Each oMDElement In Metadata.MetadataList
                     lstMetadataElements.Add(oMDElement.Clone)
@@ -798,8 +800,9 @@ Namespace ObjectData
                 oPSC.Metadata.MetadataList = lstMetadataElements
             End If
             If HasFWInterlockExtendedParameterBlock Then
+                Dim lstExtParamBlocks As New List(Of clsExtendedParameterBlock)(FWInterlockExtendedParameterBlockList)
                 oPSC.clearFWInterlockExtendedParameterBlockList()
-                For Each oExtParamBlock In FWInterlockExtendedParameterBlockList
+                For Each oExtParamBlock In lstExtParamBlocks
                     oPSC.addFWInterlockExtendedParameterBlock(CType(oExtParamBlock.Clone, clsExtendedParameterBlock))
                 Next
             End If
