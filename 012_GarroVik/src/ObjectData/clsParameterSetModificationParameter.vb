@@ -19,9 +19,9 @@ Public Class clsParameterSetModificationParameter
     ''' well.
     ''' </summary>
     Private strPCValue As String
-    Private intArrayIndex As Integer
-    Private intArrayIndex_X As Integer
-    Private intArrayIndex_Y As Integer
+    Private intArrayIndex As Integer = -1
+    Private intArrayIndex_X As Integer = -1
+    Private intArrayIndex_Y As Integer = -1
     Private bOptionalModification As Boolean = False
 
     Public Sub New()
