@@ -822,8 +822,8 @@ Namespace ObjectData
             o.clearOldRulesResults()
 
             If IsRulesLimitationAvailable Then
-                ' An exception from the loop is caught and dropped. The rule is then not added to
-                ' lstIncorrectRules, and bRes keeps the value reached so far.
+                ' An exception from the loop is caught and logged. The rule is then added to
+                ' lstIncorrectRules, and bRes is False.
                 Try
 
                     ' Runs one loop up to the largest size of any dimension, not over their
@@ -843,7 +843,9 @@ Namespace ObjectData
                     End If
 
                 Catch ex As Exception
-
+                    clsHandledExceptionReport.logLog(Of clsLog)("RulesResolver / solveAllBoolean -> RulesLimitation not valid for Rules: " & o.ID & vbNewLine & ex.ToString)
+                    bRes = False
+                    lstIncorrectRules.Add(o)
                 End Try
 
             Else
@@ -1299,10 +1301,10 @@ Namespace ObjectData
             ' non-numeric or empty result sets the factor to 0.
             Try
                 Dim test As Decimal = CDec(strValue)
-                decValueRuleCalcFactor = CDec(strValue)
+                o.decValueRuleCalcFactor = CDec(strValue)
 
             Catch ex As Exception
-                decValueRuleCalcFactor = 0
+                o.decValueRuleCalcFactor = 0
             End Try
 
         End Sub
