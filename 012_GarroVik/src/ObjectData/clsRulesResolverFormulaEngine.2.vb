@@ -31,10 +31,9 @@ Public Class clsRulesResolverFormulaEngine
 			strResult = FormulaEngine.calcFormulaEngine(Me.ParsedFormula)
 
 		Catch ex As Exception
-
+			strResult = Nothing
 		End Try
-		' Only a Nothing result triggers the retry. A thrown exception keeps the initial "", which
-		' then counts as True.
+		' A Nothing result or a thrown exception triggers the retry.
 		If strResult Is Nothing Then
 			Dim strFormulaReplaced As String
 			' Commas are replaced before semicolons; in the other order, a list separator that is
@@ -45,7 +44,10 @@ Public Class clsRulesResolverFormulaEngine
 			Try
 				strResult = FormulaEngine.calcFormulaEngine(strFormulaReplaced)
 			Catch ex As Exception
-
+				clsHandledExceptionReport.logLog(Of clsLog)(ex, enLogType.General, enLogStatus.Error)
+				Me.IsFormulaValid = False
+				oRulesResult.Result = False
+				Return False
 			End Try
 		End If
 		If strResult Is Nothing OrElse strResult = "" Then 'in the context of a rule you just want empty formula to return True
