@@ -330,6 +330,10 @@ Public MustInherit Class clsDBConnector
             'in case connection is not possible return false
             boolStatus = False
         Finally
+            'close connection
+            If oConnection IsNot Nothing Then
+                oConnection.Close()
+            End If
             'return value
             isAlive = boolStatus
         End Try
@@ -399,7 +403,7 @@ Public MustInherit Class clsDBConnector
                 argRelationType = argRelationTypes(intIndex)
             End If
             strWhere = getWhereClause(Of T, Object)(oWhereIDClauseObj, argRelationType)
-            If strWhere IsNot Nothing Then
+            If Not String.IsNullOrEmpty(strWhere) Then
                 lstWhereClause.Add(strWhere)
             End If
             intIndex += 1
@@ -420,8 +424,12 @@ Public MustInherit Class clsDBConnector
     End Function
 
     Public Overloads Overrides Function [select](Of T As New, U)(ByVal oWhereIDClauseObj As U, Optional ByVal argRelationType As clsFieldDescriptorFKAttribute.enRelationType = clsFieldDescriptorFKAttribute.enRelationType.DefaultRelation) As List(Of T)
-        Dim strWhere As String = " WHERE "
-        strWhere += getWhereClause(Of T, U)(oWhereIDClauseObj, argRelationType)
+        Dim strWhere As String = getWhereClause(Of T, U)(oWhereIDClauseObj, argRelationType)
+        If String.IsNullOrEmpty(strWhere) Then
+            strWhere = ""
+        Else
+            strWhere = " WHERE " & strWhere
+        End If
         Return [select](Of T)(strWhere)
     End Function
 
@@ -1205,7 +1213,7 @@ exitloop:
                 Try
                     Dim lnlen As Integer = tmp.length - 1
                     Dim b(lnlen) As Byte
-                    tmp = oReader.GetBytes(oReader.GetOrdinal(fieldname), 0, b, 0, lnlen)
+                    tmp = oReader.GetBytes(oReader.GetOrdinal(fieldname), 0, b, 0, lnlen + 1)
                     tmp = b
                 Catch ex As Exception
                     tmp = CByte(0)
