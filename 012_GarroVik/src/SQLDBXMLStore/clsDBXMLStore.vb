@@ -594,10 +594,9 @@ Public MustInherit Class clsDBXMLStore
     End Function
 
     Public Overridable Function [select](Of T As New)(Optional ByVal strWhereClause As String = "") As List(Of T)
-        ' With an empty where clause this overload forwards to the single-string select overload,
-        ' so the ID object and relation types given here are dropped. A derived store that
-        ' overrides the string overload also serves this call through virtual dispatch.
-        Return [select](Of T)("")
+        ' The base store returns a new empty list here. A derived store that overrides this
+        ' overload also serves the overloads that forward to it through virtual dispatch.
+        Return New List(Of T)
     End Function
 
     ''' <summary>
