@@ -58,6 +58,9 @@ Namespace SQLDBXMLStore
             Return XMLHelper.getObjectsFromXml(Of T)(getXMLDocument(Of T)(), strWhereClause, False)
         End Function
         Public Overrides Function [select](Of T As New)(ByVal oXmlDoc As System.Xml.XmlDocument) As System.Collections.Generic.List(Of T)
+            If (oXmlDoc Is Nothing) Then
+                oXmlDoc = getXMLDocument(Of T)()
+            End If
             Return XMLHelper.getObjectsFromXml(Of T)(oXmlDoc, "", False)
         End Function
 
