@@ -532,6 +532,7 @@ Namespace SQLDBXMLStore
 
             ' Only direct children of the last located node that carry T's table name, compared
             ' case-insensitively, become candidates. All other child nodes are skipped.
+            If oXmlNode Is Nothing Then Return arrRet
             For Each oRootChildNode As Xml.XmlNode In oXmlNode.ChildNodes
                 If oRootChildNode.Name.ToUpper = strTableName.ToUpper Then
                     Dim oNewAbstractImplementationClass As T = initObject(Of T)(oRootChildNode, bComplexObjects)
@@ -835,7 +836,7 @@ Namespace SQLDBXMLStore
                                                     oPropVal = strValue
                                                     oParentProperty = oRootProperty
                                                     ' U's node is located by the key value through U's
-                                                    ' CLR property name; see getXmlNode.
+                                                    ' key property; see getXmlNode.
                                                     oXmlNode = getXmlNode(oXmlDoc, strRootNodeName, bComplexParent, oRootProperty, strValue)
                                                     ' An implicit relation switches the filtering below
                                                     ' off, so every T child of that node is returned.
@@ -864,10 +865,12 @@ Namespace SQLDBXMLStore
                 If bParentBased Then Exit For
             Next
 
+            ' When no descriptor or no U node was found, oXmlNode is Nothing and the result is
+            ' an empty list.
+            If oXmlNode Is Nothing Then Return arrRet
+
             Try
-                ' When no descriptor or no U node was found, oXmlNode is Nothing and this loop
-                ' throws; the NullReferenceException handler below turns that into an empty list.
-                ' Any other NullReferenceException inside the loop also ends it, keeping only the
+                ' Any NullReferenceException inside the loop ends it, keeping only the
                 ' objects collected so far.
                 For Each oNode As Xml.XmlNode In oXmlNode.ChildNodes
 
@@ -886,7 +889,9 @@ Namespace SQLDBXMLStore
                                 For Each oClassFieldAttr As Object In arrClassFieldAttributes
                                     If TypeOf oClassFieldAttr Is clsFieldDescriptorAttribute Then
                                         If DirectCast(oClassFieldAttr, clsFieldDescriptorAttribute).FieldName.ToUpper = strForeignKey.ToUpper Then
-                                            strValue = DirectCast(oClassproperty.GetValue(oNewT, Nothing), Object).ToString
+                                            Dim oChildFKValue As Object = oClassproperty.GetValue(oNewT, Nothing)
+                                            If oChildFKValue Is Nothing Then Exit For
+                                            strValue = oChildFKValue.ToString
                                             ' A child is kept only if T's Foreignkey field, as a
                                             ' string, equals the U key value exactly. A parent key
                                             ' "7" keeps a child whose foreign key field reads "7".
@@ -1179,10 +1184,10 @@ Namespace SQLDBXMLStore
                             oChildEnum = node.ChildNodes.GetEnumerator
                             While oChildEnum.MoveNext
                                 Dim oChildNode As Xml.XmlNode = DirectCast(oChildEnum.Current, Xml.XmlNode)
-                                ' Both modes look the XML up by the CLR property name,
-                                ' oProperty.Name, not by the descriptor's FieldName, so the
-                                ' element or attribute has to carry the property's name. Names and
-                                ' values compare case-insensitively, so "abc" matches "ABC".
+                                ' Complex mode looks the child element up by the CLR property
+                                ' name, oProperty.Name, so the element has to carry the
+                                ' property's name; attribute mode uses the descriptor's FieldName.
+                                ' Names and values compare case-insensitively, so "abc" matches "ABC".
                                 If oChildNode.Name.ToUpper = oProperty.Name.ToUpper Then
                                     If oChildNode.InnerText IsNot Nothing AndAlso oChildNode.InnerText.ToUpper = obj.ToString.ToUpper Then
                                         Return node
@@ -1201,8 +1206,8 @@ Namespace SQLDBXMLStore
                             ' The attribute indexer is case-sensitive and gives Nothing for a
                             ' missing attribute, so every node with this name must carry the
                             ' attribute.
-                            oAttr = node.Attributes(oProperty.Name)
-                            If oAttr.Name.ToUpper = oProperty.Name.ToUpper And oAttr.Value.ToUpper = obj.ToString.ToUpper Then
+                            oAttr = node.Attributes(getFieldName(oProperty))
+                            If oAttr.Name.ToUpper = getFieldName(oProperty).ToUpper And oAttr.Value.ToUpper = obj.ToString.ToUpper Then
                                 Return node
                             End If
                         End If
@@ -1242,6 +1247,12 @@ Namespace SQLDBXMLStore
             End If
 
             Return strReturn
+        End Function
+
+        Private Shared Function getFieldName(ByVal oProperty As System.Reflection.PropertyInfo) As String
+            Dim arrAttributes As Object() = oProperty.GetCustomAttributes(GetType(clsFieldDescriptorAttribute), False)
+            If arrAttributes.Length > 0 Then Return DirectCast(arrAttributes(0), clsFieldDescriptorAttribute).FieldName
+            Return oProperty.Name
         End Function
 
         ''' <summary>
@@ -1433,13 +1444,17 @@ Namespace SQLDBXMLStore
                         If intSize > 0 Then
                             If bAppendAttr Then
                                 ' In complex mode each field becomes a child element holding
-                                ' oValue.ToString inside CDATA, without the conversion and
-                                ' escaping applied to strValue. strValue only decides whether the
-                                ' field is written.
+                                ' oValue.ToString, or the Base64 text for a byte array, inside
+                                ' CDATA, without the conversion and escaping applied to strValue.
+                                ' For other types strValue only decides whether the field is written.
                                 If bComplexObject Then
                                     strAttributes &= "<" & oFieldAttr.FieldName & ">"
                                     strAttributes &= "<![CDATA["
-                                    strAttributes &= oValue.ToString
+                                    If TypeOf oValue Is Byte() Then
+                                        strAttributes &= strValue
+                                    Else
+                                        strAttributes &= oValue.ToString
+                                    End If
                                     strAttributes &= "]]>"
                                     strAttributes &= "</" & oFieldAttr.FieldName & ">"
                                 Else
