@@ -83,7 +83,7 @@ Namespace SQLDBXMLStore
         ''' defines the name of the user containers of the config and help xml/lcf/lpf file - syntax: Name with ending!
         ''' </summary>
         ''' <remarks></remarks>
-        Public Shared Property ParameterHelpUserContainer As String = "default_parameterConfig.lcf"
+        Public Shared Property ParameterHelpUserContainer As String = "default_parameterHelp.lcf"
         ''' <summary>
         ''' defines which file has to be loaded before handled!
         ''' </summary>
@@ -106,7 +106,7 @@ Namespace SQLDBXMLStore
         ''' <remarks></remarks>
         Public ReadOnly Property IsDefaultXMLConfig(strUsedXMLConfig As String) As Boolean
             Get
-                If UsedXMLConfig = C_DEFAULT_XML_CONFIG_NAME Then
+                If strUsedXMLConfig = C_DEFAULT_XML_CONFIG_NAME Then
                     Return True
                 Else
                     'File exists?!
@@ -893,7 +893,11 @@ Namespace SQLDBXMLStore
             eRet = clsFileTypes.loadZipFileToString(strConfigData, strPath, "info.xml")
 
             If eRet = enCommunicationErrors.OK Then
-                xmlConfigFile.LoadXml(strConfigData)
+                Try
+                    xmlConfigFile.LoadXml(strConfigData)
+                Catch ex As Exception
+                    Return enCommunicationErrors.FILE_INCOMPATIBLE_ERROR
+                End Try
                 Dim oStore As New clsXMLStore(SessionData, xmlConfigFile)
                 '-------------------------------------------------------------------------------------------------------
                 Dim lstConfig As List(Of clsConfig) = Me.XmlHelper.getObjectsFromXml(Of clsConfig)(xmlConfigFile, "", False)
@@ -2258,7 +2262,7 @@ Namespace SQLDBXMLStore
                 If clsFileTypes.isValidZippedConfigFile(clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container & IIf(strFileName_ParameterConfigFile_Container.EndsWith("zip"), "", ".zip")) Then
                     'object has to be created?!
                     Dim oConfig As New clsConfig()
-                    eRet = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container)
+                    eRet = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container & IIf(strFileName_ParameterConfigFile_Container.EndsWith("zip"), "", ".zip"))
                     If eRet = enCommunicationErrors.OK Then
                         eRet = clsFileTypes.loadBinaryZipToString(sData, oConfig.ConfigData.ParameterConfig, "parameterConfig.xml")
                     End If
@@ -2270,7 +2274,12 @@ Namespace SQLDBXMLStore
                 If eRet <> 0 Then
                     clsHandledExceptionReport.logLog(Of clsLog)("Could not read config file (lcf/xml) : " & eRet.ToString())
                 End If
-                oConfigXmlDocument.LoadXml(sData)
+                Try
+                    oConfigXmlDocument.LoadXml(sData)
+                Catch
+                    oConfigXmlDocument = Nothing
+                    Throw
+                End Try
             End If
 
             Return oConfigXmlDocument
@@ -2327,7 +2336,7 @@ Namespace SQLDBXMLStore
 
                 If clsFileTypes.isValidZippedConfigFile(clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container & IIf(strFileName_ParameterHelpFile_Container.EndsWith("zip"), "", ".zip")) Then
                     Dim oConfig As New clsConfig()
-                    eRet = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container)
+                    eRet = loadZippedConfigFile(oConfig, clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container & IIf(strFileName_ParameterHelpFile_Container.EndsWith("zip"), "", ".zip"))
                     If eRet = enCommunicationErrors.OK Then
                         eRet = clsFileTypes.loadBinaryZipToString(sData, oConfig.ConfigData.ParameterHelp, "parameterHelp.xml")
                     End If
@@ -2339,7 +2348,12 @@ Namespace SQLDBXMLStore
                 If eRet <> 0 Then
                     clsHandledExceptionReport.logLog(Of clsLog)("Could not read help file (lpf/xml) : " & eRet.ToString())
                 End If
-                oHelpXmlDocument.LoadXml(sData)
+                Try
+                    oHelpXmlDocument.LoadXml(sData)
+                Catch
+                    oHelpXmlDocument = Nothing
+                    Throw
+                End Try
             End If
 
             Return oHelpXmlDocument
