@@ -548,7 +548,7 @@ Public Class clsXmlZipFileHandler
 
     Public ReadOnly Property IsDefaultXMLConfig(strUsedXMLConfig As String) As Boolean
         Get
-            If UsedXMLConfig = C_DEFAULT_XML_CONFIG_NAME Then Return True
+            If strUsedXMLConfig = C_DEFAULT_XML_CONFIG_NAME Then Return True
             If clsFileTypes.isValidZippedConfigFile(clsSysInfo.getStartupPath(True) & strUsedXMLConfig) Then
                 Dim oConfig As New clsConfig
                 Dim iError As Integer
@@ -2542,14 +2542,14 @@ LICENSED:
 
         If Me.oConfigXmlDocument Is Nothing Then
 
-            Me.oConfigXmlDocument = New XmlDocument
+            Dim oNewConfigXmlDocument As New XmlDocument
 
             ' Read from zip with configuration
             Dim strConfigFile As String = ""
             Dim iError As enCommunicationErrors = enCommunicationErrors.OK
             If ObjectData.clsFileTypes.isValidZippedConfigFile(Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container & IIf(strFileName_ParameterConfigFile_Container.EndsWith("zip"), "", ".zip")) Then
                 Dim oConfig As New GarroVik.ObjectData.clsConfig
-                iError = loadZippedConfigFile(oConfig, Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container)
+                iError = loadZippedConfigFile(oConfig, Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterConfigFile_Container & IIf(strFileName_ParameterConfigFile_Container.EndsWith("zip"), "", ".zip"))
                 If iError = enCommunicationErrors.OK Then
                     iError = GarroVik.ObjectData.clsFileTypes.loadBinaryZipToString(strConfigFile, oConfig.ConfigData.ParameterConfig, "parameterConfig.xml")
                 End If
@@ -2561,7 +2561,8 @@ LICENSED:
                 clsHandledExceptionReport.logLog(Of GarroVik.Logging.clsLog)("Could not read config file (lcf/xml) : " & iError.ToString)
             End If
 
-            Me.oConfigXmlDocument.LoadXml(strConfigFile)
+            oNewConfigXmlDocument.LoadXml(strConfigFile)
+            Me.oConfigXmlDocument = oNewConfigXmlDocument
 
         End If
 
@@ -2618,7 +2619,7 @@ LICENSED:
 
         If Me.oHelpXmlDocument Is Nothing Then
 
-            Me.oHelpXmlDocument = New XmlDocument
+            Dim oNewHelpXmlDocument As New XmlDocument
 
             ' Read from zip with configuration
             Dim strHelpFile As String = ""
@@ -2626,7 +2627,7 @@ LICENSED:
             If ObjectData.clsFileTypes.isValidZippedConfigFile(Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container & IIf(strFileName_ParameterHelpFile_Container.EndsWith("zip"), "", ".zip")) Then
 
                 Dim oConfig As New GarroVik.ObjectData.clsConfig
-                iError = loadZippedConfigFile(oConfig, Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container)
+                iError = loadZippedConfigFile(oConfig, Tools.Utilities.clsSysInfo.getStartupPath(True) & strFileName_ParameterHelpFile_Container & IIf(strFileName_ParameterHelpFile_Container.EndsWith("zip"), "", ".zip"))
                 If iError = enCommunicationErrors.OK Then
                     iError = GarroVik.ObjectData.clsFileTypes.loadBinaryZipToString(strHelpFile, oConfig.ConfigData.ParameterHelp, "parameterHelp.xml")
                 End If
@@ -2638,7 +2639,8 @@ LICENSED:
                 clsHandledExceptionReport.logLog(Of GarroVik.Logging.clsLog)("Could not read help file (lpf/xml) : " & iError.ToString)
             End If
 
-            Me.oHelpXmlDocument.LoadXml(strHelpFile)
+            oNewHelpXmlDocument.LoadXml(strHelpFile)
+            Me.oHelpXmlDocument = oNewHelpXmlDocument
 
         End If
 
