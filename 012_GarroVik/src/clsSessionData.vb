@@ -872,8 +872,7 @@ Public Class clsSessionData
             If oFW.Revision = strFWRevision Then
                 'set correct controlbox first
                 setControlbox(oFW.FK_ControlboxID)
-                setFirmware(oFW, bFWInterlockSubFWRevs)
-                Return True
+                Return setFirmware(oFW, bFWInterlockSubFWRevs)
             End If
         Next
         Return False
@@ -973,7 +972,7 @@ Public Class clsSessionData
             Else
                 lstFW = oCB.FirmwareList
             End If
-            If (Not (oCB.FirmwareList Is Nothing)) Then
+            If (Not (lstFW Is Nothing)) Then
                 For Each oFW As clsFirmware In lstFW
                     If oFW.Revision = strFWRevision Then
                         Return True
@@ -1119,7 +1118,7 @@ Public Class clsSessionData
                 updateGUIDisplayUpdate_CBSwitch()
             End If
 
-            Return True
+            Return bOK
         End If
     End Function
 
@@ -1141,7 +1140,7 @@ Public Class clsSessionData
                 updateGUIDisplayUpdate_CBSwitch()
             End If
 
-            Return True
+            Return bOK
         End If
     End Function
 
@@ -1164,6 +1163,7 @@ Public Class clsSessionData
     Public Function getFirmwareInterlockBranch(ByVal strFWRevision As String) As clsFirmware
         Dim oCurrentFW As clsFirmware = getFirmware()
         getFirmwareInterlockBranch = Nothing
+        If oCurrentFW Is Nothing Then Return Nothing
         Dim oFirmawareEnd As clsFirmware = oCurrentFW.FWInterlockEndpoint
         If oFirmawareEnd.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock Then
             Dim bEndLoop As Boolean = False
@@ -1192,6 +1192,7 @@ Public Class clsSessionData
     Public Function getFirmwareInterlockBranch(ByVal intFirmwareID As Integer) As clsFirmware
         Dim oCurrentFW As clsFirmware = getFirmware()
         getFirmwareInterlockBranch = Nothing
+        If oCurrentFW Is Nothing Then Return Nothing
         Dim oFirmawareEnd As clsFirmware = oCurrentFW.FWInterlockEndpoint
         If oFirmawareEnd.ParameterStructureTypeEn = ObjectData.enParameterStructureType.FWInterlock Then
             Dim bEndLoop As Boolean = False
@@ -1326,7 +1327,7 @@ Public Class clsSessionData
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getFirmware() As clsFirmware Implements ISessionData.getFirmware
-        If Firmware Is Nothing Then
+        If Firmware Is Nothing AndAlso getControlbox() IsNot Nothing Then
             Dim oFWLatest As clsFirmware = Nothing
             If getControlbox().getLatestFWRevision(oFWLatest) Then
                 Return oFWLatest
@@ -1341,7 +1342,7 @@ Public Class clsSessionData
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getFirmware(oFWInterlockFWSelection As ObjectData.enFWInterlockFWSelection) As clsFirmware Implements ISessionData.getFirmware
-        If Firmware Is Nothing Then
+        If Firmware Is Nothing AndAlso getControlbox() IsNot Nothing Then
             Dim oFWLatest As clsFirmware = Nothing
             If getControlbox().getLatestFWRevision(oFWLatest) Then
                 Firmware = oFWLatest
@@ -1383,8 +1384,9 @@ Public Class clsSessionData
                 If setControlbox(oFW.FK_ControlboxID) Then
                     Me.Firmware = oFW 'update active firmware
                     updateGUIDisplayUpdate_CBSwitch()
+                    Return True
                 End If
-                Return True
+                Return False
             End If
         Next
         Return False
@@ -1427,7 +1429,7 @@ Public Class clsSessionData
             arNewFW = oItem.Revision.Split(CType(".", Char))
             If arNewFW.Length >= 1 Then
                 intTempMainIndex = CType(arNewFW(0), Integer)
-                intTempSubIndex = CType(arNewFW(1), Integer)
+                intTempSubIndex = If(arNewFW.Length > 1, CType(arNewFW(1), Integer), 0)
 
                 'Change main revision
                 If intTempMainIndex > intMainIndex Then
