@@ -328,7 +328,7 @@ Public Class EnhancedDataGridView
         End Set
     End Property
 
-    <System.ComponentModel.DefaultValueAttribute(GetType(System.Drawing.Color), "Transparent")> _
+    <System.ComponentModel.DefaultValueAttribute(GetType(System.Drawing.Color), "Cyan")> _
                 <System.ComponentModel.DescriptionAttribute("ForeColor for Selected Cells")> _
                 <System.ComponentModel.CategoryAttribute("UserDefined Settings")> _
     Public Property SelectedForeColor() As System.Drawing.Color
@@ -343,7 +343,7 @@ Public Class EnhancedDataGridView
         End Set
     End Property
 
-    <System.ComponentModel.DefaultValueAttribute(GetType(System.Drawing.Color), "Transparent")> _
+    <System.ComponentModel.DefaultValueAttribute(GetType(System.Drawing.Color), "DarkBlue")> _
                 <System.ComponentModel.DescriptionAttribute("BackColor for Selected Cells")> _
                 <System.ComponentModel.CategoryAttribute("UserDefined Settings")> _
     Public Property SelectedBackColor() As System.Drawing.Color
