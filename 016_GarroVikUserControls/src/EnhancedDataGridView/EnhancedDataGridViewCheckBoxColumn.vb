@@ -33,6 +33,7 @@ Public Class EnhancedDataGridViewDisableCheckBoxCell
         ' SelectionBackColor is not Transparent.
         If CType(Me.DataGridView.Rows(Me.RowIndex), EnhancedDataGridViewRow)?.Selected And oCellStyle.SelectionBackColor <> Color.Transparent Then
             Me.Style = Me.Style.Clone
+            oBackgroundColor.Dispose()
             oBackgroundColor = New SolidBrush(oCellStyle.SelectionBackColor)
         End If
 
@@ -167,6 +168,7 @@ Public Class EnhancedDataGridViewCheckBoxColumn
         oColumn.CheckboxMode = Me.CheckboxMode
         oColumn.IsRowSelectionCheckbox = Me.IsRowSelectionCheckbox
         oColumn.ShouldColumnHightLight = Me.ShouldColumnHightLight
+        oColumn.IsDiffRow = Me.IsDiffRow
         Return oColumn
     End Function
 #End Region
@@ -226,6 +228,14 @@ Public Class EnhancedDataGridViewImageColumn
             Me.bIsDiffRow = value
         End Set
     End Property
+
+    Public Overrides Function Clone() As Object
+        Dim oColumn As EnhancedDataGridViewImageColumn
+        oColumn = CType(MyBase.Clone(), EnhancedDataGridViewImageColumn)
+        oColumn.ShouldColumnHightLight = Me.ShouldColumnHightLight
+        oColumn.IsDiffRow = Me.IsDiffRow
+        Return oColumn
+    End Function
 End Class
 Public Class EnhancedDataGridViewColumn
     Inherits DataGridViewColumn
@@ -341,8 +351,8 @@ Public Class EnhancedDataGridViewRow
     Private bIsSelectionRowDisabled As Boolean = False
     Private intSelectionRowIndex As Integer = -1
 #End Region
-    Private ReadOnly oBrushGroup As Brush = New SolidBrush(Color.WhiteSmoke)
-    Private ReadOnly oBrushLine As Brush = New SolidBrush(Color.FromArgb(230, 172, 46))
+    Private Shared ReadOnly oBrushGroup As Brush = New SolidBrush(Color.WhiteSmoke)
+    Private Shared ReadOnly oBrushLine As Brush = New SolidBrush(Color.FromArgb(230, 172, 46))
     Public Sub New()
         Me.New(Nothing, False)
     End Sub
@@ -528,7 +538,7 @@ Public Class EnhancedDataGridViewRow
                 ' The cell read is at SelectionRowIndex - 1, so the index counts from 1: a value
                 ' of 3 reads Cells(2). The default of -1 fails the range test and gives False. A
                 ' cell value that is Nothing or does not parse as a Boolean also gives False.
-                If Me.SelectionRowIndex >= 0 And Me.SelectionRowIndex <= Me.Cells.Count - 1 AndAlso Boolean.TryParse(CStr(Me.Cells(Me.SelectionRowIndex - 1).Value), bIsRowSelected) Then
+                If Me.SelectionRowIndex >= 1 And Me.SelectionRowIndex <= Me.Cells.Count AndAlso Boolean.TryParse(CStr(Me.Cells(Me.SelectionRowIndex - 1).Value), bIsRowSelected) Then
                     Return bIsRowSelected
                 Else
                     Return False
@@ -542,9 +552,9 @@ Public Class EnhancedDataGridViewRow
     <System.ComponentModel.Category("UserDefined Settings")> _
     Public WriteOnly Property SetRowSelectionState() As Boolean
         Set(ByVal bValue As Boolean)
-            If Not Me.IsGroupRow AndAlso Me.SelectionRowIndex >= 0 And Me.SelectionRowIndex <= Me.Cells.Count - 1 Then
+            If Not Me.IsGroupRow AndAlso Me.SelectionRowIndex >= 1 And Me.SelectionRowIndex <= Me.Cells.Count Then
                 ' Uses the same one-based offset as IsRowSelected. Group rows, and indices outside
-                ' 0 to Cells.Count - 1, leave the cells untouched.
+                ' 1 to Cells.Count, leave the cells untouched.
                 Me.Cells(Me.SelectionRowIndex - 1).Value = bValue
             End If
         End Set
@@ -580,7 +590,7 @@ Public Class EnhancedDataGridViewRow
             ' This hit box has to match the 11 by 11 icon drawn in Paint at Left + 4 and Bottom -
             ' 18. With a row 25 pixels high, Y must lie strictly between 7 and 18. Only group rows
             ' report a hit.
-            If bIsGroupRow AndAlso X > (rowbounds.Left + 4) AndAlso X < (rowbounds.Left + 16) AndAlso e.Y > rowbounds.Height - 18 AndAlso e.Y < rowbounds.Height - 7 Then
+            If bIsGroupRow AndAlso column Is enhgrid.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault() AndAlso X > (rowbounds.Left + 4) AndAlso X < (rowbounds.Left + 16) AndAlso e.Y > rowbounds.Height - 18 AndAlso e.Y < rowbounds.Height - 7 Then
                 Return True
             End If
             Return False
@@ -711,7 +721,7 @@ Class EnhancedDataGridRowCompoundGroupComparer
                         CInt(IIf(oSortOrderModifier = ComponentModel.ListSortDirection.Ascending, 1, -1))
 
                     ' Flag Icons
-                    If TypeOf xrow.Cells(intSortColumnIndex).Value Is System.Drawing.Bitmap AndAlso TypeOf xrow.Cells(intSortColumnIndex).Value Is System.Drawing.Bitmap Then
+                    If TypeOf xrow.Cells(intSortColumnIndex).Value Is System.Drawing.Bitmap AndAlso TypeOf yrow.Cells(intSortColumnIndex).Value Is System.Drawing.Bitmap Then
                         Dim xbit As Bitmap = CType(xrow.Cells(intSortColumnIndex).Value, Bitmap)
                         Dim ybit As Bitmap = CType(yrow.Cells(intSortColumnIndex).Value, Bitmap)
                         If xbit.Tag IsNot Nothing AndAlso ybit.Tag IsNot Nothing Then
