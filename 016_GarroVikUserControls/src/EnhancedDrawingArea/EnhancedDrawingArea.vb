@@ -370,12 +370,12 @@ Partial Public Class EnhancedDrawingArea
         For Each o As clsDrawObject In Me.GraphicsList.Selection
             Select Case oDir
                 Case EnMoveDirection.Left
-                    If (o.Left - iPixels) < 0 Then iPixels = Math.Min(0 - o.Left, iPixels)
+                    If (o.Left - iPixels) < 0 Then iPixels = Math.Min(o.Left, iPixels)
                 Case EnMoveDirection.Right
                     ' Example: Width 100, o.Right 90, iPixels 20 gives Min(10, 20) = 10.
                     If (o.Right + iPixels) > Me.Width Then iPixels = Math.Min(Me.Width - o.Right, iPixels)
                 Case EnMoveDirection.Up
-                    If (o.Top - iPixels) < 0 Then iPixels = Math.Min(0 - o.Top, iPixels)
+                    If (o.Top - iPixels) < 0 Then iPixels = Math.Min(o.Top, iPixels)
                 Case EnMoveDirection.Down
                     If (o.Bottom + iPixels) > Me.Height Then iPixels = Math.Min(Me.Height - o.Bottom, iPixels)
             End Select
@@ -389,13 +389,13 @@ Partial Public Class EnhancedDrawingArea
                 Case EnPoint.StartpointLeft
                     Select Case oDir
                         Case EnMoveDirection.Left
-                            If (o.Left - iPixels) < 0 Then iPixels = Math.Min(0 - o.Left, iPixels)
+                            If (o.Left - iPixels) < 0 Then iPixels = Math.Min(o.Left, iPixels)
                         Case EnMoveDirection.Right
                             ' Keeps at least one pixel between the edges. Example: Left 10, Right
                             ' 50, iPixels 60 gives Min(39, 60) = 39.
                             If (o.Left + iPixels) >= o.Right Then iPixels = Math.Min(o.Right - o.Left - 1, iPixels)
                         Case EnMoveDirection.Up
-                            If (o.Top - iPixels) < 0 Then iPixels = Math.Min(0 - o.Top, iPixels)
+                            If (o.Top - iPixels) < 0 Then iPixels = Math.Min(o.Top, iPixels)
                         Case EnMoveDirection.Down
                             If (o.Top + iPixels) >= o.Bottom Then iPixels = Math.Min(o.Bottom - o.Top - 1, iPixels)
                     End Select
@@ -575,7 +575,7 @@ Partial Public Class EnhancedDrawingArea
     End Sub
 
     Public Sub MoveSelectedObjects(ByVal oDir As EnMoveDirection)
-        MoveSelectedObjects(EnMoveDirection.Right, CInt(oDir))
+        MoveSelectedObjects(oDir, 1)
         Me.Refresh()
     End Sub
 
@@ -608,7 +608,7 @@ Partial Public Class EnhancedDrawingArea
 
 
     Public Sub ResizeSelectedObjects(ByVal oDir As EnMoveDirection, ByVal oPoint As EnPoint)
-        Me.ResizeSelectedObjects(EnMoveDirection.Right, oPoint, CInt(oDir))
+        Me.ResizeSelectedObjects(oDir, oPoint, 1)
         Me.Refresh()
     End Sub
 
@@ -743,6 +743,9 @@ Partial Public Class EnhancedDrawingArea
         End If
         Me.Refresh()
 
+        If (oContextMenu IsNot Nothing) Then
+            oContextMenu.Dispose()
+        End If
         oContextMenu = New ContextMenuStrip()
         ' Each ToolStripItem can belong to only one collection, so inserting it here takes it out
         ' of the owner's ContextParent. Walking backwards and inserting at index 0 keeps the
