@@ -100,6 +100,9 @@ Public Class clsDrawEllipse
 
         ' Copies selection, colour, pen width, ID and tag onto the new ellipse.
         FillDrawObjectFields(newEllipse)
+        newEllipse.DrawAText = Me.DrawAText
+        newEllipse.DrawTextString = Me.DrawTextString
+        newEllipse.DrawTextFont = Me.DrawTextFont
 
         Return newEllipse
     End Function
@@ -129,6 +132,8 @@ Public Class clsDrawEllipse
 
             ' CInt rounds half to even: X=10 and Width=51 give 35.5, which becomes 36.
             g.DrawString(Me.DrawTextString, Me.DrawTextFont, oBrush, CInt(rectNormalized.X + (rectNormalized.Width / 2)), CInt(rectNormalized.Y + (rectNormalized.Height / 2)), sf)
+            oBrush.Dispose()
+            sf.Dispose()
         End If
         ' Only the local pen is disposed, whether it was built here or cloned.
         drawingOutlinePen.Dispose()
