@@ -174,6 +174,7 @@ Public Class EnhancedFileChooseDialog
                     ' previous path, and the validity flag, as they were.
                     If _dCheckValidFile.Invoke(value) Then
                         _strSelectedFilePath = value
+                        _bValidSelection = True
                     End If
                 Else
                     ' checkValidFilepath also sets _bValidSelection, so validity follows file
