@@ -221,6 +221,7 @@ Public Class EnhancedFileChooseDialogV
                     ' existence is not checked on this branch.
                     If _dCheckValidFile.Invoke(value) Then
                         _strSelectedFilePath = value
+                        _bValidSelection = True
                     End If
                 ElseIf checkValidFilepath(value) Then
                     _strSelectedFilePath = value
@@ -440,10 +441,11 @@ Public Class EnhancedFileChooseDialogV
     Sub doChooseFileOpen(ByVal strInitialDirectory As String)
 
         If Not (_dFileOpenDialogDelegate Is Nothing) Then
-            ' The chosen path goes straight into the field. Validity here is only whether the file
-            ' exists, and the built-in dialog settings below are not used.
+            ' The chosen path goes straight into the field. Validity here is whether the file
+            ' exists and passes the file check delegate if one is set, and the built-in dialog
+            ' settings below are not used.
             _strSelectedFilePath = _dFileOpenDialogDelegate.Invoke()
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
             If _frmOpenFileDialog Is Nothing Then
                 ' The dialog is created once and kept for reuse. A dialog passed to a constructor
