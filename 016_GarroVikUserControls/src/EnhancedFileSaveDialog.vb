@@ -51,8 +51,8 @@ Public Class EnhancedFileSaveDialog
     'Delegate to receive feedback in the control if the chosen file is okay or not
     Public Delegate Function delegateCheckValidFile(ByVal strFilePath As String) As Boolean
     ''' <summary>
-    ''' Only used with the SaveFileDialog path; when Nothing, any name whose folder exists counts as
-    ''' valid.
+    ''' Consulted for both the SaveFileDialog and the delegate path; when Nothing, the dialog path
+    ''' accepts any name whose folder exists.
     ''' </summary>
     Private _dCheckValidFile As delegateCheckValidFile
 
@@ -324,9 +324,9 @@ Public Class EnhancedFileSaveDialog
         If _dFileSaveDialogDelegate IsNot Nothing Then
             'Trigger delegate
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke    'Invoke delegate
-            ' On the delegate path, validity means only that the returned file already exists, so
-            ' a new file name counts as invalid, and _dCheckValidFile is never consulted here.
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            ' On the delegate path, a non-empty returned name is valid unless _dCheckValidFile
+            ' rejects it.
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else    'Use existing or generate savedialog
             ' The dialog is created once and reused, so values such as FileName and
             ' InitialDirectory carry over between calls unless overwritten below.
