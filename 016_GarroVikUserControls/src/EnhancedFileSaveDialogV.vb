@@ -259,8 +259,8 @@ Public Class EnhancedFileSaveDialogV
                 End If
                 ' Preselect the name of the previously chosen file.
                 Try
-                    If SelectedFilePath <> "" Then
-                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(SelectedFilePath)
+                    If _strSelectedFilePath <> "" Then
+                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                     End If
                 Catch ex As Exception
                 End Try
