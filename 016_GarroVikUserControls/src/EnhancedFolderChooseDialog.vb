@@ -347,10 +347,13 @@ Public Class EnhancedFolderChooseDialog
 
 
         ' A supplied browse delegate replaces the built-in dialog. It must fill arFiles itself
-        ' because no extension filter is applied, and _strFolderPath is not updated in this
-        ' branch.
+        ' because no extension filter is applied, and a non-empty folder it returns is stored
+        ' in _strFolderPath.
         If _dFolderBrowserDialogDelegate IsNot Nothing Then
             strFolder = _dFolderBrowserDialogDelegate.Invoke(arFiles)
+            If Not String.IsNullOrEmpty(strFolder) Then
+                _strFolderPath = strFolder
+            End If
 
         Else
 
