@@ -251,8 +251,14 @@ Public Class EnhancedFolderChooseSimpleDialog
             strDir = _frmFolderBrowserDialog.SelectedPath
          End If
          ' This runs even on Cancel, so the stored path follows the dialog. strDir stays empty and
-         ' is judged invalid below.
+         ' the previous selection is kept below.
          _strFolderPath = _frmFolderBrowserDialog.SelectedPath
+      End If
+      If strDir = "" Then
+         ' Cancelled: keep the previous selection and recheck it
+         checkValidFilepath(_strFolderPath)
+         doRefreshValidity()
+         Exit Sub
       End If
       If checkValidFilepath(strDir) Then
          _strFolderPath = strDir
