@@ -333,10 +333,16 @@ Public Property _BorderColor() As Color
                 strSelectedFolder = _frmFolderBrowserDialog.SelectedPath
             End If
 
-            ' On cancel strSelectedFolder stays empty. DirectoryInfo throws on an empty path, so
-            ' the check below treats it as invalid.
+            ' On cancel strSelectedFolder stays empty, and the current path and its validity are
+            ' kept.
             _strFolderPath = _frmFolderBrowserDialog.SelectedPath
 
+        End If
+
+        If String.IsNullOrEmpty(strSelectedFolder) Then
+            checkValidFilepath(_strFolderPath)
+            doRefreshValidity()
+            Exit Sub
         End If
 
 
