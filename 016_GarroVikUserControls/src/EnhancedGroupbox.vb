@@ -75,9 +75,11 @@ Public Class EnhancedGroupbox
         rText.Height = s.Height
         'paint rectangle with same background to make sure, 
         'that border will not shown through text rectangle
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), rText)
-        'draw text
-        e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), rText)
+        Using brBack As New SolidBrush(Me.BackColor), brText As New SolidBrush(Me.ForeColor)
+            e.Graphics.FillRectangle(brBack, rText)
+            'draw text
+            e.Graphics.DrawString(Me.Text, Me.Font, brText, rText)
+        End Using
     End Sub
 
     'Used for destroying objects on my GroupBox with BorderColor
@@ -99,9 +101,10 @@ Public Class EnhancedGroupbox
     Protected Overrides Sub OnParentChanged(ByVal e As System.EventArgs)
         MyBase.OnParentChanged(e)
 
-        ' Expandable is read only here, so it must be set before the control gets its parent. Each
-        ' parent change while it is true adds another button and collapses the box to the top.
-        If Expandable Then
+        ' Expandable is read only here, so it must be set before the control gets its parent. The
+        ' first parent change (while it is true) adds the button and collapses the box to the top;
+        ' later parent changes leave the existing button.
+        If Expandable AndAlso btExpand Is Nothing Then
             btExpand = New Button
             btExpand.AutoSize = False
             btExpand.Text = ""
