@@ -225,6 +225,8 @@ Public Class EnhancedLabel
         Else 'normal mode
             g.DrawString(Text, Font, textpaint, y, x, StringFormat.GenericDefault)
         End If
+        textpaint.Dispose()
+        backpaint.Dispose()
 
     End Sub
 
@@ -260,18 +262,18 @@ Public Class EnhancedLabel
                 If _GradientMode = GradientModeEnum.HorizontalCenter Then
                     rectangleleft = rectdrawrectangle
                     ' The left half fades ColorOne to ColorTwo and the right half fades back, so
-                    ' ColorTwo sits in the middle. Example: width 101 gives 101/2 = 50.5, which
-                    ' rounds to 50; the left half is widened to 51 to meet the right half at x=50.
-                    rectangleleft.Width = rectdrawrectangle.Width / 2
+                    ' ColorTwo sits in the middle. Example: width 101 gives a left half of 50; the
+                    ' right half is widened to 51 and starts at x=50, reaching the last column.
+                    rectangleleft.Width = rectdrawrectangle.Width \ 2
                     rectangleright = rectangleleft
-                    rectangleright.X = rectdrawrectangle.Width / 2
-                    rectangleright.Width = rectdrawrectangle.Width / 2
+                    rectangleright.X = rectdrawrectangle.Width \ 2
+                    rectangleright.Width = rectdrawrectangle.Width \ 2
+                    If rectdrawrectangle.Width Mod 2 <> 0 Then rectangleright.Width += 1
                     ' The right brush spans one pixel beyond each side of its fill, so edge pixels
                     ' still fall inside the gradient and not its tiled repeat.
                     overlap = rectangleright
                     overlap.X -= 1
                     overlap.Width += 2
-                    If rectdrawrectangle.Width Mod 2 <> 0 Then rectangleleft.Width += 1
 
                     Using brushFill As New LinearGradientBrush(overlap, _GradientColorTwo, _GradientColorOne, LinearGradientMode.Horizontal)
                         g.FillRectangle(brushFill, rectangleright)
@@ -282,15 +284,15 @@ Public Class EnhancedLabel
                     'Vertical
                 ElseIf _GradientMode = GradientModeEnum.VerticalCenter Then
                     rectangleleft = rectdrawrectangle
-                    rectangleleft.Height = rectdrawrectangle.Height / 2
+                    rectangleleft.Height = rectdrawrectangle.Height \ 2
                     rectangleright = rectangleleft
-                    rectangleright.Y = rectdrawrectangle.Height / 2
-                    rectangleright.Height = rectdrawrectangle.Height / 2
+                    rectangleright.Y = rectdrawrectangle.Height \ 2
+                    rectangleright.Height = rectdrawrectangle.Height - rectdrawrectangle.Height \ 2
                     overlap = rectangleright
                     ' Top half fades ColorOne to ColorTwo and the bottom half fades back; the
-                    ' bottom brush starts one pixel above its fill.
+                    ' bottom brush starts one pixel above its fill and ends one pixel below it.
                     overlap.Y -= 1
-                    overlap.Height += 1
+                    overlap.Height += 2
                     Using brushFill2 As New LinearGradientBrush(rectangleleft, _GradientColorOne, _GradientColorTwo, LinearGradientMode.Vertical)
                         g.FillRectangle(brushFill2, rectangleleft)
                     End Using
@@ -303,10 +305,10 @@ Public Class EnhancedLabel
             Case GradientModeEnum.HorizontalTwoLines, GradientModeEnum.VerticalTwoLines
                 If _GradientMode = GradientModeEnum.HorizontalTwoLines Then
                     rectangleleft = rectdrawrectangle
-                    rectangleleft.Width = rectdrawrectangle.Width / 2
+                    rectangleleft.Width = rectdrawrectangle.Width \ 2
                     rectangleright = rectangleleft
-                    rectangleright.X = rectdrawrectangle.Width / 2
-                    rectangleright.Width = rectdrawrectangle.Width / 2
+                    rectangleright.X = rectdrawrectangle.Width \ 2
+                    rectangleright.Width = rectdrawrectangle.Width - rectdrawrectangle.Width \ 2
                     Using brushFill As New LinearGradientBrush(rectangleleft, _GradientColorOne, _GradientColorTwo, LinearGradientMode.Horizontal)
                         g.FillRectangle(brushFill, rectangleleft)
                     End Using
@@ -316,10 +318,10 @@ Public Class EnhancedLabel
                 ElseIf _GradientMode = GradientModeEnum.VerticalTwoLines Then
                     rectangleleft = rectdrawrectangle
 
-                    rectangleleft.Height = rectdrawrectangle.Height / 2
+                    rectangleleft.Height = rectdrawrectangle.Height \ 2
                     rectangleright = rectangleleft
-                    rectangleright.Y = rectdrawrectangle.Height / 2
-                    rectangleright.Height = rectdrawrectangle.Height / 2
+                    rectangleright.Y = rectdrawrectangle.Height \ 2
+                    rectangleright.Height = rectdrawrectangle.Height - rectdrawrectangle.Height \ 2
                     Using brushFill As New LinearGradientBrush(rectangleleft, _GradientColorOne, _GradientColorTwo, LinearGradientMode.Vertical)
                         g.FillRectangle(brushFill, rectangleleft)
                     End Using
