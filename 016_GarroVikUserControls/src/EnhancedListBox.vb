@@ -83,7 +83,7 @@ Public Class EnhancedListBox
                 ' iMinMovePixel (10) away from it on either axis, so a click without real movement
                 ' does not reorder.
                 If Me.oMousePos.X > 0 And Me.oMousePos.Y > 0 And _
-                    (Math.Abs(Me.oMousePos.X - e.X) > Me.iMinMovePixel Or Math.Abs(Me.oMousePos.Y - e.Y) > Me.iMinMovePixel) Then
+                    (Math.Abs(Me.oMousePos.X - PointToClient(New Point(e.X, e.Y)).X) > Me.iMinMovePixel Or Math.Abs(Me.oMousePos.Y - PointToClient(New Point(e.X, e.Y)).Y) > Me.iMinMovePixel) Then
                     ' DragEventArgs carries screen coordinates, hence PointToClient. A drop below
                     ' the last item gives -1, which the next test skips.
                     iNew = Me.IndexFromPoint(PointToClient(New Point(e.X, e.Y)))
@@ -124,6 +124,7 @@ Public Class EnhancedListBox
             ' DoDragDrop blocks until the drop ends, so oMousePos still holds this start point
             ' when DragDrop runs.
             Me.DoDragDrop(SelectedItem, DragDropEffects.All)
+            Me.oMousePos = New Point(-1, -1)
         End If
     End Sub
     ''' <summary>
