@@ -24,12 +24,12 @@ Partial Class EnhancedProgressbar
 
     End Sub
 
-    Public Shadows Sub Dispose()
+    Public Overloads Sub Dispose()
         System.GC.SuppressFinalize(Me)
         Dispose(True)
     End Sub
 
-    Protected Shadows Sub Dispose(ByVal Disposing As Boolean)
+    Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
         If Disposing Then
             If myDisposed Then
                 Throw New System.ObjectDisposedException("Disposed")
