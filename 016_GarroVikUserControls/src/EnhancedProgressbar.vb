@@ -330,12 +330,16 @@ Public Class EnhancedProgressbar
         intNumPoints = 0
         If Me.Width > 0 And Me.Height > 0 Then
             ' clear bg
-            oGraphics.FillRectangle(New SolidBrush(Me.BackColor), _
-                                    New Rectangle(0, 0, Me.Width, Me.Height))
+            Using oBackBrush As New SolidBrush(Me.BackColor)
+                oGraphics.FillRectangle(oBackBrush, _
+                                        New Rectangle(0, 0, Me.Width, Me.Height))
+            End Using
 
             ' draw border
             If bShowBorder Then
-                oGraphics.DrawRectangle(New Pen(colBorder), New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
+                Using oBorderPen As New Pen(colBorder)
+                    oGraphics.DrawRectangle(oBorderPen, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
+                End Using
             End If
 
             ' Calc default rectangle & draw points (will wrap if not...)
@@ -380,7 +384,7 @@ Public Class EnhancedProgressbar
                         ' BOXOVERCIRCLE draws a box indicator among round points, and
                         ' CIRCLEOVERBOX a round indicator among square points.
                         Select Case _ProgressType
-                            Case ProgressTypeEnum.BOX, ProgressTypeEnum.BOXOVERCIRCLE
+                            Case ProgressTypeEnum.BOX, ProgressTypeEnum.BOXOVERCIRCLE, ProgressTypeEnum.GRAPHIC
                                 PositionIndicatorBox(oRect)
                             Case ProgressTypeEnum.CIRCLE, ProgressTypeEnum.CIRCLEOVERBOX
                                 PositionIndicatorElipse(oRect)
@@ -396,9 +400,13 @@ Public Class EnhancedProgressbar
                         Else
                             Select Case _ProgressType
                                 Case ProgressTypeEnum.BOX, ProgressTypeEnum.CIRCLEOVERBOX
-                                    oGraphics.FillRectangle(New SolidBrush(colBackPoint), oNewRect)
+                                    Using oPointBrush As New SolidBrush(colBackPoint)
+                                        oGraphics.FillRectangle(oPointBrush, oNewRect)
+                                    End Using
                                 Case ProgressTypeEnum.CIRCLE, ProgressTypeEnum.BOXOVERCIRCLE
-                                    oGraphics.FillEllipse(New SolidBrush(colBackPoint), oNewRect)
+                                    Using oPointBrush As New SolidBrush(colBackPoint)
+                                        oGraphics.FillEllipse(oPointBrush, oNewRect)
+                                    End Using
                             End Select
                         End If
 
@@ -420,20 +428,23 @@ Public Class EnhancedProgressbar
         If Not IsNothing(imgPoint) AndAlso oProgressType = ProgressTypeEnum.GRAPHIC Then
             oGraphics.DrawImage(imgPoint, oRect)
         Else
+            Dim oIndicatorBrush As New SolidBrush(colIndicator), oIndicatorPen As New Pen(colIndicator)
             Select Case oProgressBorderStyle
                 Case ProgressBorderStyleEnum.SOLIDSAMESIZE
                     Dim oNewRect As New Rectangle(oRect.Left + 3, oRect.Top + 3, oRect.Width - 5, oRect.Height - 5)
-                    oGraphics.FillRectangle(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillRectangle(oIndicatorBrush, oNewRect)
                 Case ProgressBorderStyleEnum.BORDERAROUND
-                    oGraphics.DrawRectangle(New Pen(colIndicator), oRect)
+                    oGraphics.DrawRectangle(oIndicatorPen, oRect)
                     Dim oNewRect As New Rectangle(oRect.Left + 3, oRect.Top + 3, oRect.Width - 5, oRect.Height - 5)
-                    oGraphics.FillRectangle(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillRectangle(oIndicatorBrush, oNewRect)
                 Case ProgressBorderStyleEnum.SOLIDBIGGER
-                    oGraphics.FillRectangle(New SolidBrush(colIndicator), oRect)
+                    oGraphics.FillRectangle(oIndicatorBrush, oRect)
                 Case ProgressBorderStyleEnum.SOLIDSMALLER
                     Dim oNewRect As New Rectangle(oRect.Left + 5, oRect.Top + 5, oRect.Width - 9, oRect.Height - 9)
-                    oGraphics.FillRectangle(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillRectangle(oIndicatorBrush, oNewRect)
             End Select
+            oIndicatorBrush.Dispose()
+            oIndicatorPen.Dispose()
         End If
     End Sub
 
@@ -445,20 +456,23 @@ Public Class EnhancedProgressbar
         If Not IsNothing(imgPoint) AndAlso oProgressType = ProgressTypeEnum.GRAPHIC Then
             oGraphics.DrawImage(imgPoint, oRect)
         Else
+            Dim oIndicatorBrush As New SolidBrush(colIndicator), oIndicatorPen As New Pen(colIndicator)
             Select Case oProgressBorderStyle
                 Case ProgressBorderStyleEnum.SOLIDSAMESIZE
                     Dim oNewRect As New Rectangle(oRect.Left + 3, oRect.Top + 3, oRect.Width - 5, oRect.Height - 5)
-                    oGraphics.FillEllipse(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillEllipse(oIndicatorBrush, oNewRect)
                 Case ProgressBorderStyleEnum.BORDERAROUND
-                    oGraphics.DrawEllipse(New Pen(colIndicator), oRect)
+                    oGraphics.DrawEllipse(oIndicatorPen, oRect)
                     Dim oNewRect As New Rectangle(oRect.Left + 3, oRect.Top + 3, oRect.Width - 6, oRect.Height - 6)
-                    oGraphics.FillEllipse(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillEllipse(oIndicatorBrush, oNewRect)
                 Case ProgressBorderStyleEnum.SOLIDBIGGER
-                    oGraphics.FillEllipse(New SolidBrush(colIndicator), oRect)
+                    oGraphics.FillEllipse(oIndicatorBrush, oRect)
                 Case ProgressBorderStyleEnum.SOLIDSMALLER
                     Dim oNewRect As New Rectangle(oRect.Left + 5, oRect.Top + 5, oRect.Width - 9, oRect.Height - 9)
-                    oGraphics.FillEllipse(New SolidBrush(colIndicator), oNewRect)
+                    oGraphics.FillEllipse(oIndicatorBrush, oNewRect)
             End Select
+            oIndicatorBrush.Dispose()
+            oIndicatorPen.Dispose()
         End If
     End Sub
 
@@ -499,14 +513,14 @@ Public Class EnhancedProgressbar
 
             ' depending on how we are suppose to progress (left to right, right to left, or both),
             ' update the value of intPosition
-            If intPosition = intNumPoints - 1 Then
+            If intPosition >= intNumPoints - 1 Then
                 If oProgressStyle = ProgressMotionEnum.LEFTTORIGHT Then
                     intPosition = 0
                 Else
-                    intPosition -= 1
+                    intPosition = intNumPoints - 2
                     bIncreasing = False
                 End If
-            ElseIf intPosition = 0 And bIncreasing = False Then
+            ElseIf intPosition <= 0 And bIncreasing = False Then
                 ' if right to left or bounce then
                 If oProgressStyle = ProgressMotionEnum.RIGHTTOLEFT Then
                     intPosition = intNumPoints - 1
