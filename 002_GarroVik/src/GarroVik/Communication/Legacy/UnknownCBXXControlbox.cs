@@ -321,6 +321,7 @@ namespace GarroVik.Communication.Legacy
             int iWritten = 0;
             foreach (byte bData in aWriteData)
             {
+                if (iWritten >= iBytesToWrite) break;
                 SCommunicationError oError = WriteEEPROMSingleByte(lAddress + iWritten, bData);
                 if (oError.IsError) return oError;
                 iWritten++;
