@@ -823,6 +823,7 @@ Namespace GarroVik.Communication
             'Send data byte by byte to control device.
             For Each btSendByte As Byte In aWriteData
 
+                If iNumberOfBytesProcessed >= iBytesToWrite Then Exit For
                 lEepromaddress = lAddress + iNumberOfBytesProcessed
                 ' Stops at the first failing byte. Bytes written before it stay written.
                 oReturnError = WriteEEPROMSingleByte(lEepromaddress, btSendByte)
@@ -1180,8 +1181,8 @@ Namespace GarroVik.Communication
             Dim aWriteBuffer(1) As Byte
             Dim aReadBuffer(0) As Byte
 
-            ' CByte accepts only 0 to 255 here. A larger address raises OverflowException.
-            aWriteBuffer(0) = CByte(lngEepromaddress)
+            ' Only the lower byte of the address is sent.
+            aWriteBuffer(0) = CByte(lngEepromaddress And &HFF)
             aWriteBuffer(1) = &HFF
 
             oReturnError = TransferRawPacket(aWriteBuffer, 2, aReadBuffer, 1)
@@ -1213,7 +1214,7 @@ Namespace GarroVik.Communication
             Dim aReadBuffer(1) As Byte
 
             'Write EEPROM address and value on bus.
-            aWriteBuffer(0) = CByte(lngEepromaddress)
+            aWriteBuffer(0) = CByte(lngEepromaddress And &HFF)
             aWriteBuffer(1) = btData
 
             'Send buffer on bus. Receive feedback on bus.
