@@ -396,10 +396,11 @@ namespace GarroVik.Communication.Base.BL {
                 return oERRComState;
             }
 
-            // Decoding goes ahead on any non-empty reply. A reply shorter than the offsets read
-            // below surfaces as an exception from indexing or from the conversion helper.
+            // Decoding goes ahead on any non-empty reply but the one-byte error reply. A reply
+            // shorter than the offsets read below surfaces as an exception from indexing or from
+            // the conversion helper.
             if (recv_bytes > 0
-                || (recv_bytes == CMD_BOOTLOADER_ERROR.Length
+                && !(recv_bytes == CMD_BOOTLOADER_ERROR.Length
                     && Tools.ConvertByteArray2Int(aDataRecvTmp, 0, recv_bytes, false, false) == Tools.ConvertByteArray2Int(CMD_BOOTLOADER_ERROR, 0, CMD_BOOTLOADER_ERROR.Length, false, false))) {
                 oBootloaderInfo.SWVersion = new Version(aDataRecvTmp[0], aDataRecvTmp[1], 0);
                 // From bootloader 1.3.0, bytes 2..3 hold the MCU model as one big-endian value.
@@ -761,16 +762,6 @@ namespace GarroVik.Communication.Base.BL {
 
             byte[] barr_dataRecvTmp = new byte[CMD_BOOTLOADER_WRITE_PAGE.Length];
 
-            // An iLength of 0 means everything from the start offset up to, but not including, the
-            // last page of the image.
-            if (iLength == 0) {
-                iLength = btarFlashData.Length - iStartOffset - iPageSize;
-            }
-
-            // The page total is rounded for the progress display only, so 1536 bytes with 512-byte
-            // pages gives 3.
-            int i_totalPages = (int)Math.Round((double)(iLength) / iPageSize);
-
             int iOffsetError = iStartOffset % iPageSize;
 
             if (iOffsetError != 0) {
@@ -780,6 +771,16 @@ namespace GarroVik.Communication.Base.BL {
                     iStartOffset = 0;
                 }
             }
+
+            // An iLength of 0 means everything from the page-aligned start offset up to, but not
+            // including, the last page of the image.
+            if (iLength == 0) {
+                iLength = btarFlashData.Length - iStartOffset - iPageSize;
+            }
+
+            // The page total is rounded for the progress display only, so 1536 bytes with 512-byte
+            // pages gives 3.
+            int i_totalPages = (int)Math.Round((double)(iLength) / iPageSize);
 
             int iOffsetCnt = 0;
 
