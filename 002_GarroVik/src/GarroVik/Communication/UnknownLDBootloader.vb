@@ -337,8 +337,9 @@ Namespace GarroVik.Communication
             If oError.IsError Then
                 Return oError
             Else
-                ' Any non-empty reply is parsed; a short reply is not rejected at this point.
-                If (iBytesReceived > 0) Or (iBytesReceived = CMD_BOOTLOADER_ERROR.Length AndAlso _
+                ' Any non-empty reply but the one-byte error is parsed; a short reply is not
+                ' rejected at this point.
+                If (iBytesReceived > 0) AndAlso Not (iBytesReceived = CMD_BOOTLOADER_ERROR.Length AndAlso _
                         ConvertByteArray2Int(aDataReceived, 0, iBytesReceived) = ConvertByteArray2Int(CMD_BOOTLOADER_ERROR, 0, CMD_BOOTLOADER_ERROR.Length)) Then
                     oBootloaderInfo.SWVersion = New Version(aDataReceived(0), aDataReceived(1), 0)
                     ' From 1.3.0 on, the model is a 2-byte value at offset 2; older bootloaders
@@ -626,15 +627,6 @@ Namespace GarroVik.Communication
 
             Dim dtStart As DateTime = DateTime.Now
             btarDataReceived = New Byte(CMD_BOOTLOADER_WRITE_PAGE.Length - 1) {}
-            If iLength = 0 Then
-                ' A length of 0 means up to the end of the image less one page; the inclusive loop
-                ' bound below still reaches that last full page.
-                iLength = btarFlashData.Length - startOffsetToIterate - iPageSize
-            End If
-            ' Used only for the progress percentage. CInt rounds to the nearest whole number, and
-            ' 3840 / 256 gives 15 while the loop can send 16 pages, so 100% can appear before the
-            ' last page is acknowledged.
-            iPagesToRead = CInt(iLength / iPageSize)
             ' The start is rounded down to a page boundary because TransferData rejects an offset
             ' that is not a multiple of the page size with InvalidDataSize. iPageSize must be
             ' nonzero, since Mod by zero throws.
@@ -646,6 +638,15 @@ Namespace GarroVik.Communication
                     startOffsetToIterate = 0
                 End If
             End If
+            If iLength = 0 Then
+                ' A length of 0 means from the aligned start up to the end of the image less one
+                ' page; the inclusive loop bound below still reaches that last full page.
+                iLength = btarFlashData.Length - startOffsetToIterate - iPageSize
+            End If
+            ' Used only for the progress percentage. CInt rounds to the nearest whole number, and
+            ' 3840 / 256 gives 15 while the loop can send 16 pages, so 100% can appear before the
+            ' last page is acknowledged.
+            iPagesToRead = CInt(iLength / iPageSize)
             Dim iOffsetFromStart As Integer = 0
             Dim iPagesCounteredFully As Integer = 0
             ' Pages are written at every page boundary from the aligned start up to and including
