@@ -340,8 +340,8 @@ namespace GarroVik.Communication.UART.BL
             ShowAndLogDebugMessage($"Timings W: {iWriteTimeout} R:{iReadTimeout}",
                                    EDebugLevel.INFORMATION);
 
-            Serial.ReadTimeout = iWriteTimeout;
-            Serial.WriteTimeout = iReadTimeout;
+            Serial.ReadTimeout = iReadTimeout;
+            Serial.WriteTimeout = iWriteTimeout;
 
             // Stores the computed times for later use: TransferFlashPackage115KBPageSize sleeps
             // for iTimeoutWrite after every block.
