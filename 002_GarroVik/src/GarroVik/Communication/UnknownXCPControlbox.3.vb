@@ -194,8 +194,8 @@ Namespace Garrovik.Communication
                     New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoKBV2, 1, SMARTneoKBV2.C_CONTROLBOX_KB1_IDENTIFIER, SMARTneoKBV2.C_CONTROLBOX_IDENTIFIER),
                     New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoKBV2, 2, SMARTneoKBV2.C_CONTROLBOX_KB2_IDENTIFIER, SMARTneoKBV2.C_CONTROLBOX_IDENTIFIER)}},
                 {enInternalProductVariant.COMPACT_SINGLE_HALL, New List(Of IControlBox.SDeviceDisplay) From {
-                    New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoV2, 1, SMARTneoSgaV2.C_CONTROLBOX_1_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER),
-                    New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoV2, 2, SMARTneoSgaV2.C_CONTROLBOX_2_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER)}}}
+                    New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoSgaV2, 1, SMARTneoSgaV2.C_CONTROLBOX_1_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER),
+                    New IControlBox.SDeviceDisplay(EnumDevice.SMARTneoSgaV2, 2, SMARTneoSgaV2.C_CONTROLBOX_2_IDENTIFIER, SMARTneoSgaV2.C_CONTROLBOX_IDENTIFIER)}}}
             dicSupportedCBVariantName.Add(enInternalProductType.SMART_NEO_V2, tblDeviceDisplayNames)
 
             tblDeviceDisplayNames = New Dictionary(Of enInternalProductVariant, List(Of IControlBox.SDeviceDisplay)) From {
