@@ -558,9 +558,14 @@ namespace GarroVik.Communication.CAN.Base
                     ShowAndLogDebugMessage("TransferData(): Retry " + (iRetryCounter + 1).ToString(), EDebugLevel.VERBOSE);
                 }
                 // A reply is accepted only when every check passes and the trailing byte equals
-                // the checksum over the preceding bytes. If none passes, the flags of the last
-                // attempt decide the error returned.
-                if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false && (CalculateCheckSum(aReceive, aReceive.Length - 1) == aReceive[aReceive.Length - 1]))
+                // the checksum over the preceding bytes; a checksum mismatch counts as a wrong
+                // packet length. If none passes, the flags of the last attempt decide the error
+                // returned.
+                if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false && (CalculateCheckSum(aReceive, aReceive.Length - 1) != aReceive[aReceive.Length - 1]))
+                {
+                    bErrLoop2 = true;
+                }
+                else if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false)
                 {
                     // CRCCheck(5.): Stimmt die Prüfsumme? Dieser Fall darf nur einmal auftreten, ansonsten wird ein Integritaetsfehler angenommen                            
                     Array.Copy(aReceive, 4, aDataToReceive, 0, aReceive[3]);
@@ -854,13 +859,16 @@ namespace GarroVik.Communication.CAN.Base
                         return new SCommunicationError(ECommunicationError.ErrDeviceRespondedInRangeSameAdress);
                     }
 
-                    // Receive addresses are compared only between entries that are neighbours in
-                    // send-address order.
-                    if (oSlaveAddressBefore.aSlaveAddress[2] == lClassIDSlaveAddressList[i].aSlaveAddress[2] & oSlaveAddressBefore.aSlaveAddress[3] == lClassIDSlaveAddressList[i].aSlaveAddress[3])
+                    // Receive addresses are compared with every earlier entry, because equal
+                    // receive addresses need not be neighbours in send-address order.
+                    for (int j = 0; j < i; j++)
                     {
-                        ShowAndLogDebugMessageStatic("Search4SlavesInternal(): Error occurred: In the Slave list 2 Slaves has the same receive address!", EDebugLevel.ERROR, oSerial);
-                        oResult = EMultiDeviceErrors.DUPLICATE_RX_ADDRESS_ERROR;
-                        return new SCommunicationError(ECommunicationError.ErrDeviceRespondedInRangeSameAdress);
+                        if (lClassIDSlaveAddressList[j].aSlaveAddress[2] == lClassIDSlaveAddressList[i].aSlaveAddress[2] & lClassIDSlaveAddressList[j].aSlaveAddress[3] == lClassIDSlaveAddressList[i].aSlaveAddress[3])
+                        {
+                            ShowAndLogDebugMessageStatic("Search4SlavesInternal(): Error occurred: In the Slave list 2 Slaves has the same receive address!", EDebugLevel.ERROR, oSerial);
+                            oResult = EMultiDeviceErrors.DUPLICATE_RX_ADDRESS_ERROR;
+                            return new SCommunicationError(ECommunicationError.ErrDeviceRespondedInRangeSameAdress);
+                        }
                     }
 
                     oSlaveAddressBefore = lClassIDSlaveAddressList[i];
