@@ -536,7 +536,10 @@ Public Class UnknownXCPOnCANControlbox
             End If
 
             ' Check Checksums here (CRCOUT 1) for interconnected char devices, gapless but no one-packet transmission
-            If (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) AndAlso (ControlBoxXCP.CalculateCheckSum(aRawAnswer, aRawAnswer.Length - 1) = aRawAnswer(aRawAnswer.Length - 1)) Then
+            ' A checksum mismatch counts as a wrong announced length.
+            If (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) AndAlso (ControlBoxXCP.CalculateCheckSum(aRawAnswer, aRawAnswer.Length - 1) <> aRawAnswer(aRawAnswer.Length - 1)) Then
+                bReceiveLengthError = True
+            ElseIf (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) Then
                 ' If everything worked fine => accept data
                 Array.Copy(aRawAnswer, 4, aDataToReceive, 0, aRawAnswer(3))
                 ' Removes the 5 framing bytes. For example, 13 raw bytes become 8 data bytes.
@@ -802,13 +805,12 @@ EXIT_LOOP2:
             Else
                 ' After sorting, entries with the same send address sit next to each other, so
                 ' comparing each entry with the previous one finds every duplicate send address.
-                ' Receive addresses are compared only with the neighbouring entry in send-address
-                ' order.
+                ' Receive addresses are compared with every earlier entry.
                 If (sSlaveAddress.aSlaveAddress(0) = aAdressList1.Item(iCnt).aSlaveAddress(0) And sSlaveAddress.aSlaveAddress(1) = aAdressList1.Item(iCnt).aSlaveAddress(1)) Then
                     ShowVerboseDebugMessage("Search4SlavesInternal(): Error occurred: In the Slave list 2 Slaves has the same send address!", -1)
                     oResult = IMultiDeviceControlbox.EnumMultiDeviceError.DUPLICATE_TX_ADDRESS_ERROR
                     Return New SCommunicationError(ECommunicationError.COMMUNICATION_ERROR_WRONG_SEND_ADDRESS)
-                ElseIf (sSlaveAddress.aSlaveAddress(2) = aAdressList1.Item(iCnt).aSlaveAddress(2) And sSlaveAddress.aSlaveAddress(3) = aAdressList1.Item(iCnt).aSlaveAddress(3)) Then
+                ElseIf aAdressList1.GetRange(0, iCnt).Exists(Function(x) x.aSlaveAddress(2) = aAdressList1.Item(iCnt).aSlaveAddress(2) And x.aSlaveAddress(3) = aAdressList1.Item(iCnt).aSlaveAddress(3)) Then
                     ShowVerboseDebugMessage("Search4SlavesInternal(): Error occurred: In the Slave list 2 Slaves has the same receive address!", -1)
                     oResult = IMultiDeviceControlbox.EnumMultiDeviceError.DUPLICATE_RX_ADDRESS_ERROR
                     Return New SCommunicationError(ECommunicationError.COMMUNICATION_ERROR_WRONG_RECEIVE_ADDRESS)
