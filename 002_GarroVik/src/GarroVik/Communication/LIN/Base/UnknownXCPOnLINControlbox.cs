@@ -885,6 +885,10 @@ namespace GarroVik.Communication.LIN.Base
                 {
                     return new SCommunicationError(ECommunicationError.INVALID_SERIAL_IF_RESPONSE, errorTransferCreatedReturnObject.AffectedDataBytesOrElements, sPacketInfo);
                 }
+                else if (iBytesWritten < 0)
+                {
+                    return new SCommunicationError(ECommunicationError.WRITE_FAULT, sPacketInfo);
+                }
                 else
                 {
                     return new SCommunicationError(ECommunicationError.OK, iBytesRead);
@@ -1649,11 +1653,12 @@ namespace GarroVik.Communication.LIN.Base
             byte[] tmpaPacketToSend = aPacketToSend;
             byte[] tmpaPacketToReceive = new byte[iBytesToReceive];
 
-            // The 200 ms wait does not cancel the task. On a timeout the inner transfer keeps
-            // running on the serial port while the caller already has RECEIVE_TIMEOUT, and the out
-            // buffer may be the one allocated here rather than a received packet.
-            if (!Task.Run(() => iRetVal = TransferRawPacketInternal(tmpaPacketToSend, iBytesToSend, out tmpaPacketToReceive, iBytesToReceive)).Wait(TimeSpan.FromMilliseconds(200)))
+            // The 200 ms wait does not cancel the task. On a timeout the inner transfer is still
+            // awaited, so the serial port is free again before RECEIVE_TIMEOUT is returned.
+            Task oTransfer = Task.Run(() => iRetVal = TransferRawPacketInternal(tmpaPacketToSend, iBytesToSend, out tmpaPacketToReceive, iBytesToReceive));
+            if (!oTransfer.Wait(TimeSpan.FromMilliseconds(200)))
             {
+                oTransfer.Wait();
                 iRetVal = new SCommunicationError(ECommunicationError.RECEIVE_TIMEOUT);
             }
             aPacketToSend = tmpaPacketToSend;
@@ -1964,7 +1969,7 @@ namespace GarroVik.Communication.LIN.Base
             try
             {
                 //check if unavoidable threnes ar set, only commit present in own data...
-                if (oFactoryParameter != null || dictMergeFWParam == null || dictMergeFWParam.Count == 0)
+                if (oFactoryParameter != null)
                 {
                     byte[] aDataToSend = new byte[] { };
                     List<string> liTmp = new List<string>();
@@ -2698,6 +2703,10 @@ namespace GarroVik.Communication.LIN.Base
                 {
                     iRetVal = new SCommunicationError(ECommunicationError.RECEIVE_TIMEOUT);
                 }
+            }
+            else
+            {
+                iRetVal = new SCommunicationError(ECommunicationError.WRITE_FAULT);
             }
 
             try
