@@ -322,14 +322,19 @@ namespace GarroVik.Communication.Wrapper.LIN
             // to one must be copied to the other.
             string query = @"SELECT * FROM Win32_SerialPort WHERE PNPDeviceID LIKE '%VID_2E77%' AND PNPDeviceID LIKE '%PID_1337%'";
 
-            ManagementObjectSearcher searcher = new ManagementObjectSearcher("root\\CIMV2", query);
-
-            foreach (ManagementObject obj in searcher.Get())
+            using (ManagementObjectSearcher searcher = new ManagementObjectSearcher("root\\CIMV2", query))
+            using (ManagementObjectCollection results = searcher.Get())
             {
-                String sPort = obj["DeviceID"].ToString();
-                // Drops the first three characters of the DeviceID, for example "COM12" becomes
-                // "USNIFF12". This assumes the id starts with "COM".
-                liSerialPorts.Add(C_PORTNAME_PREFIX + sPort.Remove(0, 3));
+                foreach (ManagementObject obj in results)
+                {
+                    using (obj)
+                    {
+                        String sPort = obj["DeviceID"].ToString();
+                        // Drops the first three characters of the DeviceID, for example "COM12" becomes
+                        // "USNIFF12". This assumes the id starts with "COM".
+                        liSerialPorts.Add(C_PORTNAME_PREFIX + sPort.Remove(0, 3));
+                    }
+                }
             }
 
             return liSerialPorts;
