@@ -173,10 +173,10 @@ namespace GarroVik.Communication.Base.DataTypes
         {
             try
             {
-                // BitConverter.ToString throws on a null RawDataPacket, which a default struct or
-                // a null constructor argument leaves behind; the catch then returns an empty
-                // string.
-                return "ErrorPacket: " + this.PacketType.ToString() + ": " + this.ErrorCode.ToString() + " Data: " + System.BitConverter.ToString(this.RawDataPacket);
+                // A null RawDataPacket, which a default struct or a null constructor argument
+                // leaves behind, is shown as empty data, so the packet type and error code still
+                // appear in the text.
+                return "ErrorPacket: " + this.PacketType.ToString() + ": " + this.ErrorCode.ToString() + " Data: " + System.BitConverter.ToString(this.RawDataPacket ?? new byte[0]);
             }
             catch (System.Exception)
             {
