@@ -424,7 +424,7 @@ Module StartModule
 
                         '########################################################################################################
 
-                    Else
+                    ElseIf intCOMErrorLevel = enCommunicationErrors.OK Then
                         intCOMErrorLevel = enCommunicationErrors.DTSERVER_CONNECTION_ERROR
                     End If
                 End If

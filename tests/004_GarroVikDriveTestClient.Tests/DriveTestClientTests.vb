@@ -35,7 +35,7 @@ Public Class DriveTestClientTests
     <InlineData("/startdtserver", 9)>
     <InlineData("/EXITDTSERVER", 55)>
     <InlineData("/stopmeasurement", 1)>
-    <InlineData("/port=COM1 /drivetestconfig=x.ldt", 52)>
+    <InlineData("/port=COM1 /drivetestconfig=x.ldt", 9)>
     Public Sub ExitCodeWithoutConfigToolOrServer(strArguments As String, iExpected As Integer)
         Assert.Equal(iExpected, RunClient(strBinDir, strArguments))
     End Sub
