@@ -740,8 +740,8 @@ namespace GarroVik.ConfigToolClient
             brunning = oNamedPipeClient.Connect();
 
             // Number of 500 ms attempts, for example 30000 ms gives 60 loops; a timeout under 500
-            // ms gives 500 loops rather than fewer.
-            int iLoops = iTimeout >= iInterval ? iTimeout / iInterval : iInterval;
+            // ms gives one loop.
+            int iLoops = iTimeout >= iInterval ? iTimeout / iInterval : 1;
 
             if (!brunning)
             {
