@@ -480,8 +480,8 @@ namespace GarroVik.ConfigToolClient
                             }
                             else
                             {
-                                // FILE_NOT_FOUND_ERROR is set here, but because brunning stays
-                                // false it is replaced by SERVER_CONNECTION_ERROR below.
+                                // FILE_NOT_FOUND_ERROR is set here and kept below, where
+                                // brunning stays false.
                                 iErrorLevel = EnumCommunicationErrors.FILE_NOT_FOUND_ERROR;
                             }
                         }
@@ -597,7 +597,7 @@ namespace GarroVik.ConfigToolClient
                             UnregisterEvents();
                             oNamedPipeClient.Disconnect();
                         }
-                        else
+                        else if (iErrorLevel == EnumCommunicationErrors.OK)
                             iErrorLevel = EnumCommunicationErrors.SERVER_CONNECTION_ERROR;
                     }
                 }

@@ -26,7 +26,7 @@ namespace GarroVik.ConfigToolClient.Tests
         [InlineData("/startctserver", EnumCommunicationErrors.FILE_NOT_FOUND_ERROR)]
         [InlineData("/restartctserver", EnumCommunicationErrors.FILE_NOT_FOUND_ERROR)]
         [InlineData("/EXITCTSERVER", EnumCommunicationErrors.SERVER_NOT_RUNNING_ERROR)]
-        [InlineData("/importparameterfile=\"c:\\a b.xml\" /port=COM1", EnumCommunicationErrors.SERVER_CONNECTION_ERROR)]
+        [InlineData("/importparameterfile=\"c:\\a b.xml\" /port=COM1", EnumCommunicationErrors.FILE_NOT_FOUND_ERROR)]
         public void ExecuteWithoutConfigToolOrServer(string sCommandLine, EnumCommunicationErrors oExpected)
         {
             Assert.Equal(oExpected, new ClsClientHandler().Execute(sCommandLine));
