@@ -430,4 +430,43 @@ namespace GarroVik.Communication.Tests
             Assert.False(new HSCOV(oPort).EnterBootloader().IsError);
         }
     }
+
+    public class LegacyBoxTests
+    {
+        /// <summary>A CBX box's EEPROM port: every byte write [address][data] is answered 0xFF 0xFF.</summary>
+        private sealed class CbxEepromPort : DummyPortWrapper, IPortWrapper
+        {
+            private readonly Queue<byte> oRx = new Queue<byte>();
+            public readonly List<int> Addresses = new List<int>();
+
+            public new bool IsOpen => true;
+            public new int BytesToRead => this.oRx.Count;
+            public new void DiscardInBuffer() => this.oRx.Clear();
+
+            public new void Write(byte[] buffer, int offset, int count)
+            {
+                this.Addresses.Add(buffer[offset]);
+                this.oRx.Enqueue(0xFF);
+                this.oRx.Enqueue(0xFF);
+            }
+
+            public new int Read(out byte[] buffer, int offset, int count)
+            {
+                buffer = new byte[count];
+                int n = 0;
+                while (n < count && this.oRx.Count > 0) buffer[n++] = this.oRx.Dequeue();
+                return n;
+            }
+        }
+
+        [Fact]
+        public void CbxWriteStopsAtTheByteCount()
+        {
+            CbxEepromPort oPort = new CbxEepromPort();
+            SCommunicationError oError = new Legacy.UnknownCBXXControlbox(oPort).Write(new byte[] { 1, 2, 3, 4 }, 0x10, 2);
+            Assert.False(oError.IsError);
+            Assert.Equal(new[] { 0x10, 0x11 }, oPort.Addresses);
+        }
+    }
+
 }
