@@ -469,4 +469,33 @@ namespace GarroVik.Communication.Tests
         }
     }
 
+    public class LDBootloaderPageTests
+    {
+        /// <summary>An LD bootloader that records the offset of each page written and acknowledges it.</summary>
+        private sealed class RecordingLDBootloader : LDBootloader
+        {
+            public readonly List<int> Pages = new List<int>();
+
+            public RecordingLDBootloader() : base(new DummyPortWrapper()) { }
+
+            internal override SCommunicationError TransferData(EBootloaderCommand oBootloaderCommand, byte[] aDataToSend, int iDataOffsetToSend, int iDataPageSizeOrDataBytesToSend, int iDataPageNumToSend, EEndian oEndian, out byte[] aDataToReceive, int iDataBytesToReceive)
+            {
+                this.Pages.Add(iDataOffsetToSend);
+                aDataToReceive = (byte[])CMD_BOOTLOADER_WRITE_PAGE.Clone();
+                return new SCommunicationError(ECommunicationError.OK, aDataToReceive.Length);
+            }
+        }
+
+        [Fact]
+        public void LengthZeroFromAnUnalignedStartWritesUpToTheLastPage()
+        {
+            // four 256-byte pages, data from offset 300 on: pages 256, 512 and 768 hold data
+            byte[] aImage = new byte[1024];
+            for (int i = 0; i < aImage.Length; i++) aImage[i] = (byte)(i < 300 ? 0xFF : 0x11);
+            RecordingLDBootloader oLD = new RecordingLDBootloader();
+            Assert.False(oLD.WritePages(aImage, EEndian.LittleEndian, 256, 0x10000, 0, 0x10000, 0, new List<Base.BL.DataTypes.SFlashDataRange>(), 300, 0).IsError);
+            Assert.Equal(new[] { 256, 512, 768 }, oLD.Pages);
+        }
+    }
+
 }
