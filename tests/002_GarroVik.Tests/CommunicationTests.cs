@@ -498,4 +498,26 @@ namespace GarroVik.Communication.Tests
         }
     }
 
+    public class CanTransferTests
+    {
+        /// <summary>A CAN box (send address 01 02, receive address 03 04) whose replies carry a wrong checksum.</summary>
+        private sealed class BadChecksumCanBox : CAN.Base.UnknownXCPOnCANControlbox
+        {
+            public BadChecksumCanBox() : base(new DummyPortWrapper(), new byte[] { 1, 2, 3, 4 }) { }
+
+            internal override SCommunicationError TransferRawPacket(byte[] aPacketToSend, int iBytesToSend, out byte[] aPacketToReceive, int iBytesToReceive)
+            {
+                aPacketToReceive = new byte[] { 0x42, 3, 4, 3, 0xAA, 0xBB, 0xCC, 0x00 };
+                aPacketToReceive[7] = (byte)(CalculateCheckSum(aPacketToReceive, 7) + 1);
+                return new SCommunicationError(ECommunicationError.OK, aPacketToReceive.Length);
+            }
+        }
+
+        [Fact]
+        public void ReplyWithAWrongChecksumIsAnError()
+        {
+            SCommunicationError oError = new BadChecksumCanBox().TransferData(new byte[] { 0x01 }, 1, out byte[] aData, 3, 0);
+            Assert.True(oError.IsError);
+        }
+    }
 }
