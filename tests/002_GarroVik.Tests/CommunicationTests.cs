@@ -520,4 +520,16 @@ namespace GarroVik.Communication.Tests
             Assert.True(oError.IsError);
         }
     }
+
+    public class ProductTableTests
+    {
+        [Fact]
+        public void SingleHallAndHomeCareBoxesGetTheirOwnProductInfo()
+        {
+            Dictionary<EDevice, SProduct> dicProducts = ControlBox.GetSupportedProducts();
+            Assert.Contains(EInternalProductVariant.COMPACT_SINGLE_HALL, dicProducts[EDevice.SMARTneoSgaV2].ProductVariants);
+            Assert.DoesNotContain(EInternalProductVariant.COMPACT_SINGLE_HALL, dicProducts[EDevice.SMARTneoV2].ProductVariants);
+            Assert.Equal(EProductLine.HOME_CARE, dicProducts[EDevice.VICI_ABF].ProductLine);
+        }
+    }
 }
