@@ -21,6 +21,7 @@ Public Class clsCSVReaderWriter
         ''' Index of the first cache line that the next save or flush will write.
         ''' </summary>
         Private intLineCounter As Integer = 0
+        Private bWritten As Boolean = False
 #End Region
 
 #Region "Constructors"
@@ -172,10 +173,11 @@ Public Class clsCSVReaderWriter
         ''' </summary>
         ''' <remarks>This method will not move internal counters.</remarks>
         Private Sub saveFile()
-            ' When Append is False, the file is replaced by the lines written in this call. When
-            ' it is True, the lines go to the end of the file. A missing file is created either
-            ' way.
-            Dim sw As New StreamWriter(FilePath, Append)
+            ' When Append is False, the first save of this instance replaces the file and later
+            ' saves go to its end. When it is True, the lines go to the end of the file. A missing
+            ' file is created either way.
+            Using sw As New StreamWriter(FilePath, Append OrElse bWritten)
+            bWritten = True
             For Count As Integer = LineCounter To Cache.Count - 1
                 sw.WriteLine(Cache(Count))
             Next
@@ -183,6 +185,7 @@ Public Class clsCSVReaderWriter
             ' The counter moves past the last line written, so the next save starts after it.
             LineCounter = Cache.Count
             sw.Close()
+            End Using
         End Sub
 
         ''' <summary>
@@ -195,7 +198,8 @@ Public Class clsCSVReaderWriter
             Try
                 ' The write starts at LineCounter, so lines already saved before that index are
                 ' not written again.
-                Dim sw As New StreamWriter(FilePath, Append)
+                Using sw As New StreamWriter(FilePath, Append OrElse bWritten)
+                bWritten = True
                 For Count As Integer = LineCounter To Cache.Count - 1
                     sw.WriteLine(Cache(Count))
                 Next
@@ -204,6 +208,7 @@ Public Class clsCSVReaderWriter
                 Cache.Clear()
                 LineCounter = 0
                 sw.Close()
+                End Using
                 bResult = True
 
             Catch ex As Exception
