@@ -40,6 +40,21 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub CsvWithoutAppendReplacesTheFileOnceAndKeepsEachLineSaved()
+        Dim strFile = TempFile(".csv")
+        File.WriteAllText(strFile, "old" & vbCrLf)
+        Dim oCSV As New clsCSVReaderWriter(strFile)
+        oCSV.write("a")
+        oCSV.write("b")
+        oCSV.addToCache("c")
+        oCSV.flush()
+        oCSV.addToCache("d")
+        oCSV.flush()
+        Assert.Equal({"a", "b", "c", "d"}, File.ReadAllLines(strFile))
+        File.Delete(strFile)
+    End Sub
+
+    <Fact>
     Public Sub Crc16VariantsGiveTheirCheckValues()
         Assert.Equal(&H29B1, clsCRC.calcChksumCRC16(CheckBytes))
         Assert.Equal(&H29B1, clsCRC.calculateCRC16CCITT1021(CheckBytes, CheckBytes.Length))
