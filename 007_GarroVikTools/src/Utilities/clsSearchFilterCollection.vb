@@ -191,7 +191,7 @@ Public Class clsSearchFilterCollection
 
     Public ReadOnly Property IsReadOnly() As Boolean Implements IList.IsReadOnly
         Get
-            Return True
+            Return oIBaseList Is Nothing OrElse oIBaseList.IsReadOnly
         End Get
     End Property
 
@@ -229,7 +229,12 @@ Public Class clsSearchFilterCollection
 
 
     Public Function Add(ByVal oValue As Object) As Integer Implements IList.Add
-        Return BaseList.Add(oValue)
+        Dim intIndex As Integer = BaseList.Add(oValue)
+        ' While filtered, BaseList is the filtered list, so the item goes to the wrapped list too.
+        If bIsFiltered Then
+            oIBaseList.Add(oValue)
+        End If
+        Return intIndex
     End Function
 
     ''' <summary>
