@@ -64,6 +64,8 @@ namespace GarroVik.Tools2.DateTimeParser
                 .Select(word => replacements.Any(r => r.Item1 == word)
                     ? replacements.First(r => r.Item1 == word).Item2
                     : word));
+            // A trailing AM/PM word belongs to the time, so it is joined to it with a space.
+            input = System.Text.RegularExpressions.Regex.Replace(input, "@(AM|PM)$", " $1", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
 
             // 18 date formats times 17 time formats give 306 patterns, rebuilt on every call.
             string[] comboFormats = dateFormats.SelectMany(x => timeFormats.Select(y => x + separator + y)).ToArray();
