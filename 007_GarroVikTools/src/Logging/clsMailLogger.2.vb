@@ -133,13 +133,13 @@ Public Class clsMailLogger
 	''' </summary>
 	Protected Sub doLogNormal(ByVal log As ILog)
 
-		Dim mail As New MailMessage
+		Using mail As New MailMessage
 		mail.From = New MailAddress(strFrom)
 		mail.To.Add(Recipient)
 		mail.Subject = String.Format("Log Notification - {0},  Type:{1} Status:{2}", log.Application, log.LogType.ToString(), log.Status.ToString())
 		mail.Body = log.ToString()
 
-		Dim sClient As New SmtpClient(strServer, Port)
+		Using sClient As New SmtpClient(strServer, Port)
 		Dim cred As New System.Net.NetworkCredential(AuthUser, AuthPassword)
 
 		' Credentials are always sent explicitly, even when AuthUser and AuthPassword are empty.
@@ -147,6 +147,8 @@ Public Class clsMailLogger
 		sClient.Credentials = cred
 
 		sClient.Send(mail)
+		End Using
+		End Using
 
 	End Sub
 
