@@ -306,7 +306,7 @@ Public Class EnhancedFileChooseDialog
         If String.Compare(Path.GetPathRoot(baseLocation), Path.GetPathRoot(targetLocation), True) <> 0 Then Return targetLocation
 
         ' If the base and target is identical return '.'
-        If String.Compare(baseLocation, targetLocation, True) = 0 Then Return "."
+        If String.Compare(baseLocation.TrimEnd("\"c), targetLocation.TrimEnd("\"c), True) = 0 Then Return "."
 
         ' Start with an empty path
         Dim relativePath As String = "."
