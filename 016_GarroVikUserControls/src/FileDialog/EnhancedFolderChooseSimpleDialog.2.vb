@@ -237,7 +237,7 @@ Partial Public Class EnhancedFolderChooseSimpleDialog
         End If
 
         If Not Path.IsPathRooted(baseLocation) Then
-            Return baseLocation
+            Return targetLocation
         End If
 
         If Not Path.IsPathRooted(targetLocation) Then
@@ -250,9 +250,8 @@ Partial Public Class EnhancedFolderChooseSimpleDialog
             Return targetLocation
         End If
 
-        ' Case-insensitive, and only exact text matches count, so "C:\a" and "C:\a\" do not match
-        ' here.
-        If String.Compare(baseLocation, targetLocation, True) = 0 Then
+        ' Case-insensitive, and a trailing "\" does not count, so "C:\a" and "C:\a\" match here.
+        If String.Compare(baseLocation.TrimEnd("\"c), targetLocation.TrimEnd("\"c), True) = 0 Then
             Return "."
         End If
 
