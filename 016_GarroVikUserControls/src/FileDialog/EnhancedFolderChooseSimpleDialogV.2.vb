@@ -231,7 +231,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
     ' throw away relative parts
 
     If Not IO.Path.IsPathRooted(baseLocation) Then
-      Return baseLocation
+      Return targetLocation
     End If
 
     If Not IO.Path.IsPathRooted(targetLocation) Then
@@ -257,7 +257,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
     ' first let's get the same path segments at the
     ' beginning of both paths
 
-    If (String.Compare(baseLocation, targetLocation, True) = 0) Then
+    If (String.Compare(baseLocation.TrimEnd("\"c), targetLocation.TrimEnd("\"c), True) = 0) Then
       ' both on the same location
       Return "."
     End If
