@@ -308,7 +308,7 @@ Namespace FileDialog
             End If
 
             If Not Path.IsPathRooted(baseLocation) Then
-                Return baseLocation
+                Return targetLocation
             End If
 
             If Not Path.IsPathRooted(targetLocation) Then
@@ -321,7 +321,7 @@ Namespace FileDialog
                 Return targetLocation
             End If
 
-            If String.Compare(baseLocation, targetLocation, True) = 0 Then
+            If String.Compare(baseLocation.TrimEnd("\"c), targetLocation.TrimEnd("\"c), True) = 0 Then
                 Return "."
             End If
 
