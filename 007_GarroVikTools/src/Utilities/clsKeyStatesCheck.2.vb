@@ -48,8 +48,8 @@ Public Class clsKeyStatesCheck
 
     Public Shared Function getLockState(ByVal oControlkey As System.Windows.Forms.Keys) As enLightState
         Update()
-        ' Only a byte of exactly 1 reads as On, since the low bit marks the toggle.
-        Dim getKeyState As enLightState = IIf(keyState(oControlkey) = 1, enLightState.On, enLightState.Off)
+        ' Only the low bit, which marks the toggle, is tested, so a held lock key still reads On.
+        Dim getKeyState As enLightState = IIf((keyState(oControlkey) And 1) = 1, enLightState.On, enLightState.Off)
         Return getKeyState
     End Function
 
