@@ -80,7 +80,7 @@ Public Class clsMethodInvoker
 		Try
 			Dim oMethod As MethodInfo
 			If arTypes Is Nothing OrElse arTypes.Length = 0 Then
-				oMethod = oType.GetMethod(sMethodName)
+				oMethod = oType.GetMethod(sMethodName, Type.EmptyTypes)
 			Else
 				oMethod = oType.GetMethod(sMethodName, arTypes)
 			End If
