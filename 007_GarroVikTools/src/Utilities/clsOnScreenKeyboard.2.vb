@@ -30,8 +30,13 @@ Public Class clsOnScreenKeyboard
 
     Public Shared Sub show()
 
-        ' Only the first call starts the process; later calls just show it again and reposition
-        ' it.
+        If oOskProcess IsNot Nothing AndAlso oOskProcess.HasExited Then
+            oOskProcess.Dispose()
+            oOskProcess = Nothing
+        End If
+
+        ' Only the first call, or a call after osk was closed, starts the process; later calls
+        ' just show it again and reposition it.
         If oOskProcess Is Nothing Then
 
             oOskProcess = New Process
