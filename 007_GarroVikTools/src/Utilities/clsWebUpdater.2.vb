@@ -263,6 +263,7 @@ Namespace Utilities
             If Not e.Error Is Nothing Then
                 bAsyncDownloadError = True
             End If
+            If oActualManifestEntry IsNot Nothing Then oActualManifestEntry.IsDownloaded = (e.Error Is Nothing AndAlso Not e.Cancelled)
             If Not dAsynDownloadCompleted Is Nothing Then
                 Dim bAllDownloaded As Boolean = True
                 For Each oManEntry As clsWebUpdater.clsManifestEntry In oManifest.ManifestFileEntries
@@ -317,6 +318,7 @@ Namespace Utilities
                             Dim oUriBuilder As UriBuilder = New UriBuilder(oManEntry.DownloadPath)
 
                             Try
+                                bAsyncDownloadError = False
                                 oWebClient.DownloadFileAsync(oUriBuilder.Uri, strTargetFilename)
                                 While oWebClient.IsBusy
                                     System.Windows.Forms.Application.DoEvents()
