@@ -59,10 +59,14 @@ Public Class clsCloner
         'Neue Objektinstanz holen
         oTarget = oTargetType.Assembly.CreateInstance(oTargetType.FullName)
 
-        Dim colFields() As Reflection.FieldInfo = oSourceType.GetFields( _
+        'Private Felder der Basisklassen werden je Klasse geholt
+        Dim oCurrentType As Type = oSourceType
+        Do While oCurrentType IsNot Nothing
+        Dim colFields() As Reflection.FieldInfo = oCurrentType.GetFields( _
           Reflection.BindingFlags.Instance _
           Or Reflection.BindingFlags.Public _
           Or Reflection.BindingFlags.NonPublic _
+          Or Reflection.BindingFlags.DeclaredOnly _
         )
 
         For Each oField As Reflection.FieldInfo In colFields
@@ -79,6 +83,8 @@ Public Class clsCloner
                 oField.SetValue(oTarget, oValue)
             End If
         Next 'oField
+        oCurrentType = oCurrentType.BaseType
+        Loop
 
         Return oTarget
 
