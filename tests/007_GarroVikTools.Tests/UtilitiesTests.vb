@@ -75,6 +75,14 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub Crc16E5CCTakesEmptyAndLargeData()
+        Assert.Equal(&H1D0FUS, New CRC16CCITT_0xE5CC().ComputeChecksum(New Byte() {}))
+        Dim bytes = Enumerable.Range(0, 70000).Select(Function(i) CByte(i Mod 251)).ToArray()
+        Assert.Equal(New clcCRC16Implementations(clcCRC16Implementations.InitialCrcValue.NonZero1D0F, clcCRC16Implementations.Crc16Mode.CCITT1021).ComputeChecksum(bytes),
+                     New CRC16CCITT_0xE5CC().ComputeChecksum(bytes))
+    End Sub
+
+    <Fact>
     Public Sub MruShowsTheNewestPathFirstWithoutDuplicates()
         Dim oMenu As New Windows.Forms.ToolStripMenuItem("Recent")
         Dim oMRU As New clsMRU(oMenu)
