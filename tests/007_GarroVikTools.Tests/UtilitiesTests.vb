@@ -125,6 +125,12 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub DateTimeParserReadsASpacedAmPmMarker()
+        Assert.Equal(New DateTime(2024, 3, 5, 20, 30, 0), DateTimeParser.ParseCustomDateTime("05.03.2024 8:30 PM").Item2)
+        Assert.Equal(DateTime.Today.AddHours(20).AddMinutes(30), DateTimeParser.ParseCustomDateTime("8:30 PM").Item2)
+    End Sub
+
+    <Fact>
     Public Sub ConvertTurnsBytesIntoHexAndNumbers()
         Dim bytes = clsConvert.convertHexStringToBytes("0aFF12")
         Assert.Equal({CByte(&HA), CByte(&HFF), CByte(&H12)}, bytes)
