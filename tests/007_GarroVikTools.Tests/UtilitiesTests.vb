@@ -237,6 +237,14 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub SingleInstanceMutexCanBeTakenAgainAfterRelease()
+        Assert.True(clsSingleInstanceMutex.setMutex(clsSingleInstanceMutex.enMutexType.LOCAL))
+        clsSingleInstanceMutex.releaseMutex()
+        Assert.True(clsSingleInstanceMutex.setMutex(clsSingleInstanceMutex.enMutexType.LOCAL))
+        clsSingleInstanceMutex.releaseMutex()
+    End Sub
+
+    <Fact>
     Public Sub SettingsAreReadFromAndWrittenToAConfigFile()
         Dim strFile = TempFile(".config")
         File.WriteAllText(strFile,
