@@ -52,6 +52,14 @@ Public Class LoggingTests
     End Sub
 
     <Fact>
+    Public Sub XMLLoggerGivesAnEmptyListForAnUnreadableFile()
+        Dim strFile = TempFile(".xml")
+        File.WriteAllText(strFile, "not xml")
+        Assert.Empty(New clsXMLLogger(strFile).getLogs())
+        File.Delete(strFile)
+    End Sub
+
+    <Fact>
     Public Sub StreamAndConsoleLoggersWriteTheEntryText()
         Dim oWriter As New StringWriter
         Dim oLogger As New clsStreamLogger(oWriter)
