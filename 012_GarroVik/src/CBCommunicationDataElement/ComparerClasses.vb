@@ -94,6 +94,8 @@ Namespace CBCommunicationDataElement
             'X:"31d 20:13:48"
             Dim sXValues() As String = sDataX.Replace(" ", "").Split(C_SUB_DELIM_STRINGS, StringSplitOptions.RemoveEmptyEntries)
             Dim sYValues() As String = sDataY.Replace(" ", "").Split(C_SUB_DELIM_STRINGS, StringSplitOptions.RemoveEmptyEntries)
+            If sXValues.Length = 1 AndAlso sXValues(0).IndexOfAny(":.,".ToCharArray) >= 0 Then sXValues = New String() {"0", sXValues(0)}
+            If sYValues.Length = 1 AndAlso sYValues(0).IndexOfAny(":.,".ToCharArray) >= 0 Then sYValues = New String() {"0", sYValues(0)}
 
             Dim sXNums() As String = Nothing
             Dim sYNums() As String = Nothing
@@ -123,8 +125,12 @@ Namespace CBCommunicationDataElement
                 Return -1
             End If
 
-            If sYNums.Length < 3 Then
+            If sYNums.Length < 3 And sXNums.Length >= 3 Then
                 Return 1
+            End If
+
+            If sXNums.Length < 3 Then
+                Return 0
             End If
             Dim intTmp As Integer = 0
             intTmp = CInt(sXNums(0)).CompareTo(CInt(sYNums(0)))
@@ -134,6 +140,10 @@ Namespace CBCommunicationDataElement
 
             If intTmp = 0 Then
                 intTmp = CInt(sXNums(2)).CompareTo(CInt(sYNums(2)))
+            End If
+
+            If sXValues(0).StartsWith("-") Then
+                intTmp = -intTmp
             End If
 
             Return intTmp
