@@ -437,6 +437,7 @@ Namespace CBCommunicationDataElement
                                             ' Replace swaps every occurrence of this token text,
                                             ' not only this one.
                                             sFormattedData = sFormattedData.Replace(sFormattedData.Substring(intFormatStop, intRangeEnd - intFormatStop + 1), sDataFormat)
+                                            sDataFormat = ""
                                         Else
                                             ' Restart from the saved text so the formula is cut
                                             ' out and evaluated again for the next block.
