@@ -87,6 +87,14 @@ Namespace Comparer
                 oFWComparerResultHashSet.Add(oComparerResultElement)
                 nCounter += 1
             Next
+            ' The groups filled above also hold differences between targets and of dropped targets,
+            ' so the reported groups are built afresh from the source against each kept target.
+            lstComparerPCGroups = New List(Of clsComparerGroup)
+            lstComparerPCGroups = createPCParameterGroupComparer(oComparerCollection, Nothing)
+            Dim oSourceDiffElement As New clsFWRevListElement(SourceFirmware, oComparerCollection, lstComparerPCGroups, oComparerCollection.ComparerCollectionElementList_Src)
+            For Each oKeptElement As clsFWRevListElement In oFWComparerResultHashSet
+                If oKeptElement IsNot firstElement Then oFWRevElementListComparer.Equals1(oSourceDiffElement, oKeptElement)
+            Next
             ' This is assigned after the loop, so the collection gets the groups with every
             ' recorded difference.
             oComparerCollection.ComparerPCGroupsList = lstComparerPCGroups
