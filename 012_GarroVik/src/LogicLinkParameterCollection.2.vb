@@ -167,7 +167,7 @@ Public Class LogicLinkParameterCollection
                     'Error
                     Return iRet
                 Else
-                    oPara.ParameterNotSet = False
+                    oPara.ParameterNotSet = aValue Is Nothing
                     Return 0
                 End If
             End If
@@ -415,7 +415,7 @@ Public Class LogicLinkParameterCollection
             End If
         Next
 
-        For Each llpPara As LogicLinkParameter In Me.liACLParameters
+        For Each llpPara As LogicLinkParameter In If(Me.liACLParameters, New List(Of LogicLinkParameter)())
             If llpPara.GroupID = -1 Then
                 'Root
             Else
