@@ -580,9 +580,11 @@ Public Class LOGICdriveParameter
         ElseIf sNewValue.Length <> 0 Then
             Dim sGroupHex As String
             sGroupHex = Hex(CInt(sNewValue))
-            ' No zero padding is done here, unlike ChangeText. A group value too short to reach
-            ' this parameter's digits leaves combo and text field unchanged; for example, group 5
-            ' with iBitSignificance 4 has one digit but needs two.
+            ' Leading zeros, as in ChangeText, make digits above the group's highest non-zero digit
+            ' read as 0; for example, group 5 with iBitSignificance 4 becomes "05".
+            While sGroupHex.Length < (CInt(iBitSignificance / 4) + DataSize)
+                sGroupHex = sGroupHex.Insert(0, "0")
+            End While
             If sGroupHex.Length >= (CInt(iBitSignificance / 4) + DataSize) Then
                 ' Hex writes no leading zeros. Reversing puts the least significant digit at index
                 ' 0, so Substring counts this parameter's digits from the low end, and the second
@@ -675,9 +677,7 @@ Public Class LOGICdriveParameter
             If bShowGroupElement AndAlso bShowComboBox Then
                 If TextFieldControl.Text.Length < 1 Then Exit Sub
 
-                If Not sComboBoxElement.iValue = CInt(TextFieldControl.Text) Then
-                    CalcGroup(CInt(TextFieldControl.Text))
-                End If
+                CalcGroup(CInt(TextFieldControl.Text))
 
             End If
         Finally
