@@ -254,9 +254,7 @@ Namespace ObjectData
                     ' Empty text leaves the group value untouched, since the CInt below would fail
                     ' on it.
                     If TextFieldControl.Text.Length < 1 Then Return
-                    If oNewIndex.iValue <> CInt(TextFieldControl.Text) Then
-                        CalcGroup(CInt(TextFieldControl.Text))
-                    End If
+                    CalcGroup(CInt(TextFieldControl.Text))
                 End If
 
             Finally
