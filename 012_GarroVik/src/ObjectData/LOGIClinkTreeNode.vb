@@ -551,9 +551,9 @@ Public Class LOGIClinkTreeNode
     End If
     ' Groups without their own parameters get no entry, but their children are still collected.
     If liParameters.Count > 0 Then
-      If dicAllParameters.ContainsKey(sName) Then
+      While dicAllParameters.ContainsKey(sName)
         sName = sName & "_"
-      End If
+      End While
       dicAllParameters.Add(sName, liParameters)
     End If
     If liNodes IsNot Nothing AndAlso liNodes.Count > 0 Then
