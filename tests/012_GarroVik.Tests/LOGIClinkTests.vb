@@ -28,6 +28,14 @@ Public Class LOGIClinkTests
     End Sub
 
     <Fact>
+    Public Sub JsonDescriptionWithoutACLGroupBecomesParameters()
+        Dim oCollection As New LogicLinkParameterCollection(Function(s, d) d, New Version(1, 0))
+        Dim sJSON As String = C_JSON.Substring(0, C_JSON.IndexOf(", {""GroupName"": ""ACL""")) & "]}"
+        Assert.Equal(0, oCollection.CreateParameters(sJSON, Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER))
+        Assert.Equal("MaxSpeed", oCollection.ParameterDictionary(11).ParameterName)
+    End Sub
+
+    <Fact>
     Public Sub ParameterSetSavedAsLLPFileLoadsBack()
         Dim oCollection As New LogicLinkParameterCollection(Function(s, d) d, New Version(1, 2))
         Dim enLayer = Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER
