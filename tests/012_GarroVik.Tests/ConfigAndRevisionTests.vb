@@ -85,6 +85,25 @@ Public Class ConfigAndRevisionTests
         Assert.True(New Comparer.clsFWRevisionListComparer(oSession, oCB, oSource, oSame).doCompare())
     End Sub
 
+    <Fact>
+    Public Sub ListComparerReportsTheSourceAgainstEachKeptRevision()
+        Dim oSession As New clsSessionData()
+        Dim oSpeed As New clsPCParamCommon(10, "Speed") With {.SessionData = oSession}
+        Dim oGroup As New clsPCParameterGroup With {.Groupname = "Drive"}
+        oGroup.PCParameterList = New List(Of clsPCParamCommon) From {oSpeed}
+        Dim oCB As New clsControlbox With {.ID = 1}
+        oCB.setPCParameterGroupList(New List(Of clsPCParameterGroup) From {oGroup})
+        Dim oSource = MakeFirmware(oSession, 1, "1.0.0", New Dictionary(Of clsPCParamCommon, Decimal) From {{oSpeed, 5}})
+        Dim oFaster = MakeFirmware(oSession, 2, "1.1.0", New Dictionary(Of clsPCParamCommon, Decimal) From {{oSpeed, 7}})
+        Dim oFastest = MakeFirmware(oSession, 3, "1.2.0", New Dictionary(Of clsPCParamCommon, Decimal) From {{oSpeed, 9}})
+
+        Dim oComparer As New Comparer.clsFWRevisionListComparer(oSession, oCB, oSource, New List(Of clsFirmware) From {oFaster, oFastest})
+        Assert.False(oComparer.doCompare())
+        Dim oDiff = oComparer.ComparerCollection.ComparerPCGroupsList.Single().PCParameterCommonDiffsList(oSpeed)
+        Assert.Equal(New Decimal() {5, 5}, oDiff.FWParamGenericPC_Src_List.Select(Function(p) p.getParametersetDetail(1).PCValueDec).ToArray())
+        Assert.Equal(New Decimal() {7, 9}, oDiff.FWParamGenericPC_Tgt_List.Select(Function(p) p.getParametersetDetail(1).PCValueDec).ToArray())
+    End Sub
+
     ''' <summary>The parameter-set creator the calling program hands to the converter; no dynamic limits here.</summary>
     Private Class clsTestPSCreator
         Implements IPSCreator
