@@ -32,4 +32,11 @@ Public Class DiagnosisTests
         Assert.IsAssignableFrom(Of ICSVExport)(oEntry)
     End Sub
 
+    <Fact>
+    Public Sub RepeatedPlaceholdersDecodeEachTheirOwnBytes()
+        Dim oElement As New clsCBIDDataElement(Communication.Base.DataTypes.ECBIDData.ControlboxArticlePartNumber, 4, False, True, Nothing, Nothing, "ID: {0+0R2}[[??*10]]-{2+0R2}[[??*10]]")
+        oElement.RawData = New Byte() {65, 66, 67, 68}
+        Assert.Equal("ID: 650660-670680", oElement.FormattedValue)
+    End Sub
+
 End Class
