@@ -39,4 +39,11 @@ Public Class DiagnosisTests
         Assert.Equal("ID: 650660-670680", oElement.FormattedValue)
     End Sub
 
+    <Fact>
+    Public Sub FaultSystemTimesSortByTheirValue()
+        Dim arTimes As String() = {"1 days 03:00:00", "-0d00:00:10", "1 days 02:00:00", "-0d00:00:30"}
+        Array.Sort(arTimes, New clsSystemTimeComparer())
+        Assert.Equal(New String() {"-0d00:00:30", "-0d00:00:10", "1 days 02:00:00", "1 days 03:00:00"}, arTimes)
+    End Sub
+
 End Class
