@@ -36,6 +36,18 @@ Public Class LOGIClinkTests
     End Sub
 
     <Fact>
+    Public Sub EnumFieldKeepsItsAllowedValuesBesideEmptyAllowedFlags()
+        Dim oCollection As New LogicLinkParameterCollection(Function(s, d) d, New Version(1, 0))
+        Dim sJSON As String = C_JSON.Replace("""Type"": ""Numeric range"", ""ActualSizeInBits"": 16", "" &
+            """Type"": ""Numeric flags"", ""AllowedValues"": [{""Value"": 1, ""Name"": ""SPEED_SLOW""}, {""Value"": 2, ""Name"": ""SPEED_FAST""}], ""AllowedFlags"": null, ""ActualSizeInBits"": 16")
+        Assert.Equal(0, oCollection.CreateParameters(sJSON, Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER))
+        Dim oParameter = oCollection.ParameterDictionary(11)
+        Assert.True(oParameter.UseEnum)
+        Assert.False(oParameter.UseEnumFlags)
+        Assert.NotNull(oParameter.LLEnum)
+    End Sub
+
+    <Fact>
     Public Sub ParameterSetSavedAsLLPFileLoadsBack()
         Dim oCollection As New LogicLinkParameterCollection(Function(s, d) d, New Version(1, 2))
         Dim enLayer = Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER
