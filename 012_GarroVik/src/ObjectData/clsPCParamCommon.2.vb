@@ -65,10 +65,10 @@ Namespace ObjectData
 
             ' für korrekte anzeige die hoch 2 und hoch 3 richtig umsetzen
             If strUnit.Contains("2") Then
-               strUnit = strUnit.Replace("2", Chr(178))
+               strUnit = strUnit.Replace("2", ChrW(178))
             End If
             If strUnit.Contains("3") Then
-               strUnit = strUnit.Replace("3", Chr(179))
+               strUnit = strUnit.Replace("3", ChrW(179))
             End If
          End Set
       End Property
