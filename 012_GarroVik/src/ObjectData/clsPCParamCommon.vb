@@ -335,7 +335,7 @@ Public Class clsPCParamCommon
         Return isVisible4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
     End Function
 
-    Private Function isVisible4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
+    Public Function isVisible4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
         Dim oControlbox As clsControlbox = SessionData.getControlbox
         If oControlbox IsNot Nothing Then
             Return isVisible4ControlboxType(oControlbox, oSecurityRole)
@@ -381,7 +381,7 @@ Public Class clsPCParamCommon
         Return isEditable4ControlboxType(oControlbox.DeviceTypeEn, oSecurityRole)
     End Function
 
-    Private Function isEditable4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
+    Public Function isEditable4ControlboxTypeForRole(ByVal oSecurityRole As clsSecurityrole) As Boolean
         Dim oControlbox As clsControlbox = SessionData.getControlbox
         If oControlbox IsNot Nothing Then
             Return isEditable4ControlboxType(oControlbox, oSecurityRole)

@@ -781,7 +781,7 @@ Namespace ObjectData
                 ' firmware-independent rule in PCParamCommon decides. Role IDs match as exact
                 ' strings, so "3, 4" does not match role 4 because of the space.
                 If Not bIsVisible Then
-                    If (Me.IsVisibleOverriden) AndAlso (Array.IndexOf(o.strarSecVisible_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isVisible4ControlboxType) Then
+                    If (Me.IsVisibleOverriden) AndAlso (Array.IndexOf(o.strarSecVisible_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isVisible4ControlboxTypeForRole(oSecurityRole)) Then
                         bIsVisible = True
                     ElseIf Not Me.IsVisibleOverriden Then
                         bIsVisible = PCParamCommon.isParameterFWIndependentVisible4SecurityRole(oSecurityRole)
@@ -838,7 +838,7 @@ Namespace ObjectData
             If (oSecurityRole IsNot Nothing) Then
                 ' Same override pattern as visibility. The LD flag IsAlwaysVisibleAndEditable is
                 ' not consulted for editing.
-                If (Me.IsEditableOverriden) AndAlso (Array.IndexOf(o.strarSecEditable_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isEditable4ControlboxType) Then
+                If (Me.IsEditableOverriden) AndAlso (Array.IndexOf(o.strarSecEditable_Override, oSecurityRole.ID.ToString) > -1) AndAlso (PCParamCommon.isEditable4ControlboxTypeForRole(oSecurityRole)) Then
                     bIsEditable = True
                 ElseIf Not Me.IsEditableOverriden Then
                     bIsEditable = PCParamCommon.isParameterFWIndependentEditable4SecurityRole(oSecurityRole)
