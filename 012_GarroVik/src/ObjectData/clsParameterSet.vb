@@ -69,9 +69,8 @@ Public Class clsParameterSet
         dicFWParameterGenericPC = New Dictionary(Of Integer, clsFirmwareParameterGeneric)
 
         oMetadata = New clsMetadata
-        ' Time of day only, formatted by the current culture, so sets created within the same
-        ' second get the same string.
-        strUnique = Date.Now.ToLongTimeString
+        ' A new GUID string, different for every set.
+        strUnique = Guid.NewGuid().ToString()
 
     End Sub
 
@@ -651,9 +650,9 @@ Public Class clsParameterSet
     End Function
 
     ''' <summary>
-    ''' Only local parameter groups are handled, and complex parameters only one level deep; every
-    ''' parameter ID reached must be present in the FW dictionary, otherwise the indexer throws
-    ''' KeyNotFoundException.
+    ''' Only local parameter groups are handled; nested complex parameters are walked recursively.
+    ''' Every non-complex parameter ID reached must be present in the FW dictionary, otherwise the
+    ''' indexer throws KeyNotFoundException.
     ''' </summary>
     Public Sub recalculateLCL_FWtoPC(ByVal oFW As clsFirmware)
         For Each oFWPG As clsFWParametergroup In oFW.FWParameterGroupListLCL
@@ -667,6 +666,10 @@ Public Class clsParameterSet
                     Next
                 Else
                     For Each oFWComplex As clsFWParamCommon In oFWP.FWParamCommonList
+                        If (oFWComplex.ParameterTypeEn = enParameterDataType.COMPLEX) Then
+                            recalculateParameterListRecursivly(oFWComplex.FWParamCommonList)
+                            Continue For
+                        End If
                         ' process parameter complex parameter value
                         For Each oPSD As clsParameterSetDetail In CType(Me.dicFWParameterGenericFW(oFWComplex.ID).ParameterSetDetailList3D, IEnumerable)
                             ' recalculate value
@@ -675,6 +678,18 @@ Public Class clsParameterSet
                     Next
                 End If
             Next
+        Next
+    End Sub
+
+    Private Sub recalculateParameterListRecursivly(ByVal lstFWParameter As List(Of clsFWParamCommon))
+        For Each oFWP As clsFWParamCommon In lstFWParameter
+            If (oFWP.ParameterTypeEn = enParameterDataType.COMPLEX) Then
+                recalculateParameterListRecursivly(oFWP.FWParamCommonList)
+            Else
+                For Each oPSD As clsParameterSetDetail In CType(Me.dicFWParameterGenericFW(oFWP.ID).ParameterSetDetailList3D, IEnumerable)
+                    oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
+                Next
+            End If
         Next
     End Sub
 
