@@ -302,9 +302,8 @@ Namespace ObjectData
         ''' <remarks></remarks>
         Public Sub New()
             MyBase.New()
-            ' Resolution is one second, so collections created within the same second get the same
-            ' string.
-            strUnique = Date.Now.ToLongTimeString
+            ' A new GUID string, different for every collection.
+            strUnique = Guid.NewGuid().ToString()
             ' Gives the local metadata a value so Metadata is not Nothing for non-FWInterlock
             ' collections built through this constructor.
             oMetadata = New clsMetadata
