@@ -196,10 +196,9 @@ Namespace ObjectData
             End Get
         End Property
         ''' <summary>
-        ''' Set from the clock at construction, to the second and in the current culture's format.
-        ''' Two instances created within the same second get the same value.
+        ''' A new GUID string at construction, different for every instance.
         ''' </summary>
-        Private strUnique As String = Now.ToLongTimeString
+        Private strUnique As String = System.Guid.NewGuid().ToString()
 
         Public ReadOnly Property HasFilepath As Boolean
             Get
