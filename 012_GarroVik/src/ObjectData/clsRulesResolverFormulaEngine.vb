@@ -30,13 +30,17 @@ Namespace ObjectData
                 sResult = Nothing
             End Try
 
-            ' If adapting or calculating failed, the formula is retried unadapted; a second
-            ' failure leaves sResult Nothing.
+            ' If adapting or calculating failed, the formula is retried unadapted; an exception
+            ' there is logged and fails the rule.
             If (sResult Is Nothing) Then
                 Dim myFormula As String = Me.ParsedFormula
                 Try
                     sResult = FormulaEngine.calcFormulaEngine(myFormula)
                 Catch ex As Exception
+                    Tools.Logging.clsHandledExceptionReport.logLog(Of Logging.clsLog)(ex, Tools.Logging.enLogType.Exception, Tools.Logging.enLogStatus.Error)
+                    Me.IsFormulaValid = False
+                    oRulesResult.Result = False
+                    Return False
                 End Try
             End If
 
