@@ -94,10 +94,12 @@ Public Class clsXMLStore
     End Function
 
     ''' <summary>
-    ''' Unlike the other overloads that take a document, this one passes a Nothing document on
-    ''' without falling back to getXMLDocument.
+    ''' A Nothing oXmlDoc is replaced by the document for T from getXMLDocument.
     ''' </summary>
     Public Overrides Function [select](Of T)(ByVal oXmlDoc As System.Xml.XmlDocument) As System.Collections.Generic.List(Of T)
+        If (oXmlDoc Is Nothing) Then
+            oXmlDoc = getXMLDocument(Of T)()
+        End If
         Return XMLHelper.getObjectsFromXml(Of T)(oXmlDoc, "", False)
     End Function
 
