@@ -1131,7 +1131,11 @@ Public Class clsXmlZipFileHandler
         oConfig = New GarroVik.ObjectData.clsConfig
         iError = clsFileTypes.loadZipFileToString(strData, strPath, "info.xml")
         If iError = enCommunicationErrors.OK Then
-            oXmlDocument.LoadXml(strData)
+            Try
+                oXmlDocument.LoadXml(strData)
+            Catch ex As Exception
+                Return enCommunicationErrors.FILE_INCOMPATIBLE_ERROR
+            End Try
 
             Dim HelperStore As clsXMLStore = New clsXMLStore(SessionData, oXmlDocument)
             Dim lstData As List(Of GarroVik.ObjectData.clsConfig) = XmlHelper.getObjectsFromXml(Of GarroVik.ObjectData.clsConfig)(oXmlDocument, "", False)
