@@ -71,4 +71,12 @@ Public Class StoreTests
         Assert.Equal("3.1.0", lstFW.Single().ShortFWRevision)
     End Sub
 
+    <Fact>
+    Public Sub XMLStoreReadsItsOwnDocumentWhenNoneIsGiven()
+        Dim oXml As New XmlDocument
+        oXml.LoadXml("<config>" & clsXmlHelper.getXmlStringFromObject(New clsControlbox With {.ID = 4, .Name = "Desk 4"}) & "</config>")
+        Dim oStore As New clsXMLStore(New clsSessionData(), oXml)
+        Assert.Equal("Desk 4", oStore.select(Of clsControlbox)(CType(Nothing, XmlDocument)).Single().Name)
+    End Sub
+
 End Class
