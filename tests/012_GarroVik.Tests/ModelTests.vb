@@ -88,6 +88,11 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub SessionWithoutControlboxReportsRevisionZero()
+        Assert.Equal("0.0.0", New clsSessionData().RevisionOfActiveFWRevision)
+    End Sub
+
+    <Fact>
     Public Sub RuleResolvesItsFirmwareArgumentPerArrayIndexAndEvaluates()
         Dim oFW As New clsFirmware
         oFW.addFWParameterCommonHT(New clsFWParamCommon With {.ID = 12, .Description = "Speed"})
