@@ -93,6 +93,16 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub ClonedParameterSetKeepsItsOwnMetadata()
+        Dim oPS As New clsParameterSet
+        oPS.Metadata.MetadataList = New List(Of clsMetadataElement) From {New clsMetadataElement With {.MetadataTypeEn = enMetadataType.USER}}
+        Dim oClone = CType(oPS.Clone(), clsParameterSet)
+        oClone.Metadata.clearAllMetadata()
+        Assert.Equal(1, oPS.Metadata.MetadataList.Count)
+        Assert.NotNull(oPS.Metadata.getMetadataElementHT(enMetadataType.USER))
+    End Sub
+
+    <Fact>
     Public Sub RuleResolvesItsFirmwareArgumentPerArrayIndexAndEvaluates()
         Dim oFW As New clsFirmware
         oFW.addFWParameterCommonHT(New clsFWParamCommon With {.ID = 12, .Description = "Speed"})
