@@ -103,6 +103,20 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub UnitExponentsBecomeSuperscripts()
+        Dim oCulture = Thread.CurrentThread.CurrentCulture
+        clsPCParamCommon.bReplaceUnitExponent = True
+        Try
+            ' Also under a culture whose ANSI code page is not Western (Cyrillic, 1251).
+            Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ru-RU")
+            Assert.Equal("m" & ChrW(178) & "/s" & ChrW(179), New clsPCParamCommon With {.Unit = "m^2/s^3"}.Unit)
+        Finally
+            clsPCParamCommon.bReplaceUnitExponent = False
+            Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RuleResolvesItsFirmwareArgumentPerArrayIndexAndEvaluates()
         Dim oFW As New clsFirmware
         oFW.addFWParameterCommonHT(New clsFWParamCommon With {.ID = 12, .Description = "Speed"})
