@@ -79,4 +79,13 @@ Public Class StoreTests
         Assert.Equal("Desk 4", oStore.select(Of clsControlbox)(CType(Nothing, XmlDocument)).Single().Name)
     End Sub
 
+    <Fact>
+    Public Sub XMLStoreReadsBinaryDataOfAComplexObjectBack()
+        Dim oBlock As New clsExtendedParameterBlock With {.ID = 3, .ConfigRevision = "1.0.0", .RawData = New Byte() {1, 2, 3}}
+        Dim oXml As New XmlDocument
+        oXml.LoadXml("<config>" & clsXmlHelper.getXmlStringFromObject(oBlock, Nothing, Nothing, Nothing, True) & "</config>")
+        Dim oStore As New clsXMLStore(New clsSessionData(), oXml)
+        Assert.Equal(New Byte() {1, 2, 3}, oStore.select(Of clsExtendedParameterBlock)(True).Single().RawData)
+    End Sub
+
 End Class
