@@ -103,6 +103,13 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub GroupWithoutMappedParameterIsHidden()
+        Dim oGroup As New clsPCParameterGroup
+        oGroup.addPCParameterCommon(New clsPCParamCommon(5, "Speed"))
+        Assert.False(oGroup.isAnyParameterVisible(New clsFirmware, Nothing))
+    End Sub
+
+    <Fact>
     Public Sub UnitExponentsBecomeSuperscripts()
         Dim oCulture = Thread.CurrentThread.CurrentCulture
         clsPCParamCommon.bReplaceUnitExponent = True
