@@ -110,6 +110,13 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub ParameterKeepsItsNameAfterItIsWrittenToXml()
+        Dim oParam As New clsPCParamCommon(5, "Speed") With {.SessionData = New clsSessionData()}
+        oParam.toXML()
+        Assert.Equal("Speed", oParam.ToString())
+    End Sub
+
+    <Fact>
     Public Sub UnitExponentsBecomeSuperscripts()
         Dim oCulture = Thread.CurrentThread.CurrentCulture
         clsPCParamCommon.bReplaceUnitExponent = True
