@@ -117,6 +117,18 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub CustomerRoleDecidesTheDeviceTypeExclusion()
+        Dim oSession As New clsSessionData()
+        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 4}}
+        oSession.SecurityRoles = New List(Of clsSecurityrole) From {New clsSecurityrole With {.ID = 3}, New clsSecurityrole With {.ID = 7}}
+        oSession.SecurityRole = oSession.SecurityRoles(0)
+        ' Role 7 sees the parameter on every device type, role 3 only on type 99.
+        Dim oParam As New clsPCParamCommon(5, "Speed") With {.SessionData = oSession, .SecVisible = "3,7", .CBType_Visible = "99", .CBType_SecRolesExclude = "7"}
+        Assert.True(oParam.isParameterFWIndependentVisible4Customer(New clsCustomer With {.FK_SecurityRoleID = 7}))
+        Assert.False(oParam.isParameterFWIndependentVisible4Customer(New clsCustomer With {.FK_SecurityRoleID = 3}))
+    End Sub
+
+    <Fact>
     Public Sub UnitExponentsBecomeSuperscripts()
         Dim oCulture = Thread.CurrentThread.CurrentCulture
         clsPCParamCommon.bReplaceUnitExponent = True
