@@ -31,6 +31,7 @@ Namespace ObjectData
         ''' </summary>
         Private dictParameterReference As New Dictionary(Of Integer, LOGICdriveParameter) 'define the output for mapped 1:1 parameter (linq query)
         Private sWriteProtectedToolTipText As String = ""
+        Private oWriteProtectedToolTip As New ToolTip
 
 
         Public Sub New(ByVal iSafe As Integer, ByVal eLanguage As SRG.clsCultureSettings.enLanguage, vVersion As Version, ParameterList As Dictionary(Of Global.GarroVik.Communication.Base.DataTypes.EDevice, MotherParameterSet),
@@ -282,6 +283,7 @@ Namespace ObjectData
             paParameterPanel.BackColor = Color.FromArgb(255, 255, 192)
             paParameterPanel.BorderStyle = BorderStyle.Fixed3D
             paParameterPanel.AutoScroll = True
+            RemoveHandler paParameterPanel.Click, AddressOf paParameterPanel_Click
             AddHandler paParameterPanel.Click, AddressOf paParameterPanel_Click
 
 
@@ -325,6 +327,7 @@ Namespace ObjectData
             Dim iCnt As Integer = 0
             iErrorOffset = -1
             Dim bLockIt As Boolean
+            oWriteProtectedToolTip.RemoveAll()
 
             For Each EachParameter As LOGICdriveParameter In Me
                 bLockIt = False
@@ -491,7 +494,7 @@ Namespace ObjectData
             ' carries the write-protected tooltip.
             If item.WriteProtectionEnum = 0 Then
                 Dim elWriteProtected As New Label
-                Dim toolWriteProtected As New ToolTip
+                Dim toolWriteProtected As ToolTip = oWriteProtectedToolTip
                 pPanel.Controls.Add(elWriteProtected)
                 elWriteProtected.Text = "!"
                 elWriteProtected.ForeColor = Color.Red
