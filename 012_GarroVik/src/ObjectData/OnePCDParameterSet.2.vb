@@ -17,6 +17,7 @@ Namespace ObjectData
         Dim eLanguage As clsCultureSettings.enLanguage = clsCultureSettings.enLanguage.English
         Dim iErrorOffset As Integer = -1
         Private iSafe As Integer
+        Private oWriteProtectedToolTip As New ToolTip
 
         '---------------------------------------------------------construct
         Private inDataSize As Integer
@@ -248,7 +249,7 @@ Namespace ObjectData
             paParameterPanel.BackColor = Drawing.Color.FromArgb(255, 255, 192)
             paParameterPanel.BorderStyle = BorderStyle.Fixed3D
             paParameterPanel.AutoScroll = True
-            ' Each call adds another Click handler to the panel.
+            RemoveHandler paParameterPanel.Click, AddressOf paParameterPanel_Click
             AddHandler paParameterPanel.Click, AddressOf paParameterPanel_Click
 
             '******************************************************************** Drive Caption
@@ -293,6 +294,7 @@ Namespace ObjectData
             Dim iCnt As Integer = 0
             Dim bVisible As Boolean
             iErrorOffset = -1
+            oWriteProtectedToolTip.RemoveAll()
             For Each item In Me
                 bVisible = False
                 If item.Eligibility <= iSafe Then
@@ -359,7 +361,7 @@ Namespace ObjectData
 
             If item.WriteProtectionEnum = EnumWriteProtection.Yes Then
                 Dim lblWriteProtection As New Label
-                Dim tipWriteProtection As New ToolTip
+                Dim tipWriteProtection As ToolTip = oWriteProtectedToolTip
                 pPanel.Controls.Add(lblWriteProtection)
                 lblWriteProtection.Text = "!"
                 lblWriteProtection.ForeColor = Drawing.Color.Red
