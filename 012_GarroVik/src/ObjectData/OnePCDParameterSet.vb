@@ -229,7 +229,7 @@ Namespace ObjectData
                     oListmember.TextFieldControl._InputDataType = ParameterInTerm.eType
                     oListmember.TextFieldControl._MaxValue = ParameterInTerm.iMax
                     oListmember.TextFieldControl._MinValue = ParameterInTerm.iMin
-                    oListmember.TextFieldControl.Text = Math.Min(Math.Max(ParameterInTerm.iMin, ParameterInTerm.iDefaultValue), ParameterInTerm.iDefaultValue) 'set Standard value in text field
+                    oListmember.TextFieldControl.Text = Math.Min(Math.Max(ParameterInTerm.iMin, ParameterInTerm.iDefaultValue), ParameterInTerm.iMax) 'set Standard value in text field
                     If eLanguage = clsCultureSettings.enLanguage.German Then
                         oListmember.TextControl.Text = ParameterInTerm.sTextGerman
                     ElseIf eLanguage = clsCultureSettings.enLanguage.english Then
