@@ -444,11 +444,11 @@ Public Class clsOneMCDParameterSet
                         oListmember.TextFieldControl._MinValue = value.sConvertFunction.Invoke(value.iMin, False)
 
                         _dValue = value.sConvertFunction.Invoke(value.iDefaultValue, False)
-                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, _dValue), _dValue).ToString
+                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, _dValue), oListmember.TextFieldControl._MaxValue).ToString
                     Else
                         oListmember.TextFieldControl._MaxValue = value.iMax
                         oListmember.TextFieldControl._MinValue = value.iMin
-                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, value.iDefaultValue), value.iDefaultValue)
+                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, value.iDefaultValue), oListmember.TextFieldControl._MaxValue)
                     End If
 
                     tfGroupMaster = oListmember.TextFieldControl
@@ -590,14 +590,14 @@ Public Class clsOneMCDParameterSet
                         oListmember.TextFieldControl._MinValue = value.sConvertFunction.Invoke(value.iMin, False)
 
                         _dValue = value.sConvertFunction.Invoke(value.iDefaultValue, False)
-                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, _dValue), _dValue).ToString
+                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, _dValue), oListmember.TextFieldControl._MaxValue).ToString
                         ' The range label shows converted limits when a convert function exists
                         ' and raw limits otherwise.
                         oListmember.BorderControl.Text = "( " & oListmember.TextFieldControl._MinValue.ToString & " - " & oListmember.TextFieldControl._MaxValue.ToString & " )"
                     Else
                         oListmember.TextFieldControl._MaxValue = value.iMax
                         oListmember.TextFieldControl._MinValue = value.iMin
-                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, value.iDefaultValue), value.iDefaultValue)
+                        oListmember.TextFieldControl.Text = Math.Min(Math.Max(oListmember.TextFieldControl._MinValue, value.iDefaultValue), oListmember.TextFieldControl._MaxValue)
                         oListmember.BorderControl.Text = "( " & value.iMin & " - " & value.iMax & " )"
                     End If
 
