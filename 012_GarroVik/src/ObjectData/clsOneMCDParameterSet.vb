@@ -1316,11 +1316,11 @@ Namespace ObjectData
 
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8
-                            ' Bit8 and Bit16 both pass through CShort into an Integer. CShort
-                            ' throws OverflowException outside -32768 to 32767 and rounds halves
+                            ' Bit8 passes through CSByte and Bit16 through CShort into an Integer.
+                            ' Both throw OverflowException outside their range and round halves
                             ' to even, so 2.5 becomes 2 and 3.5 becomes 4. Callers keep only the
                             ' first DataSize bytes, so -2 in a Bit16 field becomes FE FF.
-                            vValues = CShort(iValue)
+                            vValues = CSByte(iValue)
                         Case EnumDataSize.Bit16
                             vValues = CShort(iValue)
                         Case EnumDataSize.Bit32
@@ -1343,10 +1343,10 @@ Namespace ObjectData
                     Dim vValues As UInt32
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8
-                            ' The unsigned path works the same way: CUShort throws outside 0 to
-                            ' 65535, CUInt throws outside the UInt32 range, and only the first
-                            ' DataSize bytes are used.
-                            vValues = CUShort(iValue)
+                            ' The unsigned path works the same way: CByte throws outside 0 to 255,
+                            ' CUShort outside 0 to 65535, CUInt outside the UInt32 range, and only
+                            ' the first DataSize bytes are used.
+                            vValues = CByte(iValue)
                         Case EnumDataSize.Bit16
                             vValues = CUShort(iValue)
                         Case EnumDataSize.Bit32
@@ -1376,9 +1376,7 @@ Namespace ObjectData
 
                     Select Case oItem.DataSize
                         Case EnumDataSize.Bit8
-                            ' A Bit8 field is read as an unsigned byte even for the Integer type.
-                            ' For example, FF reads as 255, not -1.
-                            iValue = CInt(aArray(0))
+                            iValue = If(aArray(0) > 127, CInt(aArray(0)) - 256, CInt(aArray(0)))
                         Case EnumDataSize.Bit16
                             iValue = CInt(BitConverter.ToInt16(aArray, 0))
                         Case EnumDataSize.Bit32
@@ -1448,7 +1446,7 @@ Namespace ObjectData
                         Case EnumDataSize.Bit8
                             iValue = CUShort(sValue)
                         Case EnumDataSize.Bit16
-                            iValue = CUInt(sValue)
+                            iValue = CUShort(sValue)
                         Case EnumDataSize.Bit32
                             If CUInt(sValue) > UInt32.MaxValue Then
                                 Throw New Exception("Unable to Convert Parameter!")
