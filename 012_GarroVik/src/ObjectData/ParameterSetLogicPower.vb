@@ -159,7 +159,7 @@ Namespace ObjectData
             'Zwischen-Einschalt-Zeit
             '-----------------------
             liParameterSet.Add(New sParameterSet("Respawn Time", "Respawn Time", "ms", enInputDataType.DezimalZahl,
-                                                                CInt(Calc1To10(7, True)), 0, CInt(Calc1To10(65535, False)), EnumUserRights.Invisible,
+                                                                CInt(Calc1To10(7, False)), 0, CInt(Calc1To10(65535, False)), EnumUserRights.Invisible,
                                                                 EnumDataSize.Bit16, EnumParameterType.Parameter, EnumVerify.Yes,
                                                                 EnumWriteProtection.No, 18, liVersion.Last, 18,
                                                                 Nothing, False, -1, AddressOf Calc1To10))
@@ -195,13 +195,12 @@ Namespace ObjectData
             ' maximum. Changing either branch therefore moves those limits as well.
             If bConvertBack = True Then
                 ' Divides by ten and rounds half to even, so 7 gives 0.7 and then 1, 25 gives 2.5
-                ' and then 2, and 35 gives 3.5 and then 4. The Respawn Time default of 1 comes
-                ' from this branch with 7.
+                ' and then 2, and 35 gives 3.5 and then 4.
                 Return Math.Round(iValue / 10, MidpointRounding.ToEven)
             Else
-                ' Multiplies by ten with no rounding. The Respawn Time maximum of 655350 is this
-                ' branch applied to the 16-bit ceiling 65535, so that maximum is larger than what
-                ' a Bit16 field holds directly.
+                ' Multiplies by ten with no rounding. The Respawn Time default of 70 is this
+                ' branch applied to 7, and its maximum of 655350 this branch applied to the 16-bit
+                ' ceiling 65535, so that maximum is larger than what a Bit16 field holds directly.
                 Return iValue * 10
             End If
         End Function
