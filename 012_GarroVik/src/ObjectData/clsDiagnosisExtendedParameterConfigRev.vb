@@ -19,7 +19,7 @@ Namespace ObjectData
     ''' holds no data.
     ''' </summary>
     <clsFieldDescriptorFK(clsFieldDescriptorFKAttribute.enScope.ANY,
-    "FK_D_DiagnosisDataID", enTableNames.DiagnosisExtendedParameterConfigRev, clsFieldDescriptorFKAttribute.enRelationType.DefaultRelation, False, "ID")>
+    "FK_D_DiagnosisDataID", enTableNames.DiagnosisData, clsFieldDescriptorFKAttribute.enRelationType.DefaultRelation, False, "ID")>
     Private Shared oDiagnosisDataFileID As Object
 
 #Region "Members"
