@@ -621,10 +621,9 @@ Namespace ObjectData
         If Me.BuildNr >= 0 Then strType += "BuildNr: " & vbTab & vbTab & vbTab & Me.BuildNr & vbNewLine
       Else
         Try
-          ' The customer report shows three firmware fields. If FWRevision has fewer than three
-          ' fields (for example "2.5"), or cannot be parsed, ToString(3) or New Version throws.
-          ' The exception is swallowed and the firmware line is left out.
-          Dim oRev As New Version(FWRevision)
+          ' The customer report shows three firmware fields; missing fields are taken as 0, so
+          ' "2.5" is shown as 2.5.0.
+          Dim oRev As Version = clsConvert.getParsedVersion(FWRevision, 3)
           strType += "Firmware: " + vbTab + vbTab + oRev.ToString(3) + vbNewLine
         Catch ex As Exception
 
