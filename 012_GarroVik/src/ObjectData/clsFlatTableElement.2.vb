@@ -551,9 +551,7 @@ Public Class clsFlatTableElement
     <clsFieldDescriptor("Type", GetType(Char), "S"c, False, enTableNames.BigFlatTable, False)>
     Public Property DatatypeChar As Char
         Get
-            ' chrDatatype starts without a value, so reading this before the first assignment
-            ' throws InvalidOperationException.
-            Return chrDatatype.Value
+            Return chrDatatype.GetValueOrDefault()
 
         End Get
         Set(ByVal value As Char)
@@ -598,9 +596,7 @@ Public Class clsFlatTableElement
             Return oDatatype
         End Get
         Set(ByVal value As enFWParameterType)
-            ' Same ordering as DatatypeChar: the field is set first, then the code is synced. The
-            ' comparisons below read DatatypeChar, so chrDatatype must already hold a value when
-            ' this setter runs.
+            ' Same ordering as DatatypeChar: the field is set first, then the code is synced.
             oDatatype = value
             Select Case value
                 Case enFWParameterType.SIMPLE
@@ -711,9 +707,7 @@ Public Class clsFlatTableElement
     <clsFieldDescriptorUserfriendlyExtended("Bitcount", 8, GetType(Integer), "", "FWParameter type", enDisplayRegion.Right)>
     Public Property Bitcount As Integer
         Get
-            ' intBitcount starts without a value, so reading this before the first assignment
-            ' throws InvalidOperationException.
-            Return intBitcount.Value
+            Return intBitcount.GetValueOrDefault()
         End Get
         Set(ByVal value As Integer)
             intBitcount = value
@@ -724,9 +718,7 @@ Public Class clsFlatTableElement
     <clsFieldDescriptorUserfriendlyExtended("Bitoffset", 9, GetType(Integer), "", "FWParameter type", enDisplayRegion.Right)>
     Public Property Bitoffset As Integer
         Get
-            ' intBitoffset starts without a value, so reading this before the first assignment
-            ' throws InvalidOperationException.
-            Return intBitoffset.Value
+            Return intBitoffset.GetValueOrDefault()
         End Get
         Set(ByVal value As Integer)
             intBitoffset = value
