@@ -256,6 +256,8 @@ Namespace ObjectData
                     ' Only strings that System.Version can parse are kept; anything else resets
                     ' the version to 0.0.0.
                     oParameterVersion = New Version(value)
+                    ' A missing build part is taken as 0.
+                    If oParameterVersion.Build < 0 Then oParameterVersion = New Version(oParameterVersion.Major, oParameterVersion.Minor, 0)
                 Catch ex As Exception
                     oParameterVersion = New Version(0, 0, 0)
                 End Try
