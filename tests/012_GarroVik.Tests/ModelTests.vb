@@ -21,6 +21,26 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub CalculatorWithAFixedMappingTypeScalesThatWay()
+        Dim oCalc As New clsPCFWCalculatorFormulaEngine With {.Scaling = 2, .MappingTypeEnum = enCalcDirection.FW_FROM_PC_PARAMETERS}
+        Assert.Equal("3", oCalc.calculateScaling("12"))
+        oCalc.MappingTypeEnum = enCalcDirection.PC_FROM_FW_PARAMETERS
+        Assert.Equal("48", oCalc.calculateScaling("12"))
+    End Sub
+
+    <Fact>
+    Public Sub BuildListGivesTheClosestBuildAtOrBelowTheRequest()
+        Dim oList As New clsBuildListHelper
+        For Each intBuild In {1, 5, 10}
+            oList.addBuildToSL(New clsPCFWCalculatorFormulaEngine With {.BuildNr = intBuild})
+        Next
+        Assert.Equal(5, oList.getBuild(7).BuildNr)
+        Assert.Equal(10, oList.getBuild(12).BuildNr)
+        ' Below every build the first one is taken.
+        Assert.Equal(1, oList.getBuild(0).BuildNr)
+    End Sub
+
+    <Fact>
     Public Sub FormulaEngineFollowsSpreadsheetRules()
         Dim oEngine = clsFormulaEngine.getInstance()
         Assert.Equal("1", oEngine.calcFormulaEngine("MOD(-5;3)"))
