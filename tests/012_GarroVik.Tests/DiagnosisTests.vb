@@ -46,4 +46,31 @@ Public Class DiagnosisTests
         Assert.Equal(New String() {"-0d00:00:30", "-0d00:00:10", "1 days 02:00:00", "1 days 03:00:00"}, arTimes)
     End Sub
 
+    <Fact>
+    Public Sub RawBytesAndTheCustomerReportReadTheSameEveryTime()
+        Dim oInfo As New clsDiagnosisCBInfoData With {.RawData = New Byte() {1, 255}}
+        Assert.Equal("1 255", oInfo.NonParsedValue)
+        Assert.Equal("1 255", oInfo.NonParsedValue)
+        Dim oFault As New clsDiagnosisFaultsData With {.RawData = New Byte() {7, 0}}
+        Assert.Equal("7 0", oFault.NonParsedValue)
+        Assert.Equal("7 0", oFault.NonParsedValue)
+        ' A two-part firmware revision is shown with three parts.
+        Dim oDiag As New clsDiagnosisDataFile(New clsSessionData()) With {.FWRevision = "3.1"}
+        Assert.Contains("Firmware: " & vbTab & vbTab & "3.1.0", oDiag.ToString(False))
+    End Sub
+
+    <Fact>
+    Public Sub DiagnosisFileKeepsItsExtendedConfigRevisions()
+        Dim oSession As New clsSessionData()
+        Dim oDiag As New clsDiagnosisDataFile(oSession) With {.ID = 1, .FWRevision = "3.1.0"}
+        oDiag.ExtendedParameterConfigRevList = New List(Of clsDiagnosisExtendedParameterConfigRev) From {
+            New clsDiagnosisExtendedParameterConfigRev With {.ID = 1, .FK_DiagnosisDataID = 1, .ConfigRevision = "1.2.3", .BuildNr = 4}}
+        Dim strPath = Path.Combine(Path.GetTempPath(), "garrovik012_" & Guid.NewGuid().ToString("N") & ".ldd")
+        Dim oHandler As New clsXmlZipFileHandler(oSession)
+        Assert.Equal(enCommunicationErrors.OK, oHandler.saveLDDDiagnosisFile(strPath, oDiag))
+        Dim oBack As clsDiagnosisDataFile = Nothing
+        Assert.Equal(enCommunicationErrors.OK, oHandler.loadLDDDiagnosisFile(strPath, oBack))
+        Assert.Equal("1.2.3", oBack.ExtendedParameterConfigRevList.Single().ConfigRevision)
+    End Sub
+
 End Class
