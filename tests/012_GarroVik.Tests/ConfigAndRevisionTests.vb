@@ -8,6 +8,14 @@ Public Class ConfigAndRevisionTests
     Private ReadOnly oHandler As New clsXmlZipFileHandler(New clsSessionData())
 
     <Fact>
+    Public Sub DefinitionsTakeVersionsAndTypesBeforeTheirOtherParts()
+        Dim oDef As New clsLOGICdriveAFParameterDefinition With {.ConfigVersion = "1.4"}
+        Assert.Equal("1.4.0", oDef.ConfigVersion)
+        Dim oElement As New clsFlatTableElement With {.DatatypeEn = enFWParameterType.COMPLEX}
+        Assert.Equal("C"c, oElement.DatatypeChar)
+    End Sub
+
+    <Fact>
     Public Sub ConfigContainerRoundTrip()
         Dim oConfig As New clsConfig With {.ID = 3, .ConfigRevision = "2.1." & Guid.NewGuid().ToString("N").Substring(0, 6), .SourceDB = "Test", .Description = "Config", .CTMinRev = "1.0.0"}
         oConfig.ConfigData = New clsConfigData With {.ParameterConfig = New Byte() {1, 2, 3}, .ParameterHelp = New Byte() {9, 8}}
