@@ -16,6 +16,18 @@ Public Class ConfigAndRevisionTests
     End Sub
 
     <Fact>
+    Public Sub FirmwareRemovesOnlyTheGivenParameterSetCollection()
+        Dim oSession As New clsSessionData()
+        Dim oFW As New clsFirmware With {.ID = 1, .SessionData = oSession}
+        Dim oKeep As New clsParameterSetCollection(oSession)
+        Dim oGone As New clsParameterSetCollection(oSession)
+        oFW.addParameterSetCollection(oKeep)
+        oFW.addParameterSetCollection(oGone)
+        oFW.removeParameterSetCollection(oGone)
+        Assert.Same(oKeep, oFW.ParameterSetCollectionList.Single())
+    End Sub
+
+    <Fact>
     Public Sub ConfigContainerRoundTrip()
         Dim oConfig As New clsConfig With {.ID = 3, .ConfigRevision = "2.1." & Guid.NewGuid().ToString("N").Substring(0, 6), .SourceDB = "Test", .Description = "Config", .CTMinRev = "1.0.0"}
         oConfig.ConfigData = New clsConfigData With {.ParameterConfig = New Byte() {1, 2, 3}, .ParameterHelp = New Byte() {9, 8}}
