@@ -645,6 +645,7 @@ Public Class EnhancedFolderChooseDialog
             'delegate has beend defined, use function to set value
 
             _strFolderPath = _dFolderBrowserDialogDelegate(arFiles)
+            If _strFolderPath <> "" Then Me._strFolderPath = _strFolderPath
 
         Else
             'no function defined, set value directly
