@@ -465,7 +465,7 @@ Public Class EnhancedFileSaveDialog
     Sub chooseFileSave(strInitialDirectory As String)
         If Not _dFileSaveDialogDelegate Is Nothing Then
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke()
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
             ' Created on first use and kept, so FileName and other dialog state carry over between
             ' openings.
