@@ -379,8 +379,8 @@ Public Class EnhancedFileSaveDialogV
         'Each time the user wants to change it.
         If _dFileSaveDialogDelegate IsNot Nothing Then
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke()
-            ' On this path validity is plain file existence; _dCheckValidFile is not consulted.
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            ' On this path a non-empty returned name is valid unless _dCheckValidFile rejects it.
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
             If _frmSaveFileDialog Is Nothing Then
                 ' Created once and reused, so settings such as FileName carry over between calls.
