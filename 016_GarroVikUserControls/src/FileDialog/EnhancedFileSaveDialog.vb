@@ -490,9 +490,10 @@ Public Class EnhancedFileSaveDialog
                     _frmSaveFileDialog.InitialDirectory = _strFolderPath
                 End If
                 Try
-                    ' Only the name part of a valid earlier selection is prefilled; the folder
-                    ' comes from InitialDirectory.
-                    If SelectedFilePath <> "" Then _frmSaveFileDialog.FileName = IO.Path.GetFileName(SelectedFilePath)
+                    ' Only the name part of the earlier selection is prefilled (the stored path,
+                    ' as a button click has cleared the valid flag); the folder comes from
+                    ' InitialDirectory.
+                    If _strSelectedFilePath <> "" Then _frmSaveFileDialog.FileName = IO.Path.GetFileName(_strSelectedFilePath)
                 Catch ex As Exception
 
                 End Try
