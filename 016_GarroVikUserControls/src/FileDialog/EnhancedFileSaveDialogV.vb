@@ -306,8 +306,8 @@ Public Class EnhancedFileSaveDialogV
         End If
         bLock = True
         Try
-            ' Clearing validity first makes SelectedFilePath read empty while the dialog runs, so
-            ' the file-name prefill in chooseFileSave does not apply to button clicks.
+            ' Clearing validity first makes SelectedFilePath read empty while the dialog runs;
+            ' the file-name prefill in chooseFileSave reads the stored path instead.
             _bValidSelection = False
             chooseFileSave()
         Finally
@@ -405,8 +405,8 @@ Public Class EnhancedFileSaveDialogV
                     _frmSaveFileDialog.InitialDirectory = _strFolderPath
                 End If
                 Try
-                    If SelectedFilePath <> "" Then
-                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(SelectedFilePath)
+                    If _strSelectedFilePath <> "" Then
+                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                     End If
                 Catch ex As Exception
                 End Try
