@@ -373,12 +373,13 @@ Namespace FileDialog
                         oFolderSelection.PathType = PathHandler.EPathType.ABSOLUTE
                         oFolderSelection.Path = _frmFolderBrowserDialog.SelectedPath
                     Else
-                        ' A folder that no longer exists is treated like a cancel.
+                        ' A folder that no longer exists clears the path.
                         oFolderSelection.Path = ""
                     End If
                 Else
-                    ' "user cancled file selection"
-                    oFolderSelection.Path = ""
+                    ' "user cancled file selection": the previous selection is kept
+                    refreshValidity()
+                    Exit Sub
                 End If
             End If
             ' An empty result counts as no user choice, so code may set the folder again.
