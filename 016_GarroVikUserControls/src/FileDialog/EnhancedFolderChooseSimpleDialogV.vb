@@ -378,8 +378,8 @@ Public Class EnhancedFolderChooseSimpleDialogV
                 _frmFolderBrowserDialog.SelectedPath = oFolderSelection.AbsolutePath
             End If
 
-            ' Cancelling, or picking a folder that no longer exists, clears the path and discards
-            ' the previous selection.
+            ' Picking a folder that no longer exists clears the path; cancelling keeps the
+            ' previous selection.
             If _frmFolderBrowserDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If My.Computer.FileSystem.DirectoryExists(_frmFolderBrowserDialog.SelectedPath) Then
                     oFolderSelection.PathType = Tools.Utilities.PathHandler.EPathType.ABSOLUTE
@@ -388,10 +388,11 @@ Public Class EnhancedFolderChooseSimpleDialogV
                     oFolderSelection.Path = ""
                 End If
             Else
-                oFolderSelection.Path = ""
+                refreshValidity()
+                Exit Sub
             End If
         End If
-        ' A cancel resets bUserSelected, so CheckAndSetSelectedFolder may overwrite the path
+        ' An empty path resets bUserSelected, so CheckAndSetSelectedFolder may overwrite the path
         ' again.
         bUserSelected = (oFolderSelection.Path <> "")
         refreshValidity()
