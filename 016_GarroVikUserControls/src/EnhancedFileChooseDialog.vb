@@ -343,10 +343,10 @@ Public Class EnhancedFileChooseDialog
     Public Sub doChooseFileOpen(ByVal strInitialDirectory As String)
 
         If _dFileOpenDialogDelegate IsNot Nothing Then
-            ' With a custom dialog, validity is file existence only and _dCheckValidFile is not
-            ' consulted. FileExists returns False for an empty or Nothing result.
+            ' With a custom dialog, validity is file existence and _dCheckValidFile, if set.
+            ' FileExists returns False for an empty or Nothing result.
             _strSelectedFilePath = _dFileOpenDialogDelegate.Invoke
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
 
             If _frmOpenFileDialog Is Nothing Then
