@@ -223,9 +223,9 @@ Public Class EnhancedFileSaveDialogV
     Public Sub doChooseFileSave(ByVal strInitialDirectory As String)
         If _dFileSaveDialogDelegate IsNot Nothing Then
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke()
-            ' With a custom dialog delegate, a selection counts as valid only if the file already
-            ' exists. The check delegate is not consulted on this branch.
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            ' With a custom dialog delegate, a non-empty returned name is valid unless the check
+            ' delegate rejects it.
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
 
         Else
             ' Create the dialog.
