@@ -263,8 +263,8 @@ Public Class EnhancedFileSaveDialog
 
     ' Handles Click on Button btnChooseFile: Call open file dialog and update components
     Private Sub btnChooseFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChooseFile.Click
-        ' Because SelectedFilePath returns "" while this flag is False, a dialog opened from the
-        ' button never pre-fills the previous file name.
+        ' SelectedFilePath returns "" while this flag is False, so the dialog pre-fills the
+        ' previous file name from the stored path.
         _bValidSelection = False    'reset valid selection status
 
         ' Open FileSaveDialong 
@@ -361,8 +361,8 @@ Public Class EnhancedFileSaveDialog
 
                 'or last file name
                 Try
-                    If SelectedFilePath <> "" Then
-                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(SelectedFilePath)
+                    If _strSelectedFilePath <> "" Then
+                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                     End If
                 Catch outvarEx
 
