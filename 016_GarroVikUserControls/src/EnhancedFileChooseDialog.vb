@@ -378,11 +378,11 @@ Public Class EnhancedFileChooseDialog
                         .InitialDirectory = _strFolderPath
                     End If
                     Try
-                        ' The click handler has already cleared _bValidSelection, so with
-                        ' ValidPathRequired True this is "" and no file name is prefilled.
+                        ' The click handler has already cleared _bValidSelection, so the stored
+                        ' path is read, not SelectedFilePath.
                         ' GetFileName can throw on invalid path characters, hence the Try.
-                        If SelectedFilePath <> "" Then
-                            .FileName = System.IO.Path.GetFileName(SelectedFilePath)
+                        If _strSelectedFilePath <> "" Then
+                            .FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                         End If
                     Catch ex As Exception
                     End Try
