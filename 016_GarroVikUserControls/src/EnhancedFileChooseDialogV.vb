@@ -478,11 +478,11 @@ Public Class EnhancedFileChooseDialogV
 
                 'Check for a valid current File
                 Try
-                    ' SelectedFilePath is empty for an invalid selection when a valid path is
-                    ' required, so the file name is pre-filled only for an accepted path. The Try
-                    ' absorbs exceptions from paths with invalid characters.
-                    If Not (SelectedFilePath = "") Then
-                        _frmOpenFileDialog.FileName = System.IO.Path.GetFileName(SelectedFilePath).ToString
+                    ' The click handler has already cleared the valid flag, so the stored path
+                    ' is read, not SelectedFilePath. The Try absorbs exceptions from paths with
+                    ' invalid characters.
+                    If Not (_strSelectedFilePath = "") Then
+                        _frmOpenFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath).ToString
                     End If
                 Catch ex As Exception
 
