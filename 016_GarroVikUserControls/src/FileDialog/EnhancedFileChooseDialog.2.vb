@@ -230,6 +230,7 @@ Public Class EnhancedFileChooseDialog
                 If _dCheckValidFile IsNot Nothing Then
                     If _dCheckValidFile.Invoke(value) Then
                         _strSelectedFilePath = convertPathToRelativePath(value, True)
+                        _bValidSelection = True
                     End If
                 Else
                     ' checkValidFilepath also stores its result in _bValidSelection.
@@ -529,10 +530,10 @@ Public Class EnhancedFileChooseDialog
 
     Public Sub chooseFileOpen(strInitialDirectory As String)
         If _dFileOpenDialogDelegate IsNot Nothing Then
-            ' With a custom open delegate, validity is only File.Exists on the converted path;
-            ' _dCheckValidFile is not consulted here.
+            ' With a custom open delegate, validity is File.Exists on the converted path and
+            ' _dCheckValidFile, if set.
             _strSelectedFilePath = convertPathToRelativePath(_dFileOpenDialogDelegate.Invoke(), True)
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
             ' The dialog is created on first use and reused; FileName is cleared each time so an
             ' old name never carries over.
