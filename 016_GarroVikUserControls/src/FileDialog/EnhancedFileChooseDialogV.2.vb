@@ -229,14 +229,15 @@ Namespace FileDialog
                         If _dCheckValidFile.Invoke(strPath) = True Then
                             ' Folder is allowed
                             _strSelectedFilePath = convertPathToRelativePath(strPath, True)
+                            _bValidSelection = True
                         End If
                     ElseIf checkValidFilepath(strPath) Then
                         _strSelectedFilePath = convertPathToRelativePath(strPath, True)
                     ElseIf Not ValidPathRequired Then
                         _strSelectedFilePath = convertPathToRelativePath(strPath, True)
                     End If
-                    ' Of the branches above, only checkValidFilepath updates _bValidSelection.
-                    ' After the delegate or not-required branches, the flag and the raised event
+                    ' checkValidFilepath and an accepting delegate update _bValidSelection. After a
+                    ' rejecting delegate or the not-required branch, the flag and the raised event
                     ' keep their previous value.
                     rememberPath(_strSelectedFilePath)
                     refreshValidity()
@@ -557,10 +558,10 @@ Namespace FileDialog
         End Sub
         Public Sub chooseFileOpen(ByVal strInitialDirectory As String)
             If IsNothing(_dFileOpenDialogDelegate) = False Then
-                ' With a custom dialog delegate, validity means only that the file exists.
-                ' _dCheckValidFile is not consulted here.
+                ' With a custom dialog delegate, validity means that the file exists and passes
+                ' _dCheckValidFile, if set.
                 _strSelectedFilePath = convertPathToRelativePath(_dFileOpenDialogDelegate.Invoke(), True)
-                _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+                _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
             Else
                 ' Standard file selection dialog:
                 If IsNothing(_frmOpenFileDialog) Then
