@@ -352,9 +352,9 @@ Public Class EnhancedFileSaveDialog
         If _dFileSaveDialogDelegate IsNot Nothing Then
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke()
 
-            ' With a custom dialog delegate, validity is only FileExists, and _dCheckValidFile is
-            ' not consulted.
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            ' With a custom dialog delegate, a non-empty returned name is valid unless
+            ' _dCheckValidFile rejects it.
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
 
 
