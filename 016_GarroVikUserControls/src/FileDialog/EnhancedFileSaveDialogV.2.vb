@@ -457,9 +457,9 @@ Public Class EnhancedFileSaveDialogV
 
             'Parent handles creating and setting up the file dialog.
             _strSelectedFilePath = _dFileSaveDialogDelegate.Invoke
-            ' In this branch validity is only whether the file already exists; the validation
-            ' callback is not consulted, so a new file name comes back invalid.
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            ' In this branch a non-empty returned name is valid unless the validation callback
+            ' rejects it.
+            _bValidSelection = _strSelectedFilePath <> "" AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
 
         Else
 
