@@ -390,9 +390,9 @@ Public Class EnhancedFileSaveDialog
                 ' Exceptions from Path.GetFileName on bad path characters are ignored, and
                 ' FileName is left as it was.
                 Try
-                    If SelectedFilePath <> "" Then
+                    If _strSelectedFilePath <> "" Then
                         'DefaultFilename
-                        _frmSaveFileDialog.FileName = Path.GetFileName(SelectedFilePath)
+                        _frmSaveFileDialog.FileName = Path.GetFileName(_strSelectedFilePath)
 
                     End If
                 Catch ex As Exception
