@@ -362,8 +362,8 @@ Public Class EnhancedFileSaveDialogV
             _bValidSelection = False
 
             ' Validity is cleared before the dialog opens, so ValidSelection reads False while the
-            ' dialog is showing. It also makes SelectedFilePath return "", so no file name is
-            ' preselected when opened from the button.
+            ' dialog is showing. It also makes SelectedFilePath return "", so the file name is
+            ' preselected from the stored path.
             chooseFileSave()
         Finally
             'unlock the button
@@ -496,10 +496,10 @@ Public Class EnhancedFileSaveDialogV
                 End If
                 'If there is a previous file selected, try and select it
                 Try
-                    If SelectedFilePath <> "" Then
+                    If _strSelectedFilePath <> "" Then
                         ' Only the file name is passed; the folder comes from InitialDirectory
                         ' above.
-                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(SelectedFilePath)
+                        _frmSaveFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                     End If
                 Catch ex As Exception
 
