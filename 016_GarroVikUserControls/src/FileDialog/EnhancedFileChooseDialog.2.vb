@@ -560,7 +560,7 @@ Public Class EnhancedFileChooseDialog
                 Try
                     ' GetFileName can throw on invalid path characters; the dialog then opens
                     ' without a preselected name.
-                    If Me.SelectedFilePath <> "" Then _frmOpenFileDialog.FileName = System.IO.Path.GetFileName(Me.SelectedFilePath)
+                    If _strSelectedFilePath <> "" Then _frmOpenFileDialog.FileName = System.IO.Path.GetFileName(_strSelectedFilePath)
                 Catch ex As Exception
                     'do nothing
                 End Try
