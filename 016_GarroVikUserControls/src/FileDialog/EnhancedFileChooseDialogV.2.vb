@@ -589,11 +589,10 @@ Namespace FileDialog
                         _frmOpenFileDialog.InitialDirectory = _strFolderPath
                     End If
                     Try
-                        ' When this runs from the button, _bValidSelection has just been cleared.
-                        ' With ValidPathRequired True, this getter then returns "" and no file
-                        ' name is pre-filled.
-                        If SelectedFilePath <> "" Then
-                            _frmOpenFileDialog.FileName = Path.GetFileName(SelectedFilePath).ToString
+                        ' When this runs from the button, _bValidSelection has just been cleared,
+                        ' so the stored path is read, not SelectedFilePath.
+                        If _strSelectedFilePath <> "" Then
+                            _frmOpenFileDialog.FileName = Path.GetFileName(_strSelectedFilePath).ToString
                         End If
                     Catch ex As Exception
                     End Try
