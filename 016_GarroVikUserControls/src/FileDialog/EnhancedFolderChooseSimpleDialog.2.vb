@@ -446,13 +446,17 @@ Partial Public Class EnhancedFolderChooseSimpleDialog
             _frmFolderBrowserDialog.RootFolder = System.Environment.SpecialFolder.Desktop
             _frmFolderBrowserDialog.SelectedPath = _strFolderPath
 
-            ' On cancel strFolderPath stays "", which fails the check below.
+            ' On cancel strFolderPath stays "", and the previous selection is kept below.
             If _frmFolderBrowserDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 strFolderPath = _frmFolderBrowserDialog.SelectedPath
             End If
             'convert to relative path if wanting to store
             _strFolderPath = convertPathToRelativePath(_frmFolderBrowserDialog.SelectedPath, True)
         End If 'check delegate
+        If strFolderPath = "" Then
+            refreshValidity()
+            Exit Sub
+        End If
         If checkValidFilepath(strFolderPath) Then
             _strFolderPath = convertPathToRelativePath(strFolderPath, True) 'set just valid files while choosing crap will just fail
             bUserSelected = True
