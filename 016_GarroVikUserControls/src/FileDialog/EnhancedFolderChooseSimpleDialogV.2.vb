@@ -458,7 +458,11 @@ Public Class EnhancedFolderChooseSimpleDialogV
       'Set internalFolderPath as convertPathToRelativePath of checkbox flag is set
       Me._strFolderPath = convertPathToRelativePath(Me._frmFolderBrowserDialog.SelectedPath, True)
     End If
-
+    ' Cancelled: the previous selection is kept.
+    If strFile = "" Then
+      refreshValidity()
+      Exit Sub
+    End If
 
     ' This check must come before refreshValidity, because it sets the validity flag that the icon
     ' and the event report.
