@@ -94,7 +94,8 @@ Public Class clsDrawRectangle
         Dim newRectangle As New clsDrawRectangle With {
             .Rectangle = Me.Rectangle,
             .DrawAText = Me.DrawAText,
-            .DrawTextString = Me.DrawTextString
+            .DrawTextString = Me.DrawTextString,
+            .DrawTextFont = Me.DrawTextFont
         }
         FillDrawObjectFields(newRectangle)
         Return newRectangle
@@ -119,6 +120,7 @@ Public Class clsDrawRectangle
             }
             g.DrawString(Me.DrawTextString, Me.DrawTextFont, oBrush, CInt(rectNormalized.X + (rectNormalized.Width / 2)), CInt(rectNormalized.Y + (rectNormalized.Height / 2)), sf)
             oBrush.Dispose()
+            sf.Dispose()
         End If
         drawingOutlinePen.Dispose()
     End Sub
