@@ -350,6 +350,8 @@ namespace GarroVik.UserControls2
 			{
 				retGraph.DrawString(this.Text, this.Font, foreBrush, iTextStartHorizontal, iTextStartVertical, StringFormat.GenericDefault);
 			}
+			foreBrush.Dispose();
+			backBrush.Dispose();
 		}
 		#endregion
 		#region OnPaintBackground - gradient drawing
@@ -407,17 +409,16 @@ namespace GarroVik.UserControls2
 					{
 						LeftGradientRect = DrawRect;
 						// Each half gets an integer half of the width, e.g. width 200 gives 0..99
-						// and 100..199.
+						// and 100..199; the right half takes an odd pixel (width 201: 100..200).
 						LeftGradientRect.Width = DrawRect.Width / 2;
 						RightGradientRect = LeftGradientRect;
 						RightGradientRect.X = DrawRect.Width / 2;
-						RightGradientRect.Width = DrawRect.Width / 2;
+						RightGradientRect.Width = DrawRect.Width - DrawRect.Width / 2;
 						RightGradientRectFill = RightGradientRect;
-						// The right half's brush starts one pixel further left and is one pixel
-						// wider than the area it fills. This shifts its ramp by that pixel against
-						// the fill.
+						// The right half's brush spans one pixel beyond each side of the area it
+						// fills, so edge pixels fall inside the gradient and not its tiled repeat.
 						RightGradientRectFill.X--;
-						RightGradientRectFill.Width++;
+						RightGradientRectFill.Width += 2;
 						// The right half runs from colour two to colour one, mirroring the left
 						// half. Colour one sits at both outer edges and colour two meets in the
 						// middle.
@@ -436,11 +437,11 @@ namespace GarroVik.UserControls2
 						LeftGradientRect.Height = DrawRect.Height / 2;
 						RightGradientRect = LeftGradientRect;
 						RightGradientRect.Y = DrawRect.Height / 2;
-						RightGradientRect.Height = DrawRect.Height / 2;
+						RightGradientRect.Height = DrawRect.Height - DrawRect.Height / 2;
 						// Same one-pixel widening as the horizontal case, along the y axis.
 						RightGradientRectFill = RightGradientRect;
 						RightGradientRectFill.Y--;
-						RightGradientRectFill.Height++;
+						RightGradientRectFill.Height += 2;
 						using (LinearGradientBrush brush = new LinearGradientBrush(LeftGradientRect, this._GradientColorOne, this._GradientColorTwo, LinearGradientMode.Vertical))
 						{
 							retGraph.FillRectangle(brush, LeftGradientRect);
