@@ -128,6 +128,11 @@ Public Class DrawingAreaTests
         Assert.Equal(200, oRect.Right)
         oArea.MoveSelectedObjects(DrawArea.EnMoveDirection.Left, 30)
         Assert.Equal(120, oRect.Left)
+        ' A step past the left or top border stops at the border.
+        oArea.MoveSelectedObjects(DrawArea.EnMoveDirection.Left, 500)
+        Assert.Equal(0, oRect.Left)
+        oArea.MoveSelectedObjects(DrawArea.EnMoveDirection.Up, 500)
+        Assert.Equal(0, oRect.Top)
     End Sub
 
 End Class
