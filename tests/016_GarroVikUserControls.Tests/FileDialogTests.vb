@@ -83,6 +83,28 @@ Public Class FileDialogTests
     End Sub
 
     <Fact>
+    Public Sub SaveChooserTakesNewNameFromDialogDelegate()
+        Dim sNew As String = Path.Combine(sDir, "export.lpt")
+        Dim d As New EnhancedFileSaveDialog(Function() sNew, Nothing)
+        d.chooseFileSave()
+        Assert.True(d.ValidSelection)
+        Assert.Equal(sNew, d.SelectedFilePath)
+    End Sub
+
+    <Fact>
+    Public Sub FolderListChooserKeepsFolderFromBrowseDelegate()
+        Dim d As New EnhancedFolderChooseDialog(AddressOf PickFolder, Nothing)
+        d.chooseFolder()
+        Assert.True(d.ValidSelection)
+        Assert.Equal(sDir, d.SelectedBaseFolder)
+    End Sub
+
+    Private Function PickFolder(ByRef arFiles() As FileInfo) As String
+        arFiles = New DirectoryInfo(sDir).GetFiles()
+        Return sDir
+    End Function
+
+    <Fact>
     Public Sub FilterStringListsEachTypeAndAllFiles()
         Dim oBuilder As New GarroVik.UserControls.FileDialogFilterBuilder(New GarroVik.Tools2.UserControls.FilterInfo("Parameter files", "*.lpt", " zip "))
         oBuilder.addAllFileTypes("All files")
