@@ -463,7 +463,7 @@ namespace GarroVik.UserControls2
 						LeftGradientRect.Width = DrawRect.Width / 2;
 						RightGradientRect = LeftGradientRect;
 						RightGradientRect.X = DrawRect.Width / 2;
-						RightGradientRect.Width = DrawRect.Width / 2;
+						RightGradientRect.Width = DrawRect.Width - DrawRect.Width / 2;
 						using (LinearGradientBrush brush = new LinearGradientBrush(LeftGradientRect, this._GradientColorOne, this._GradientColorTwo, LinearGradientMode.Horizontal))
 						{
 							retGraph.FillRectangle(brush, LeftGradientRect);
@@ -479,7 +479,7 @@ namespace GarroVik.UserControls2
 						LeftGradientRect.Height = DrawRect.Height / 2;
 						RightGradientRect = LeftGradientRect;
 						RightGradientRect.Y = DrawRect.Height / 2;
-						RightGradientRect.Height = DrawRect.Height / 2;
+						RightGradientRect.Height = DrawRect.Height - DrawRect.Height / 2;
 						using (LinearGradientBrush brush = new LinearGradientBrush(LeftGradientRect, this._GradientColorOne, this._GradientColorTwo, LinearGradientMode.Vertical))
 						{
 							retGraph.FillRectangle(brush, LeftGradientRect);
