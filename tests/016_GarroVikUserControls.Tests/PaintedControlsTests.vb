@@ -69,4 +69,19 @@ Public Class PaintedControlsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ProgressbarInGraphicModeWithoutImagesMarksThePosition()
+        Using f As New Form()
+            Dim pb As New EnhancedProgressbar() With {.Size = New Size(200, 20), ._IndicatorColor = Color.Orange, ._BackPointColor = Color.White,
+                ._ProgressType = EnhancedProgressbar.ProgressTypeEnum.GRAPHIC}
+            f.Controls.Add(pb)
+            f.Show()
+            Render(pb).Dispose()
+            pb._Position = 2
+            Using bmp As Bitmap = Render(pb)
+                Assert.True(Near(bmp.GetPixel(8 + 2 * 22 + 9, 10), Color.Orange), bmp.GetPixel(8 + 2 * 22 + 9, 10).ToString)
+            End Using
+        End Using
+    End Sub
+
 End Class
