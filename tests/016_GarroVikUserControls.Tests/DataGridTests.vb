@@ -55,6 +55,41 @@ Public Class DataGridTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Feeds cell mouse presses to the grid as the window would.
+    ''' </summary>
+    Private Class ClickGrid
+        Inherits Grid
+
+        Public Sub Press(ByVal iColumn As Integer, ByVal iRow As Integer, ByVal x As Integer, ByVal y As Integer)
+            OnCellMouseDown(New DataGridViewCellMouseEventArgs(iColumn, iRow, x, y, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub OnlyTheIconOfAGroupRowTogglesIt()
+        Using f As New Form() With {.Size = New Size(500, 300)}
+            Dim g As New ClickGrid() With {.AllowUserToAddRows = False, .Dock = DockStyle.Fill}
+            f.Controls.Add(g)
+            g.Columns.Add("Group", "Group")
+            g.Columns.Add("Name", "Name")
+            g.addDataRow(New Object() {"Motor", "M10"})
+            g.addDataRow(New Object() {"Motor", "M9"})
+            g.setGroupColumn(0)
+            g.Sort(g.Columns(1), ListSortDirection.Ascending)
+            f.Show()
+            Dim oRow As EnhancedDataGridViewRow = CType(g.Rows(0), EnhancedDataGridViewRow)
+            Assert.True(oRow.IsGroupRow)
+            Dim iY As Integer = g.GetRowDisplayRectangle(0, False).Height - 12
+
+            ' The same spot in the second column is no icon.
+            g.Press(1, 0, 8, iY)
+            Assert.False(oRow.Group.Collapsed)
+            g.Press(0, 0, 8, iY)
+            Assert.True(oRow.Group.Collapsed)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub BoundTableGivesColumnsAndRows()
         Using f As New Form()
