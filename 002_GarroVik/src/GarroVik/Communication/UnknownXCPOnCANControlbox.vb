@@ -537,15 +537,17 @@ Public Class UnknownXCPOnCANControlbox
 
             ' Check Checksums here (CRCOUT 1) for interconnected char devices, gapless but no one-packet transmission
             ' A checksum mismatch counts as a wrong announced length.
-            If (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) AndAlso (ControlBoxXCP.CalculateCheckSum(aRawAnswer, aRawAnswer.Length - 1) <> aRawAnswer(aRawAnswer.Length - 1)) Then
-                bReceiveLengthError = True
-            ElseIf (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) Then
-                ' If everything worked fine => accept data
-                Array.Copy(aRawAnswer, 4, aDataToReceive, 0, aRawAnswer(3))
-                ' Removes the 5 framing bytes. For example, 13 raw bytes become 8 data bytes.
-                ' aDataToReceive must hold at least aRawAnswer(3) bytes.
-                iDataBytesReceived = iDataBytesReceived - 5 ' cut of header (3 bytes) and checksum + SOF
-                Exit For
+            If (bSignError = False) And (bReceiveLengthError = False) And (bDataLengthError = False) And (bReceiveAdresssError = False) Then
+                If ControlBoxXCP.CalculateCheckSum(aRawAnswer, aRawAnswer.Length - 1) <> aRawAnswer(aRawAnswer.Length - 1) Then
+                    bReceiveLengthError = True
+                Else
+                    ' If everything worked fine => accept data
+                    Array.Copy(aRawAnswer, 4, aDataToReceive, 0, aRawAnswer(3))
+                    ' Removes the 5 framing bytes. For example, 13 raw bytes become 8 data bytes.
+                    ' aDataToReceive must hold at least aRawAnswer(3) bytes.
+                    iDataBytesReceived = iDataBytesReceived - 5 ' cut of header (3 bytes) and checksum + SOF
+                    Exit For
+                End If
             End If
 
 

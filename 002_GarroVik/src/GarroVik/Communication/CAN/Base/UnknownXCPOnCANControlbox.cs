@@ -561,18 +561,21 @@ namespace GarroVik.Communication.CAN.Base
                 // the checksum over the preceding bytes; a checksum mismatch counts as a wrong
                 // packet length. If none passes, the flags of the last attempt decide the error
                 // returned.
-                if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false && (CalculateCheckSum(aReceive, aReceive.Length - 1) != aReceive[aReceive.Length - 1]))
+                if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false)
                 {
-                    bErrLoop2 = true;
-                }
-                else if (bErrPacketFormat == false && bErrLoop2 == false && bErrLoop1 == false && bErrTargetAddress == false)
-                {
-                    // CRCCheck(5.): Stimmt die Prüfsumme? Dieser Fall darf nur einmal auftreten, ansonsten wird ein Integritaetsfehler angenommen                            
-                    Array.Copy(aReceive, 4, aDataToReceive, 0, aReceive[3]);
-                    // Removes the 5 framing bytes, so the OK result reports the data byte count
-                    // only.
-                    iBytesReceived -= 5;
-                    break;
+                    if (CalculateCheckSum(aReceive, aReceive.Length - 1) != aReceive[aReceive.Length - 1])
+                    {
+                        bErrLoop2 = true;
+                    }
+                    else
+                    {
+                        // CRCCheck(5.): Stimmt die Prüfsumme? Dieser Fall darf nur einmal auftreten, ansonsten wird ein Integritaetsfehler angenommen                            
+                        Array.Copy(aReceive, 4, aDataToReceive, 0, aReceive[3]);
+                        // Removes the 5 framing bytes, so the OK result reports the data byte count
+                        // only.
+                        iBytesReceived -= 5;
+                        break;
+                    }
                 }
             }
 
