@@ -40,11 +40,6 @@ Module clsNamedPipeAPIHandler
     <DllImport("kernel32.dll", SetLastError:=True)>
     Public Function WaitNamedPipe(lpNamedPipeName As String, nTimeOut As UInteger) As Boolean
     End Function
-    ' Needed for GetLastError
-    <DllImport("kernel32.dll", SetLastError:=True)>
-    Public Function GetLastError() As UInteger
-
-    End Function
 
 
 End Module
