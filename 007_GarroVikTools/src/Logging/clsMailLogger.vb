@@ -12,13 +12,6 @@ Namespace Logging
 Public Class clsMailLogger
   Inherits clsAbstractLogger
 
-  ''' <summary>
-  ''' ThreadStart takes no argument, so the entry reaches ThreadHandler through this field.
-  ''' </summary>
-  Private oLog As ILog
-  Private ReadOnly _oLogLock As New Object
-  Private ReadOnly _oLogTaken As New AutoResetEvent(False)
-
   Private _blnEmailIncludeScreenshot As Boolean
   Private _strScreenshotFullPath As String
 
@@ -173,24 +166,19 @@ Public Class clsMailLogger
     If UseStandardMailMode Then
       doLogNormal(log)
     Else
-      Dim oThread As New Thread(New ThreadStart(AddressOf Me.ThreadHandler))
+      Dim oThread As New Thread(New ParameterizedThreadStart(AddressOf Me.ThreadHandler))
       ' A background thread does not keep the process alive, so a mail still being sent can be
       ' lost when the application exits.
       oThread.IsBackground = True
       oThread.Name = "SendLoggingMail"
-      SyncLock _oLogLock
-        oLog = log
-        oThread.Start()
-        _oLogTaken.WaitOne()
-      End SyncLock
+      oThread.Start(log)
     End If
 
 
   End Sub
 
-  Private Sub ThreadHandler()
-    Dim oLog As ILog = Me.oLog
-    _oLogTaken.Set()
+  Private Sub ThreadHandler(ByVal entry As Object)
+    Dim oLog As ILog = DirectCast(entry, ILog)
 
     Dim client As New clsSimpleMail.SMTPClient
 
