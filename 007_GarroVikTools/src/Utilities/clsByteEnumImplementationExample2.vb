@@ -109,7 +109,7 @@ Public Class clsComparableEnumBaseType(Of V As IComparable(Of V))
     ''' </summary>
     Public Overloads Function CompareTo(oOther As clsComparableEnumBaseType(Of V)) As Integer
         CompareTo = CompareToKey(oOther.Key)
-        If CompareToKey(oOther.Key) = 0 Then
+        If CompareTo = 0 Then
             CompareTo = CompareToName(oOther.Name)
         End If
     End Function
@@ -354,7 +354,7 @@ Public MustInherit Class clsByteEnumShared(Of V As IComparable(Of Byte))
 
     Public Overloads Function CompareTo(oOther As clsEnumBaseTypeShared(Of Byte, clsByteEnumShared(Of V))) As Integer Implements IComparable(Of clsEnumBaseTypeShared(Of Byte, clsByteEnumShared(Of V))).CompareTo
         CompareTo = CompareToKey(oOther.Key)
-        If CompareToKey(oOther.Key) = 0 Then
+        If CompareTo = 0 Then
             CompareTo = CompareToName(oOther.Name)
         End If
     End Function
