@@ -79,14 +79,15 @@ Public Class EnhancedListBox
             Dim iOld As Integer
 
             Try
+                Dim oDropPos As Point = PointToClient(New Point(e.X, e.Y))
                 ' Moves only when MouseMove recorded a start point and the drop lies more than
                 ' iMinMovePixel (10) away from it on either axis, so a click without real movement
                 ' does not reorder.
                 If Me.oMousePos.X > 0 And Me.oMousePos.Y > 0 And _
-                    (Math.Abs(Me.oMousePos.X - PointToClient(New Point(e.X, e.Y)).X) > Me.iMinMovePixel Or Math.Abs(Me.oMousePos.Y - PointToClient(New Point(e.X, e.Y)).Y) > Me.iMinMovePixel) Then
+                    (Math.Abs(Me.oMousePos.X - oDropPos.X) > Me.iMinMovePixel Or Math.Abs(Me.oMousePos.Y - oDropPos.Y) > Me.iMinMovePixel) Then
                     ' DragEventArgs carries screen coordinates, hence PointToClient. A drop below
                     ' the last item gives -1, which the next test skips.
-                    iNew = Me.IndexFromPoint(PointToClient(New Point(e.X, e.Y)))
+                    iNew = Me.IndexFromPoint(oDropPos)
                     iOld = Me.SelectedIndex
 
                     If iNew >= 0 And iOld >= 0 And Not Me.SelectedItem Is Nothing Then
