@@ -267,8 +267,7 @@ Public Class EnhancedLabel
                     rectangleleft.Width = rectdrawrectangle.Width \ 2
                     rectangleright = rectangleleft
                     rectangleright.X = rectdrawrectangle.Width \ 2
-                    rectangleright.Width = rectdrawrectangle.Width \ 2
-                    If rectdrawrectangle.Width Mod 2 <> 0 Then rectangleright.Width += 1
+                    rectangleright.Width = rectdrawrectangle.Width - rectdrawrectangle.Width \ 2
                     ' The right brush spans one pixel beyond each side of its fill, so edge pixels
                     ' still fall inside the gradient and not its tiled repeat.
                     overlap = rectangleright
