@@ -660,15 +660,7 @@ clsFieldDescriptorCloneElement(True, False)>
                             oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
                         Next
                     Else
-                        For Each oFWPFSub As clsFWParamCommon In oFWPF.FWParamCommonList
-                            If oFWPFSub.ParameterTypeEn = enParameterDataType.COMPLEX Then
-                                Me.recalculateParameterListRecursivly(oFWPFSub.FWParamCommonList)
-                                Continue For
-                            End If
-                            For Each oPSD As clsParameterSetDetail In Me.dicFWParameterGenericFW(oFWPFSub.ID).ParameterSetDetailList3D
-                                oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
-                            Next
-                        Next
+                        Me.recalculateParameterListRecursivly(oFWPF.FWParamCommonList)
                     End If
                 Next
             Next

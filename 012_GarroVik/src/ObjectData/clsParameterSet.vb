@@ -665,17 +665,7 @@ Public Class clsParameterSet
                         oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
                     Next
                 Else
-                    For Each oFWComplex As clsFWParamCommon In oFWP.FWParamCommonList
-                        If (oFWComplex.ParameterTypeEn = enParameterDataType.COMPLEX) Then
-                            recalculateParameterListRecursivly(oFWComplex.FWParamCommonList)
-                            Continue For
-                        End If
-                        ' process parameter complex parameter value
-                        For Each oPSD As clsParameterSetDetail In CType(Me.dicFWParameterGenericFW(oFWComplex.ID).ParameterSetDetailList3D, IEnumerable)
-                            ' recalculate value
-                            oPSD.notifyObserver(enNotifyDirection.FW_VALUE_CHANGED)
-                        Next
-                    Next
+                    recalculateParameterListRecursivly(oFWP.FWParamCommonList)
                 End If
             Next
         Next
