@@ -339,12 +339,7 @@ Namespace ObjectData
       End Property
 
       Public Function isVisible4ControlboxType() As Boolean
-         Dim oCB As clsControlbox = SessionData.getControlbox()
-         If oCB IsNot Nothing Then
-            Return Me.isVisible4ControlboxType(oCB, SessionData.SecurityRole)
-         Else
-            Return True
-         End If
+         Return Me.isVisible4ControlboxType4Role(SessionData.SecurityRole)
       End Function
 
       Private Function isVisible4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -381,12 +376,7 @@ Namespace ObjectData
       Public Function isEditable4ControlboxType() As Boolean
          If SessionData.IsDiagnosticsModeActive = True Then Return False ' könnte man noch entfernen wenn bei diag mode die sec-rolle der diag-mode rolle gesetzt wird
 
-         Dim oCB As clsControlbox = SessionData.getControlbox()
-         If oCB IsNot Nothing Then
-            Return Me.isEditable4ControlboxType(oCB, SessionData.SecurityRole)
-         Else
-            Return True
-         End If
+         Return Me.isEditable4ControlboxType4Role(SessionData.SecurityRole)
       End Function
 
       Private Function isEditable4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean

@@ -323,12 +323,7 @@ Public Class clsPCParamCommon
     Public Function isVisible4ControlboxType() As Boolean
         ' Without a control box in the session, device-type rules do not apply and the result is
         ' True.
-        Dim oControlbox As clsControlbox = SessionData.getControlbox
-        If oControlbox IsNot Nothing Then
-            Return isVisible4ControlboxType(oControlbox, SessionData.SecurityRole)
-        Else
-            Return True
-        End If
+        Return isVisible4ControlboxTypeForRole(SessionData.SecurityRole)
     End Function
 
     Private Function isVisible4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
@@ -369,12 +364,7 @@ Public Class clsPCParamCommon
     Public Function isEditable4ControlboxType() As Boolean
         If SessionData.IsDiagnosticsModeActive Then Return False
 
-        Dim oControlbox As clsControlbox = SessionData.getControlbox
-        If oControlbox IsNot Nothing Then
-            Return isEditable4ControlboxType(oControlbox, SessionData.SecurityRole)
-        Else
-            Return True
-        End If
+        Return isEditable4ControlboxTypeForRole(SessionData.SecurityRole)
     End Function
 
     Private Function isEditable4ControlboxType(ByVal oControlbox As clsControlbox, ByVal oSecurityRole As clsSecurityrole) As Boolean
