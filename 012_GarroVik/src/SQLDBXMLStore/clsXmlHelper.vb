@@ -1169,6 +1169,7 @@ Namespace SQLDBXMLStore
                 nodes = getNodeList(oXmlDoc, strNodename)
             End If
             Dim oEnum As System.Collections.IEnumerator = Nothing
+            Dim strFieldName As String = getFieldName(oProperty)
             Try
                 oEnum = nodes.GetEnumerator
                 Dim oChildEnum As System.Collections.IEnumerator
@@ -1206,8 +1207,8 @@ Namespace SQLDBXMLStore
                             ' The attribute indexer is case-sensitive and gives Nothing for a
                             ' missing attribute, so every node with this name must carry the
                             ' attribute.
-                            oAttr = node.Attributes(getFieldName(oProperty))
-                            If oAttr.Name.ToUpper = getFieldName(oProperty).ToUpper And oAttr.Value.ToUpper = obj.ToString.ToUpper Then
+                            oAttr = node.Attributes(strFieldName)
+                            If oAttr.Name.ToUpper = strFieldName.ToUpper And oAttr.Value.ToUpper = obj.ToString.ToUpper Then
                                 Return node
                             End If
                         End If
