@@ -125,7 +125,7 @@ Public Class EnhancedTabControl
                 Handles Me.Layout
 
         ' Only fixed-size tabs are resized. Other size modes keep their own widths.
-        If bPerformTabLayout AndAlso Me.SizeMode = TabSizeMode.Fixed Then
+        If (bPerformTabLayout OrElse e.AffectedProperty = "Bounds") AndAlso Me.SizeMode = TabSizeMode.Fixed Then
             Try
 
                 ' Splits the control width evenly over the pages, less 2 pixels each: a width of
@@ -135,7 +135,7 @@ Public Class EnhancedTabControl
                 Me.ItemSize = New Size(CInt(Me.Width / Me.Controls.Count - 2), Me.ItemSize.Height)
 
                 ' Cleared so the width is divided only once after each page is added or removed,
-                ' not on every layout.
+                ' or when the control is resized, not on every layout.
                 bPerformTabLayout = False
 
             Catch
@@ -201,6 +201,7 @@ Public Class EnhancedTabControl
 
         graphic.FillRectangle(brush, e.Bounds)
 
+        brush.Dispose()
         brush = New SolidBrush(txtColor)
 
         If Me.Alignment = TabAlignment.Left Or Me.Alignment = TabAlignment.Right Then
@@ -225,6 +226,8 @@ Public Class EnhancedTabControl
             ' side tabs read bottom to top.
             mybitmap.RotateFlip(RotateFlipType.Rotate180FlipNone)
             graphic.DrawImage(mybitmap, New Point(wne_tabControl.GetTabRect(e.Index).X, wne_tabControl.GetTabRect(e.Index).Y))
+            g.Dispose()
+            mybitmap.Dispose()
         Else
             graphic.DrawString(tabText, Me.Font, brush, rectangle, format)
         End If
@@ -275,6 +278,11 @@ Public Class EnhancedTabControl
         Dim solidBrush As SolidBrush = New SolidBrush(Me._NonTabAreaColor)
 
         e.Graphics.FillRegion(solidBrush, tabControlRegion)
+
+        solidBrush.Dispose()
+        tabControlRegion.Dispose()
+        brush.Dispose()
+        format.Dispose()
 
     End Sub
 
