@@ -512,6 +512,7 @@ Imports System.ComponentModel
                 ' In a non-decimal display, Text takes a decimal value and shows it converted. For
                 ' example, Text = "255" in HEXADECIMAL shows FF, or 00FF for USHORT with
                 ' ShowLeadingZeroesForHex.
+                Dim strPreviousDecimalValue As String = Me.strStoredDecimalValue
                 Me.StoredDecimalValue = Value
 
                 Dim strValue As String
@@ -528,6 +529,8 @@ Imports System.ComponentModel
 
                 If isValid(strValue) Then
                     MyBase.Text = strValue
+                Else
+                    Me.StoredDecimalValue = strPreviousDecimalValue
                 End If
             End If
 
@@ -560,13 +563,15 @@ Imports System.ComponentModel
                 End If
             End If
             ' With 16 digits and divider 8, 1010101011110000 gets spaces inserted at 8 and 0. Trim
-            ' drops the leading one, giving 10101010 11110000. The first insert is always at
-            ' Length - 8, whatever the divider. Text shorter than 8 digits gets no spaces.
+            ' drops the leading one, giving 10101010 11110000. The first insert is at Length
+            ' minus the divider. Text no longer than the divider gets no spaces.
             strValue = strValue.PadLeft(intNumberOfDigits, "0"c)
 
-            For i As Integer = strValue.Length - 8 To 0 Step -Me._BinarySpaceCharDividerPosition
-                strValue = strValue.Insert(i, " ")
-            Next
+            If Me._BinarySpaceCharDividerPosition > 0 Then
+                For i As Integer = strValue.Length - Me._BinarySpaceCharDividerPosition To 0 Step -Me._BinarySpaceCharDividerPosition
+                    strValue = strValue.Insert(i, " ")
+                Next
+            End If
             Return strValue.Trim(" "c)
         End If
 
@@ -646,7 +651,7 @@ Imports System.ComponentModel
                         If posSeperator <> -1 And Me._NumericPrecision > -1 Then
                             ' The point is within the number.  Do we have enough
                             ' precision?  Precision is the digits after the point.
-                            bValid = (strValue.Substring(posSeperator).Length <= Me._NumericPrecision + 1)
+                            bValid = bValid AndAlso (strValue.Substring(posSeperator).Length <= Me._NumericPrecision + 1)
                         End If
                     End If
                 Case enInputDataType.SHORT
@@ -966,7 +971,9 @@ Imports System.ComponentModel
 
     Private Sub changeTextSize(ByVal strValue As String)
         ' Wird aufgerufen um die TextGröße zu berechnung, und das Textfeld somit korrekt hoch und wieder zurück zu setzen
-        Dim fTempFont As New Font(MyBase.Font.FontFamily, Me.getFontSize(strValue))
+        Dim sngSize As Single = Me.getFontSize(strValue)
+        If sngSize = MyBase.Font.Size Then Return
+        Dim fTempFont As New Font(MyBase.Font.FontFamily, sngSize)
         MyBase.Font = fTempFont
     End Sub
 
@@ -989,15 +996,20 @@ Imports System.ComponentModel
             ' Schriftgröße, danach wird der Text nochmals gemessen
             ' und seine Breite mit der maximalen Breite verglichen.
             If sngWidth > sngTextWith Then
-                Return fFont.Size
+                Dim sngSize As Single = fFont.Size
+                If fFont IsNot fStandardFont Then fFont.Dispose()
+                Return sngSize
                 ' Der Text ist nicht breiter als die maximal Breite,
                 ' es kann aufgehört werden.
             End If
 
-            fFont = New Font(fFont.FontFamily, CSng(fFont.Size - 0.25))
+            Dim fNextFont As Font = New Font(fFont.FontFamily, CSng(fFont.Size - 0.25))
+            If fFont IsNot fStandardFont Then fFont.Dispose()
+            fFont = fNextFont
 
         Loop While fFont.Size >= sMinFontSize
 
+        If fFont IsNot fStandardFont Then fFont.Dispose()
         Return 5.5
     End Function
 
@@ -1236,6 +1248,7 @@ Imports System.ComponentModel
         ' The available width changed, so the font size is recomputed.
         Me.changeBackColor()
         Me.changeTextSize(Me.Text)
+        MyBase.OnSizeChanged(e)
     End Sub
 
 #End Region
