@@ -75,7 +75,7 @@ Public Class EnhancedToolStripCombobox
             ' Default method keeps that highlight, so this call must come before any fill below.
             e.DrawBackground()
 
-            Dim oFontBrush As Brush = New SolidBrush(MyBase.ForeColor)
+            Dim oFontBrush As Brush = Nothing
             Dim sText As String = ""
             ' Wrapped entries use their own TextColor and the text of their Value. Plain entries
             ' use the control's ForeColor and their own ToString.
@@ -92,6 +92,7 @@ Public Class EnhancedToolStripCombobox
 
                 ' This changes only the text colour. The background is chosen separately below.
                 If HighlightSelectedText Then
+                    oFontBrush.Dispose()
                     oFontBrush = New SolidBrush(oHighlightSelectedTextForeColor)
                 End If
 
@@ -100,9 +101,13 @@ Public Class EnhancedToolStripCombobox
                 ' Any fill must run before DrawString so the text stays on top.
                 Select Case HighlightSelectedTextBackgroundMethod
                     Case EHighlighSelectedTextBackground.None
-                        e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), e.Bounds)
+                        Using oBackBrush As New SolidBrush(Me.BackColor)
+                            e.Graphics.FillRectangle(oBackBrush, e.Bounds)
+                        End Using
                     Case EHighlighSelectedTextBackground.Userdefined
-                        e.Graphics.FillRectangle(New SolidBrush(HighlightSelectedTextBackColor), e.Bounds)
+                        Using oBackBrush As New SolidBrush(HighlightSelectedTextBackColor)
+                            e.Graphics.FillRectangle(oBackBrush, e.Bounds)
+                        End Using
                     Case Else
 
                 End Select
@@ -111,6 +116,7 @@ Public Class EnhancedToolStripCombobox
 
             ' Text is drawn from the top-left corner of the bounds, with no vertical centering.
             e.Graphics.DrawString(sText, Me.Font, oFontBrush, e.Bounds.X, e.Bounds.Y)
+            oFontBrush.Dispose()
 
         End If
 
@@ -221,7 +227,7 @@ Public Class EnhancedToolStripCombobox
     ''' </summary>
     Public Shadows ReadOnly Property ItemsEnhancedToolStripComboboxItem As ComboBox.ObjectCollection
         Get
-            Dim oCollection As New ComboBox.ObjectCollection(MyBase.ComboBox)
+            Dim oCollection As New ComboBox.ObjectCollection(New ComboBox())
             ' The upper bound is Count - 1. With 3 items, the array has indexes 0 to 2. With 0
             ' items, it is empty.
             Dim oComboBoxItems(MyBase.Items.Count - 1) As Object
@@ -241,7 +247,7 @@ Public Class EnhancedToolStripCombobox
     ''' <summary>
     ''' These setters only store values. The list shows the change when it next redraws.
     ''' </summary>
-    <DefaultValue(GetType(EHighlighSelectedTextBackground), "None")>
+    <DefaultValue(GetType(EHighlighSelectedTextBackground), "Default")>
     <Description("Highlight selected text back color method")>
     <Category("UserDefined Settings")>
     Public Property HighlightSelectedTextBackgroundMethod As EHighlighSelectedTextBackground
