@@ -196,7 +196,7 @@ Partial Public Class EnhancedTrackbar
                 Try
                     getTBarValue(CDbl(Me.InnerEnhancedTextbox._StoredDecimalValue))
                 Catch exp As Exception
-                    Me.TrackbarValue = Me.InnerTrackBar.Minimum * CInt(IIf(Me._InvertSlider, -1, 1))
+                    Me.TrackbarValue = CInt(IIf(Me._InvertSlider, Me.InnerTrackBar.Maximum, Me.InnerTrackBar.Minimum))
                 End Try
             End If
         End Set
@@ -220,7 +220,7 @@ Partial Public Class EnhancedTrackbar
                 Try
                     getTBarValue(CDbl(Me.InnerEnhancedTextbox._StoredDecimalValue))
                 Catch exp As Exception
-                    Me.TrackbarValue = Me.InnerTrackBar.Minimum * CInt(IIf(Me._InvertSlider, -1, 1))
+                    Me.TrackbarValue = CInt(IIf(Me._InvertSlider, Me.InnerTrackBar.Maximum, Me.InnerTrackBar.Minimum))
                 End Try
             End If
         End Set
@@ -464,7 +464,7 @@ Partial Public Class EnhancedTrackbar
     ''' </summary>
     ''' <value></value>
     ''' <remarks></remarks>
-    <DefaultValue(GetType(EnhancedLabel.TextDrawModeEnum), "Normal"),
+    <DefaultValue(GetType(EnhancedLabel.TextDrawModeEnum), "Left"),
     DescriptionAttribute("Text Draw Mode"),
     CategoryAttribute("UserDefined Settings")> Property _TextDrawMode() As EnhancedLabel.TextDrawModeEnum
         Get
@@ -827,11 +827,11 @@ Partial Public Class EnhancedTrackbar
                     ' trackbar. With a border they also move inward by the margins.
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + Me.intLableBorderCorrection + Me.Margin.Left, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width / 2) - Me.Margin.Right, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
+                    Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMid.Text, Me.ELabelMid.Font).Width / 2) - Me.Margin.Right, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
                 Else
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width / 2), Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
+                    Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMid.Text, Me.ELabelMid.Font).Width / 2), Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
                 End If
 
             Case EnhancedLabel.TextDrawModeEnum.Left, EnhancedLabel.TextDrawModeEnum.Right
@@ -1287,6 +1287,8 @@ Partial Public Class EnhancedTrackbar
             g.DrawLine(pen, iWidthBeginX + 5, iMiddleY, iWidthEndX - 5, iMiddleY)
             g.FillPolygon(Brushes.Red, blueListPoints.ToArray)
             g.FillPolygon(Brushes.Red, redListPoints.ToArray)
+            pen.Dispose()
+            g.Dispose()
         End If
 
     End Sub
@@ -1352,11 +1354,7 @@ Partial Public Class EnhancedTrackbar
                     dtStartTime = Now
                 End If
             ElseIf bTimerRun Then
-                tTimer.Enabled = False
-                bTimerRun = False
-                tTimer = New Timers.Timer
-                RemoveHandler tTimer.Elapsed, AddressOf OnTimedEvent
-                tTimer = Nothing
+                StopZoomTimer(tTimer)
             End If
         End If
 
@@ -1539,15 +1537,21 @@ Partial Public Class EnhancedTrackbar
                 End If
             End SyncLock
         Else
-            ' Mouse released between ticks: the timer stops itself and the run flag is
+            ' Mouse released between ticks: the UI thread stops the timer and the run flag is
             ' cleared, so the next press at an end starts a new timer.
-            tTimer.Enabled = False
-            bTimerRun = False
-            tTimer = New Timers.Timer
-            RemoveHandler tTimer.Elapsed, AddressOf OnTimedEvent
-            tTimer = Nothing
+            Dim oTimer As Timers.Timer = TryCast(source, Timers.Timer)
+            Me.BeginInvoke(New MethodInvoker(Sub() StopZoomTimer(oTimer)))
         End If
 
+    End Sub
+
+    Private Sub StopZoomTimer(ByVal oTimer As Timers.Timer)
+        If oTimer Is Nothing OrElse tTimer IsNot oTimer Then Return
+        tTimer.Enabled = False
+        bTimerRun = False
+        RemoveHandler tTimer.Elapsed, AddressOf OnTimedEvent
+        tTimer.Dispose()
+        tTimer = Nothing
     End Sub
 
 
@@ -1574,15 +1578,16 @@ Partial Public Class EnhancedTrackbar
         ' Shifts the whole window up by the step and keeps the handle on the new Maximum.
         ' Maximum is raised before Minimum so the new Minimum never lies above the current
         ' Maximum. Example: window 375..425 and step 10 gives 385..435 with value 435.
-        If InnerTrackBar.Maximum + iStepSize < _MaxValue Then
+        Dim iMaxTick As Integer = CInt(CDbl(IIf(Me._InvertSlider, -Me._MinValue, Me._MaxValue)) * (10 ^ Me._NumericPrecision))
+        If InnerTrackBar.Maximum + iStepSize < iMaxTick Then
             InnerTrackBar.Maximum = InnerTrackBar.Maximum + iStepSize
             InnerTrackBar.Value = InnerTrackBar.Maximum
             InnerTrackBar.Minimum = InnerTrackBar.Minimum + iStepSize
         Else
             ' Near the end the shift is cut to the remaining distance, so Maximum lands
-            ' exactly on CInt(_MaxValue) and the window width stays the same.
-            Dim iDeltaToMax As Integer = CInt(_MaxValue - InnerTrackBar.Maximum)
-            InnerTrackBar.Maximum = CInt(_MaxValue)
+            ' exactly on the highest tick of the limits and the window width stays the same.
+            Dim iDeltaToMax As Integer = iMaxTick - InnerTrackBar.Maximum
+            InnerTrackBar.Maximum = iMaxTick
             InnerTrackBar.Value = InnerTrackBar.Maximum
             InnerTrackBar.Minimum = InnerTrackBar.Minimum + iDeltaToMax
         End If
@@ -1595,14 +1600,15 @@ Partial Public Class EnhancedTrackbar
         ChangeStepSize()
         ' Mirror of setMinMaxStepUp: Minimum is lowered first so it never lies below the
         ' current Maximum's partner. The window keeps its width, and the last step stops
-        ' exactly on CInt(_MinValue).
-        If InnerTrackBar.Minimum - iStepSize > _MinValue Then
+        ' exactly on the lowest tick of the limits.
+        Dim iMinTick As Integer = CInt(CDbl(IIf(Me._InvertSlider, -Me._MaxValue, Me._MinValue)) * (10 ^ Me._NumericPrecision))
+        If InnerTrackBar.Minimum - iStepSize > iMinTick Then
             InnerTrackBar.Minimum = InnerTrackBar.Minimum - iStepSize
             InnerTrackBar.Value = InnerTrackBar.Minimum
             InnerTrackBar.Maximum = InnerTrackBar.Maximum - iStepSize
         Else
-            Dim iDeltaToMin As Integer = CInt(InnerTrackBar.Minimum - _MinValue)
-            InnerTrackBar.Minimum = CInt(_MinValue)
+            Dim iDeltaToMin As Integer = InnerTrackBar.Minimum - iMinTick
+            InnerTrackBar.Minimum = iMinTick
             InnerTrackBar.Value = InnerTrackBar.Minimum
             InnerTrackBar.Maximum = InnerTrackBar.Maximum - iDeltaToMin
         End If
@@ -1639,9 +1645,8 @@ Partial Public Class EnhancedTrackbar
         If bPrecisionZoom Then
             bMouseDown = False
             Dim oTrackBar As TrackBar = DirectCast(sender, TrackBar)
-            ' Puts the range back to the rounded value limits when the mouse is released.
-            oTrackBar.Minimum = CInt(_MinValue)
-            oTrackBar.Maximum = CInt(_MaxValue)
+            ' Puts the range and step sizes back to the value limits when the mouse is released.
+            setMinMaxTrackBarLimits(Me._MinValue, Me._MaxValue)
 
         End If
     End Sub
