@@ -519,9 +519,19 @@ Public Class EnhancedFileChooseDialog
         If _dCheckValidFile IsNot Nothing Then
             b = _dCheckValidFile.Invoke(_strSelectedFilePath)
         Else
-            b = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+            b = My.Computer.FileSystem.FileExists(If(ConvertToRelativePath, resolveAgainstBaseFolder(_strSelectedFilePath), _strSelectedFilePath))
         End If
         Return b
+    End Function
+
+    Private Function resolveAgainstBaseFolder(sPath As String) As String
+        If sPath = "" Then Return sPath
+        Try
+            If ConvertToRelativePathBaseFolder <> "" Then Return resolveRelativePath(sPath, ConvertToRelativePathBaseFolder)
+            Return resolveRelativePath(sPath, Application.StartupPath)
+        Catch ex As Exception
+            Return sPath
+        End Try
     End Function
 
     Public Sub chooseFileOpen()
@@ -634,12 +644,13 @@ Public Class EnhancedFileChooseDialog
     End Function
     
     Private Sub cbRelativePath_CheckedChanged(sender As Object, e As EventArgs) Handles cbRelativePath.CheckedChanged
+        Dim strAbsolutePath As String = resolveAgainstBaseFolder(_strSelectedFilePath)
         If ConvertToRelativePath <> cbRelativePath.Checked Then
             ConvertToRelativePath = cbRelativePath.Checked
         End If
-        ' Reassigning runs the setter, which reconverts the path and recomputes validity and the
-        ' displayed text.
-        Me.SelectedFilePath = Me.SelectedFilePath
+        ' Reassigning the stored path, made absolute first, runs the setter, which reconverts the
+        ' path and recomputes validity and the displayed text.
+        Me.SelectedFilePath = strAbsolutePath
     End Sub
 
 End Class
