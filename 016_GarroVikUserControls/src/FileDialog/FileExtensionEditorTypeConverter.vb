@@ -15,6 +15,8 @@ Namespace FileDialog
             Dim result As Boolean
             If destinationType Is GetType(String) Then
                 result = True
+            ElseIf destinationType Is GetType(InstanceDescriptor) Then
+                result = True
             Else
                 result = MyBase.CanConvertTo(context, destinationType)
             End If
