@@ -222,10 +222,11 @@ Namespace FileDialog
             Set(ByVal value As String)
                 ' A startup folder that doesn't exist falls back to the default "c:\" path.
                 If My.Computer.FileSystem.DirectoryExists(value) Then
-                    oFolderSelection = New FolderPathHandler(value)
+                    oFolderSelection = New FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, value)
                 Else
-                    oFolderSelection = New FolderPathHandler(_strDefaultFolderPath)
+                    oFolderSelection = New FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, _strDefaultFolderPath)
                 End If
+                updateValidityIndicator()
             End Set
         End Property
 
@@ -301,7 +302,7 @@ Namespace FileDialog
 
         Public Sub clearPath()
             ' Resets to the default folder rather than to an empty path.
-            oFolderSelection = New FolderPathHandler(_strDefaultFolderPath)
+            oFolderSelection = New FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, _strDefaultFolderPath)
             updateValidityIndicator()
         End Sub
 
