@@ -99,6 +99,17 @@ Public Class InputControlsTests
     End Sub
 
     <Fact>
+    Public Sub TextboxKeepsStoredValueWhenHexTextIsOutOfRange()
+        Dim tb As New EnhancedTextbox()
+        tb._InputDataType = EnhancedTextbox.enInputDataType.BYTE
+        tb._DisplayNumberType = EnhancedTextbox.enNumberType.HEXADECIMAL
+        tb.Text = "255"
+        tb.Text = "300"
+        Assert.Equal("FF", tb.Text)
+        Assert.Equal("255", tb._StoredDecimalValue)
+    End Sub
+
+    <Fact>
     Public Sub TrackbarFollowsTextAndTextFollowsTrackbar()
         Using f As New Form()
             Dim etb As New EnhancedTrackbar()
