@@ -110,6 +110,16 @@ Public Class InputControlsTests
     End Sub
 
     <Fact>
+    Public Sub TextboxGroupsBinaryDigitsByDivider()
+        Dim tb As New EnhancedTextbox()
+        tb._BinaryDigits = 16
+        tb._BinarySpaceCharDividerPosition = 4
+        tb._DisplayNumberType = EnhancedTextbox.enNumberType.BINARY
+        tb.Text = "43760"
+        Assert.Equal("1010 1010 1111 0000", tb.Text)
+    End Sub
+
+    <Fact>
     Public Sub TrackbarFollowsTextAndTextFollowsTrackbar()
         Using f As New Form()
             Dim etb As New EnhancedTrackbar()
