@@ -120,6 +120,18 @@ Public Class InputControlsTests
     End Sub
 
     <Fact>
+    Public Sub TextboxSwallowsMinusWhenNegativesAreOff()
+        Dim tb As KeyboardTextbox = NewDecimalBox()
+        tb._InputDataType = EnhancedTextbox.enInputDataType.DECIMAL
+        tb._AllowNegative = False
+        tb._NumericPrecision = 2
+        tb.Type("1" & Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "5")
+        tb.Select(0, 0)
+        tb.Type("-")
+        Assert.False(tb.Text.StartsWith("-"))
+    End Sub
+
+    <Fact>
     Public Sub TrackbarFollowsTextAndTextFollowsTrackbar()
         Using f As New Form()
             Dim etb As New EnhancedTrackbar()
