@@ -237,10 +237,10 @@ Public Class EnhancedTabControl
     End Sub
 
     Private Sub EnhancedTabControl_Layout(sender As Object, e As LayoutEventArgs) Handles Me.Layout
-        ' Runs once per page add or remove. For example, Width 500 with 3 pages gives CInt(500 / 3
-        ' - 2) = 165. With no pages the result is Infinity, so CInt throws, the flag stays True,
-        ' and the next layout tries again.
-        If bPerformTabLayout = True AndAlso SizeMode = TabSizeMode.Fixed Then
+        ' Runs once per page add or remove, and on each resize. For example, Width 500 with 3
+        ' pages gives CInt(500 / 3 - 2) = 165. With no pages the result is Infinity, so CInt
+        ' throws, the flag stays True, and the next layout tries again.
+        If (bPerformTabLayout = True OrElse e.AffectedProperty = "Bounds") AndAlso SizeMode = TabSizeMode.Fixed Then
 
             Try
                 ItemSize = New Size(CInt(Width / Controls.Count - 2), ItemSize.Height)
@@ -286,6 +286,8 @@ Public Class EnhancedTabControl
         Next
         Dim brush As New SolidBrush(_NonTabAreaColor)
         g.FillRegion(brush, reg)
+        brush.Dispose()
+        reg.Dispose()
     End Sub
 
     Private Sub DrawBorder(g As Graphics, intTabsWidth As Integer, intTabHeight As Integer)
@@ -418,6 +420,7 @@ Public Class EnhancedTabControl
                 g.FillRectangle(shadowBrush, tabPage.Bounds)
             End If
 
+            shadowBrush.Dispose()
             shadowBrush = New SolidBrush(oTextColor)
 
             If Alignment = TabAlignment.Left Or Alignment = TabAlignment.Right Then
@@ -468,6 +471,8 @@ Public Class EnhancedTabControl
                 End If
 
             End If
+            shadowBrush.Dispose()
+            stringF.Dispose()
 
 
         Catch ex As Exception
