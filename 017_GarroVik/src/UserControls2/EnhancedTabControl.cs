@@ -411,8 +411,8 @@ namespace GarroVik.UserControls2
         {
             // In Fixed size mode each tab gets an equal share of the width, less 2 px. For
             // example, a 400 px wide control with 3 pages gives Round(133.33 - 2) = 131 px per
-            // tab.
-            if ((bPerformTabLayout == true) && (this.SizeMode == System.Windows.Forms.TabSizeMode.Fixed))
+            // tab. This runs after each page add or remove, and on each resize.
+            if ((bPerformTabLayout == true || e.AffectedProperty == "Bounds") && (this.SizeMode == System.Windows.Forms.TabSizeMode.Fixed))
             {
                 try
                 {
@@ -491,6 +491,8 @@ namespace GarroVik.UserControls2
             //  Draws the region.
             System.Drawing.SolidBrush oSolidBrush = new System.Drawing.SolidBrush(this._NonTabAreaColor);
             g.FillRegion(oSolidBrush, oRegion);
+            oSolidBrush.Dispose();
+            oRegion.Dispose();
         }
 
         /// <summary>
@@ -693,6 +695,7 @@ namespace GarroVik.UserControls2
                 }
 
                 // Set up the brush for the text color
+                brush.Dispose();
                 brush = new System.Drawing.SolidBrush(colText);
 
                 //
@@ -778,6 +781,8 @@ namespace GarroVik.UserControls2
                         }
                     }
                 }
+                brush.Dispose();
+                stringFormat.Dispose();
             }
             catch (System.Exception)
             {
