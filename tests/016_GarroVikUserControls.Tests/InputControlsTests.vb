@@ -151,4 +151,36 @@ Public Class InputControlsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Raises the slider's own mouse event, as a press or release of the left button does.
+    ''' </summary>
+    Private Shared Sub RaiseMouse(ByVal c As Control, ByVal sMethod As String)
+        Dim m As Reflection.MethodInfo = GetType(Control).GetMethod(sMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        m.Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub TrackbarPrecisionZoomReleaseRestoresScaledRange()
+        Using f As New Form()
+            Dim etb As New EnhancedTrackbar() With {._PrecisionZoom = True}
+            f.Controls.Add(etb)
+            etb._InputDataType = EnhancedTextbox.enInputDataType.DECIMAL
+            etb._DisplayNumberType = EnhancedTextbox.enNumberType.DECIMAL
+            etb._NumericPrecision = 2
+            etb._MinValue = 0
+            etb._MaxValue = 10
+            etb.Text = "4"
+            Dim tb As TrackBar = etb.InnerTrackbarExport
+
+            ' The press narrows the range around the handle; the release puts back 0..10 in
+            ' hundredths, with the handle where it was and page steps working again.
+            RaiseMouse(tb, "OnMouseDown")
+            RaiseMouse(tb, "OnMouseUp")
+            Assert.Equal(0, tb.Minimum)
+            Assert.Equal(1000, tb.Maximum)
+            Assert.Equal(400, tb.Value)
+            Assert.Equal(40, tb.LargeChange)
+        End Using
+    End Sub
+
 End Class
