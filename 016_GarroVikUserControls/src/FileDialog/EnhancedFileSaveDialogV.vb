@@ -415,9 +415,9 @@ Public Class EnhancedFileSaveDialogV
                 ' A name whose folder does not exist clears the selection.
                 If My.Computer.FileSystem.DirectoryExists(IO.Path.GetDirectoryName(_frmSaveFileDialog.FileName)) Then
                     _strSelectedFilePath = _frmSaveFileDialog.FileName
-                    ' The validator runs only when one is set and _bValidSelection was already
-                    ' True on entry; otherwise any name in an existing folder is taken as valid.
-                    If _dCheckValidFile IsNot Nothing AndAlso _bValidSelection Then
+                    ' The validator runs whenever one is set; otherwise any name in an existing
+                    ' folder is taken as valid.
+                    If _dCheckValidFile IsNot Nothing Then
                         'Checking requires that we actually have a save name selected.
                         If _dCheckValidFile.Invoke(_strSelectedFilePath) Then
                             _bValidSelection = True
