@@ -543,7 +543,7 @@ Public Class EnhancedFileChooseDialog
             ' With a custom open delegate, validity is File.Exists on the converted path and
             ' _dCheckValidFile, if set.
             _strSelectedFilePath = convertPathToRelativePath(_dFileOpenDialogDelegate.Invoke(), True)
-            _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
+            _bValidSelection = My.Computer.FileSystem.FileExists(If(ConvertToRelativePath, resolveAgainstBaseFolder(_strSelectedFilePath), _strSelectedFilePath)) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
         Else
             ' The dialog is created on first use and reused; FileName is cleared each time so an
             ' old name never carries over.
