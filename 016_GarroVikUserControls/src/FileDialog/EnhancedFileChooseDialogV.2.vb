@@ -266,8 +266,8 @@ Namespace FileDialog
             End Get
             Set(ByVal value As String)
                 ' The setter validates and redraws, but it does not raise ValidSelectionEvent.
-                ' Without a delegate, a relative stored path is checked against the process's
-                ' current directory, not against the base folder.
+                ' Without a delegate, a converted relative path is checked against the base
+                ' folder, or the startup folder when no base folder is set.
                 _strSelectedFilePath = convertPathToRelativePath(value, True)
                 _bValidSelection = checkFileValidity()
                 updateValidityIndicator()
@@ -548,9 +548,24 @@ Namespace FileDialog
             If IsNothing(_dCheckValidFile) = False Then
                 bValid = _dCheckValidFile.Invoke(_strSelectedFilePath)
             Else
-                bValid = My.Computer.FileSystem.FileExists(_strSelectedFilePath)
+                bValid = My.Computer.FileSystem.FileExists(If(ConvertToRelativePath, resolveAgainstBaseFolder(_strSelectedFilePath), _strSelectedFilePath))
             End If
             Return bValid
+        End Function
+
+        Private Function resolveAgainstBaseFolder(sPath As String) As String
+            If sPath = "" Then
+                Return sPath
+            End If
+            Try
+                If ConvertToRelativePathBaseFolder <> "" Then
+                    Return resolveRelativePath(sPath, ConvertToRelativePathBaseFolder)
+                Else
+                    Return resolveRelativePath(sPath, Application.StartupPath)
+                End If
+            Catch ex As Exception
+                Return sPath
+            End Try
         End Function
 
         Public Sub chooseFileOpen()
@@ -561,7 +576,7 @@ Namespace FileDialog
                 ' With a custom dialog delegate, validity means that the file exists and passes
                 ' _dCheckValidFile, if set.
                 _strSelectedFilePath = convertPathToRelativePath(_dFileOpenDialogDelegate.Invoke(), True)
-                _bValidSelection = My.Computer.FileSystem.FileExists(_strSelectedFilePath) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
+                _bValidSelection = My.Computer.FileSystem.FileExists(If(ConvertToRelativePath, resolveAgainstBaseFolder(_strSelectedFilePath), _strSelectedFilePath)) AndAlso (_dCheckValidFile Is Nothing OrElse _dCheckValidFile.Invoke(_strSelectedFilePath))
             Else
                 ' Standard file selection dialog:
                 If IsNothing(_frmOpenFileDialog) Then
