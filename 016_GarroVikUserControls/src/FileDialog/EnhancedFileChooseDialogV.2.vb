@@ -690,16 +690,16 @@ Namespace FileDialog
       
 
         Private Sub cbRelativePath_CheckedChanged(sender As Object, e As EventArgs) Handles cbRelativePath.CheckedChanged
+            Dim strAbsolutePath As String = resolveAgainstBaseFolder(_strSelectedFilePath)
             ' This check and the matching one in the ConvertToRelativePath setter keep the
             ' property and CheckedChanged from calling each other endlessly.
             If ConvertToRelativePath <> cbRelativePath.Checked Then
                 ConvertToRelativePath = cbRelativePath.Checked
             End If
-            ' Assigning the property to itself runs its setter. Turning the checkbox on therefore
-            ' converts the current path to a relative one. Turning it off does not expand the path
-            ' back. When ValidPathRequired is True, an invalid selection reads as "" and is
-            ' cleared.
-            SelectedFilePath = SelectedFilePath
+            ' Assigning the stored path, made absolute first, runs the setter. Turning the checkbox
+            ' on therefore converts the path to a relative one, and turning it off keeps it
+            ' absolute.
+            SelectedFilePath = strAbsolutePath
         End Sub
     End Class
 End Namespace
