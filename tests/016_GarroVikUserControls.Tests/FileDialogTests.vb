@@ -111,4 +111,13 @@ Public Class FileDialogTests
         Assert.Equal("Parameter files (*.lpt, *.zip)|*.lpt;*.zip|All files |*.*", oBuilder.toFilterString())
     End Sub
 
+    <Fact>
+    Public Sub SaveListChooserTakesNewNameTheHostAccepts()
+        Dim sNew As String = Path.Combine(sDir, "export.lpt")
+        Dim d As New EnhancedFileSaveDialogV(Function() sNew, Function(p) p.EndsWith(".lpt"))
+        d.chooseFileSave()
+        Assert.True(d.ValidSelection)
+        Assert.Equal(sNew, d.SelectedFilePath)
+    End Sub
+
 End Class
