@@ -239,12 +239,13 @@ Public Class EnhancedFolderChooseSimpleDialogV
         End Get
         Set(value As String)
             ' A missing folder falls back to the default "c:\". Either way the whole handler is
-            ' replaced and the indicator is not refreshed.
+            ' replaced, carrying ReleativeBaseDirectory over, and the indicator is refreshed.
             If My.Computer.FileSystem.DirectoryExists(value) Then
-                oFolderSelection = New Tools.Utilities.FolderPathHandler(value)
+                oFolderSelection = New Tools.Utilities.FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, value)
             Else
-                oFolderSelection = New Tools.Utilities.FolderPathHandler(_strDefaultFolderPath)
+                oFolderSelection = New Tools.Utilities.FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, _strDefaultFolderPath)
             End If
+            updateValidityIndicator()
         End Set
     End Property
 
@@ -315,7 +316,7 @@ Public Class EnhancedFolderChooseSimpleDialogV
     ''' bUserSelected is left unchanged.
     ''' </summary>
     Public Sub clearPath()
-        oFolderSelection = New Tools.Utilities.FolderPathHandler(_strDefaultFolderPath)
+        oFolderSelection = New Tools.Utilities.FolderPathHandler(oFolderSelection.ReleativeBaseDirectory, _strDefaultFolderPath)
         updateValidityIndicator()
     End Sub
 
