@@ -446,7 +446,7 @@ Partial Public Class EnhancedFolderChooseSimpleDialog
             _frmFolderBrowserDialog.RootFolder = System.Environment.SpecialFolder.Desktop
             _frmFolderBrowserDialog.SelectedPath = _strFolderPath
 
-            ' On cancel strFolderPath stays "", and the previous selection is kept below.
+            ' On cancel the earlier folder and user flag are kept and only its validity is checked again.
             If _frmFolderBrowserDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 strFolderPath = _frmFolderBrowserDialog.SelectedPath
             End If
@@ -454,6 +454,12 @@ Partial Public Class EnhancedFolderChooseSimpleDialog
             _strFolderPath = convertPathToRelativePath(_frmFolderBrowserDialog.SelectedPath, True)
         End If 'check delegate
         If strFolderPath = "" Then
+            Dim strBase As String = If(ConvertToRelativePathBaseFolder <> "", ConvertToRelativePathBaseFolder, Application.StartupPath)
+            Try
+                If _strFolderPath <> "" Then checkValidFilepath(resolveRelativePath(_strFolderPath, strBase))
+            Catch ex As Exception
+                _bValidSelection = False
+            End Try
             refreshValidity()
             Exit Sub
         End If
