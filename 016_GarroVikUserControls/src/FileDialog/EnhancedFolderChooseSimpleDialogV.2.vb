@@ -458,8 +458,15 @@ Public Class EnhancedFolderChooseSimpleDialogV
       'Set internalFolderPath as convertPathToRelativePath of checkbox flag is set
       Me._strFolderPath = convertPathToRelativePath(Me._frmFolderBrowserDialog.SelectedPath, True)
     End If
-    ' Cancelled: the previous selection is kept.
+    ' Cancel keeps the current folder and only checks it again.
     If strFile = "" Then
+      Try
+        Dim strBase As String = Me.ConvertToRelativePathBaseFolder
+        If strBase = "" Then strBase = Application.StartupPath
+        checkValidFilepath(resolveRelativePath(Me._strFolderPath, strBase))
+      Catch ex As Exception
+        Me._bValidSelection = False
+      End Try
       refreshValidity()
       Exit Sub
     End If
