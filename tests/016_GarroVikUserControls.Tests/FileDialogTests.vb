@@ -64,6 +64,16 @@ Public Class FileDialogTests
     End Sub
 
     <Fact>
+    Public Sub FolderChooserKeepsRelativeBaseWhenStartupFolderIsSet()
+        Dim d As New EnhancedFolderChooseSimpleDialog() With {.ConvertToRelativePathBaseFolder = sDir}
+        d.FolderSelectionStartupPath = Path.GetTempPath()
+        Assert.Equal(sDir, d.ConvertToRelativePathBaseFolder)
+        Dim v As New EnhancedFolderChooseSimpleDialogV() With {.ConvertToRelativePathBaseFolder = sDir}
+        v.clearPath()
+        Assert.Equal(sDir, v.ConvertToRelativePathBaseFolder)
+    End Sub
+
+    <Fact>
     Public Sub SaveChooserShowsOnlyPathsTheHostAccepts()
         Dim sNew As String = Path.Combine(sDir, "export.lpt")
         Dim lstValid As New List(Of Boolean)
