@@ -566,7 +566,7 @@ namespace de.lorrezo.BLC
                 // Only the first ret bytes are copied back. With bufferSize 64 and ret 10,
                 // buffer[0..9] get the read data and buffer[10..63] keep what they held before the
                 // call.
-                Marshal.Copy(pToBuffer, buffer, 0, (int) ret);
+                Marshal.Copy(pToBuffer, buffer, 0, ret);
             }
             // The unmanaged block is freed before the error handler runs, so a throw from the
             // handler does not leave it allocated.
@@ -591,7 +591,7 @@ namespace de.lorrezo.BLC
             {
                 // A negative ret skips the copy-back, so on failure the managed buffer keeps its
                 // previous contents.
-                Marshal.Copy(pToBuffer, buffer, 0, (int) ret);
+                Marshal.Copy(pToBuffer, buffer, 0, ret);
             }
             Marshal.FreeHGlobal(pToBuffer);
             // throw BabyLinException if stack has collected parsing errors
