@@ -259,8 +259,8 @@ namespace de.lorrezo.BLC
             int ret;
             // length goes in as the capacity and comes back as the name length reported by the
             // native side. The StringBuilder capacity below must match it.
-            uint length = 1024;
-            StringBuilder buffer = new StringBuilder(1024);
+            uint length = Constants.StringBufferLength;
+            StringBuilder buffer = new StringBuilder(Constants.StringBufferLength);
             ret = BLC_getAnswerNameByIndex(handle, index, buffer, ref length);
             // Any non-negative ret counts as success here. BLC_getMacroResultString accepts only
             // 0.
@@ -403,9 +403,9 @@ namespace de.lorrezo.BLC
         public static string BLC_getMacroResultString(IntPtr handle, int macro_nr)
         {
             int ret;
-            StringBuilder buffer = new StringBuilder(1024);
-            // The 1024 passed as the length must stay equal to the StringBuilder capacity above.
-            ret = internal_BLC_getMacroResultString(handle, macro_nr, buffer, 1024);
+            StringBuilder buffer = new StringBuilder(Constants.StringBufferLength);
+            // The StringBufferLength passed as the length must stay equal to the StringBuilder capacity above.
+            ret = internal_BLC_getMacroResultString(handle, macro_nr, buffer, Constants.StringBufferLength);
             // Only ret == 0 counts as success here, unlike the ret >= 0 test in
             // BLC_getAnswerNameByIndex. A positive code also goes to the error handler.
             if (ret == 0) 

@@ -531,10 +531,10 @@ namespace de.lorrezo.BLC
 		out	string result)
 		{
 			// The native call fills this builder, so its capacity is the most it can write back.
-			StringBuilder buff = new StringBuilder(1024);
-			// In/out length: goes in as the buffer capacity (1024) and comes back as the length
+			StringBuilder buff = new StringBuilder(Constants.StringBufferLength);
+			// In/out length: goes in as the buffer capacity (StringBufferLength) and comes back as the length
 			// the library reports for the result.
-			uint resultLength = 1024;
+			uint resultLength = Constants.StringBufferLength;
 
 			int returnValue = internal_BLC_discover(handle, path, buff, ref resultLength);
 
@@ -1071,11 +1071,11 @@ namespace de.lorrezo.BLC
 		public static string BLC_getNodeName(IntPtr handle, Int32 idx)
 		{
 			int returnValue;
-			// The 1024 capacity here must match the buflen passed on the next line, or the library
+			// The StringBufferLength capacity here must match the buflen passed on the next line, or the library
 			// could write past the builder.
-			StringBuilder buff = new StringBuilder(1024);
+			StringBuilder buff = new StringBuilder(Constants.StringBufferLength);
 
-			returnValue = BLC_getNodeName(handle, idx, buff, 1024);
+			returnValue = BLC_getNodeName(handle, idx, buff, Constants.StringBufferLength);
 
 			// On success the return value is the name length and is used to cut the string. A
 			// negative value is an error code.
@@ -1147,10 +1147,10 @@ namespace de.lorrezo.BLC
 		public static string BLC_getFrameName(IntPtr handle, int idx)
 		{
 			int returnValue;
-			// The capacity must match the 1024 passed as buflen below.
-			StringBuilder buff = new StringBuilder(1024);
+			// The capacity must match the StringBufferLength passed as buflen below.
+			StringBuilder buff = new StringBuilder(Constants.StringBufferLength);
 
-			returnValue = BLC_getFrameName(handle, idx, buff, 1024);
+			returnValue = BLC_getFrameName(handle, idx, buff, Constants.StringBufferLength);
 
 			// A non-negative return is the length of the frame name. A negative one is an error
 			// code.
@@ -1220,10 +1220,10 @@ namespace de.lorrezo.BLC
 		public static string BLC_getSignalName(IntPtr handle, Int32 idx)
 		{
 			int returnValue;
-			// The capacity must match the 1024 passed as buflen below.
-			StringBuilder buff = new StringBuilder(1024);
+			// The capacity must match the StringBufferLength passed as buflen below.
+			StringBuilder buff = new StringBuilder(Constants.StringBufferLength);
 
-			returnValue = BLC_getSignalName(handle, idx, buff, 1024);
+			returnValue = BLC_getSignalName(handle, idx, buff, Constants.StringBufferLength);
 
 			// A non-negative return is the length of the signal name. A negative one is an error
 			// code.
