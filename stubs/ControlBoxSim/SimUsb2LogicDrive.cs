@@ -18,7 +18,7 @@ namespace ControlBoxSim
     public class SimUsb2LogicDrive : SimSerialPort
     {
         private const byte ADAPTER = 0xCF, CAN_FRAME = 0x42;
-        private static readonly byte[] OK = { 0xCF, 0xFC };
+        private static readonly byte[] OK = { ADAPTER, 0xFC };
         private static readonly Dictionary<byte, int> commandLength = new Dictionary<byte, int>
         {
             { 0x01, 4 }, { 0x02, 5 }, { 0x03, 4 }, { 0x04, 3 }, { 0x05, 6 }, { 0x06, 4 }, { 0x42, 5 },
