@@ -431,7 +431,7 @@ Namespace CommHigh
 		''' </summary>
 		''' <param name="sCOMPort"></param>
 		Friend Function CheckIsCOMPortUsed(ByVal sCOMPort As String) As Boolean
-			Dim bCOMPortFree As Boolean = True
+			Dim bCOMPortUsed As Boolean = True
 			Dim sTempCOMPort As String
 
 			' The checks run in this order because "LIN-LL" also starts with "LIN" and must be
@@ -439,9 +439,9 @@ Namespace CommHigh
 			' USB-LL name, an unparsable or out-of-range LIN name, or an unknown prefix, and the
 			' callers treat any False result as a port they may take.
 			If sCOMPort = CBCommunicationObject.PortName AndAlso CBCommunicationObject.PortIsOpen Then
-				bCOMPortFree = False
+				bCOMPortUsed = False
 			ElseIf sCOMPort.ToUpper.StartsWith("LIN-LL") Then
-				bCOMPortFree = False
+				bCOMPortUsed = False
 			ElseIf sCOMPort.ToUpper.StartsWith("LIN") Then
 				Dim port As Integer = 0
 				' A LIN name is mapped to the COM port under it, e.g. "LIN5" becomes "COM5", and
@@ -449,27 +449,27 @@ Namespace CommHigh
 				If Integer.TryParse(sCOMPort.Remove(0, "LIN".Length), port) Then
 					sTempCOMPort = "COM" & port.ToString
 					If sTempCOMPort = CBCommunicationObject.PortName AndAlso CBCommunicationObject.PortIsOpen Then
-						bCOMPortFree = False
+						bCOMPortUsed = False
 					ElseIf port > 256 Then
 						'Check at the Loading of the Co,Mport List to avoid disposed LINX COMPort
-						bCOMPortFree = False
+						bCOMPortUsed = False
 					Else
-						bCOMPortFree = Ports.CheckSerialCOMPortIsUsed(sTempCOMPort)
+						bCOMPortUsed = Ports.CheckSerialCOMPortIsUsed(sTempCOMPort)
 					End If
 				Else
-					bCOMPortFree = False
+					bCOMPortUsed = False
 				End If
 			ElseIf sCOMPort.ToUpper.StartsWith("USB-LL") Then
-				bCOMPortFree = False
+				bCOMPortUsed = False
 			ElseIf sCOMPort.ToUpper.StartsWith("COM") Then
 				' Plain COM names return the system check's result directly, without the own-port
 				' shortcut used for LIN names.
 				Return Ports.CheckSerialCOMPortIsUsed(sCOMPort)
 			ElseIf Not (sCOMPort.ToUpper.StartsWith("COM")) Then
-				bCOMPortFree = False
+				bCOMPortUsed = False
 			End If
 
-			Return bCOMPortFree
+			Return bCOMPortUsed
 		End Function
 
 		''' <summary>
@@ -545,7 +545,7 @@ Namespace CommHigh
 		''' <returns></returns>
 		''' <remarks></remarks>
 		Public Function CheckIsCOMPortUsedByOtherApplication(ByVal strCOMPortToCheck As String) As Boolean
-			Dim bCOMPortFree As Boolean = True
+			Dim bCOMPortUsed As Boolean = True
 
 			'This a usual connection to Same COMPort, when already connted, then it is not used by other Software 
 			If (COMPort = strCOMPortToCheck) And (IsCOMPortOpen = True) Then
@@ -553,9 +553,9 @@ Namespace CommHigh
 			End If
 
 			' The result is passed on unchanged from CheckIsCOMPortUsed.
-			bCOMPortFree = CheckIsCOMPortUsed(strCOMPortToCheck)
+			bCOMPortUsed = CheckIsCOMPortUsed(strCOMPortToCheck)
 
-			Return bCOMPortFree
+			Return bCOMPortUsed
 		End Function
 
 #End Region
