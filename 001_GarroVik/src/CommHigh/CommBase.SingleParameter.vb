@@ -240,14 +240,14 @@ Namespace CommHigh
 
             ' Only the first Write and first Read of a pass get True as their last argument. It is
             ' set to False after the first parameter.
-            Dim bBreak = True
+            Dim bFirstAccess = True
             For Each param In parameter.parameterWrite
                 btarData = CType(param.Value.Clone, Byte())
                 If oConnectedControlboxInfo.CBVersionInfo.Endianess = EEndian.little AndAlso BitConverter.IsLittleEndian = True Then
                     Array.Reverse(btarData)
                 End If
 
-                oError = oConnectedControlboxInfo.Controlbox.Write(parameter.paramType, param.Key, btarData, bBreak)
+                oError = oConnectedControlboxInfo.Controlbox.Write(parameter.paramType, param.Key, btarData, bFirstAccess)
                 If oError.HasInternalPacketInfo Then
                     oErrorPacketInfo = oError.InternalPacketInfo
                 End If
@@ -260,14 +260,14 @@ Namespace CommHigh
                     End If
                 End If
 
-                bBreak = False
+                bFirstAccess = False
 
                 ' Under DOWNLOAD_ALL_WITHOUT_VERIFY each value is read back straight after its
                 ' write. The value is compared in the byte order it was sent in.
                 If parameter.bVerify Then
                     If oConnectedControlboxInfo.CBVersionInfo.SingleParameterParameterization = ESingleParameterParameterizations.DOWNLOAD_ALL_WITHOUT_VERIFY Then
                         Dim byRead() As Byte = New Byte() {}
-                        oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, param.Value.Length, bBreak)
+                        oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, param.Value.Length, bFirstAccess)
                         If oError.IsError Then
                             returnVal = (enCommunicationErrors.ERR_COMM_COMMUNICATION_VERIFY_SINGLE_PARAMETER, oError)
                             If Not parameter.bBreakAfterError Then
@@ -307,7 +307,7 @@ Namespace CommHigh
             ' commit therefore skips the second verify pass.
             If parameter.bVerify AndAlso Not oError.IsError Then
                 If oConnectedControlboxInfo.CBVersionInfo.SingleParameterParameterization = ESingleParameterParameterizations.DOWNLOAD_ALL_VERIFY Then
-                    bBreak = True
+                    bFirstAccess = True
                     For Each param In parameter.parameterWrite
 
                         ' The expected value is recomputed in the byte order it was written in, so
@@ -317,8 +317,8 @@ Namespace CommHigh
                             Array.Reverse(btarC)
                         End If
                         Dim byRead() As Byte = New Byte() {}
-                        oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, param.Value.Length, bBreak)
-                        bBreak = False
+                        oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, param.Value.Length, bFirstAccess)
+                        bFirstAccess = False
                         If oError.IsError Then
                             returnVal = (enCommunicationErrors.ERR_COMM_COMMUNICATION_VERIFY_SINGLE_PARAMETER, oError)
                             If Not parameter.bBreakAfterError Then
@@ -350,7 +350,7 @@ Namespace CommHigh
             Dim byDownload() As Byte
             Dim bufferBack As New List(Of KeyValuePair(Of Integer, Byte()))
 
-            Dim bRead = True
+            Dim bFirstRead = True
             Dim oUsedPacket As New SPacketInfo()
             Try
                 For Each key In parameter.keyList
@@ -358,7 +358,7 @@ Namespace CommHigh
                     ' Every key is read as four bytes, and a fresh buffer keeps earlier results
                     ' from being overwritten.
                     byDownload = New Byte(3) {}
-                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, key, byDownload, 4, bRead)
+                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, key, byDownload, 4, bFirstRead)
                     ' A field-not-set error from the low level is tolerated, and the value read is
                     ' still added to the list. Any other error stops the loop, leaving only the
                     ' keys read so far.
@@ -374,7 +374,7 @@ Namespace CommHigh
                     End If
                     bufferBack.Add(New KeyValuePair(Of Integer, Byte())(key, byDownload))
                     ' Only the first read gets True as its last argument.
-                    bRead = False
+                    bFirstRead = False
                 Next
 
                 If oError.HasInternalPacketInfo Then
@@ -400,9 +400,9 @@ Namespace CommHigh
             Dim byDownloadBack As Byte() = New Byte() {}
             Dim uSedPacket As New SPacketInfo()
             ' The caller decides the last argument of the single read.
-            Dim bRead = parameter.bClearError
+            Dim bFirstRead = parameter.bClearError
             Try
-                oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, parameter.keys, byDownload, 4, bRead)
+                oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, parameter.keys, byDownload, 4, bFirstRead)
                 ' On an error other than field-not-set, the result stays an empty array. A
                 ' field-not-set error still returns the buffer.
                 If oError.IsError AndAlso Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oError) Then
@@ -438,12 +438,12 @@ Namespace CommHigh
         <MethodImpl(MethodImplOptions.Synchronized)>
         Public Function VerifySingleParameter(ByVal oConnectedControlboxInfo As clsConnectedControlboxInfo, ByVal parameter As (paramList As List(Of KeyValuePair(Of Integer, Byte())), bCommit As Boolean, bBreakAfterError As Boolean, paramType As EParameterTypes)) As (enCommunicationErrors, SCommunicationError)
             Dim oError As New SCommunicationError(ECommunicationError.Unknown)
-            Dim bRead As Boolean = False
+            Dim bFillLeadingZeros As Boolean = False
             ' Only the first read gets the caller's flag. It is cleared after the first parameter
             ' that is checked.
-            Dim bBreak As Boolean = parameter.bBreakAfterError
+            Dim bFirstRead As Boolean = parameter.bBreakAfterError
             If oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.WCB Then
-                bRead = True
+                bFillLeadingZeros = True
             End If
             For Each param In parameter.paramList
                 ' On WCB devices the ECUVersion entry is never read or compared.
@@ -453,12 +453,12 @@ Namespace CommHigh
                 ' the ID number of the ECU version entry is held by no file of the repo: every entry is read
                 If True Then
 #End If
-                    Dim Tempdata() As Byte = New Byte(3) {}
+                    Dim byRead() As Byte = New Byte(3) {}
                     Dim cmpData() As Byte = param.Value
 
                     ' An empty expected value still reads four bytes.
                     Dim iLen As Integer = CInt(IIf(cmpData.Length > 0, cmpData.Length, 4))
-                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, Tempdata, CInt(iLen), bBreak)
+                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, CInt(iLen), bFirstRead)
                     ' On WCB-class boxes a field-not-set error skips the check for that parameter.
                     ' On every other class the result is always checked.
                     If oConnectedControlboxInfo.CBVersionInfo.DeviceClass <> EDeviceClasses.WCB OrElse Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oError) Then
@@ -468,24 +468,24 @@ Namespace CommHigh
                         End If
 
                         If oConnectedControlboxInfo.CBVersionInfo.Endianess = EEndian.little AndAlso BitConverter.IsLittleEndian = True Then
-                            Array.Reverse(Tempdata)
+                            Array.Reverse(byRead)
                         End If
 
                         ' WCB values are trimmed on both sides before comparing, so they can
                         ' differ in length.
                         If oConnectedControlboxInfo.CBVersionInfo.DeviceClass = EDeviceClasses.WCB Then
-                            Tempdata = clsConvert.TrimByteArray(Tempdata, True, True)
+                            byRead = clsConvert.TrimByteArray(byRead, True, True)
                             cmpData = clsConvert.TrimByteArray(param.Value, True, True)
                         End If
 
-                        ' bRead is True only for WCB devices and is passed through to the
+                        ' bFillLeadingZeros is True only for WCB devices and is passed through to the
                         ' comparison.
-                        If Not clsConvert.compareArraysEqual(Tempdata, cmpData, bRead) Then
+                        If Not clsConvert.compareArraysEqual(byRead, cmpData, bFillLeadingZeros) Then
                             Return (enCommunicationErrors.ERR_COMM_PARAMETER_VERIFY_READ_DIFFERENCE, New SCommunicationError(ECommunicationError.AppHL_READ_VERIFY_NOT_EQUAL_PARAM))
                         End If
                     End If
 
-                    bBreak = False
+                    bFirstRead = False
                 End If
             Next
             ' Commits only when the last read did not fail. The commit result becomes the return
