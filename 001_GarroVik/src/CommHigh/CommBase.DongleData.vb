@@ -295,11 +295,11 @@ Namespace CommHigh
                     Dim crccheck As Integer = 1
                     iCrc16 = ControlBoxXCP.CalculateCRC16CCITT1021(myCommDatatoWriter, myCommDatatoWriter.Length - 2)
                     If crccheck <> 0 Then
-                        myCommDatatoWriter(myCommDatatoWriter.Length - 1) = CByte(iCrc16 And CInt(&HFF))
-                        myCommDatatoWriter(myCommDatatoWriter.Length - 2) = CByte((iCrc16 And CInt(&HFF00)) >> 8)
+                        myCommDatatoWriter(myCommDatatoWriter.Length - 1) = CByte(iCrc16 And &HFF)
+                        myCommDatatoWriter(myCommDatatoWriter.Length - 2) = CByte((iCrc16 And &HFF00) >> 8)
                     Else
-                        myCommDatatoWriter(myCommDatatoWriter.Length - 2) = CByte(iCrc16 And CInt(&HFF))
-                        myCommDatatoWriter(myCommDatatoWriter.Length - 1) = CByte((iCrc16 And CInt(&HFF00)) >> 8)
+                        myCommDatatoWriter(myCommDatatoWriter.Length - 2) = CByte(iCrc16 And &HFF)
+                        myCommDatatoWriter(myCommDatatoWriter.Length - 1) = CByte((iCrc16 And &HFF00) >> 8)
                     End If
 #End If
                     iPtr = iPtr + 2

@@ -458,7 +458,7 @@ Namespace CommHigh
 
                     ' An empty expected value still reads four bytes.
                     Dim iLen As Integer = CInt(IIf(cmpData.Length > 0, cmpData.Length, 4))
-                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, CInt(iLen), bFirstRead)
+                    oError = oConnectedControlboxInfo.Controlbox.Read(parameter.paramType, param.Key, byRead, iLen, bFirstRead)
                     ' On WCB-class boxes a field-not-set error skips the check for that parameter.
                     ' On every other class the result is always checked.
                     If oConnectedControlboxInfo.CBVersionInfo.DeviceClass <> EDeviceClasses.WCB OrElse Not CheckErrorForLL_FieldNotSetError(oConnectedControlboxInfo.Controlbox, oError) Then
