@@ -27,7 +27,7 @@ Partial Public Class CommBase
     ''' </summary>
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function DownloadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (aData As Byte(), doCommit As Boolean, verify As Boolean), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
         Dim nWrittenData As Integer = 0
 
         clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
@@ -39,19 +39,19 @@ Partial Public Class CommBase
         End If
 
         'download image
-        oBusific = WriteFactoryDataImage(oConnectedControlboxInfo, (parameter.aData, parameter.verify), nWrittenData)
-        If oBusific.oErrorText.IsError Then
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ErrorCode " + oBusific.oErrorText.ToFullString, "CT-CMD", enLogType.Error, enLogStatus.Failure)
+        oResult = WriteFactoryDataImage(oConnectedControlboxInfo, (parameter.aData, parameter.verify), nWrittenData)
+        If oResult.oErrorText.IsError Then
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ErrorCode " + oResult.oErrorText.ToFullString, "CT-CMD", enLogType.Error, enLogStatus.Failure)
             ' Any write failure is reported as WriteFactoryImage_BlCmdError, but the control box
             ' error text is kept.
-            Return (enCommunicationErrors.V850CommonErrorChip_WriteFactoryImage_BlCmdError, oBusific.oErrorText)
+            Return (enCommunicationErrors.V850CommonErrorChip_WriteFactoryImage_BlCmdError, oResult.oErrorText)
         End If
 
         ' A written count of 0 is not treated as a mismatch. Only a positive count that differs
         ' from the image length fails, e.g. 250 bytes written for a 256-byte image.
-        If Not oBusific.oErrorText.IsError AndAlso nWrittenData > 0 AndAlso
+        If Not oResult.oErrorText.IsError AndAlso nWrittenData > 0 AndAlso
         nWrittenData <> parameter.aData.Length Then
-            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ByteCount " + oBusific.oErrorText.ToFullString, "CT-CMD", enLogType.Error, enLogStatus.Failure)
+            clsFastDebugLogger.doFastLoggingDebugMode("downloadFactoryImage", "STOP - ByteCount " + oResult.oErrorText.ToFullString, "CT-CMD", enLogType.Error, enLogStatus.Failure)
             Return (enCommunicationErrors.V850CommonErrorChip_WriteFactoryImage_BlCmdError, New SCommunicationError(ECommunicationError.InternApp_LengthError))
         End If
 
@@ -70,29 +70,29 @@ Partial Public Class CommBase
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function DownloadFactoryImageAndVerify(oConnectedControlboxInfo As clsConnectedControlboxInfo, aDataWrite As Byte(), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         Try
             ' The image is written with doCommit False and verify True, so programming mode is
             ' started but nothing is committed yet.
-            oBusific = DownloadFactoryImage(oConnectedControlboxInfo, (aDataWrite, False, True), oCommitError)
-            If oBusific.oErrorText.IsError Then
-                Return oBusific
+            oResult = DownloadFactoryImage(oConnectedControlboxInfo, (aDataWrite, False, True), oCommitError)
+            If oResult.oErrorText.IsError Then
+                Return oResult
             End If
 
             ' Simulation and LIN port types skip the read-back compare and commit directly. The
             ' other port types compare first and then commit through VerifyFactoryImage with
             ' doCommit True.
             If (PortType = EPortType.SimulationHardware OrElse PortType = EPortType.Lin OrElse PortType = EPortType.LinSimulator OrElse PortType = EPortType.ComLinSimulator) Then
-                oBusific = CommitWrittenFactoryDataImage(oConnectedControlboxInfo, oCommitError)
+                oResult = CommitWrittenFactoryDataImage(oConnectedControlboxInfo, oCommitError)
             Else
-                oBusific = VerifyFactoryImage(oConnectedControlboxInfo, (aDataWrite, True), oCommitError)
+                oResult = VerifyFactoryImage(oConnectedControlboxInfo, (aDataWrite, True), oCommitError)
             End If
         Finally
             LastCommitError = oCommitError
         End Try
 
-        Return oBusific
+        Return oResult
     End Function
 #End Region
 
@@ -127,21 +127,21 @@ Partial Public Class CommBase
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function CommitWrittenFactoryDataImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
         Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
-        Dim oBusific As New SCommunicationError          'added because of #37635
+        Dim oCommitResult As New SCommunicationError          'added because of #37635
 
         'ParameterCommit
         Try
             ' The Finally keeps LastCommitError in step with oCommitError even if ParameterCommit
             ' throws.
-            oBusific = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, SendS0, oCommitError)
+            oCommitResult = oConnectedControlboxInfo.Controlbox.ParameterCommit(EParameterTypes.PARAMETER_FACTORY_OR_PRODUCTION, SendS0, oCommitError)
         Finally
             LastCommitError = oCommitError
         End Try
 
-        If oBusific.IsError Then
+        If oCommitResult.IsError Then
             If TypeOf (oConnectedControlboxInfo.Controlbox) Is ControlBoxXCP Then
-                If oBusific.HasInternalPacketInfo AndAlso
-                Convert.ToByte(oBusific.InternalPacketInfo.ErrorCode) = CByte(&H47) Then
+                If oCommitResult.HasInternalPacketInfo AndAlso
+                Convert.ToByte(oCommitResult.InternalPacketInfo.ErrorCode) = CByte(&H47) Then
                     'V850 custom commit error, for no configuration
                     Dim nCommitIssues As UInteger = 0
 
@@ -149,8 +149,8 @@ Partial Public Class CommBase
                         ' If ErrorCodeDataPacket is Nothing, the null-conditional comparison is
                         ' not True, so nCommitIssues stays 0. Otherwise the first 4 bytes are read
                         ' as a UInt32 in platform byte order.
-                        If oBusific.InternalPacketInfo.ErrorCodeDataPacket?.Length >= 4 Then
-                            nCommitIssues = BitConverter.ToUInt32(oBusific.InternalPacketInfo.ErrorCodeDataPacket, 0)
+                        If oCommitResult.InternalPacketInfo.ErrorCodeDataPacket?.Length >= 4 Then
+                            nCommitIssues = BitConverter.ToUInt32(oCommitResult.InternalPacketInfo.ErrorCodeDataPacket, 0)
                         End If
                     Catch ex As Exception
                         nCommitIssues = 0
@@ -163,7 +163,7 @@ Partial Public Class CommBase
                         If nCommitIssues > 0 Then
                             Return (CType(enCommunicationErrors.V850CommitError_NoConfig + nCommitIssues, enCommunicationErrors), New SCommunicationError(CType(ECommunicationError.V850_CommitErrorNoCfg + nCommitIssues, ECommunicationError)))
                         Else
-                            Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
+                            Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oCommitResult))
                         End If
                     End If
 
@@ -188,7 +188,7 @@ Partial Public Class CommBase
                     Next
 
                     If bMessageError = True Then
-                        Return (enCommunicationErrors.V850CommitError_UnknownCommitPatternErrorNumber, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownCommitPatternErrorNumber, oBusific))
+                        Return (enCommunicationErrors.V850CommitError_UnknownCommitPatternErrorNumber, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownCommitPatternErrorNumber, oCommitResult))
                     End If
 
                     ' x And -x isolates the lowest set bit, e.g. a pattern of 6 (bits 1 and 2)
@@ -202,12 +202,12 @@ Partial Public Class CommBase
                     If [Enum].IsDefined(GetType(enCommunicationErrors), code) Then
                         ' The result equals V850CommitError_NoConfig only when no bit was set.
                         If code = enCommunicationErrors.V850CommitError_NoConfig Then
-                            oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
+                            oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oCommitResult))
                         Else
                             oResult = (code, New SCommunicationError(CType(ECommunicationError.V850_CommitErrorNoCfg - (enCommunicationErrors.V850CommitError_NoConfig - code), ECommunicationError)))
                         End If
                     Else
-                        oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
+                        oResult = (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oCommitResult))
                     End If
 
                     If Not bMessageError Then
@@ -220,10 +220,10 @@ Partial Public Class CommBase
                     Return oResult
                 End If
 
-                Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
+                Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oCommitResult))
 
             Else 'if no V850 controlbox
-                Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oBusific))
+                Return (enCommunicationErrors.V850CommitError_UnknownError, New SCommunicationError(ECommunicationError.V850_CommitErrorUnknownError, oCommitResult))
             End If
         ElseIf SendS0 Then
             Return SendS0DefaultAdaptive(oConnectedControlboxInfo)
@@ -234,7 +234,7 @@ Partial Public Class CommBase
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImageConfigVersionIndependend(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oParsedData As Tuple(Of System.Version, Dictionary(Of Integer, Decimal))) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         Dim factoryImage As IFactoryParameter = Nothing
         Dim ConfigVersion = New Version(0, 0, 0)
@@ -254,9 +254,9 @@ Partial Public Class CommBase
             Dim initialFactoryConfigVersion = oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.FactoryConfigVersion
             Dim factoryImageLength As Integer = factoryImage.GetFactoryImageSize(initialFactoryConfigVersion)
 
-            oBusific = UploadFactoryImage(oConnectedControlboxInfo, factoryImageLength)
-            If oBusific.oErrorText.IsError Then
-                Return oBusific
+            oResult = UploadFactoryImage(oConnectedControlboxInfo, factoryImageLength)
+            If oResult.oErrorText.IsError Then
+                Return oResult
             End If
 
             Dim eepromImg = CommData.EpromImage
@@ -272,9 +272,9 @@ Partial Public Class CommBase
                 If Not initialFactoryConfigVersion.CompareTo(ConfigVersion) = 0 Then
                     Dim factoryImageLengthNext As Integer = factoryImage.GetFactoryImageSize(ConfigVersion)
                     If Not factoryImageLength = factoryImageLengthNext Then
-                        oBusific = UploadFactoryImage(oConnectedControlboxInfo, factoryImageLengthNext)
-                        If oBusific.oErrorText.IsError Then
-                            Return oBusific
+                        oResult = UploadFactoryImage(oConnectedControlboxInfo, factoryImageLengthNext)
+                        If oResult.oErrorText.IsError Then
+                            Return oResult
                         End If
                         ' CommData.EpromImage now holds the second read, and this is the image
                         ' that gets parsed.
@@ -284,8 +284,8 @@ Partial Public Class CommBase
                 End If
             End If
 
-            If oBusific.oErrorText.IsError Then
-                Return oBusific
+            If oResult.oErrorText.IsError Then
+                Return oResult
             End If
 
             Dim fIparameter As IFactoryParameter = Nothing
@@ -307,28 +307,28 @@ Partial Public Class CommBase
             Return (enCommunicationErrors.NotSupported_FunctionWorksOnlyForDMSandDMDInline, New SCommunicationError(ECommunicationError.InternApp_NotSupported))
         End If
 
-        Return oBusific
+        Return oResult
     End Function
 
 #Region "Import Factory Image"
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, intEPROMImageSize As Integer) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         ' The called overload reallocates this array to exactly intEPROMImageSize bytes, so the
         ' size of this allocation does not matter.
         Dim aDataToRead As Byte() = New Byte(intEPROMImageSize) {}
-        oBusific = UploadFactoryImage(oConnectedControlboxInfo, intEPROMImageSize, aDataToRead)
-        If Not oBusific.oErrorText.IsError Then
+        oResult = UploadFactoryImage(oConnectedControlboxInfo, intEPROMImageSize, aDataToRead)
+        If Not oResult.oErrorText.IsError Then
             ' On a failed read the previous CommData.EpromImage is kept.
             CommData.EpromImage = aDataToRead
         End If
-        Return oBusific
+        Return oResult
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function UploadFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, intEPROMImageSize As Integer, ByRef aDataRead As Byte()) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         ' A size of zero or less is rejected before logging or device access.
         If intEPROMImageSize <= 0 Then
@@ -342,12 +342,12 @@ Partial Public Class CommBase
         ReDim aDataRead(intEPROMImageSize - 1)
 
         'Read Factory Image
-        oBusific = ReadFactoryDataImage(oConnectedControlboxInfo, aDataRead)
-        If (oBusific.oErrorText.IsError) Then
+        oResult = ReadFactoryDataImage(oConnectedControlboxInfo, aDataRead)
+        If (oResult.oErrorText.IsError) Then
             clsFastDebugLogger.doFastLoggingDebugMode("uploadFactoryImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failure)
         End If
 
-        Return oBusific
+        Return oResult
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)>
@@ -367,14 +367,14 @@ Partial Public Class CommBase
 #Region "Verify Factory Image"
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function VerifyFactoryImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, parameter As (aDataWrite As Byte(), doCommit As Boolean), ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
-        Dim oBusific As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
+        Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
 
         clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "START", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
 
         ' The upload is compared with the written data. A commit can follow only after the
         ' comparison passes, and only when doCommit is set.
-        oBusific = VerifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo, parameter.aDataWrite)
-        If oBusific.oErrorText.IsError Then
+        oResult = VerifyFactoryImageUploadCompareCheck(oConnectedControlboxInfo, parameter.aDataWrite)
+        If oResult.oErrorText.IsError Then
             clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.Error, enLogStatus.Failure)
         Else
             clsFastDebugLogger.doFastLoggingDebugMode("verifyFactoryImage", "STOP", "CT-CMD", enLogType.INFORMATION, enLogStatus.Success)
@@ -383,7 +383,7 @@ Partial Public Class CommBase
                 Try
                     ' The commit result replaces the verify result, so a commit failure becomes
                     ' the return value.
-                    oBusific = CommitWrittenFactoryDataImage(oConnectedControlboxInfo, oCommitError)
+                    oResult = CommitWrittenFactoryDataImage(oConnectedControlboxInfo, oCommitError)
                 Finally
                     LastCommitError = oCommitError
                 End Try
@@ -391,7 +391,7 @@ Partial Public Class CommBase
             End If
         End If
 
-        Return oBusific
+        Return oResult
     End Function
 #End Region
 #End Region
