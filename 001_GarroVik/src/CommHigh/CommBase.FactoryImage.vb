@@ -127,7 +127,7 @@ Partial Public Class CommBase
     <MethodImpl(MethodImplOptions.Synchronized)>
     Public Function CommitWrittenFactoryDataImage(oConnectedControlboxInfo As clsConnectedControlboxInfo, ByRef oCommitError As EXCPCommitErrors) As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError)
         Dim oResult As (oErrorCode As enCommunicationErrors, oErrorText As SCommunicationError) = (enCommunicationErrors.OK, New SCommunicationError)
-        Dim oCommitResult As New SCommunicationError          'added because of #37635
+        Dim oCommitResult As New SCommunicationError
 
         'ParameterCommit
         Try
