@@ -117,7 +117,7 @@ Namespace CommHigh
                     ' Major and Minor must each fit in a byte, or CByte throws and the build
                     ' fails. The reader takes byte 2 as the low part and byte 3 as the high part
                     ' of Build.
-                    Array.Copy(New Byte() {CByte(conrev.Major), CByte(conrev.Minor), CByte(conrev.Build And &HFF), CByte((conrev.Build And &HFF00) >> 8)}, 0, myCommDatatoWriter, iPtr, 4) : iPtr = iPtr + 4 '0.00S
+                    Array.Copy(New Byte() {CByte(conrev.Major), CByte(conrev.Minor), CByte(conrev.Build And &HFF), CByte((conrev.Build And &HFF00) >> 8)}, 0, myCommDatatoWriter, iPtr, C_DONGLEDATA_CONFIGREV_SIZE) : iPtr = iPtr + C_DONGLEDATA_CONFIGREV_SIZE '0.00S
 
                     'Step 4 : Build number
                     Dim buildnrAsInteger As Integer = 0
@@ -134,7 +134,7 @@ Namespace CommHigh
                         End If
                     End If
                     oDongleData.BuildNr = buildnrAsInteger
-                    Array.Copy(clsConvert.convertInteger2ByteArray(buildnrAsInteger, 1), 0, myCommDatatoWriter, iPtr, 1) : iPtr = iPtr + 1
+                    Array.Copy(clsConvert.convertInteger2ByteArray(buildnrAsInteger, C_DONGLEDATA_CONFIGBUILD_SIZE), 0, myCommDatatoWriter, iPtr, C_DONGLEDATA_CONFIGBUILD_SIZE) : iPtr = iPtr + C_DONGLEDATA_CONFIGBUILD_SIZE
 
                     If iDongleRev >= 1 Then
                         Array.Copy(New Byte() {0}, 0, myCommDatatoWriter, iPtr, 1) : iPtr = iPtr + 1 'dongle version 2 (one byte used for something)
@@ -190,8 +190,8 @@ Namespace CommHigh
 
                     End If
                     oDongleData.Branding = brandingEn
-                    Array.Copy(clsConvert.convertInteger2ByteArray(brandingEn, 2), 0, myCommDatatoWriter, iPtr, 2)
-                    iPtr += 2
+                    Array.Copy(clsConvert.convertInteger2ByteArray(brandingEn, C_DONGLEDATA_BRANDING_SIZE), 0, myCommDatatoWriter, iPtr, C_DONGLEDATA_BRANDING_SIZE)
+                    iPtr += C_DONGLEDATA_BRANDING_SIZE
 
                     'Step 7 : Filename
                     filepath = ""
@@ -280,7 +280,7 @@ Namespace CommHigh
                     iPtr += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
 
                     'Step 9 : write valid variable
-                    Array.Copy(New Byte() {0}, 0, myCommDatatoWriter, iPtr, 1) : iPtr = iPtr + 1
+                    Array.Copy(New Byte() {0}, 0, myCommDatatoWriter, iPtr, C_DONGLEDATA_DONGLEDATA_VALID_SIZE) : iPtr = iPtr + C_DONGLEDATA_DONGLEDATA_VALID_SIZE
 
                     If iDongleRev >= 1 Then
                         Array.Copy(New Byte() {0}, 0, myCommDatatoWriter, iPtr, 1) : iPtr = iPtr + 1 'dongle version 2 (one byte used for something)
@@ -357,10 +357,10 @@ Namespace CommHigh
                     End If
 
                     '*** configuration revision && SOFTWAREVERSION && Filename **
-                    oParsedDongleData.ConfigVersion = New version(CInt(readDongleData(iReadPointer + 0)), CInt(readDongleData(iReadPointer + 1)), ((CInt(readDongleData(iReadPointer + 3)) << 8) + CInt(readDongleData(iReadPointer + 2)))) : iReadPointer += 4 ' 0.00S
+                    oParsedDongleData.ConfigVersion = New version(CInt(readDongleData(iReadPointer + 0)), CInt(readDongleData(iReadPointer + 1)), ((CInt(readDongleData(iReadPointer + 3)) << 8) + CInt(readDongleData(iReadPointer + 2)))) : iReadPointer += C_DONGLEDATA_CONFIGREV_SIZE ' 0.00S
 
                     '*** buildnr && Filename **
-                    oParsedDongleData.BuildNr = CInt(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, 1, False)) : iReadPointer += 1
+                    oParsedDongleData.BuildNr = CInt(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, C_DONGLEDATA_CONFIGBUILD_SIZE, False)) : iReadPointer += C_DONGLEDATA_CONFIGBUILD_SIZE
 
                     If oParsedDongleData.DongleVersion >= 1 Then
                         iReadPointer += 1 'dongle version 2 (one byte used for something)
@@ -369,7 +369,7 @@ Namespace CommHigh
                     '*** Displayed  Controlbox name && Filename **
                     oParsedDongleData.DisplayedControlboxName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_DISPLAYEDCBNAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_DISPLAYEDCBNAME_SIZE
 
-                    oParsedDongleData.Branding = CType(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, 2, False), enBranding) : iReadPointer += 2
+                    oParsedDongleData.Branding = CType(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, C_DONGLEDATA_BRANDING_SIZE, False), enBranding) : iReadPointer += C_DONGLEDATA_BRANDING_SIZE
 
                     '*** filename **
                     oParsedDongleData.FileName = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_FILENAME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_FILENAME_SIZE
@@ -379,7 +379,7 @@ Namespace CommHigh
 
                     oParsedDongleData.ParameterizationInfoDateTime = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(readDongleData, iReadPointer, C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE).Trim(CChar(Chr(0))) : iReadPointer += C_DONGLEDATA_PARAMETERIZATIONINFO_DATETIME_SIZE
 
-                    oParsedDongleData.ValidByte = CByte(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, 1, False)) : iReadPointer += 1
+                    oParsedDongleData.ValidByte = CByte(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, C_DONGLEDATA_DONGLEDATA_VALID_SIZE, False)) : iReadPointer += C_DONGLEDATA_DONGLEDATA_VALID_SIZE
 
                     If oParsedDongleData.DongleVersion >= 1 Then
                         iReadPointer += 1 'dongle version 2 (one byte used for something)
