@@ -360,7 +360,7 @@ Namespace CommHigh
                     oParsedDongleData.ConfigVersion = New version(CInt(readDongleData(iReadPointer + 0)), CInt(readDongleData(iReadPointer + 1)), ((CInt(readDongleData(iReadPointer + 3)) << 8) + CInt(readDongleData(iReadPointer + 2)))) : iReadPointer += C_DONGLEDATA_CONFIGREV_SIZE ' 0.00S
 
                     '*** buildnr && Filename **
-                    oParsedDongleData.BuildNr = CInt(Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, C_DONGLEDATA_CONFIGBUILD_SIZE, False)) : iReadPointer += C_DONGLEDATA_CONFIGBUILD_SIZE
+                    oParsedDongleData.BuildNr = Tools.Utilities.clsConvert.convertByteArray2Int32(readDongleData, iReadPointer, C_DONGLEDATA_CONFIGBUILD_SIZE, False) : iReadPointer += C_DONGLEDATA_CONFIGBUILD_SIZE
 
                     If oParsedDongleData.DongleVersion >= 1 Then
                         iReadPointer += 1 'dongle version 2 (one byte used for something)
