@@ -561,12 +561,9 @@ Namespace EpromImage
         ''' bytes.
         ''' </summary>
         Private Function calcCRC(ByVal lstBytes As List(Of Byte())) As Integer
-            Dim intCRC As Integer = 0
             Dim arData As Byte() = clsConvert.convertListOfByteArraysToByteArray(lstBytes)
 
-            intCRC = Tools.Utilities.clsCRC.calcCrc16(arData, 0, arData.Length)
-
-            Return intCRC
+            Return Tools.Utilities.clsCRC.calcCrc16(arData, 0, arData.Length)
         End Function
 
         ''' <summary>
@@ -771,10 +768,7 @@ Namespace EpromImage
         ''' Maps a payload array slot back to the set ID. After init the two are equal.
         ''' </summary>
         Private Function getParameterSetId(ByVal intPosition As Integer) As Integer
-            Dim intStoredPosition As Integer
-            intStoredPosition = CInt(_arParameterSetIds(intPosition))
-
-            Return intStoredPosition
+            Return CInt(_arParameterSetIds(intPosition))
         End Function
 
         ''' <summary>
@@ -793,11 +787,8 @@ Namespace EpromImage
         ''' </summary>
         Private Function getLastTwoBytesAsIntValue(ByVal lNumber As Long) As Integer
             Dim btTemp As Byte() = System.BitConverter.GetBytes(lNumber)
-            Dim iResult As Integer
 
-            iResult = System.BitConverter.ToInt16(btTemp, 0)
-
-            Return iResult
+            Return System.BitConverter.ToInt16(btTemp, 0)
         End Function
 
 #End Region

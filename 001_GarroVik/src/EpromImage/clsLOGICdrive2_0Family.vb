@@ -545,9 +545,7 @@ Namespace EpromImage
 
         Private Function buildMetadata() As Byte()
             'list metadata to byte array
-            Dim bMetadata As Byte() = clsMetadataElement.getByteArrayFromMetadataArrayList(Me.ParameterSetCollection.Metadata.MetadataList)
-
-            Return bMetadata
+            Return clsMetadataElement.getByteArrayFromMetadataArrayList(Me.ParameterSetCollection.Metadata.MetadataList)
         End Function
 
         Private Sub initPayLoad()
