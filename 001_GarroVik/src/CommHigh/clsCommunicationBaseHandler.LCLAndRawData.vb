@@ -445,13 +445,13 @@ Namespace CommHigh
             Dim iTmpResult As Integer = 0
             dictConnectedControlboxInfo = New Dictionary(Of clsConnectedControlboxInfo, Integer)
             For Each oConnectedControlboxInfo As clsConnectedControlboxInfo In lstConnectedControlboxInfo
-                Dim i As Integer = Me.writeDataToCB(oConnectedControlboxInfo, aDataWrite, bBeginParameterDownload)
-                dictConnectedControlboxInfo.Add(oConnectedControlboxInfo, i)
+                Dim iBoxResult As Integer = Me.writeDataToCB(oConnectedControlboxInfo, aDataWrite, bBeginParameterDownload)
+                dictConnectedControlboxInfo.Add(oConnectedControlboxInfo, iBoxResult)
                 ' Keeps the first nonzero result until a negative result arrives. Any negative
                 ' result then replaces it, and a later positive result does not. Results 10, 12,
                 ' -1, 8 end as -1. Results 0, 5 end as 5.
-                If iTmpResult = 0 Or i < 0 Then
-                    iTmpResult = i
+                If iTmpResult = 0 Or iBoxResult < 0 Then
+                    iTmpResult = iBoxResult
                 End If
             Next
 
