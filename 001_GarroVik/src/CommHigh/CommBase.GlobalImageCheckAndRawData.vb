@@ -174,7 +174,7 @@ Namespace CommHigh
 				serr = oConnectedControlboxInfo.Controlbox.Read(EDataLocation.LCL, aLCLImage, 0, _iValue)
 
 				If Not serr.IsError Then
-					oCommData.LCLImage = CType(aLCLImage, Byte())
+					oCommData.LCLImage = aLCLImage
 					Return (enCommunicationErrors.OK, New SCommunicationError)
 				Else
 					' Cleared on a read failure so no image from an earlier box survives; a length

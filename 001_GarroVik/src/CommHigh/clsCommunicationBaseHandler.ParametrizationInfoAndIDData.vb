@@ -352,7 +352,7 @@ Namespace CommHigh
                 ' IDs the parser cannot build a buffer for are skipped without being recorded as
                 ' failures.
                 Try
-                    bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(CType(eVal, ECBIDData), oConnectedControlboxInfo.Controlbox.DeviceType)
+                    bufBinaryList = oConnectedControlboxInfo.CBIDInfoParser.createByteArrayForControlboxID(eVal, oConnectedControlboxInfo.Controlbox.DeviceType)
                 Catch ex As Exception
                     Continue For
                 End Try
@@ -360,7 +360,7 @@ Namespace CommHigh
                 ' The error code is preset before each read so that a code from an earlier ID is
                 ' not carried over.
                 iReadOutErrorCode = EXCPErrorPacketCode.UNKNOWN_ERROR
-                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, CType(eVal, ECBIDData), bufBinaryList, iResultCode, 0, iReadOutErrorCode)) Then
+                If (Not readIDDataLowLevelRetry(oConnectedControlboxInfo, eVal, bufBinaryList, iResultCode, 0, iReadOutErrorCode)) Then
                     Select Case iReadOutErrorCode
 
                         Case EXCPErrorPacketCode.ID_UNKNOWN, EXCPErrorPacketCode.PAR_UNKNOWN
@@ -378,14 +378,14 @@ Namespace CommHigh
                                     Exit For
                                 Else
                                     iResultCode = 0
-                                    oSCommunicationError = readIDDataLowLevel(oConnectedControlboxInfo, CType(eVal, ECBIDData), bufBinaryList, iResultCode)
+                                    oSCommunicationError = readIDDataLowLevel(oConnectedControlboxInfo, eVal, bufBinaryList, iResultCode)
 
                                     If Not oSCommunicationError.IsError AndAlso
                                        iResultCode >= 0 Then
 
-                                        oConnectedControlboxInfo.setControlboxIDData(CType(eVal, ECBIDData), bufBinaryList)
+                                        oConnectedControlboxInfo.setControlboxIDData(eVal, bufBinaryList)
                                     Else
-                                        oConnectedControlboxInfo.setControlboxIDData(CType(eVal, ECBIDData), Nothing)
+                                        oConnectedControlboxInfo.setControlboxIDData(eVal, Nothing)
                                         bSuccess = False
                                     End If
                                 End If
@@ -397,7 +397,7 @@ Namespace CommHigh
                             End If
                     End Select
                 Else
-                    oConnectedControlboxInfo.setControlboxIDData(CType(eVal, ECBIDData), bufBinaryList)
+                    oConnectedControlboxInfo.setControlboxIDData(eVal, bufBinaryList)
                 End If
 
                 If iReadOutErrorCode <> EXCPErrorPacketCode.UNKNOWN_ERROR AndAlso [Enum].IsDefined(GetType(EXCPErrorPacketCode), iReadOutErrorCode) Then
