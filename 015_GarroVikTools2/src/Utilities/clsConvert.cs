@@ -135,7 +135,7 @@ namespace GarroVik.Tools2.Utilities
                 // At least two lower-case digits per char, 'A' as "41" but U+0100 as "100";
                 // ConvertHexToString reads two digits per char, so it reverses only chars up to
                 // 0xFF.
-                hex += String.Format("{0:x2}", (uint)System.Convert.ToUInt32(tmp.ToString()));
+                hex += String.Format("{0:x2}", System.Convert.ToUInt32(tmp.ToString()));
             }
             return hex;
         }
@@ -215,9 +215,9 @@ namespace GarroVik.Tools2.Utilities
         /// <returns>der ASCII-Count für das angegebene Zeichen</returns>
         private static String Str(int t)
         {
-            byte num = (byte)0;
+            byte num = 0;
             num = System.Convert.ToByte(t);
-            return System.Text.Encoding.UTF8.GetString(new byte[] { (byte)num });
+            return System.Text.Encoding.UTF8.GetString(new byte[] { num });
         }
 
         /// <summary>
@@ -540,7 +540,7 @@ namespace GarroVik.Tools2.Utilities
             {
                 if (formatProvider != null)
                 {
-                    return ((long)size).ToString("N0", formatProvider) + " " + sizes[0];
+                    return size.ToString("N0", formatProvider) + " " + sizes[0];
                 }
                 else
                     return String.Format("{0}{1:0.#} {2}", null, 0, sizes[0]);
@@ -584,7 +584,7 @@ namespace GarroVik.Tools2.Utilities
 
             if (formatProvider != null)
             {
-                return ((long)size).ToString("N0", formatProvider) + " " + sizes[order];
+                return size.ToString("N0", formatProvider) + " " + sizes[order];
             }
             else
                 return String.Format("{0} {1}", size, sizes[order]);
