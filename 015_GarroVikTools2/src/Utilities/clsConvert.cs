@@ -131,11 +131,11 @@ namespace GarroVik.Tools2.Utilities
             string aString = asciiString;
             foreach (Char c in aString.ToCharArray())
             {
-                int tmp = c;
+                int iCharCode = c;
                 // At least two lower-case digits per char, 'A' as "41" but U+0100 as "100";
                 // ConvertHexToString reads two digits per char, so it reverses only chars up to
                 // 0xFF.
-                hex += String.Format("{0:x2}", System.Convert.ToUInt32(tmp.ToString()));
+                hex += String.Format("{0:x2}", System.Convert.ToUInt32(iCharCode.ToString()));
             }
             return hex;
         }
@@ -215,9 +215,9 @@ namespace GarroVik.Tools2.Utilities
         /// <returns>der ASCII-Count für das angegebene Zeichen</returns>
         private static String Str(int t)
         {
-            byte num = 0;
-            num = System.Convert.ToByte(t);
-            return System.Text.Encoding.UTF8.GetString(new byte[] { num });
+            byte btChar = 0;
+            btChar = System.Convert.ToByte(t);
+            return System.Text.Encoding.UTF8.GetString(new byte[] { btChar });
         }
 
         /// <summary>
