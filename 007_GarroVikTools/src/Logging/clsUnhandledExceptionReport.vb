@@ -518,8 +518,8 @@ Namespace Logging
 
                 .Append(Environment.NewLine)
                 .Append("Culture:               ")
-                .Append(CType(System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Name, String))
-                .Append(" / " & CType(System.Globalization.CultureInfo.CurrentUICulture.ToString(), String))
+                .Append(System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Name)
+                .Append(" / " & System.Globalization.CultureInfo.CurrentUICulture.ToString())
                 Try
                     .Append(" (")
                     ' Group, decimal, date and time separators joined: en-US gives ",./:".
@@ -531,20 +531,20 @@ Namespace Logging
 
                 .Append(Environment.NewLine)
                 .Append("Domain Name:           ")
-                .Append(CType(clsSysInfo.getCurrentDomain(), String))
+                .Append(clsSysInfo.getCurrentDomain())
 
                 If specialDomains.Any(Function(x) String.Compare(clsSysInfo.getCurrentDomain.ToUpper(), x.ToUpper()) = 0) Then
                     .Append(Environment.NewLine)
                     .Append("Machine Name:          ")
-                    .Append(CType(clsSysInfo.getPCName(), String))
+                    .Append(clsSysInfo.getPCName())
 
                     .Append(Environment.NewLine)
                     .Append("Current User:          ")
-                    .Append(CType(clsSysInfo.getUserIdentity, String))
+                    .Append(clsSysInfo.getUserIdentity)
 
                     .Append(Environment.NewLine)
                     .Append("IP Address:            ")
-                    .Append(CType(clsSysInfo.getCurrentIP(), String))
+                    .Append(clsSysInfo.getCurrentIP())
 
                 Else
                     .Append(Environment.NewLine)
