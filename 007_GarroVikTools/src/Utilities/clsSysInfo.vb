@@ -378,7 +378,7 @@ Namespace Utilities
             Dim iPCMinorVersion As Integer = getPCMinorVersion()
             Dim iPCBuildVersion As Integer = getPCBuildVersion()
 
-            Dim strPCVersion As String = CInt(iPCMajorVersion) & "." & CInt(iPCMinorVersion) & "." & CInt(iPCBuildVersion)
+            Dim strPCVersion As String = iPCMajorVersion & "." & iPCMinorVersion & "." & iPCBuildVersion
 
             Return strPCVersion
         End Function
