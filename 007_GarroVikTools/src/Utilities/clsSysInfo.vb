@@ -378,9 +378,7 @@ Namespace Utilities
             Dim iPCMinorVersion As Integer = getPCMinorVersion()
             Dim iPCBuildVersion As Integer = getPCBuildVersion()
 
-            Dim strPCVersion As String = iPCMajorVersion & "." & iPCMinorVersion & "." & iPCBuildVersion
-
-            Return strPCVersion
+            Return iPCMajorVersion & "." & iPCMinorVersion & "." & iPCBuildVersion
         End Function
 
         Public Shared Function getFullAppVersionString() As String
