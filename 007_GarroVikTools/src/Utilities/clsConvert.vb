@@ -554,9 +554,9 @@ Public Class clsConvert
             End If
 
             If (iLength <= 2) Then
-                intValue = CType(BitConverter.ToUInt16(btValue, 0), UInt16)
+                intValue = BitConverter.ToUInt16(btValue, 0)
             Else
-                intValue = CType(BitConverter.ToUInt32(btValue, 0), UInt32)
+                intValue = BitConverter.ToUInt32(btValue, 0)
             End If
         Catch ex As Exception
         End Try
@@ -606,15 +606,15 @@ Public Class clsConvert
 
             If (iLength <= 2) Then
                 If (bSigned) Then
-                    intValue = CType(BitConverter.ToInt16(btValue, 0), Int16)
+                    intValue = BitConverter.ToInt16(btValue, 0)
                 Else
-                    intValue = CType(BitConverter.ToUInt16(btValue, 0), UInt16)
+                    intValue = BitConverter.ToUInt16(btValue, 0)
                 End If
             Else
                 If (bSigned) Then
-                    intValue = CType(BitConverter.ToInt32(btValue, 0), Int32)
+                    intValue = BitConverter.ToInt32(btValue, 0)
                 Else
-                    intValue = CType(BitConverter.ToUInt32(btValue, 0), UInt32)
+                    intValue = BitConverter.ToUInt32(btValue, 0)
                 End If
             End If
         Catch ex As Exception
@@ -1845,7 +1845,7 @@ Optional ByVal chars As String = "0123456789abcdefghijklmnopqrstuvwxyzABCDEFGHIJ
     ''' Math.Round rounds halves to even: 7.5 to a multiple of 5 gives 10, and 12.5 also gives 10.
     ''' </summary>
     Public Shared Function roundNumberToMultiple(ByVal dblDecimal As Double, ByVal dblMultiple As Double) As Double
-        Return Math.Round(dblDecimal / dblMultiple) * CDbl(dblMultiple)
+        Return Math.Round(dblDecimal / dblMultiple) * dblMultiple
     End Function
     ''' <summary>
     ''' Same output as convertByteArray2HexString, but a Nothing array throws.
