@@ -85,7 +85,7 @@ Public Class CRC16CCITT_0xE5CC
 
         Dim ch As Byte
         Do While x < table.Length
-            ch = table(CInt(x))
+            ch = table(x)
             update_good_crc(ch)
             ' Both registers receive the same byte, so they stay in step over the same input.
             update_bad_crc(ch)
@@ -140,7 +140,7 @@ Public Class CRC16CCITT_0xE5CC
             End If
 
             ' The bit shifted out here was saved in jbit just above.
-            good_crc = CType(good_crc << 1, UInt16)
+            good_crc = good_crc << 1
 
             If (ch And i) Then
                 ' Bit 0 is always 0 right after the shift, so adding 1 sets it without a carry.
@@ -181,7 +181,7 @@ Public Class CRC16CCITT_0xE5CC
                 jbit = 0
             End If
 
-            good_crc = CType(good_crc << 1, UInt16)
+            good_crc = good_crc << 1
 
             If jbit Then
                 good_crc = CType(good_crc Xor &H1021US, UInt16)
@@ -215,7 +215,7 @@ Public Class CRC16CCITT_0xE5CC
                 jbit = 0
             End If
 
-            bad_crc = CType(bad_crc << 1, UInt16)
+            bad_crc = bad_crc << 1
 
             If jbit Then
                 bad_crc = CType(bad_crc Xor &H1021US, UInt16)
