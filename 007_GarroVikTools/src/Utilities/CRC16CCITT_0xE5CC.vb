@@ -150,7 +150,7 @@ Public Class CRC16CCITT_0xE5CC
             If jbit Then
                 ' This must come after the add. The polynomial's bit 0 is 1, so XORing first could
                 ' leave bit 0 set, and the +1 would then carry into bit 1.
-                good_crc = CType(good_crc Xor &H1021US, UInt16) '0x1021 is the polynomial we
+                good_crc = CType(good_crc Xor poly, UInt16) '0x1021 is the polynomial we
                 ' are using for the remainder
             End If
 
@@ -184,7 +184,7 @@ Public Class CRC16CCITT_0xE5CC
             good_crc = good_crc << 1
 
             If jbit Then
-                good_crc = CType(good_crc Xor &H1021US, UInt16)
+                good_crc = CType(good_crc Xor poly, UInt16)
             End If
             x += 1
         Loop
@@ -218,7 +218,7 @@ Public Class CRC16CCITT_0xE5CC
             bad_crc = bad_crc << 1
 
             If jbit Then
-                bad_crc = CType(bad_crc Xor &H1021US, UInt16)
+                bad_crc = CType(bad_crc Xor poly, UInt16)
             End If
 
             ' Bits leaving bit 15 are dropped, leaving the next data bit at the top.
