@@ -299,9 +299,7 @@ Public Class clsMRU
         If k > 0 Then
             Dim lastString As String = strMRUValue.Substring(strMRUValue.Length - i)
             Dim firstString As String = strMRUValue.Substring(0, j)
-            Dim joinString As String
-            joinString = firstString & " .. " & lastString
-            Return joinString
+            Return firstString & " .. " & lastString
         Else
             ' Don't change the string
             Return strMRUValue
