@@ -18,7 +18,7 @@ Public Class clsGeneralLog
     Private strMessage As String
     Private strDetails As String
     Private strEnvironment As String
-    Private obj As Object
+    Private oObject As Object
     Private oFormatter As clsFormatter
 
     ''' <summary>
@@ -236,18 +236,18 @@ Public Class clsGeneralLog
 
     Public Overridable Property [Object]() As Object Implements ILog.Object
         Get
-            Return obj
+            Return oObject
         End Get
         Set(ByVal value As Object)
-            obj = value
+            oObject = value
         End Set
     End Property
 
     Public Overridable ReadOnly Property ObjectString() As String Implements ILog.ObjectString
         Get
             ' Returns "" when no object is attached.
-            If obj IsNot Nothing Then
-                Return obj.ToString
+            If oObject IsNot Nothing Then
+                Return oObject.ToString
             End If
             Return ""
         End Get
