@@ -312,7 +312,7 @@ namespace GarroVik.ConfigToolClient
 
                         // The error-code listing is shown by ConfigTool itself, and its exit code
                         // is returned as the result.
-                        return CloseCMD((EnumCommunicationErrors)(long)oCTServerProcess.ExitCode, false);
+                        return CloseCMD((EnumCommunicationErrors)oCTServerProcess.ExitCode, false);
                     }
 
                     return CloseCMD(EnumCommunicationErrors.FILE_NOT_FOUND_ERROR, false);
