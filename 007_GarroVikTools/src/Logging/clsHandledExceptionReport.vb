@@ -492,10 +492,7 @@ Public Class clsHandledExceptionReport
         sb.Append("Detailed technical information follows: " & System.Environment.NewLine)
         sb.Append("---" & System.Environment.NewLine)
 
-        Dim ret As String
-        ret = clsUnhandledExceptionReport.getExceptionString(objException)
-
-        sb.Append(ret)
+        sb.Append(clsUnhandledExceptionReport.getExceptionString(objException))
 
         Return sb.ToString()
     End Function
