@@ -402,7 +402,6 @@ Public Class clsConvert
     ''' </summary>
     Public Shared Function convertByteArray2UInt16(ByVal bValue As Byte(), ByVal iStart As Integer, ByVal iLength As Integer, Optional ByVal bInvertEndian As Boolean = False) As UInt16
         Dim btValue(1) As Byte
-        Dim lngValue As UInt16
 
         For i As Integer = 0 To iLength - 1
             If (bInvertEndian) Then
@@ -412,9 +411,7 @@ Public Class clsConvert
             End If
         Next
 
-        lngValue = BitConverter.ToUInt16(btValue, 0)
-
-        Return lngValue
+        Return BitConverter.ToUInt16(btValue, 0)
     End Function
     ''' <summary>
     ''' Same scheme with an 8-byte buffer. Without inversion a shorter run is zero-extended, never
@@ -422,7 +419,6 @@ Public Class clsConvert
     ''' </summary>
     Public Shared Function convertByteArray2Int64(ByVal bValue As Byte(), ByVal iStart As Integer, ByVal iLength As Integer, Optional ByVal bInvertEndian As Boolean = False) As Int64
         Dim btValue(7) As Byte
-        Dim lngValue As Int64
 
         For i As Integer = 0 To iLength - 1
             If (bInvertEndian) Then
@@ -432,16 +428,13 @@ Public Class clsConvert
             End If
         Next
 
-        lngValue = BitConverter.ToInt64(btValue, 0)
-
-        Return lngValue
+        Return BitConverter.ToInt64(btValue, 0)
     End Function
     ''' <summary>
     ''' Same scheme with a 4-byte buffer; iLength must not exceed 4.
     ''' </summary>
     Public Shared Function convertByteArray2Int32(ByVal bValue As Byte(), ByVal iStart As Integer, ByVal iLength As Integer, Optional ByVal bInvertEndian As Boolean = False) As Int32
         Dim btValue(3) As Byte
-        Dim lngValue As Int32
 
         For i As Integer = 0 To iLength - 1
             If (bInvertEndian) Then
@@ -451,16 +444,13 @@ Public Class clsConvert
             End If
         Next
 
-        lngValue = BitConverter.ToInt32(btValue, 0)
-
-        Return lngValue
+        Return BitConverter.ToInt32(btValue, 0)
     End Function
     ''' <summary>
     ''' Same scheme with an 8-byte buffer, read unsigned.
     ''' </summary>
     Public Shared Function convertByteArray2UInt64(ByVal bValue As Byte(), ByVal iStart As Integer, ByVal iLength As Integer, Optional ByVal bInvertEndian As Boolean = False) As UInt64
         Dim btValue(7) As Byte
-        Dim lngValue As UInt64
 
         For i As Integer = 0 To iLength - 1
             If (bInvertEndian) Then
@@ -470,16 +460,13 @@ Public Class clsConvert
             End If
         Next
 
-        lngValue = BitConverter.ToUInt64(btValue, 0)
-
-        Return lngValue
+        Return BitConverter.ToUInt64(btValue, 0)
     End Function
     ''' <summary>
     ''' Same scheme with a 4-byte buffer, read unsigned.
     ''' </summary>
     Public Shared Function convertByteArray2UInt32(ByVal bValue As Byte(), ByVal iStart As Integer, ByVal iLength As Integer, Optional ByVal bInvertEndian As Boolean = False) As UInt32
         Dim btValue(3) As Byte
-        Dim lngValue As UInt32
 
         For i As Integer = 0 To iLength - 1
             If (bInvertEndian) Then
@@ -489,9 +476,7 @@ Public Class clsConvert
             End If
         Next
 
-        lngValue = BitConverter.ToUInt32(btValue, 0)
-
-        Return lngValue
+        Return BitConverter.ToUInt32(btValue, 0)
     End Function
     ''' <summary>
     ''' Values are byte counts, passed on as lengths.
