@@ -46,11 +46,7 @@ Public Class clsSOAPWebService
     End Function
 
     Private Function createMessage() As String
-        Dim strMessage As String = ""
-
-        strMessage = MethodParameters.ToString
-
-        Return strMessage
+        Return MethodParameters.ToString
     End Function
 
     Public Function callWebService() As XmlDocument
