@@ -5,12 +5,12 @@ Namespace Utilities
 Public Class clsSOAPWebService
     Private strWebServiceUrl As String
     Private strWebServiceMethodToCall As String
-    Private strMethodParameters As clsSOAPWebServiceMethodParameters
+    Private oMethodParameters As clsSOAPWebServiceMethodParameters
 
     Public Sub New(ByVal strUrl As String, ByVal strMethod As String)
         strWebServiceUrl = strUrl
         strWebServiceMethodToCall = strMethod
-        strMethodParameters = New clsSOAPWebServiceMethodParameters
+        oMethodParameters = New clsSOAPWebServiceMethodParameters
     End Sub
 
     Public ReadOnly Property Url() As String
@@ -34,7 +34,7 @@ Public Class clsSOAPWebService
 
     Public ReadOnly Property MethodParameters() As clsSOAPWebServiceMethodParameters
         Get
-            Return strMethodParameters
+            Return oMethodParameters
         End Get
     End Property
 
