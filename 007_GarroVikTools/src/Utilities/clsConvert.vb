@@ -979,14 +979,14 @@ Public Class clsConvert
     ''' <remarks></remarks>
     Public Shared Function convertListOfByteArraysToByteArray(ByVal lstByteArray As List(Of Byte())) As Byte()
         ' Concatenates in list order; an empty list gives an empty array.
-        Dim lngByteArraySize As Integer = 0
+        Dim iByteArraySize As Integer = 0
         Dim tmpOffset As Integer = 0
 
         For Each tmpCurrentByteArray As Byte() In lstByteArray
-            lngByteArraySize = lngByteArraySize + tmpCurrentByteArray.Length
+            iByteArraySize = iByteArraySize + tmpCurrentByteArray.Length
         Next
 
-        Dim oFullByteArray As Byte() = New Byte(lngByteArraySize - 1) {}
+        Dim oFullByteArray As Byte() = New Byte(iByteArraySize - 1) {}
 
         For Each oSourceByteArray As Byte() In lstByteArray
             insertByteArrayIntoContainer(oFullByteArray, oSourceByteArray, tmpOffset)
@@ -1743,11 +1743,11 @@ Public Class clsConvert
     ''' skipped: "0x1F" gives 31. Values above 255 throw OverflowException from Convert.ToByte.
     ''' </summary>
     Private Function convertHexStringValueToByte(ByVal strHexvalue As String) As Byte
-        Dim btValue As Integer
+        Dim iValue As Integer
 
-        btValue = Integer.Parse(strHexvalue.Substring(2), System.Globalization.NumberStyles.AllowHexSpecifier)
+        iValue = Integer.Parse(strHexvalue.Substring(2), System.Globalization.NumberStyles.AllowHexSpecifier)
 
-        Return Convert.ToByte(btValue.ToString, 10)
+        Return Convert.ToByte(iValue.ToString, 10)
     End Function
 
     ''' <summary>
