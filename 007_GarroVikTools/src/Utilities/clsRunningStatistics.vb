@@ -90,28 +90,28 @@ Public Class clsRunningStatistics
 
         ' Numbers use the current culture's formatting, and every line ends in a bare LF,
         ' including the last.
-        Dim bTmpOutputStringBuilder As New System.Text.StringBuilder()
-        bTmpOutputStringBuilder.Append("sum: ")
-        bTmpOutputStringBuilder.Append(dSum)
-        bTmpOutputStringBuilder.Append(Constants.vbLf)
+        Dim sbOutput As New System.Text.StringBuilder()
+        sbOutput.Append("sum: ")
+        sbOutput.Append(dSum)
+        sbOutput.Append(Constants.vbLf)
 
-        bTmpOutputStringBuilder.Append("sum of x²: ")
-        bTmpOutputStringBuilder.Append(dSumOfSquares)
-        bTmpOutputStringBuilder.Append(Constants.vbLf)
+        sbOutput.Append("sum of x²: ")
+        sbOutput.Append(dSumOfSquares)
+        sbOutput.Append(Constants.vbLf)
 
-        bTmpOutputStringBuilder.Append("mean: ")
-        bTmpOutputStringBuilder.Append(dMean)
-        bTmpOutputStringBuilder.Append(Constants.vbLf)
+        sbOutput.Append("mean: ")
+        sbOutput.Append(dMean)
+        sbOutput.Append(Constants.vbLf)
 
-        bTmpOutputStringBuilder.Append("stddev: ")
-        bTmpOutputStringBuilder.Append(dStandardDeviation)
-        bTmpOutputStringBuilder.Append(Constants.vbLf)
+        sbOutput.Append("stddev: ")
+        sbOutput.Append(dStandardDeviation)
+        sbOutput.Append(Constants.vbLf)
 
-        bTmpOutputStringBuilder.Append("variance: ")
-        bTmpOutputStringBuilder.Append(dVariance)
-        bTmpOutputStringBuilder.Append(Constants.vbLf)
+        sbOutput.Append("variance: ")
+        sbOutput.Append(dVariance)
+        sbOutput.Append(Constants.vbLf)
 
-        Return bTmpOutputStringBuilder.ToString()
+        Return sbOutput.ToString()
     End Function
 
     Public Shared Sub doTests(ByVal args As String())
