@@ -135,7 +135,7 @@ Public Class clsSegmentDisplay
                 Return DisplayText
             End If
 
-            Dim iIsValidString As Boolean = False
+            Dim bIsValidString As Boolean = False
 
             Dim digit As Char
             ' One ASCII letter, digit or '-' anywhere is enough to keep the whole string
@@ -145,12 +145,12 @@ Public Class clsSegmentDisplay
                 ((97 <= Asc(digit)) AndAlso (Asc(digit) <= 122)) Or _
                 ((48 <= Asc(digit)) AndAlso (Asc(digit) <= 57))) Or _
                 (Asc(digit) = 45)) Then
-                    iIsValidString = True
+                    bIsValidString = True
                     Exit For
                 End If
             Next
 
-            If Not iIsValidString Then
+            If Not bIsValidString Then
                 DisplayText = ""
             End If
 
