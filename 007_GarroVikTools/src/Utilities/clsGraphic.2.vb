@@ -489,7 +489,7 @@ Public Class clsGraphic
         ' crosses the middle of the glyphs.
         Dim bmp As Bitmap = New Bitmap(32, 1, g)
         Dim size As SizeF = g.MeasureString(s, f)
-        Dim g2 As Graphics = Graphics.FromImage(CType(bmp, Image))
+        Dim g2 As Graphics = Graphics.FromImage(bmp)
         ' Starts from the MeasureString width, rounded to nearest even.
         Dim width As Integer = CInt(size.Width)
 
