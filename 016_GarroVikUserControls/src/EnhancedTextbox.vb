@@ -1134,7 +1134,7 @@ Imports System.ComponentModel
             Me.StoredDecimalValue = strValue
 
             If Me._DisplayNumberType = enNumberType.DECIMAL Then
-                ' No conversion necessary (BUG #1089)
+                ' No conversion necessary
                 MyBase.Text = Me.StoredDecimalValue
             Else
                 ' Conversion necessary
