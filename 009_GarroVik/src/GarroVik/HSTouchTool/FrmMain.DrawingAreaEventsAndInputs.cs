@@ -23,10 +23,10 @@ namespace GarroVik.HSTouchTool
             {
                 if (o.Tag != null)
                 {
-                    SButton b = o.Tag as SButton;
-                    if (b != null)
+                    SButton oButton = o.Tag as SButton;
+                    if (oButton != null)
                     {
-                        RemoveButtonFromButtonList(b);
+                        RemoveButtonFromButtonList(oButton);
                     }
                 }
             }
@@ -123,14 +123,14 @@ namespace GarroVik.HSTouchTool
             }
             // For any object, this runs whether or not the test above passed. If the Tag is not an SButton, the
             // object is treated as a pending new drawing and Modify stays disabled.
-            SButton b = oDrawingObject.Tag as SButton;
-            if (b != null)
+            SButton oButton = oDrawingObject.Tag as SButton;
+            if (oButton != null)
             {
-                CurrentButton = b;
+                CurrentButton = oButton;
                 SetButtonKey(CurrentButton);
                 // Modify is enabled only for buttons that are already in ButtonList. Otherwise it
                 // keeps its previous state.
-                if (ButtonList.Contains(b))
+                if (ButtonList.Contains(oButton))
                 {
                     btnModify.Enabled = true;
                 }
@@ -177,10 +177,10 @@ namespace GarroVik.HSTouchTool
             SetButtonKey(oDrawingObject);
             if (oDrawingObject.Tag != null)
             {
-                SButton b = oDrawingObject.Tag as SButton;
-                if (b != null)
+                SButton oButton = oDrawingObject.Tag as SButton;
+                if (oButton != null)
                 {
-                    if (ButtonList.Contains(b))
+                    if (ButtonList.Contains(oButton))
                     {
                         btnModify.Enabled = true;
                     }
@@ -198,11 +198,11 @@ namespace GarroVik.HSTouchTool
             enhDrawingArea.SelectObject(oDrawingObject);
             if (oDrawingObject.Tag != null)
             {
-                SButton b = oDrawingObject.Tag as SButton;
-                if (b != null)
+                SButton oButton = oDrawingObject.Tag as SButton;
+                if (oButton != null)
                 {
-                    ModifyButtonOfButtonList(b);
-                    if (ButtonList.Contains(b))
+                    ModifyButtonOfButtonList(oButton);
+                    if (ButtonList.Contains(oButton))
                     {
                         btnModify.Enabled = true;
                     }
@@ -215,11 +215,11 @@ namespace GarroVik.HSTouchTool
             enhDrawingArea.SelectObject(oDrawingObject);
             if (oDrawingObject.Tag != null)
             {
-                SButton b = oDrawingObject.Tag as SButton;
-                if (b != null)
+                SButton oButton = oDrawingObject.Tag as SButton;
+                if (oButton != null)
                 {
-                    ModifyButtonOfButtonList(b);
-                    if (ButtonList.Contains(b))
+                    ModifyButtonOfButtonList(oButton);
+                    if (ButtonList.Contains(oButton))
                     {
                         btnModify.Enabled = true;
                     }
@@ -235,10 +235,10 @@ namespace GarroVik.HSTouchTool
             SetButtonKey(oDrawingObject);
             if (oDrawingObject.Tag != null)
             {
-                SButton b = oDrawingObject.Tag as SButton;
-                if (b != null)
+                SButton oButton = oDrawingObject.Tag as SButton;
+                if (oButton != null)
                 {
-                    if (ButtonList.Contains(b))
+                    if (ButtonList.Contains(oButton))
                     {
                         btnModify.Enabled = true;
                     }
@@ -285,7 +285,7 @@ namespace GarroVik.HSTouchTool
 
             InitListView();
 
-            byte[] b = {0xCA,0x07,
+            byte[] aTestStream = {0xCA,0x07,
             0x04,0x01,0x07,0x5B,0x17,0xD7,
             0x05,0x01,0x17,0x5B,0x29,0xD7,
             0x06,0x01,0x29,0x5B,0x3C,0xD7,
@@ -311,7 +311,7 @@ namespace GarroVik.HSTouchTool
             // This replaces oButtonList with the one parsed from the sample, so any settings held
             // in the previous instance are gone after the test.
             oButtonList = new SButtonImage();
-            if (oButtonList.SetFromByteStream(b))
+            if (oButtonList.SetFromByteStream(aTestStream))
             {
                 byte[] aoByteStream = oButtonList.GetByteStream();
                 bReturnValue = true;
@@ -320,7 +320,7 @@ namespace GarroVik.HSTouchTool
                 {
                     // The test passes only if parsing succeeded and every compared byte matches.
                     // The first mismatch ends the loop.
-                    if (b[i] != aoByteStream[i])
+                    if (aTestStream[i] != aoByteStream[i])
                     {
                         bReturnValue = false;
                         break;
@@ -650,9 +650,9 @@ namespace GarroVik.HSTouchTool
         }
         private void RbHSTouchUD_Click(object sender, EventArgs e)
         {
-            RadioButton b = (RadioButton)sender;
+            RadioButton rbSender = (RadioButton)sender;
             bool bDoSwitch = true;
-            if (!b.Checked)
+            if (!rbSender.Checked)
             {
                 if (CheckReinitButtonType(EnHSTouchType.HSTOUCH_UD))
                 {
@@ -681,9 +681,9 @@ namespace GarroVik.HSTouchTool
         }
         private void RbHSTouchIL_Click(object sender, EventArgs e)
         {
-            RadioButton b = (RadioButton)sender;
+            RadioButton rbSender = (RadioButton)sender;
             bool bDoSwitch = true;
-            if (!b.Checked)
+            if (!rbSender.Checked)
             {
                 if (CheckReinitButtonType(EnHSTouchType.HSTOUCH_IL))
                 {
@@ -705,9 +705,9 @@ namespace GarroVik.HSTouchTool
         }
         private void RbHSCTouchUDWRK_Click(object sender, EventArgs e)
         {
-            RadioButton b = (RadioButton)sender;
+            RadioButton rbSender = (RadioButton)sender;
             bool bDoSwitch = true;
-            if (!b.Checked)
+            if (!rbSender.Checked)
             {
                 if (CheckReinitButtonType(EnHSTouchType.HSCTOUCH_UD_WRK))
                 {
