@@ -562,12 +562,12 @@ namespace GarroVik.HSTouchTool
             switch (Controlbox.DeviceType)
             {
                 case EDevice.HSTOUCH:
-                    iImageMemorySize = (int)iMaxDisplayPixel;
+                    iImageMemorySize = iMaxDisplayPixel;
                     break;
 
                 case EDevice.HSTOUCH_UI:
                 case EDevice.STOUCHUI_QSPI_FLASH:
-                    iImageMemorySize = (int)512;
+                    iImageMemorySize = 512;
                     break;
 
                 default:
