@@ -571,7 +571,7 @@ namespace GarroVik.HSTouchTool {
         private bool CheckCriticalMaxCountLimit() {
             // Do not add more parameters if the parameter size gets bigger than 88. 
             // In this case there is not enough space for sensitivity parameters, etc...
-            return oButtonList.GetByteStream().Length <= 88;
+            return oButtonList.GetByteStream().Length <= SButtonImage.C_MAX_IMAGE_SIZE;
         }
 
         /// <summary>

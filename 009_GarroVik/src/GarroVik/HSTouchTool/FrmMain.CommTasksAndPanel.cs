@@ -567,7 +567,7 @@ namespace GarroVik.HSTouchTool
 
                 case EDevice.HSTOUCH_UI:
                 case EDevice.STOUCHUI_QSPI_FLASH:
-                    iImageMemorySize = 512;
+                    iImageMemorySize = SButtonImageDMUI.C_MAX_IMAGE_SIZE;
                     break;
 
                 default:
