@@ -647,7 +647,6 @@ namespace GarroVik.UserControls2
             }
             try
             {
-                System.Windows.Forms.TabPage thisTab = tabPage;
                 System.Drawing.Brush brush; // Holds the brush object.
                 System.Drawing.Color col;   // Holds a temporary color.
                 System.Drawing.Color colText;   // Holds a temporary color for the text.
@@ -660,7 +659,7 @@ namespace GarroVik.UserControls2
                 System.Drawing.RectangleF boundingRect = new System.Drawing.RectangleF(tabPage.Bounds.X, tabPage.Bounds.Y + 2, tabPage.Bounds.Width, tabPage.Bounds.Height - 2);
 
                 // The text from the page.
-                string strTitle = thisTab.Text;
+                string strTitle = tabPage.Text;
 
                 // Determine the colors of the tabs
                 if (this.SelectedIndex == nIndex)
