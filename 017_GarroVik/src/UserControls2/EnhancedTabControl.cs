@@ -582,8 +582,6 @@ namespace GarroVik.UserControls2
 
                     //  Get data of the tab control to draw the border later.
                     int iTabsWidth, iTabHeight;
-                    int X = GetTabRect(0).X;
-                    int Y = GetTabRect(0).Y;
                     // The first tab's size is the starting value. For Top/Bottom only the width is
                     // replaced by a sum and the height stays one tab high; for Left/Right it is
                     // the reverse.
@@ -814,8 +812,6 @@ namespace GarroVik.UserControls2
 
             //  Get data of the tab control to draw the border later.
             int iTabsWidth, iTabHeight;
-            int X = tc.GetTabRect(0).X;
-            int Y = tc.GetTabRect(0).Y;
             iTabsWidth = tc.GetTabRect(0).Width; //  Take the initial value.
             iTabHeight = tc.GetTabRect(0).Height;
 
