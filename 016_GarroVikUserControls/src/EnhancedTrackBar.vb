@@ -826,11 +826,11 @@ Partial Public Class EnhancedTrackbar
                     ' Captions sit intLableBorderCorrection (8) px up into the bottom of the
                     ' trackbar. With a border they also move inward by the margins.
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + Me.intLableBorderCorrection + Me.Margin.Left, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
+                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMid.Text, Me.ELabelMid.Font).Width / 2) - Me.Margin.Right, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
                 Else
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
+                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Width - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMid.Text, Me.ELabelMid.Font).Width / 2), Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height)
                 End If
 
@@ -841,12 +841,12 @@ Partial Public Class EnhancedTrackbar
 
                 If bHasBorder Then
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + 5 + Me.Margin.Left, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
+                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height / 2) - Me.Margin.Right, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
 
                 Else
                     Me.ELabelMin.Location = New Point(Me.InnerTrackBar.Location.X + 5, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
-                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - CInt(TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height) - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
+                    Me.ELabelMax.Location = New Point(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height - Me.intLableBorderCorrection, Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                     Me.ELabelMid.Location = New Point(CInt(Me.InnerTrackBar.Location.X + Me.InnerTrackBar.Width / 2 - TextRenderer.MeasureText(Me.ELabelMax.Text, Me.ELabelMax.Font).Height / 2), Me.InnerTrackBar.Location.Y + Me.InnerTrackBar.Height - Me.intLableBorderCorrection)
                 End If
         End Select
@@ -993,7 +993,7 @@ Partial Public Class EnhancedTrackbar
                 ' Ticks are spaced as range / (n + 1), rounded up, so n ticks fall between the
                 ' end ticks. Example: 0..100 with n = 1 gives 50 (ticks at 0, 50, 100). n = 0
                 ' gives only the end ticks. Any failure turns ticks off.
-                Dim dblWert As Double = Math.Ceiling(CDbl(Me.InnerTrackBar.Maximum / (Me._DisplayedTickFrequency + 1)) - CDbl(Me.InnerTrackBar.Minimum / (Me._DisplayedTickFrequency + 1)))
+                Dim dblWert As Double = Math.Ceiling(Me.InnerTrackBar.Maximum / (Me._DisplayedTickFrequency + 1) - Me.InnerTrackBar.Minimum / (Me._DisplayedTickFrequency + 1))
                 Me.InnerTrackBar.TickFrequency = CInt(dblWert)
             End If
 
@@ -1272,7 +1272,7 @@ Partial Public Class EnhancedTrackbar
             ' Geometry: the line runs from 14 + 5 px to Width − 14 − 5 px at Height − 18. Each
             ' arrow head is a 10 px triangle pointing outward from its end of the line.
             iWidthBeginX = iSpacing * 2
-            iMiddleY = CInt(InnerTrackBar.Height - iSpacing * 2 - 4)
+            iMiddleY = InnerTrackBar.Height - iSpacing * 2 - 4
             iWidthEndX = InnerTrackBar.Width - iSpacing * 2
 
 
@@ -1451,12 +1451,12 @@ Partial Public Class EnhancedTrackbar
             Dim dblPercentTBValue As Double = iTrackBarValue / dblMaximum
 
             Dim iDblmin As Double = 0
-            iDblmin = CDbl(iTrackBarValue - (iZoomFactor * dblPercentTBValue)) / (10 ^ Me._NumericPrecision)                  'Wenn das größte erreicht ist, maximal wieder auf 0 . Also der Zoom geht am Stück bis zur maximalen auflösung
+            iDblmin = (iTrackBarValue - (iZoomFactor * dblPercentTBValue)) / (10 ^ Me._NumericPrecision)                  'Wenn das größte erreicht ist, maximal wieder auf 0 . Also der Zoom geht am Stück bis zur maximalen auflösung
             ' The lower edge is never set below the configured minimum.
             If iDblmin < Me._MinValue Then iDblmin = Me._MinValue
 
             Dim iDblMax As Double = 0
-            iDblMax = CDbl(iTrackBarValue + (iZoomFactor * (1 - dblPercentTBValue))) / (10 ^ Me._NumericPrecision)
+            iDblMax = (iTrackBarValue + (iZoomFactor * (1 - dblPercentTBValue))) / (10 ^ Me._NumericPrecision)
 
 
             setMinMaxTrackBarLimits(iDblmin, iDblMax)
@@ -1486,11 +1486,11 @@ Partial Public Class EnhancedTrackbar
             iZoomFactor = CInt(dblMaximum) - CInt(dblMaximum / iMaxClickToFullZoom * iZoomCLicks) + Me.InnerTrackBar.Size.Width - 18
 
             Dim iDblmin As Double = 0
-            iDblmin = CDbl(iTrackBarValue - (iZoomFactor * dblPercentTBValue)) / (10 ^ Me._NumericPrecision)            'Wenn das größte erreicht ist, maximal wieder auf 0 . Also der Zoom geht am Stück bis zur maximalen auflösung
+            iDblmin = (iTrackBarValue - (iZoomFactor * dblPercentTBValue)) / (10 ^ Me._NumericPrecision)            'Wenn das größte erreicht ist, maximal wieder auf 0 . Also der Zoom geht am Stück bis zur maximalen auflösung
             If iDblmin < Me._MinValue Then iDblmin = Me._MinValue
 
             Dim iDblMax As Double = 0
-            iDblMax = CDbl(iTrackBarValue + (iZoomFactor * (1 - dblPercentTBValue))) / (10 ^ Me._NumericPrecision)
+            iDblMax = (iTrackBarValue + (iZoomFactor * (1 - dblPercentTBValue))) / (10 ^ Me._NumericPrecision)
 
             setMinMaxTrackBarLimits(iDblmin, iDblMax)
         End If
