@@ -607,8 +607,7 @@ namespace GarroVik.HSTouchTool
 
         private Image GetImage(string sResourceName)
         {
-            Image oImage = (Image)rm.GetObject(sResourceName);
-            return oImage;
+            return (Image)rm.GetObject(sResourceName);
         }
 
         /// <summary>
