@@ -39,8 +39,8 @@ Public Class MessageDialog
 
     Private oOwnerForm As Form = Nothing
     ''' <summary>
-    ''' These are the optional defaults for showDialogForm. The constructors pass the literals 480
-    ''' and 370 instead, so a change here does not reach them.
+    ''' The default size: the optional defaults for showDialogForm and the size the constructors
+    ''' without a width and height pass.
     ''' </summary>
     Const C_DEFAULTWIDTH As Integer = 480
     Const C_DEFAULTHEIGHT As Integer = 370
@@ -60,25 +60,25 @@ Public Class MessageDialog
     ''' in the remaining arguments.
     ''' </summary>
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum)
-        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, "", 480, 370, FormStartPosition.CenterParent, False, ScrollBars.None, ScrollBars.None)
+        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, "", C_DEFAULTWIDTH, C_DEFAULTHEIGHT, FormStartPosition.CenterParent, False, ScrollBars.None, ScrollBars.None)
     End Sub
 
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum, ByVal strAdditionalInfo As String)
-        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, 480, 370, FormStartPosition.CenterParent, False, ScrollBars.None, ScrollBars.None)
+        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, C_DEFAULTWIDTH, C_DEFAULTHEIGHT, FormStartPosition.CenterParent, False, ScrollBars.None, ScrollBars.None)
     End Sub
 
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum, ByVal strAdditionalInfo As String, ByVal bDontShowAgainMessageControl As Boolean)
-        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, 480, 370, FormStartPosition.CenterParent, bDontShowAgainMessageControl, ScrollBars.None, ScrollBars.None)
+        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, C_DEFAULTWIDTH, C_DEFAULTHEIGHT, FormStartPosition.CenterParent, bDontShowAgainMessageControl, ScrollBars.None, ScrollBars.None)
     End Sub
 
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum, ByVal strAdditionalInfo As String,
                    ByVal oFormStartPosition As FormStartPosition)
-        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, 480, 370, oFormStartPosition, False, ScrollBars.None, ScrollBars.None)
+        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, C_DEFAULTWIDTH, C_DEFAULTHEIGHT, oFormStartPosition, False, ScrollBars.None, ScrollBars.None)
     End Sub
 
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum, ByVal strAdditionalInfo As String,
                    ByVal oFormStartPosition As FormStartPosition, ByVal oShowQuestionScrollbars As ScrollBars)
-        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, 480, 370, oFormStartPosition, False, oShowQuestionScrollbars, ScrollBars.None)
+        Me.New(strTopTitle, strTitle, New List(Of sMessageText) From {New sMessageText(strText)}, oMessageBoxIcon, oButtons, oDefaultButton, strAdditionalInfo, C_DEFAULTWIDTH, C_DEFAULTHEIGHT, oFormStartPosition, False, oShowQuestionScrollbars, ScrollBars.None)
     End Sub
 
     Public Sub New(ByVal strTopTitle As String, ByVal strTitle As String, ByVal strText As String, ByVal oMessageBoxIcon As System.Windows.Forms.MessageBoxIcon, ByVal oButtons As MessageBoxButtons, ByVal oDefaultButton As UserDefaultButtonEnum, ByVal strAdditionalInfo As String,
