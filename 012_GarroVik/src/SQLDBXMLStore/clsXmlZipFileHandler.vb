@@ -607,7 +607,7 @@ Public Class clsXmlZipFileHandler
                     Return enCommunicationErrors.IMAGEFILE_INCOMPATIBLE_ERROR
                 End If
             End If
-            If Me.ParameterFile.EEPROMImage Is Nothing Then '#6581
+            If Me.ParameterFile.EEPROMImage Is Nothing Then
                 oError = enCommunicationErrors.IMAGEFILE_READ_ERROR
             Else
                 btImage = Me.ParameterFile.EEPROMImage
@@ -792,11 +792,11 @@ Public Class clsXmlZipFileHandler
                     oParameterFile.BuildNr = clsXMLHelperLPFParameterFile.getBuildNrForImage(oParameterXmlDocument)
 
                     oParameterFile.ShortFWRevision = clsXMLHelperLPFParameterFile.getFWRevisionForImage(oParameterXmlDocument)
-                    Dim strConfigRevision As String = clsXMLHelperLPFParameterFile.getConfigRevisonForImage(oParameterXmlDocument) '#5805
+                    Dim strConfigRevision As String = clsXMLHelperLPFParameterFile.getConfigRevisonForImage(oParameterXmlDocument)
                     If strConfigRevision Is Nothing OrElse strConfigRevision = "" Then
-                        oParameterFile.ConfigRevision = clsConvert.getParsedVersion(oParameterFile.ShortFWRevision, 3).ToString(3) '#5661 Use revision part of FWRevision
+                        oParameterFile.ConfigRevision = clsConvert.getParsedVersion(oParameterFile.ShortFWRevision, 3).ToString(3) ' Use revision part of FWRevision
                     Else
-                        oParameterFile.ConfigRevision = clsConvert.getParsedVersion(strConfigRevision, 3).ToString(3) '#5805
+                        oParameterFile.ConfigRevision = clsConvert.getParsedVersion(strConfigRevision, 3).ToString(3)
                     End If
 
                     oParameterFile.EEPROMImage = clsXMLHelperLPFParameterFile.getEpromImageFromLpfFile(oParameterXmlDocument)
@@ -840,7 +840,7 @@ Public Class clsXmlZipFileHandler
         If iError = enCommunicationErrors.OK Then
             oParameterStructureType = Me.ParameterFile.ParameterStructureType
             strFWRevisionOfFile = Me.ParameterFile.Revision
-            oCBTypeOfFile = Me.ParameterFile.ControlboxTypeEn '#2871
+            oCBTypeOfFile = Me.ParameterFile.ControlboxTypeEn
             intControlboxID = Me.ParameterFile.ControlboxID
             intFWID = Me.ParameterFile.FirmwareID
         End If
@@ -1328,10 +1328,10 @@ Public Class clsXmlZipFileHandler
 
                 Dim ndl_ComparerCollection As XmlNodeList = clsXmlHelper.getNodeList(oXmlDocument, clsXmlHelper.getTableNameFromObjType(GetType(clsFWRevisionComparerAbstract.clsComparerElement)), "ComparerCollection", Nothing)
                 Dim iCounter As Integer = 0
-                Dim iGlobalEDGVDataRowDataElementCounter As Integer = 0 'db#6470
+                Dim iGlobalEDGVDataRowDataElementCounter As Integer = 0
                 For Each ndchild As XmlNode In ndl_ComparerCollection
                     Dim testchild As clsFWRevisionComparerAbstract.clsComparerElement = Me.XmlHelper.initObject(Of clsFWRevisionComparerAbstract.clsComparerElement)(ndchild, True)
-                    testchild.UseStoredDataRowDataSection = True 'db#6470 Use stored data section to avoid regeneration of EDGVDataRowData
+                    testchild.UseStoredDataRowDataSection = True ' Use stored data section to avoid regeneration of EDGVDataRowData
                     Dim oPCParamCommon As clsPCParamCommon = SessionData.getPCParameterCommonHT(testchild.PCCommonID)
                     If oPCParamCommon IsNot Nothing Then
                         testchild.PCParamCommon = oPCParamCommon
@@ -1406,12 +1406,12 @@ Public Class clsXmlZipFileHandler
                             Next
                         ElseIf ndchild_comparerData.Name = "EDGVDataRowDataSection" Then
 
-                            Dim iEDGVDataRowDataElementCounter As Integer = 0 'db#6470
+                            Dim iEDGVDataRowDataElementCounter As Integer = 0
 
                             For Each ndchild_comparerDataEl As XmlNode In ndchild_comparerData.ChildNodes
                                 Dim iEDGVDataRowDataCounter As Integer = clsXmlHelper.getAttribute(oXmlDocument, "Counter", "EDGVDataRowDataElement", "EDGVDataRowDataSection", iGlobalEDGVDataRowDataElementCounter)
                                 Dim sEDGVDataRowData As String = clsXmlHelper.getAttribute(oXmlDocument, "Value", "EDGVDataRowDataElement", "EDGVDataRowDataSection", iGlobalEDGVDataRowDataElementCounter)
-                                dct_EDGVDataRowDataSection.Add(iEDGVDataRowDataCounter, sEDGVDataRowData) 'db#6470
+                                dct_EDGVDataRowDataSection.Add(iEDGVDataRowDataCounter, sEDGVDataRowData)
                                 iEDGVDataRowDataElementCounter = iEDGVDataRowDataElementCounter + 1
                                 iGlobalEDGVDataRowDataElementCounter = iGlobalEDGVDataRowDataElementCounter + 1
                             Next
