@@ -1249,7 +1249,6 @@ Namespace ObjectData
             End If
         End Function
 
-        'EFB-387
         Public Function isShortNameDefinedInListOfValue(ByVal strLOVShortName As String, ByRef iIndex As Integer) As Boolean
             Dim bIsInLOV As Boolean = False
             Dim iLOVIndex As Integer = 0
