@@ -112,8 +112,7 @@ Public Property ID() As Integer
 
     Public Function toXML() As String Implements ISerializationInterface.toXML
         Dim strXmlMsg As String = Nothing
-        Dim temp As clsCBFWInterlock = Me
-        Return clsXmlHelper.getXmlStringFromObject(temp, Nothing, Nothing, strXmlMsg)
+        Return clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, strXmlMsg)
     End Function
 
 End Class
@@ -160,8 +159,7 @@ Public Class clsCBFWMapping
 
     Public Function toXML() As String Implements ISerializationInterface.toXML
         Dim strXmlMsg As String = Nothing
-        Dim temp As clsCBFWMapping = Me
-        Return clsXmlHelper.getXmlStringFromObject(temp, Nothing, Nothing, strXmlMsg)
+        Return clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, strXmlMsg)
     End Function
 
 End Class

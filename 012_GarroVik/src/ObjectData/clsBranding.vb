@@ -74,9 +74,8 @@ Public Property Name() As String
 
     Public Function toXML() As String Implements ISerializationInterface.toXML
         Dim strXmlMsg As String = Nothing
-        Dim temp As clsBranding = Me
         ' strXmlMsg is not used after the call.
-        Return clsXmlHelper.getXmlStringFromObject(temp, Nothing, Nothing, strXmlMsg)
+        Return clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, strXmlMsg)
     End Function
 
     ''' <summary>
