@@ -644,9 +644,7 @@ Public Class clsParameterSet
         Next
 
         ' The collected fragments are handed over as extra content for the XML of this set.
-        Dim strXMLptialXML As String = clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, strRet, True, True)
-
-        Return strXMLptialXML
+        Return clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, strRet, True, True)
     End Function
 
     ''' <summary>
