@@ -151,9 +151,7 @@ Public Class clsHelper
     End Sub
     Public Function toXML() As String Implements SQLDBXMLStore.ISerializationInterface.toXML
         ' Unlike clsFWStruct, this writes only this instance, since there is no build list here.
-        Dim strReturn As String = SQLDBXMLStore.clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, Nothing, True, True)
-
-        Return strReturn
+        Return SQLDBXMLStore.clsXmlHelper.getXmlStringFromObject(Me, Nothing, Nothing, Nothing, True, True)
     End Function
 
 End Class
