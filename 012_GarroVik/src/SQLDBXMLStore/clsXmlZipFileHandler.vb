@@ -276,8 +276,7 @@ Public Class clsXmlZipFileHandler
 
         Public ReadOnly Property RevisionVersion As Version
             Get
-                Dim oVersion As Version = clsConvert.getParsedVersion(Me.Revision, 3)
-                Return oVersion
+                Return clsConvert.getParsedVersion(Me.Revision, 3)
             End Get
         End Property
 
