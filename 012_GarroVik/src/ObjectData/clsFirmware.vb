@@ -2837,12 +2837,12 @@ Namespace ObjectData
 
             strResult.Append("<" & tableName & ">")
 
-            Dim num As Integer = lstParamFirmwareMapping.Count
+            Dim intCount As Integer = lstParamFirmwareMapping.Count
 
-            For i As Integer = 0 To num - 1
+            For i As Integer = 0 To intCount - 1
                 Dim curParam As clsParameterFirmwareMapping = lstParamFirmwareMapping.Item(i)
                 strResult.Append(curParam.toXML())
-                If (i < num - 1) Then strResult.Append("|")
+                If (i < intCount - 1) Then strResult.Append("|")
             Next
 
             strResult.Append("</" & tableName & ">")
