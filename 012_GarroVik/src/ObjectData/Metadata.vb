@@ -570,11 +570,11 @@ Public Class clsMetadataElement
         Dim ser As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
         ser.Serialize(stream, Me)
         stream.Seek(0, IO.SeekOrigin.Begin)
-        Dim obj As Object = ser.Deserialize(stream)
+        Dim oCloned As Object = ser.Deserialize(stream)
 
         stream.Close()
 
-        Return obj
+        Return oCloned
     End Function
 
     Public Function CompareTo(ByVal other As clsMetadataElement) As Integer Implements IComparable(Of clsMetadataElement).CompareTo

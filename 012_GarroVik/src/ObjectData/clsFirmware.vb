@@ -3114,9 +3114,9 @@ Namespace ObjectData
             Dim bf1 As New BinaryFormatter()
             bf1.Serialize(ms, Me)
             ms.Seek(0, SeekOrigin.Begin)
-            Dim obj As Object = bf1.Deserialize(ms)
+            Dim oCloned As Object = bf1.Deserialize(ms)
             ms.Close()
-            Return obj
+            Return oCloned
         End Function
 
 
