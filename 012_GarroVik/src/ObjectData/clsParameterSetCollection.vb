@@ -822,14 +822,14 @@ Namespace ObjectData
             ' 50000 is only the initial capacity; the stream grows as needed. BinaryFormatter
             ' needs every object reachable from this one to be serializable and copies that whole
             ' graph.
-            Dim s As New System.IO.MemoryStream(50000)
-            Dim b As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-            b.Serialize(s, Me)
+            Dim ms As New System.IO.MemoryStream(50000)
+            Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            bf.Serialize(ms, Me)
             ' The stream must be rewound to the start before Deserialize, or reading begins at the
             ' end of the written data.
-            s.Seek(0, System.IO.SeekOrigin.Begin)
-            Dim oCloned As Object = b.Deserialize(s)
-            s.Close()
+            ms.Seek(0, System.IO.SeekOrigin.Begin)
+            Dim oCloned As Object = bf.Deserialize(ms)
+            ms.Close()
             Return oCloned
         End Function
 
