@@ -386,7 +386,7 @@ Public Class clsPCParameterGroup
     Public Function isParameterGroupVisible(oFW As clsFirmware, oSecurityRole As clsSecurityrole) As Boolean
 
         Try
-            Dim b As Boolean = True
+            Dim bVisible As Boolean = True
 
 
             ' LD roles at level 2 or higher see every group, whatever the firmware or customer
@@ -402,15 +402,15 @@ Public Class clsPCParameterGroup
 
             ' Lookup order: the entry for this firmware, then the key-0 default, then visible.
             If Not oFW Is Nothing AndAlso dictFWVisible.ContainsKey(oFW.ID) Then
-                b = dictFWVisible(oFW.ID)
+                bVisible = dictFWVisible(oFW.ID)
             ElseIf dictFWVisible.ContainsKey(0) Then
-                b = dictFWVisible(0)
+                bVisible = dictFWVisible(0)
             Else
-                b = True
+                bVisible = True
             End If
 
 
-            Return b
+            Return bVisible
 
         Catch ex As Exception
             Return True
