@@ -1212,9 +1212,9 @@ exitloop:
             Else
                 Try
                     Dim lnlen As Integer = tmp.length - 1
-                    Dim b(lnlen) As Byte
-                    tmp = oReader.GetBytes(oReader.GetOrdinal(fieldname), 0, b, 0, lnlen + 1)
-                    tmp = b
+                    Dim btarData(lnlen) As Byte
+                    tmp = oReader.GetBytes(oReader.GetOrdinal(fieldname), 0, btarData, 0, lnlen + 1)
+                    tmp = btarData
                 Catch ex As Exception
                     tmp = CByte(0)
                     tmp = Nothing
