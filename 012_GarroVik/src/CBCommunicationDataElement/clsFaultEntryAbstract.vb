@@ -344,17 +344,17 @@ Namespace CBCommunicationDataElement
             '----------------------------------------------------------------------------
             Select Case FWPlatform
                 Case enFirmwareFamily.LOGICdrive2_0Family
-                    Return [Enum].IsDefined(GetType(enFaultNumberDiagLOGICDrive2_0), CInt(_iFaultNumber))
+                    Return [Enum].IsDefined(GetType(enFaultNumberDiagLOGICDrive2_0), _iFaultNumber)
                 Case enFirmwareFamily.LOGICdriveFamily
-                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive), CInt(_iFaultNumber))
+                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive), _iFaultNumber)
                 Case enFirmwareFamily.BasicSFamily
                     If _oDiagVersion.Major > 0 Then
-                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), CInt(_iFaultNumber))
+                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), _iFaultNumber)
                     Else
-                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber), CInt(_iFaultNumber))
+                        Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber), _iFaultNumber)
                     End If
                 Case Else
-                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), CInt(_iFaultNumber))
+                    Return [Enum].IsDefined(GetType(Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag), _iFaultNumber)
             End Select
         End Function
 
