@@ -57,7 +57,7 @@ Public Class clsMetadata
 
         ' An unknown type yields Nothing instead of throwing.
         If dicMetadata.ContainsKey(eMetadataType) Then
-            Return DirectCast(dicMetadata(eMetadataType), clsMetadataElement)
+            Return dicMetadata(eMetadataType)
         Else
             Return Nothing
         End If
