@@ -383,7 +383,7 @@ Namespace ObjectData
                 Try
                     ' If the scaled value would overflow Decimal, the unscaled value is used
                     ' instead.
-                    DBValue = CType(PCValueDec * decValueRuleMultiplicator, Decimal)
+                    DBValue = PCValueDec * decValueRuleMultiplicator
                 Catch ex As Exception
                     DBValue = PCValueDec
                 End Try
