@@ -638,7 +638,7 @@ Namespace SQLDBXMLStore
                     If TypeOf oAttr Is clsFieldDescriptorAttribute Then
                         'Prüfen auf dem passenden Typ und DB-Column Name
                         If DirectCast(oAttr, clsFieldDescriptorAttribute).FieldName.ToUpper = strKey.ToUpper Then
-                            oValue = DirectCast(oProperty.GetValue(oWhereObj, Nothing), Object).ToString()
+                            oValue = oProperty.GetValue(oWhereObj, Nothing).ToString()
                             intNodeList = getXmlNode(oXmlDoc, strTableName, False, oProperty, oValue)
                             bFound = True
                             Exit For
@@ -832,7 +832,7 @@ Namespace SQLDBXMLStore
                                             If TypeOf oAttr Is clsFieldDescriptorAttribute Then
                                                 'Prüfen auf dem passenden Typ und DB-Column Name
                                                 If DirectCast(oAttr, clsFieldDescriptorAttribute).FieldName.ToUpper = strKey.ToUpper Then
-                                                    strValue = DirectCast(oRootProperty.GetValue(oWhereIDClauseObj, Nothing), Object).ToString()
+                                                    strValue = oRootProperty.GetValue(oWhereIDClauseObj, Nothing).ToString()
                                                     oPropVal = strValue
                                                     oParentProperty = oRootProperty
                                                     ' U's node is located by the key value through U's
