@@ -139,7 +139,7 @@ Namespace CBCommunicationDataElement
         ''' <summary>
         ''' Every branch of the constructor's Select overwrites this value.
         ''' </summary>
-        Private _oFaultNumber As [Enum] = CType(-2, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber) ''which must be => UInt32
+        Private _oFaultNumber As [Enum] = Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber.NONE ''which must be => UInt32
         Private _sFaultEntryDisplayed As String = ""
 
         Private _oFWPlatform As Communication.enFirmwareFamily = CType(0, enFirmwareFamily)
@@ -175,14 +175,14 @@ Namespace CBCommunicationDataElement
                     If isFaultDefined() Then
                         _oFaultNumber = CType(iFaultNumber, enFaultNumberDiagLOGICDrive2_0)
                     Else
-                        _oFaultNumber = CType(-1, enFaultNumberDiagLOGICDrive2_0)
+                        _oFaultNumber = enFaultNumberDiagLOGICDrive2_0.NOT_DEFINED
                     End If
 
                 Case enFirmwareFamily.LOGICdriveFamily
                     If isFaultDefined() Then
                         _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
                     Else
-                        _oFaultNumber = CType(-1, Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive)
+                        _oFaultNumber = Global.GarroVik.Communication.CAN.DataTypes.Fault.EFaultNumberDiagLOGICDrive.NOT_DEFINED
                     End If
 
                 Case enFirmwareFamily.BasicSFamily
@@ -190,18 +190,18 @@ Namespace CBCommunicationDataElement
                         If isFaultDefined() Then
                             _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
                         Else
-                            _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
+                            _oFaultNumber = Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag.NOT_DEFINED
                         End If
                     Else
                         If isFaultDefined() Then
                             _oFaultNumber = CType(iFaultNumber, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
                         Else
-                            _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber)
+                            _oFaultNumber = Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber.NOT_DEFINED
                         End If
                     End If
                 ' Any other family uses Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag -1.
                 Case Else
-                    _oFaultNumber = CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag)
+                    _oFaultNumber = Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumberDiag.NOT_DEFINED
             End Select
 
             bReadOnly = isReadOnly
@@ -295,9 +295,9 @@ Namespace CBCommunicationDataElement
                 Else
                     ' Undefined numbers are named by Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber -1 whatever the family.
                     If _iFaultNumber >= 0 Then
-                        sPropName = sPropName & vbCr & vbCr & CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & " / " & Hex(_iFaultNumber).ToString & "h)"
+                        sPropName = sPropName & vbCr & vbCr & Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber.NOT_DEFINED.ToString & " (Fault No.: " & _iFaultNumber.ToString & " / " & Hex(_iFaultNumber).ToString & "h)"
                     Else
-                        sPropName = sPropName & vbCr & vbCr & CType(-1, Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber).ToString & " (Fault No.: " & _iFaultNumber.ToString & ")"
+                        sPropName = sPropName & vbCr & vbCr & Global.GarroVik.Communication.UART.DataTypes.Fault.EFaultNumber.NOT_DEFINED.ToString & " (Fault No.: " & _iFaultNumber.ToString & ")"
                     End If
                 End If
 
