@@ -325,8 +325,8 @@ Namespace ObjectData
         Private Function toBoolean(ByVal oValue As Object) As Boolean
             If TypeOf oValue Is Boolean Then Return CBool(oValue)
             If TypeOf oValue Is String Then
-                Dim b As Boolean
-                If Boolean.TryParse(CStr(oValue), b) Then Return b
+                Dim bParsed As Boolean
+                If Boolean.TryParse(CStr(oValue), bParsed) Then Return bParsed
             End If
             Return toNumber(oValue) <> 0
         End Function
