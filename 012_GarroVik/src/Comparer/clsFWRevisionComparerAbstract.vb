@@ -1492,7 +1492,7 @@ Namespace Comparer
                         Case Else
                             If (imgUnknown IsNot Nothing) Then
                                 oImage = imgUnknown
-                                oImage.Tag = "Unknown".ToString
+                                oImage.Tag = "Unknown"
                             Else
                                 oImage = ComparerImageDictionary(enComparerResult.Equal)
                                 oImage.Tag = enComparerResult.Equal.ToString

@@ -2461,7 +2461,7 @@ LICENSED:
 
         Dim iError As GarroVik.enCommunicationErrors = enCommunicationErrors.OK
 
-        Dim node As XmlNodeList = oXmlDocument.GetElementsByTagName("ConfigMetaData".ToString())
+        Dim node As XmlNodeList = oXmlDocument.GetElementsByTagName("ConfigMetaData")
         If node.Count >= 1 Then
             Dim aChildNodes As System.Xml.XmlNode = node.Item(0)
             Try
