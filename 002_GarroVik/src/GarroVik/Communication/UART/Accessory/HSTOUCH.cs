@@ -175,35 +175,35 @@ namespace GarroVik.Communication.UART.Accessory
 		/// </summary>
 		public static int GetParameterImageSizeUsed(byte[] aReadData, ref int iSizeImmunityParameter)
 		{
-			int num = -1;
+			int iSizeUsed = -1;
 			try
 			{
 				if (aReadData.Length >= 4 && aReadData[0] == 202)
 				{
-					int num2 = aReadData[1];
-					num = 1;
-					num++;
-					for (int j = 1; j <= num2; j++)
+					int iBlockCount = aReadData[1];
+					iSizeUsed = 1;
+					iSizeUsed++;
+					for (int j = 1; j <= iBlockCount; j++)
 					{
-						int num3 = aReadData[num + 1];
-						num += 2 + 4 * num3;
+						int iBlockEntries = aReadData[iSizeUsed + 1];
+						iSizeUsed += 2 + 4 * iBlockEntries;
 					}
-					num += 5;
-					num++;
-					int num4 = 8;
+					iSizeUsed += 5;
+					iSizeUsed++;
+					int iSizeImmunityTail = 8;
 					// Without room for the 8-byte tail, the size excludes it and
 					// iSizeImmunityParameter keeps its incoming value.
-					if (aReadData.Length >= num + num4)
+					if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
 					{
 						byte b = 0;
-						for (int i = 0; i < num4 - 1; i++)
+						for (int i = 0; i < iSizeImmunityTail - 1; i++)
 						{
-							b = (byte)(b ^ aReadData[num + i]);
+							b = (byte)(b ^ aReadData[iSizeUsed + i]);
 						}
-						if (b == aReadData[num + num4 - 1])
+						if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
 						{
-							num += num4;
-							iSizeImmunityParameter = num4;
+							iSizeUsed += iSizeImmunityTail;
+							iSizeImmunityParameter = iSizeImmunityTail;
 						}
 						else
 						{
@@ -214,13 +214,13 @@ namespace GarroVik.Communication.UART.Accessory
 			}
 			catch (Exception)
 			{
-				num = -1;
+				iSizeUsed = -1;
 			}
-			if (num > 254)
+			if (iSizeUsed > 254)
 			{
 				return -2;
 			}
-			return num;
+			return iSizeUsed;
 		}
 	}
 }

@@ -187,36 +187,36 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     /// </summary>
     public static int GetParameterImageSizeUsed(byte[] aReadData, ref int iSizeImmunityParameter)
     {
-        int num = -1;
+        int iSizeUsed = -1;
         try
         {
             // Fewer than 4 bytes or a wrong marker leaves the result at -1.
             if (aReadData.Length >= 4 && aReadData[0] == 202)
             {
-                int num2 = aReadData[1];
-                num = 1;
-                num++;
-                for (int i = 1; i <= num2; i++)
+                int iBlockCount = aReadData[1];
+                iSizeUsed = 1;
+                iSizeUsed++;
+                for (int i = 1; i <= iBlockCount; i++)
                 {
-                    int num3 = aReadData[num + 1];
-                    num += 2 + 4 * num3;
+                    int iBlockEntries = aReadData[iSizeUsed + 1];
+                    iSizeUsed += 2 + 4 * iBlockEntries;
                 }
-                num += 5;
-                num++;
-                int num4 = 8;
+                iSizeUsed += 5;
+                iSizeUsed++;
+                int iSizeImmunityTail = 8;
                 // The immunity block is counted only when all 8 bytes are present and its XOR
                 // matches. Otherwise iSizeImmunityParameter is 0 and the size excludes it.
-                if (aReadData.Length >= num + num4)
+                if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
                 {
                     byte b = 0;
-                    for (int j = 0; j < num4 - 1; j++)
+                    for (int j = 0; j < iSizeImmunityTail - 1; j++)
                     {
-                        b ^= aReadData[num + j];
+                        b ^= aReadData[iSizeUsed + j];
                     }
-                    if (b == aReadData[num + num4 - 1])
+                    if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
                     {
-                        num += num4;
-                        iSizeImmunityParameter = num4;
+                        iSizeUsed += iSizeImmunityTail;
+                        iSizeImmunityParameter = iSizeImmunityTail;
                     }
                     else
                     {
@@ -227,14 +227,14 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
         }
         catch (Exception)
         {
-            num = -1;
+            iSizeUsed = -1;
         }
         // Sizes above 254 give -2 so callers can tell an oversize layout apart from an unreadable
         // one (-1).
-        if (num > 254)
+        if (iSizeUsed > 254)
         {
             return -2;
         }
-        return num;
+        return iSizeUsed;
     }
 }
