@@ -119,33 +119,33 @@ namespace GarroVik.Communication.UART.Accessory
 		/// </summary>
 		public static bool CheckParameterStructure(byte[] aReadData)
 		{
-			byte b = 0;
+			byte bChecksum = 0;
 			if (aReadData.Length != 0 && aReadData[0] == 202)
 			{
 				int iSizeImmunityParameter = 0;
 				int parameterImageSizeUsed = HSTOUCH.GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
 				if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
 				{
-					byte b2 = 0;
-					// b2 ends as the byte right after the XORed range, which is the main checksum
+					byte bStoredChecksum = 0;
+					// bStoredChecksum ends as the byte right after the XORed range, which is the main checksum
 					// byte.
 					for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
 					{
-						b = (byte)(b ^ aReadData[i]);
-						b2 = aReadData[i + 1];
+						bChecksum = (byte)(bChecksum ^ aReadData[i]);
+						bStoredChecksum = aReadData[i + 1];
 					}
-					byte b3 = 0;
-					byte b4 = 0;
+					byte bTailChecksum = 0;
+					byte bStoredTailChecksum = 0;
 					if (iSizeImmunityParameter > 0)
 					{
 						for (int j = 0; j < iSizeImmunityParameter - 1; j++)
 						{
-							b3 = (byte)(b3 ^ aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j]);
+							bTailChecksum = (byte)(bTailChecksum ^ aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j]);
 						}
-						b4 = aReadData[parameterImageSizeUsed - 1];
+						bStoredTailChecksum = aReadData[parameterImageSizeUsed - 1];
 					}
-					// With no tail block, b3 and b4 are both 0, so only the main checksum decides.
-					if (b != b2 || b3 != b4)
+					// With no tail block, bTailChecksum and bStoredTailChecksum are both 0, so only the main checksum decides.
+					if (bChecksum != bStoredChecksum || bTailChecksum != bStoredTailChecksum)
 					{
 						return false;
 					}
@@ -195,12 +195,12 @@ namespace GarroVik.Communication.UART.Accessory
 					// iSizeImmunityParameter keeps its incoming value.
 					if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
 					{
-						byte b = 0;
+						byte bTailChecksum = 0;
 						for (int i = 0; i < iSizeImmunityTail - 1; i++)
 						{
-							b = (byte)(b ^ aReadData[iSizeUsed + i]);
+							bTailChecksum = (byte)(bTailChecksum ^ aReadData[iSizeUsed + i]);
 						}
-						if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
+						if (bTailChecksum == aReadData[iSizeUsed + iSizeImmunityTail - 1])
 						{
 							iSizeUsed += iSizeImmunityTail;
 							iSizeImmunityParameter = iSizeImmunityTail;

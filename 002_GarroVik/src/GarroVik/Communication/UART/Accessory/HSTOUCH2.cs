@@ -135,34 +135,34 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     /// </summary>
     public static bool CheckParameterStructure(byte[] aReadData)
     {
-        byte b = 0;
+        byte bChecksum = 0;
         if (aReadData.Length != 0 && aReadData[0] == 202)
         {
             int iSizeImmunityParameter = 0;
             int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
             if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
             {
-                byte b2 = 0;
-                // XOR covers the main part except its last byte. b2 ends up holding that last byte
+                byte bStoredChecksum = 0;
+                // XOR covers the main part except its last byte. bStoredChecksum ends up holding that last byte
                 // (index size minus immunity minus 1), which is the stored checksum.
                 for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
                 {
-                    b ^= aReadData[i];
-                    b2 = aReadData[i + 1];
+                    bChecksum ^= aReadData[i];
+                    bStoredChecksum = aReadData[i + 1];
                 }
-                byte b3 = 0;
-                byte b4 = 0;
+                byte bTailChecksum = 0;
+                byte bStoredTailChecksum = 0;
                 // The optional 8-byte immunity block carries its own checksum: the XOR of its
                 // first 7 bytes must equal its 8th byte, which is the image's final byte.
                 if (iSizeImmunityParameter > 0)
                 {
                     for (int j = 0; j < iSizeImmunityParameter - 1; j++)
                     {
-                        b3 ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
+                        bTailChecksum ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
                     }
-                    b4 = aReadData[parameterImageSizeUsed - 1];
+                    bStoredTailChecksum = aReadData[parameterImageSizeUsed - 1];
                 }
-                if (b != b2 || b3 != b4)
+                if (bChecksum != bStoredChecksum || bTailChecksum != bStoredTailChecksum)
                 {
                     return false;
                 }
@@ -208,12 +208,12 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
                 // matches. Otherwise iSizeImmunityParameter is 0 and the size excludes it.
                 if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
                 {
-                    byte b = 0;
+                    byte bTailChecksum = 0;
                     for (int j = 0; j < iSizeImmunityTail - 1; j++)
                     {
-                        b ^= aReadData[iSizeUsed + j];
+                        bTailChecksum ^= aReadData[iSizeUsed + j];
                     }
-                    if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
+                    if (bTailChecksum == aReadData[iSizeUsed + iSizeImmunityTail - 1])
                     {
                         iSizeUsed += iSizeImmunityTail;
                         iSizeImmunityParameter = iSizeImmunityTail;

@@ -131,34 +131,34 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     /// </summary>
     public static bool CheckParameterStructure(byte[] aReadData)
     {
-        byte b = 0;
+        byte bChecksum = 0;
         if (aReadData.Length != 0 && aReadData[0] == 202)
         {
             int iSizeImmunityParameter = 0;
             int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
             if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
             {
-                byte b2 = 0;
-                // XOR covers the main part except its last byte. b2 finishes as that last byte,
+                byte bStoredChecksum = 0;
+                // XOR covers the main part except its last byte. bStoredChecksum finishes as that last byte,
                 // which is the stored checksum.
                 for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
                 {
-                    b ^= aReadData[i];
-                    b2 = aReadData[i + 1];
+                    bChecksum ^= aReadData[i];
+                    bStoredChecksum = aReadData[i + 1];
                 }
-                byte b3 = 0;
-                byte b4 = 0;
+                byte bTailChecksum = 0;
+                byte bStoredTailChecksum = 0;
                 // When the immunity block is present, the XOR of its first 7 bytes must match its
                 // 8th, the image's final byte.
                 if (iSizeImmunityParameter > 0)
                 {
                     for (int j = 0; j < iSizeImmunityParameter - 1; j++)
                     {
-                        b3 ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
+                        bTailChecksum ^= aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j];
                     }
-                    b4 = aReadData[parameterImageSizeUsed - 1];
+                    bStoredTailChecksum = aReadData[parameterImageSizeUsed - 1];
                 }
-                if (b != b2 || b3 != b4)
+                if (bChecksum != bStoredChecksum || bTailChecksum != bStoredTailChecksum)
                 {
                     return false;
                 }
@@ -203,12 +203,12 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
                 // checksum matches.
                 if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
                 {
-                    byte b = 0;
+                    byte bTailChecksum = 0;
                     for (int j = 0; j < iSizeImmunityTail - 1; j++)
                     {
-                        b ^= aReadData[iSizeUsed + j];
+                        bTailChecksum ^= aReadData[iSizeUsed + j];
                     }
-                    if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
+                    if (bTailChecksum == aReadData[iSizeUsed + iSizeImmunityTail - 1])
                     {
                         iSizeUsed += iSizeImmunityTail;
                         iSizeImmunityParameter = iSizeImmunityTail;

@@ -93,7 +93,7 @@ namespace GarroVik.Communication.UART.Accessory
 		/// </summary>
 		public static bool CheckParameterStructure(byte[] aReadData)
 		{
-			byte b = 0;
+			byte bChecksum = 0;
 			if (aReadData.Length != 0 && aReadData[0] == 202)
 			{
 				int iSizeImmunityParameter = 0;
@@ -104,27 +104,27 @@ namespace GarroVik.Communication.UART.Accessory
 				// 254.
 				if (aReadData.Length >= parameterImageSizeUsed && parameterImageSizeUsed > 0 && parameterImageSizeUsed < 253)
 				{
-					byte b2 = 0;
-					// XORs every byte before the main checksum byte. b2 ends up holding that
+					byte bStoredChecksum = 0;
+					// XORs every byte before the main checksum byte. bStoredChecksum ends up holding that
 					// checksum byte, which sits right after the XORed range.
 					for (int i = 0; i < parameterImageSizeUsed - iSizeImmunityParameter - 1; i++)
 					{
-						b = (byte)(b ^ aReadData[i]);
-						b2 = aReadData[i + 1];
+						bChecksum = (byte)(bChecksum ^ aReadData[i]);
+						bStoredChecksum = aReadData[i + 1];
 					}
-					byte b3 = 0;
-					byte b4 = 0;
-					// The tail block is checked only when it was detected. With no tail, b3 and b4
+					byte bTailChecksum = 0;
+					byte bStoredTailChecksum = 0;
+					// The tail block is checked only when it was detected. With no tail, bTailChecksum and bStoredTailChecksum
 					// both stay 0 and this check passes.
 					if (iSizeImmunityParameter > 0)
 					{
 						for (int j = 0; j < iSizeImmunityParameter - 1; j++)
 						{
-							b3 = (byte)(b3 ^ aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j]);
+							bTailChecksum = (byte)(bTailChecksum ^ aReadData[parameterImageSizeUsed - iSizeImmunityParameter + j]);
 						}
-						b4 = aReadData[parameterImageSizeUsed - 1];
+						bStoredTailChecksum = aReadData[parameterImageSizeUsed - 1];
 					}
-					if (b != b2 || b3 != b4)
+					if (bChecksum != bStoredChecksum || bTailChecksum != bStoredTailChecksum)
 					{
 						return false;
 					}
@@ -179,12 +179,12 @@ namespace GarroVik.Communication.UART.Accessory
 					// Otherwise the size excludes it and the out parameter is left unchanged.
 					if (aReadData.Length >= iSizeUsed + iSizeImmunityTail)
 					{
-						byte b = 0;
+						byte bTailChecksum = 0;
 						for (int i = 0; i < iSizeImmunityTail - 1; i++)
 						{
-							b = (byte)(b ^ aReadData[iSizeUsed + i]);
+							bTailChecksum = (byte)(bTailChecksum ^ aReadData[iSizeUsed + i]);
 						}
-						if (b == aReadData[iSizeUsed + iSizeImmunityTail - 1])
+						if (bTailChecksum == aReadData[iSizeUsed + iSizeImmunityTail - 1])
 						{
 							iSizeUsed += iSizeImmunityTail;
 							iSizeImmunityParameter = iSizeImmunityTail;
