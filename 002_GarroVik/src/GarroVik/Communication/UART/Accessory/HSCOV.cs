@@ -65,7 +65,7 @@ namespace GarroVik.Communication.UART.Accessory
 		/// </summary>
 		protected virtual bool IsAlive(UnknownDORTERIOControlUnit.EControlTypeID oControlyTypeID, bool bCheck2DigitsVersion = false)
 		{
-			bool flag = false;
+			bool bAlive = false;
 			if (oControlyTypeID != UnknownDORTERIOControlUnit.EControlTypeID.OTHER)
 			{
 				return false;
@@ -93,7 +93,7 @@ namespace GarroVik.Communication.UART.Accessory
 			}
 			TransferRetriesRawPacket = 2;
 			TransferRetriesData = 0;
-			flag = ReadSimulatedIsAlive();
+			bAlive = ReadSimulatedIsAlive();
 			// The caller's timeout and retry settings are restored after the probe. If restoring
 			// the timeout throws, false is returned and the retry counts are left at the probe
 			// values.
@@ -107,32 +107,32 @@ namespace GarroVik.Communication.UART.Accessory
 			}
 			TransferRetriesRawPacket = transferRetriesRawPacket;
 			TransferRetriesData = transferRetriesData;
-			return flag;
+			return bAlive;
 		}
 
 		private bool ReadSimulatedIsAlive()
 		{
 			SCommunicationError sCommunicationError = new SCommunicationError();
 			byte[] bData = CMD_SIMULATED_ISALIVE;
-			byte[] array = new byte[CMD_ANSWER_SIMULATED_ISALIVE_LENGTH];
+			byte[] aValueReceived = new byte[CMD_ANSWER_SIMULATED_ISALIVE_LENGTH];
 			if (InitSerialInterfaceInternal().IsError)
 			{
 				return false;
 			}
-			sCommunicationError = TransferData(bData, bData.Length, out array, CMD_ANSWER_SIMULATED_ISALIVE_LENGTH, true);
+			sCommunicationError = TransferData(bData, bData.Length, out aValueReceived, CMD_ANSWER_SIMULATED_ISALIVE_LENGTH, true);
 			if (!sCommunicationError.IsError)
 			{
 				// A reply of the wrong length counts as not alive, even when the transfer itself
 				// succeeded.
 				if (sCommunicationError.AffectedDataBytesOrElements != CMD_ANSWER_SIMULATED_ISALIVE_LENGTH)
 				{
-					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(aValueReceived));
 				}
 				else
 				{
 					for (int i = 0; i < CMD_ANSWER_SIMULATED_ISALIVE.Length; i++)
 					{
-						if (array[i] != CMD_ANSWER_SIMULATED_ISALIVE[i])
+						if (aValueReceived[i] != CMD_ANSWER_SIMULATED_ISALIVE[i])
 						{
 							return false;
 						}
@@ -152,46 +152,46 @@ namespace GarroVik.Communication.UART.Accessory
 		{
 			SCommunicationError sCommunicationError = new SCommunicationError();
 			byte[] bData = new byte[CMD_ENTER_BOOTLOADER_HSCOV_LENGTH];
-			byte[] array = new byte[CMD_ANSWER_ENTER_BOOTLOADER_LENGTH];
+			byte[] aValueReceived = new byte[CMD_ANSWER_ENTER_BOOTLOADER_LENGTH];
 			bData = CMD_ENTER_BOOTLOADER_HSCOV;
-			sCommunicationError = TransferData(bData, CMD_ENTER_BOOTLOADER_HSCOV_LENGTH, out array, CMD_ANSWER_ENTER_BOOTLOADER_LENGTH, true);
+			sCommunicationError = TransferData(bData, CMD_ENTER_BOOTLOADER_HSCOV_LENGTH, out aValueReceived, CMD_ANSWER_ENTER_BOOTLOADER_LENGTH, true);
 			if (!sCommunicationError.IsError)
 			{
 				// A wrong reply length is reported as an invalid response, carrying the received
 				// bytes.
 				if (sCommunicationError.AffectedDataBytesOrElements != CMD_ANSWER_ENTER_BOOTLOADER_LENGTH)
 				{
-					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+					sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_INVALID_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(aValueReceived));
 				}
 				else
 				{
-					bool flag = true;
+					bool bAnswerOK = true;
 					for (int i = 0; i < CMD_ANSWER_ENTER_BOOTLOADER_LENGTH; i++)
 					{
-						if (array[i] != CMD_ANSWER_ENTER_BOOTLOADER_HSCOV[i])
+						if (aValueReceived[i] != CMD_ANSWER_ENTER_BOOTLOADER_HSCOV[i])
 						{
-							flag = false;
+							bAnswerOK = false;
 						}
 					}
-					if (!flag)
+					if (!bAnswerOK)
 					{
-						flag = true;
+						bAnswerOK = true;
 						for (int j = 0; j < CMD_ANSWER_ENTER_BOOTLOADER_LENGTH; j++)
 						{
-							if (array[j] != CMD_ANSWER_ENTER_BOOTLOADER[j])
+							if (aValueReceived[j] != CMD_ANSWER_ENTER_BOOTLOADER[j])
 							{
-								flag = false;
+								bAnswerOK = false;
 							}
 						}
 					}
 					// After an accepted reply, waits 1025 ms before returning.
-					if (flag)
+					if (bAnswerOK)
 					{
 						Thread.Sleep(1025);
 					}
 					else
 					{
-						sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(array));
+						sCommunicationError = new SCommunicationError(ECommunicationError.ERROR_DATA_RESPONSE, new SCommunicationError.SErrorSpecifier<byte[]>(aValueReceived));
 					}
 				}
 			}
