@@ -86,8 +86,8 @@ namespace GarroVik.Communication.LIN.ParameterImage
             SortedList<int, SParameterDefinition> sortedList = GetParameter_DMDinline41000(nStartPara, out lstBaseParameterFWCalc);
             foreach (KeyValuePair<int, SParameterDefinition> item in sortedList)
             {
-                int num = item.Value.ParameterID;
-                if (num == 7192 || num == 7194)
+                int iParameterID = item.Value.ParameterID;
+                if (iParameterID == 7192 || iParameterID == 7194)
                 {
                     item.Value.ComboboxElements.AddRange(from Enum x in Enum.GetValues(typeof(EChargeDischargeCurrentFullRange)).Cast<Enum>() select x);
                     continue;
