@@ -75,19 +75,19 @@ public struct SHandsetDrv_DSP_Msgs
         // the lowest byte. Each group prints its most significant bit first, for example 1 becomes
         // "00000001 00000000 00000000 00000000".
         byte[] bytes = BitConverter.GetBytes(Data);
-        string text = "";
+        string strBits = "";
         for (int i = 0; i < 4; i++)
         {
-            for (int num = 7; num >= 0; num--)
+            for (int iBit = 7; iBit >= 0; iBit--)
             {
-                text += ((bytes[i] & (byte)Math.Pow(2.0, num)) == 0) ? "0" : "1";
+                strBits += ((bytes[i] & (byte)Math.Pow(2.0, iBit)) == 0) ? "0" : "1";
             }
             if (i < 3)
             {
-                text += " ";
+                strBits += " ";
             }
         }
-        return text;
+        return strBits;
     }
 }
 /// <summary>
