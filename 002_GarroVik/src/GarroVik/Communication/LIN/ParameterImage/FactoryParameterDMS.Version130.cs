@@ -173,7 +173,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // set only on the entries that need them.
             d7101.Min = 0;
             d7101.Max = 0;
-            d7101.Scaling = (short)0;
+            d7101.Scaling = 0;
             d7101.Multiplier = 0;
             d7101.ACL = EAccessControls.READ_WRITE;
             d7101.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -215,7 +215,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7152.Bitoffset = 4;
             d7152.Min = 0;
             d7152.Max = 0;
-            d7152.Scaling = (short)0;
+            d7152.Scaling = 0;
             d7152.Multiplier = 0;
             d7152.ACL = EAccessControls.READ_WRITE;
             d7152.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -253,7 +253,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7153.Bitoffset = 16;
             d7153.Min = 0;
             d7153.Max = 0;
-            d7153.Scaling = (short)0;
+            d7153.Scaling = 0;
             d7153.Multiplier = 0;
             d7153.ACL = EAccessControls.READ_WRITE;
             d7153.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -290,7 +290,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7154.Bitoffset = 24;
             d7154.Min = 0;
             d7154.Max = 0;
-            d7154.Scaling = (short)0;
+            d7154.Scaling = 0;
             d7154.Multiplier = 0;
             d7154.ACL = EAccessControls.READ_WRITE;
             d7154.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -329,7 +329,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7162.Bitoffset = 28;
             d7162.Min = 0;
             d7162.Max = 0;
-            d7162.Scaling = (short)0;
+            d7162.Scaling = 0;
             d7162.Multiplier = 0;
             d7162.ACL = EAccessControls.READ_WRITE;
             d7162.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -363,7 +363,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7163.Bitoffset = 29;
             d7163.Min = 0;
             d7163.Max = 0;
-            d7163.Scaling = (short)0;
+            d7163.Scaling = 0;
             d7163.Multiplier = 0;
             d7163.ACL = EAccessControls.READ_WRITE;
             d7163.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -397,7 +397,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7166.Bitoffset = 30;
             d7166.Min = 0;
             d7166.Max = 0;
-            d7166.Scaling = (short)0;
+            d7166.Scaling = 0;
             d7166.Multiplier = 0;
             d7166.ACL = EAccessControls.READ_WRITE;
             d7166.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -433,7 +433,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7169.Bitoffset = 31;
             d7169.Min = 0;
             d7169.Max = 0;
-            d7169.Scaling = (short)0;
+            d7169.Scaling = 0;
             d7169.Multiplier = 0;
             d7169.ACL = EAccessControls.READ_WRITE;
             d7169.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -465,7 +465,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7100.Bitoffset = 0;
             d7100.Min = 0;
             d7100.Max = 0;
-            d7100.Scaling = (short)0;
+            d7100.Scaling = 0;
             d7100.Multiplier = 0;
             d7100.ACL = EAccessControls.READ_WRITE;
             d7100.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -501,7 +501,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7106.Bitoffset = 0;
             d7106.Min = 0;
             d7106.Max = 0;
-            d7106.Scaling = (short)0;
+            d7106.Scaling = 0;
             d7106.Multiplier = 0;
             d7106.ACL = EAccessControls.READ_WRITE;
             d7106.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -543,7 +543,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7171.Bitoffset = 0;
             d7171.Min = 0;
             d7171.Max = 0;
-            d7171.Scaling = (short)0;
+            d7171.Scaling = 0;
             d7171.Multiplier = 0;
             d7171.ACL = EAccessControls.READ_WRITE;
             d7171.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -584,7 +584,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7107.Bitoffset = 0;
             d7107.Min = 0;
             d7107.Max = 0;
-            d7107.Scaling = (short)0;
+            d7107.Scaling = 0;
             d7107.Multiplier = 0;
             // The production-info words are READ only, unlike most entries, which are READ_WRITE.
             d7107.ACL = EAccessControls.READ;
@@ -623,7 +623,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7111.Bitoffset = 0;
             d7111.Min = 0;
             d7111.Max = 0;
-            d7111.Scaling = (short)0;
+            d7111.Scaling = 0;
             d7111.Multiplier = 0;
             d7111.ACL = EAccessControls.READ;
             d7111.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -658,7 +658,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7115.Bitoffset = 0;
             d7115.Min = 0;
             d7115.Max = 0;
-            d7115.Scaling = (short)0;
+            d7115.Scaling = 0;
             d7115.Multiplier = 0;
             d7115.ACL = EAccessControls.READ;
             d7115.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -693,7 +693,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7119.Bitoffset = 0;
             d7119.Min = 0;
             d7119.Max = 0;
-            d7119.Scaling = (short)0;
+            d7119.Scaling = 0;
             d7119.Multiplier = 0;
             d7119.ACL = EAccessControls.READ;
             d7119.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -728,7 +728,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7123.Bitoffset = 0;
             d7123.Min = 0;
             d7123.Max = 0;
-            d7123.Scaling = (short)0;
+            d7123.Scaling = 0;
             d7123.Multiplier = 0;
             d7123.ACL = EAccessControls.READ;
             d7123.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -763,7 +763,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7127.Bitoffset = 0;
             d7127.Min = 0;
             d7127.Max = 0;
-            d7127.Scaling = (short)0;
+            d7127.Scaling = 0;
             d7127.Multiplier = 0;
             d7127.ACL = EAccessControls.READ;
             d7127.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -798,7 +798,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7131.Bitoffset = 0;
             d7131.Min = 0;
             d7131.Max = 0;
-            d7131.Scaling = (short)0;
+            d7131.Scaling = 0;
             d7131.Multiplier = 0;
             d7131.ACL = EAccessControls.READ;
             d7131.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -833,7 +833,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7135.Bitoffset = 0;
             d7135.Min = 0;
             d7135.Max = 0;
-            d7135.Scaling = (short)0;
+            d7135.Scaling = 0;
             d7135.Multiplier = 0;
             d7135.ACL = EAccessControls.READ;
             d7135.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -868,7 +868,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7149.Bitoffset = 0;
             d7149.Min = 0;
             d7149.Max = 0;
-            d7149.Scaling = (short)0;
+            d7149.Scaling = 0;
             d7149.Multiplier = 0;
             d7149.ACL = EAccessControls.READ_WRITE;
             d7149.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -902,7 +902,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7177.Bitoffset = 0;
             d7177.Min = 0;
             d7177.Max = 0;
-            d7177.Scaling = (short)0;
+            d7177.Scaling = 0;
             d7177.Multiplier = 0;
             d7177.ACL = EAccessControls.READ_WRITE;
             d7177.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -955,7 +955,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7175.Bitoffset = 0;
             d7175.Min = 0;
             d7175.Max = 0;
-            d7175.Scaling = (short)0;
+            d7175.Scaling = 0;
             d7175.Multiplier = 0;
             d7175.ACL = EAccessControls.READ_WRITE;
             d7175.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -994,7 +994,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7176.Bitoffset = 15;
             d7176.Min = 0;
             d7176.Max = 0;
-            d7176.Scaling = (short)0;
+            d7176.Scaling = 0;
             d7176.Multiplier = 0;
             d7176.ACL = EAccessControls.READ_WRITE;
             d7176.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1024,7 +1024,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7174.Bitoffset = 0;
             d7174.Min = 0;
             d7174.Max = 0;
-            d7174.Scaling = (short)0;
+            d7174.Scaling = 0;
             d7174.Multiplier = 0;
             d7174.ACL = EAccessControls.READ_WRITE;
             d7174.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1060,7 +1060,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // Limits 10 to 20 match the two listed gain values.
             d7250.Min = 10;
             d7250.Max = 20;
-            d7250.Scaling = (short)0;
+            d7250.Scaling = 0;
             d7250.Multiplier = 0;
             d7250.ACL = EAccessControls.READ_WRITE;
             d7250.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1099,7 +1099,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7251.Bitoffset = 0;
             d7251.Min = 0;
             d7251.Max = 0;
-            d7251.Scaling = (short)0;
+            d7251.Scaling = 0;
             d7251.Multiplier = 0;
             d7251.ACL = EAccessControls.READ_WRITE;
             d7251.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1134,7 +1134,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7252.Bitoffset = 0;
             d7252.Min = 0;
             d7252.Max = 100;
-            d7252.Scaling = (short)0;
+            d7252.Scaling = 0;
             d7252.Multiplier = 0;
             d7252.ACL = EAccessControls.READ_WRITE;
             d7252.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1171,7 +1171,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7253.Max = 20;
             // Scaling -12 applies to this entry. The displayed value has 5 decimals in mΩ, and the
             // range is 0 to 20.
-            d7253.Scaling = (short)-12;
+            d7253.Scaling = -12;
             d7253.Multiplier = 0;
             d7253.ACL = EAccessControls.READ_WRITE;
             d7253.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1208,7 +1208,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7254.Bitoffset = 0;
             d7254.Min = 0;
             d7254.Max = 0;
-            d7254.Scaling = (short)0;
+            d7254.Scaling = 0;
             d7254.Multiplier = 0;
             d7254.ACL = EAccessControls.READ_WRITE;
             d7254.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1247,7 +1247,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7255.Bitoffset = 0;
             d7255.Min = 0;
             d7255.Max = 0;
-            d7255.Scaling = (short)0;
+            d7255.Scaling = 0;
             d7255.Multiplier = 0;
             d7255.ACL = EAccessControls.READ_WRITE;
             d7255.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1283,7 +1283,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7256.Bitoffset = 0;
             d7256.Min = 0;
             d7256.Max = 0;
-            d7256.Scaling = (short)0;
+            d7256.Scaling = 0;
             d7256.Multiplier = 0;
             d7256.ACL = EAccessControls.READ_WRITE;
             d7256.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1316,7 +1316,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7257.Bitoffset = 0;
             d7257.Min = 0;
             d7257.Max = 0;
-            d7257.Scaling = (short)0;
+            d7257.Scaling = 0;
             d7257.Multiplier = 0;
             d7257.ACL = EAccessControls.READ_WRITE;
             d7257.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1352,7 +1352,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7258.Bitoffset = 0;
             d7258.Min = 0;
             d7258.Max = 0;
-            d7258.Scaling = (short)0;
+            d7258.Scaling = 0;
             d7258.Multiplier = 0;
             d7258.ACL = EAccessControls.READ_WRITE;
             d7258.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1388,7 +1388,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7259.Bitoffset = 0;
             d7259.Min = 0;
             d7259.Max = 0;
-            d7259.Scaling = (short)0;
+            d7259.Scaling = 0;
             d7259.Multiplier = 0;
             d7259.ACL = EAccessControls.READ_WRITE;
             d7259.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1421,7 +1421,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7260.Bitoffset = 0;
             d7260.Min = 0;
             d7260.Max = 0;
-            d7260.Scaling = (short)0;
+            d7260.Scaling = 0;
             d7260.Multiplier = 0;
             d7260.ACL = EAccessControls.READ_WRITE;
             d7260.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1457,7 +1457,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7261.Bitoffset = 0;
             d7261.Min = 0;
             d7261.Max = 0;
-            d7261.Scaling = (short)0;
+            d7261.Scaling = 0;
             d7261.Multiplier = 0;
             d7261.ACL = EAccessControls.READ_WRITE;
             d7261.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1493,7 +1493,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7262.Bitoffset = 0;
             d7262.Min = 0;
             d7262.Max = 0;
-            d7262.Scaling = (short)0;
+            d7262.Scaling = 0;
             d7262.Multiplier = 0;
             d7262.ACL = EAccessControls.READ_WRITE;
             d7262.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1526,7 +1526,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7263.Bitoffset = 0;
             d7263.Min = 0;
             d7263.Max = 0;
-            d7263.Scaling = (short)0;
+            d7263.Scaling = 0;
             d7263.Multiplier = 0;
             d7263.ACL = EAccessControls.READ_WRITE;
             d7263.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1562,7 +1562,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7264.Bitoffset = 0;
             d7264.Min = 0;
             d7264.Max = 0;
-            d7264.Scaling = (short)0;
+            d7264.Scaling = 0;
             d7264.Multiplier = 0;
             d7264.ACL = EAccessControls.READ_WRITE;
             d7264.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1598,7 +1598,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7265.Bitoffset = 0;
             d7265.Min = 0;
             d7265.Max = 0;
-            d7265.Scaling = (short)0;
+            d7265.Scaling = 0;
             d7265.Multiplier = 0;
             d7265.ACL = EAccessControls.READ_WRITE;
             d7265.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1632,7 +1632,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // Min is 1, so zero pole pairs cannot be entered.
             d7266.Min = 1;
             d7266.Max = 255;
-            d7266.Scaling = (short)0;
+            d7266.Scaling = 0;
             d7266.Multiplier = 0;
             d7266.ACL = EAccessControls.READ_WRITE;
             d7266.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1668,7 +1668,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7270.Min = 0;
             // Limits 0 to 59 bound the trim selector value stored in 8 bits.
             d7270.Max = 59;
-            d7270.Scaling = (short)0;
+            d7270.Scaling = 0;
             d7270.Multiplier = 0;
             d7270.ACL = EAccessControls.READ_WRITE;
             d7270.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1713,7 +1713,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7282.Bitoffset = 0;
             d7282.Min = 0;
             d7282.Max = 59;
-            d7282.Scaling = (short)0;
+            d7282.Scaling = 0;
             d7282.Multiplier = 0;
             d7282.ACL = EAccessControls.READ_WRITE;
             d7282.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1768,7 +1768,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7283.Bitoffset = 0;
             d7283.Min = 0;
             d7283.Max = 1;
-            d7283.Scaling = (short)0;
+            d7283.Scaling = 0;
             d7283.Multiplier = 0;
             d7283.ACL = EAccessControls.READ_WRITE;
             d7283.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1803,7 +1803,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7284.Bitoffset = 1;
             d7284.Min = 0;
             d7284.Max = 1;
-            d7284.Scaling = (short)0;
+            d7284.Scaling = 0;
             d7284.Multiplier = 0;
             d7284.ACL = EAccessControls.READ_WRITE;
             d7284.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1833,7 +1833,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             dFullRange.Bitoffset = 0;
             dFullRange.Min = 0;
             dFullRange.Max = 0;
-            dFullRange.Scaling = (short)0;
+            dFullRange.Scaling = 0;
             dFullRange.Multiplier = 0;
             dFullRange.ACL = EAccessControls.READ_WRITE;
             dFullRange.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1867,7 +1867,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7285.Min = 0;
             // Max 25.5 times Multiplier 10 gives 255, the top of an 8-bit unsigned field.
             d7285.Max = 25.5M;
-            d7285.Scaling = (short)0;
+            d7285.Scaling = 0;
             // The Multiplier of 10 matches the help text's 10 ticks per µs.
             d7285.Multiplier = 10;
             d7285.ACL = EAccessControls.READ_WRITE;
@@ -1905,7 +1905,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7286.Min = 0;
             // Max 255 is the full 8-bit range in ms.
             d7286.Max = 255;
-            d7286.Scaling = (short)0;
+            d7286.Scaling = 0;
             d7286.Multiplier = 0;
             d7286.ACL = EAccessControls.READ_WRITE;
             d7286.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1955,7 +1955,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7288.Bitoffset = 0;
             d7288.Min = 0;
             d7288.Max = 0;
-            d7288.Scaling = (short)0;
+            d7288.Scaling = 0;
             d7288.Multiplier = 0;
             d7288.ACL = EAccessControls.READ_WRITE;
             d7288.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -1992,7 +1992,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7289.Bitoffset = 1;
             d7289.Min = 0;
             d7289.Max = 0;
-            d7289.Scaling = (short)0;
+            d7289.Scaling = 0;
             d7289.Multiplier = 0;
             d7289.ACL = EAccessControls.READ_WRITE;
             d7289.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2027,7 +2027,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7290.Bitoffset = 3;
             d7290.Min = 0;
             d7290.Max = 0;
-            d7290.Scaling = (short)0;
+            d7290.Scaling = 0;
             d7290.Multiplier = 0;
             d7290.ACL = EAccessControls.READ_WRITE;
             d7290.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2062,7 +2062,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7291.Bitoffset = 5;
             d7291.Min = 0;
             d7291.Max = 0;
-            d7291.Scaling = (short)0;
+            d7291.Scaling = 0;
             d7291.Multiplier = 0;
             d7291.ACL = EAccessControls.READ_WRITE;
             d7291.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2098,7 +2098,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7292.Bitoffset = 7;
             d7292.Min = 0;
             d7292.Max = 0;
-            d7292.Scaling = (short)0;
+            d7292.Scaling = 0;
             d7292.Multiplier = 0;
             d7292.ACL = EAccessControls.READ_WRITE;
             d7292.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2133,7 +2133,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7293.Bitoffset = 10;
             d7293.Min = 0;
             d7293.Max = 0;
-            d7293.Scaling = (short)0;
+            d7293.Scaling = 0;
             d7293.Multiplier = 0;
             d7293.ACL = EAccessControls.READ_WRITE;
             d7293.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2168,7 +2168,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7294.Bitoffset = 11;
             d7294.Min = 0;
             d7294.Max = 0;
-            d7294.Scaling = (short)0;
+            d7294.Scaling = 0;
             d7294.Multiplier = 0;
             d7294.ACL = EAccessControls.READ_WRITE;
             d7294.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2203,7 +2203,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7295.Bitoffset = 12;
             d7295.Min = 0;
             d7295.Max = 0;
-            d7295.Scaling = (short)0;
+            d7295.Scaling = 0;
             d7295.Multiplier = 0;
             d7295.ACL = EAccessControls.READ_WRITE;
             d7295.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2239,7 +2239,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7296.Bitoffset = 14;
             d7296.Min = 0;
             d7296.Max = 0;
-            d7296.Scaling = (short)0;
+            d7296.Scaling = 0;
             d7296.Multiplier = 0;
             d7296.ACL = EAccessControls.READ_WRITE;
             d7296.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2270,7 +2270,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7287.Bitoffset = 0;
             d7287.Min = 0;
             d7287.Max = 0;
-            d7287.Scaling = (short)0;
+            d7287.Scaling = 0;
             d7287.Multiplier = 0;
             d7287.ACL = EAccessControls.READ_WRITE;
             d7287.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2305,7 +2305,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // The full 8-bit range is allowed. The help text says 0 disables production test
             // support.
             d7200.Max = 255;
-            d7200.Scaling = (short)0;
+            d7200.Scaling = 0;
             d7200.Multiplier = 0;
             d7200.ACL = EAccessControls.READ_WRITE;
             d7200.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2340,7 +2340,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7201.Bitoffset = 0;
             d7201.Min = 0;
             d7201.Max = 0;
-            d7201.Scaling = (short)0;
+            d7201.Scaling = 0;
             d7201.Multiplier = 0;
             d7201.ACL = EAccessControls.READ_WRITE;
             d7201.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2373,7 +2373,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7205.Bitoffset = 0;
             d7205.Min = 0;
             d7205.Max = 255;
-            d7205.Scaling = (short)0;
+            d7205.Scaling = 0;
             d7205.Multiplier = 0;
             d7205.ACL = EAccessControls.READ_WRITE;
             d7205.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2412,7 +2412,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7206.Bitoffset = 0;
             d7206.Min = 0;
             d7206.Max = 1;
-            d7206.Scaling = (short)0;
+            d7206.Scaling = 0;
             d7206.Multiplier = 0;
             d7206.ACL = EAccessControls.READ_WRITE;
             d7206.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2487,7 +2487,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7208.Bitoffset = 0;
             d7208.Min = 0;
             d7208.Max = 100;
-            d7208.Scaling = (short)0;
+            d7208.Scaling = 0;
             d7208.Multiplier = 0;
             d7208.ACL = EAccessControls.READ_WRITE;
             d7208.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2524,7 +2524,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7209.Min = 0;
             // This limit is 1000, while the two following timeouts allow up to 65535.
             d7209.Max = 1000;
-            d7209.Scaling = (short)0;
+            d7209.Scaling = 0;
             d7209.Multiplier = 0;
             d7209.ACL = EAccessControls.READ_WRITE;
             d7209.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2561,7 +2561,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7210.Bitoffset = 0;
             d7210.Min = 0;
             d7210.Max = 65535;
-            d7210.Scaling = (short)0;
+            d7210.Scaling = 0;
             d7210.Multiplier = 0;
             d7210.ACL = EAccessControls.READ_WRITE;
             d7210.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2597,7 +2597,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7211.Bitoffset = 0;
             d7211.Min = 0;
             d7211.Max = 65535;
-            d7211.Scaling = (short)0;
+            d7211.Scaling = 0;
             d7211.Multiplier = 0;
             d7211.ACL = EAccessControls.READ_WRITE;
             d7211.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2633,7 +2633,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7212.Bitoffset = 0;
             d7212.Min = 0;
             d7212.Max = 1;
-            d7212.Scaling = (short)0;
+            d7212.Scaling = 0;
             d7212.Multiplier = 0;
             d7212.ACL = EAccessControls.READ_WRITE;
             d7212.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2670,7 +2670,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7213.Min = 0;
             // Max 31.87 with Scaling -3 is the range given for the 8-bit factor.
             d7213.Max = 31.87M;
-            d7213.Scaling = (short)-3;
+            d7213.Scaling = -3;
             d7213.Multiplier = 0;
             d7213.ACL = EAccessControls.READ_WRITE;
             d7213.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2707,7 +2707,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7214.Min = 0;
             // The 16-bit field is limited to 255 imp/s.
             d7214.Max = 255;
-            d7214.Scaling = (short)0;
+            d7214.Scaling = 0;
             d7214.Multiplier = 0;
             d7214.ACL = EAccessControls.READ_WRITE;
             d7214.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2743,7 +2743,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7215.Bitoffset = 0;
             d7215.Min = 0;
             d7215.Max = 100;
-            d7215.Scaling = (short)-7;
+            d7215.Scaling = -7;
             d7215.Multiplier = 0;
             d7215.ACL = EAccessControls.READ_WRITE;
             d7215.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2779,7 +2779,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7216.Bitoffset = 0;
             d7216.Min = 0;
             d7216.Max = 100;
-            d7216.Scaling = (short)-7;
+            d7216.Scaling = -7;
             d7216.Multiplier = 0;
             d7216.ACL = EAccessControls.READ_WRITE;
             d7216.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2815,7 +2815,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7217.Bitoffset = 0;
             d7217.Min = 0;
             d7217.Max = 0;
-            d7217.Scaling = (short)0;
+            d7217.Scaling = 0;
             d7217.Multiplier = 0;
             d7217.ACL = EAccessControls.READ_WRITE;
             d7217.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2852,7 +2852,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7218.Bitoffset = 0;
             d7218.Min = 0;
             d7218.Max = 0;
-            d7218.Scaling = (short)0;
+            d7218.Scaling = 0;
             d7218.Multiplier = 0;
             d7218.ACL = EAccessControls.READ_WRITE;
             d7218.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2888,7 +2888,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7219.Bitoffset = 0;
             d7219.Min = 0;
             d7219.Max = 0;
-            d7219.Scaling = (short)0;
+            d7219.Scaling = 0;
             d7219.Multiplier = 0;
             d7219.ACL = EAccessControls.READ_WRITE;
             d7219.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2922,7 +2922,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7186.Bitoffset = 0;
             d7186.Min = 0;
             d7186.Max = 0;
-            d7186.Scaling = (short)0;
+            d7186.Scaling = 0;
             d7186.Multiplier = 0;
             d7186.ACL = EAccessControls.READ_WRITE;
             d7186.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2957,7 +2957,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7370.Bitoffset = 0;
             d7370.Min = 0;
             d7370.Max = 0;
-            d7370.Scaling = (short)0;
+            d7370.Scaling = 0;
             d7370.Multiplier = 0;
             d7370.ACL = EAccessControls.READ_WRITE;
             d7370.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -2994,7 +2994,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7371.Bitoffset = 0;
             d7371.Min = 0;
             d7371.Max = 0;
-            d7371.Scaling = (short)0;
+            d7371.Scaling = 0;
             d7371.Multiplier = 0;
             d7371.ACL = EAccessControls.READ_WRITE;
             d7371.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3030,7 +3030,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7372.Bitoffset = 0;
             d7372.Min = 0;
             d7372.Max = 0;
-            d7372.Scaling = (short)0;
+            d7372.Scaling = 0;
             d7372.Multiplier = 0;
             d7372.ACL = EAccessControls.READ_WRITE;
             d7372.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3066,7 +3066,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7373.Bitoffset = 0;
             d7373.Min = 0;
             d7373.Max = 0;
-            d7373.Scaling = (short)0;
+            d7373.Scaling = 0;
             d7373.Multiplier = 0;
             d7373.ACL = EAccessControls.READ_WRITE;
             d7373.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3117,7 +3117,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7381.Bitoffset = 0;
             d7381.Min = 0;
             d7381.Max = 0;
-            d7381.Scaling = (short)0;
+            d7381.Scaling = 0;
             d7381.Multiplier = 0;
             d7381.ACL = EAccessControls.READ_WRITE;
             d7381.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3153,7 +3153,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7382.Bitoffset = 1;
             d7382.Min = 0;
             d7382.Max = 0;
-            d7382.Scaling = (short)0;
+            d7382.Scaling = 0;
             d7382.Multiplier = 0;
             d7382.ACL = EAccessControls.READ_WRITE;
             d7382.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3189,7 +3189,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // Limits 24 to 226 restrict the 8-bit register value.
             d7383.Min = 24;
             d7383.Max = 226;
-            d7383.Scaling = (short)0;
+            d7383.Scaling = 0;
             d7383.Multiplier = 0;
             d7383.ACL = EAccessControls.READ_WRITE;
             d7383.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3229,7 +3229,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7384.Bitoffset = 10;
             d7384.Min = 24;
             d7384.Max = 226;
-            d7384.Scaling = (short)0;
+            d7384.Scaling = 0;
             d7384.Multiplier = 0;
             d7384.ACL = EAccessControls.READ_WRITE;
             d7384.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3268,7 +3268,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7385.Bitoffset = 18;
             d7385.Min = 0;
             d7385.Max = 3;
-            d7385.Scaling = (short)0;
+            d7385.Scaling = 0;
             d7385.Multiplier = 0;
             d7385.ACL = EAccessControls.READ_WRITE;
             d7385.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3305,7 +3305,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7386.Min = 0;
             // Values 0 to 7 select 1 to 128 samples (1 << value), according to the help text.
             d7386.Max = 7;
-            d7386.Scaling = (short)0;
+            d7386.Scaling = 0;
             d7386.Multiplier = 0;
             d7386.ACL = EAccessControls.READ_WRITE;
             d7386.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3339,7 +3339,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7387.Bitoffset = 23;
             d7387.Min = 0;
             d7387.Max = 3;
-            d7387.Scaling = (short)0;
+            d7387.Scaling = 0;
             d7387.Multiplier = 0;
             d7387.ACL = EAccessControls.READ_WRITE;
             d7387.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3374,7 +3374,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7388.Bitoffset = 25;
             d7388.Min = 0;
             d7388.Max = 7;
-            d7388.Scaling = (short)0;
+            d7388.Scaling = 0;
             d7388.Multiplier = 0;
             d7388.ACL = EAccessControls.READ_WRITE;
             d7388.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3408,7 +3408,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7389.Bitoffset = 28;
             d7389.Min = 0;
             d7389.Max = 3;
-            d7389.Scaling = (short)0;
+            d7389.Scaling = 0;
             d7389.Multiplier = 0;
             d7389.ACL = EAccessControls.READ_WRITE;
             d7389.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3444,7 +3444,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7390.Min = 0;
             // The 2-bit field could hold 3, but Max is 2, matching the three listed modes.
             d7390.Max = 2;
-            d7390.Scaling = (short)0;
+            d7390.Scaling = 0;
             d7390.Multiplier = 0;
             d7390.ACL = EAccessControls.READ_WRITE;
             d7390.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3475,7 +3475,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7380.Bitoffset = 0;
             d7380.Min = 0;
             d7380.Max = 0;
-            d7380.Scaling = (short)0;
+            d7380.Scaling = 0;
             d7380.Multiplier = 0;
             d7380.ACL = EAccessControls.READ_WRITE;
             d7380.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3509,7 +3509,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7320.Min = 0;
             d7320.Max = 100;
             // Scaling -10 with Max 100 applies to this 16-bit unsigned value in volts.
-            d7320.Scaling = (short)-10;
+            d7320.Scaling = -10;
             d7320.Multiplier = 0;
             d7320.ACL = EAccessControls.READ_WRITE;
             d7320.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3547,7 +3547,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7321.Bitoffset = 0;
             d7321.Min = 0;
             d7321.Max = 100;
-            d7321.Scaling = (short)-10;
+            d7321.Scaling = -10;
             d7321.Multiplier = 0;
             d7321.ACL = EAccessControls.READ_WRITE;
             d7321.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3584,7 +3584,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7322.Min = 0;
             // The limit of 10000 ms fits the 16-bit field.
             d7322.Max = 10000;
-            d7322.Scaling = (short)0;
+            d7322.Scaling = 0;
             d7322.Multiplier = 0;
             d7322.ACL = EAccessControls.READ_WRITE;
             d7322.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3620,7 +3620,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7323.Bitoffset = 0;
             d7323.Min = 0;
             d7323.Max = 100;
-            d7323.Scaling = (short)0;
+            d7323.Scaling = 0;
             d7323.Multiplier = 0;
             d7323.ACL = EAccessControls.READ_WRITE;
             d7323.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3656,7 +3656,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             d7324.Bitoffset = 0;
             d7324.Min = 0;
             d7324.Max = 0;
-            d7324.Scaling = (short)0;
+            d7324.Scaling = 0;
             d7324.Multiplier = 0;
             d7324.ACL = EAccessControls.READ_WRITE;
             d7324.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3691,7 +3691,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // back to a linear polynomial.
             d7348.Min = -0.0015M;
             d7348.Max = 0.0015M;
-            d7348.Scaling = (short)-15;
+            d7348.Scaling = -15;
             d7348.Multiplier = 0;
             d7348.ACL = EAccessControls.READ_WRITE;
             d7348.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3729,7 +3729,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // through, which matches the default of 1.
             d7349.Min = -7;
             d7349.Max = 7;
-            d7349.Scaling = (short)-12;
+            d7349.Scaling = -12;
             d7349.Multiplier = 0;
             d7349.ACL = EAccessControls.READ_WRITE;
             d7349.CustomerVisibility = EAccessControls.NO_ACCESS;
@@ -3767,7 +3767,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             // constant term.
             d7350.Min = 0;
             d7350.Max = 0;
-            d7350.Scaling = (short)0;
+            d7350.Scaling = 0;
             d7350.Multiplier = 0;
             d7350.ACL = EAccessControls.READ_WRITE;
             d7350.CustomerVisibility = EAccessControls.NO_ACCESS;
