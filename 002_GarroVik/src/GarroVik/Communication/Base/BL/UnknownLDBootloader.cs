@@ -374,7 +374,7 @@ namespace GarroVik.Communication.Base.BL {
             }
 
             oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_INFO, EEndian.UNKNOWN, out aDataRecvTmp, aDataRecvTmp.Length);
-            recv_bytes = (int)oERRComState.AffectedDataBytesOrElements;
+            recv_bytes = oERRComState.AffectedDataBytesOrElements;
 
             // Resend command if nothing or an error reply was received
             if ((GetDeviceType() != EBootloaderClasses.LD_CAN__FM3
@@ -387,7 +387,7 @@ namespace GarroVik.Communication.Base.BL {
                 recv_bytes = 0;
 
                 oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_INFO, EEndian.UNKNOWN, out aDataRecvTmp, aDataRecvTmp.Length);
-                recv_bytes = (int)oERRComState.AffectedDataBytesOrElements;
+                recv_bytes = oERRComState.AffectedDataBytesOrElements;
             }
 
             Communication.GUIUpdate();
@@ -410,11 +410,11 @@ namespace GarroVik.Communication.Base.BL {
                 } else {
                     var processor = new Version(aDataRecvTmp[2], aDataRecvTmp[3], 0);
                     if (processor == new Version(0 + "." + 0 + ".0")) {
-                        oBootloaderInfo.MCUModel = (EMCUModel)EMCUModel.RENESAS21257;
+                        oBootloaderInfo.MCUModel = EMCUModel.RENESAS21257;
                     } else if (processor == new Version(0 + "." + 1 + ".0")) {
-                        oBootloaderInfo.MCUModel = (EMCUModel)EMCUModel.RENESAS21258;
+                        oBootloaderInfo.MCUModel = EMCUModel.RENESAS21258;
                     } else {
-                        oBootloaderInfo.MCUModel = (EMCUModel)EMCUModel.UNKNOWN;
+                        oBootloaderInfo.MCUModel = EMCUModel.UNKNOWN;
                     }
                 }
 
@@ -670,7 +670,7 @@ namespace GarroVik.Communication.Base.BL {
             // returns before the count is restored to TRANSFER_RETRIES_DATA.
             TransferRetriesData = 1;
             oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_WRITE_RESET_VECTOR, btarFlashData, iStartOffset, iPageSize, oEndian, out barr_dataRecvTmp, barr_dataRecvTmp.Length);
-            int iRcvdDataCnt = (int)oERRComState.AffectedDataBytesOrElements;
+            int iRcvdDataCnt = oERRComState.AffectedDataBytesOrElements;
             if (oERRComState.IsError) {
                 return oERRComState;
             }
@@ -718,7 +718,7 @@ namespace GarroVik.Communication.Base.BL {
             }
             byte[] barr_dataRecvTmp = new byte[CMD_BOOTLOADER_WRITE_PAGE.Length];
             oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_WRITE_PAGE, btarSingleFlashPageData, 0, iPageSize, iPageNum, oEndian, out barr_dataRecvTmp, barr_dataRecvTmp.Length);
-            int iRcvdDataCnt = (int)oERRComState.AffectedDataBytesOrElements;
+            int iRcvdDataCnt = oERRComState.AffectedDataBytesOrElements;
             if (oERRComState.IsError) {
                 return oERRComState;
             }
@@ -802,7 +802,7 @@ namespace GarroVik.Communication.Base.BL {
                     if (FlashEmptyPages || CheckForNonFF(btarFlashData, (iStartOffset + iOffsetCnt), iPageSize)) {
                         oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_WRITE_PAGE, btarFlashData, (iStartOffset + iOffsetCnt), iPageSize, oEndian, out barr_dataRecvTmp, barr_dataRecvTmp.Length);
 
-                        int iRcvdDataCnt = (int)oERRComState.AffectedDataBytesOrElements;
+                        int iRcvdDataCnt = oERRComState.AffectedDataBytesOrElements;
 
                         iPagesWrittenCnt++;
                         // The message and percentage use the count of pages that have succeeded
@@ -899,7 +899,7 @@ namespace GarroVik.Communication.Base.BL {
             // The header is sent through the paged transfer, so iStartAddressAppHeaderOffset must
             // be aligned to iPageSize or it is rejected as a mismatch.
             oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_WRITE_APP_HEADER, btarFlashData, iStartAddressAppHeaderOffset, iPageSize, oEndian, out barr_dataRecvTmp, barr_dataRecvTmp.Length);
-            int iRcvdDataCnt = (int)oERRComState.AffectedDataBytesOrElements;
+            int iRcvdDataCnt = oERRComState.AffectedDataBytesOrElements;
             if (oERRComState.IsError) {
                 return oERRComState;
             }
@@ -938,7 +938,7 @@ namespace GarroVik.Communication.Base.BL {
 
             byte[] barr_dataRecvTmp = new byte[CMD_BOOTLOADER_READY_RESULT.Length];
             oERRComState = TransferData(EBootloaderCommand.CMD_BOOTLOADER_READY, EEndian.UNKNOWN, out barr_dataRecvTmp, barr_dataRecvTmp.Length);
-            int iRcvdDataCnt = (int)oERRComState.AffectedDataBytesOrElements;
+            int iRcvdDataCnt = oERRComState.AffectedDataBytesOrElements;
             if (oERRComState.IsError) {
                 return oERRComState;
             }
