@@ -474,26 +474,26 @@ namespace GarroVik.Communication.Base.BL
                 }
                 else
                 {
-                    extInfo.CommandLoopIterations = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.CommandLoopIterations = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.CommandsProcessed = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
+                    extInfo.CommandsProcessed = Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
                     index += 2;
                     index += 2;
-                    extInfo.LastAssert_PointerToFile = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.LastAssert_PointerToFile = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.LastAssert_Line = (int)Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
+                    extInfo.LastAssert_Line = Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
                     index++;
                     index += 3;
-                    extInfo.LastAssert_Pointer_Str = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.LastAssert_Pointer_Str = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.NumberOfAsserts = (int)Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
+                    extInfo.NumberOfAsserts = Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
                     index++;
                     index += 3;
-                    extInfo.AssertLastWarning_PointerToMsg = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.AssertLastWarning_PointerToMsg = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.AssertLastWarning_Value = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.AssertLastWarning_Value = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.NumberOfWarnings = (int)Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
+                    extInfo.NumberOfWarnings = Tools.ConvertByteArray2Int(aReadData, index, 1, false, true);
                     index++;
                     index += 3;
                     extInfo.ConfigDataValid = Convert.ToBoolean(aReadData[index] & 0x01);
@@ -504,20 +504,20 @@ namespace GarroVik.Communication.Base.BL
                     index++;
                     index++;
 
-                    extInfo.FlashOp_NumberOfPageWrites = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
+                    extInfo.FlashOp_NumberOfPageWrites = Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
                     index += 2;
-                    extInfo.FlashOp_NumberOfPageWriteFailures = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
+                    extInfo.FlashOp_NumberOfPageWriteFailures = Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
                     index += 2;
-                    extInfo.FlashOp_NumberOfPageErases = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
+                    extInfo.FlashOp_NumberOfPageErases = Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
                     index += 2;
-                    extInfo.FlashOp_NumberOfPageEraseFailures = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
+                    extInfo.FlashOp_NumberOfPageEraseFailures = Tools.ConvertByteArray2Int(aReadData, index, 2, false, true);
                     index += 2;
 
-                    extInfo.EnumerateTimeoutMicroseconds = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.EnumerateTimeoutMicroseconds = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.EnumerateMinPulseLengthMicroseconds = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.EnumerateMinPulseLengthMicroseconds = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
-                    extInfo.EnumerateMaxPulseLengthMicroseconds = (int)Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
+                    extInfo.EnumerateMaxPulseLengthMicroseconds = Tools.ConvertByteArray2Int(aReadData, index, 4, false, true);
                     index += 4;
 
                     // The key hashes follow the enumerate timings only when the block is at least
@@ -567,7 +567,7 @@ namespace GarroVik.Communication.Base.BL
             {
                 extInfo.CommandLoopIterations = BitConverter.ToUInt32(aReadData, index);
                 index += 4;
-                extInfo.CommandsProcessed = (int)Tools.ConvertByteArray2Int(aReadData, index, 2, false);
+                extInfo.CommandsProcessed = Tools.ConvertByteArray2Int(aReadData, index, 2, false);
                 index += 2;
                 extInfo.IsUpdateSuccess = Convert.ToBoolean(aReadData[index] & 0x01);
                 // One status byte carries two flags: bit 0 is update success, bit 1 is connected.
