@@ -43,25 +43,25 @@ namespace GarroVik.Communication.UART.BL._3rdParty
 
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            STM32USART.ShowAndLogDebugMessageStatic(s, iDebugLevel, (IPortIdentifier)Serial, e, filePath, memberName, callingLineNum);
+            STM32USART.ShowAndLogDebugMessageStatic(s, iDebugLevel, Serial, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            STM32USART.ShowAndLogDebugMessageStatic(new Lazy<string>((Func<string>)(() => s)), iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            STM32USART.ShowAndLogDebugMessageStatic(new Lazy<string>(() => s), iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(Lazy<string> s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            Communication.ShowAndLogDebugMessage(new Lazy<string>((Func<string>)(() => C_DEBUG_NAME)), new Lazy<string>((Func<string>)(() => Communication.GetThreadID())), s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
+            Communication.ShowAndLogDebugMessage(new Lazy<string>(() => C_DEBUG_NAME), new Lazy<string>(() => Communication.GetThreadID()), s, iDebugLevel, port, e, filePath, memberName, callingLineNum);
         }
 
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, byte[] data, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            STM32USART.ShowAndLogDebugMessageStatic(new Lazy<string>((Func<string>)delegate
+            STM32USART.ShowAndLogDebugMessageStatic(new Lazy<string>(delegate
             {
                 return s + " : " + ((data != null && data.Length > 0) ? BitConverter.ToString(data) : "null|empty");
-            }), iDebugLevel, (IPortIdentifier)Serial, (Exception)null, filePath, memberName, callingLineNum);
+            }), iDebugLevel, Serial, null, filePath, memberName, callingLineNum);
         }
 
 		public override SCommunicationError InitSerialInterface()
