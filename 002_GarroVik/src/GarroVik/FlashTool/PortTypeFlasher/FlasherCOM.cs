@@ -26,7 +26,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
 
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            ShowAndLogDebugMessageStatic(s, iDebugLevel, (IPortIdentifier)null, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(s, iDebugLevel, null, e, filePath, memberName, callingLineNum);
         }
         private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
@@ -45,7 +45,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
         {
             // A null or empty buffer is logged as "null|empty". Otherwise the bytes are logged as
             // dash-separated hex, so {0x0A, 0xFF} becomes "0A-FF".
-            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s + " : " + ((data != null) && (data.Length != 0) ? BitConverter.ToString(data) : "null|empty")), iDebugLevel, (IPortIdentifier)null, (Exception)null, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(new Lazy<string>(() => s + " : " + ((data != null) && (data.Length != 0) ? BitConverter.ToString(data) : "null|empty")), iDebugLevel, null, null, filePath, memberName, callingLineNum);
         }        
 
         internal override ECommunicationError FlashFirmware(EDeviceClasses oLimitToDeviceClass)

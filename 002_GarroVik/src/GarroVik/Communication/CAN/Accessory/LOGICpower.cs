@@ -1205,7 +1205,7 @@ namespace GarroVik.Communication.CAN.Accessory
 
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            ShowAndLogDebugMessageStatic(s, iDebugLevel, (IPortIdentifier)Serial, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(s, iDebugLevel, Serial, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null, [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
@@ -1232,7 +1232,7 @@ namespace GarroVik.Communication.CAN.Accessory
                 => s
                 + " : "
                 + ((data is not null && data.Length > 0) ? BitConverter.ToString(data) : "null|empty")
-            ), iDebugLevel, (IPortIdentifier)Serial, null, filePath, memberName, callingLineNum);
+            ), iDebugLevel, Serial, null, filePath, memberName, callingLineNum);
         }
 
         #region Data types

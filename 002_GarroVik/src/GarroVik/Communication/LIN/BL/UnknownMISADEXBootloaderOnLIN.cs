@@ -49,7 +49,7 @@ namespace GarroVik.Communication.LIN.BL
         private void ShowAndLogDebugMessage(string s, EDebugLevel iDebugLevel, Exception e = null,
             [CallerFilePath] string filePath = "", [CallerMemberName] string memberName = "", [CallerLineNumber] int callingLineNum = -1)
         {
-            ShowAndLogDebugMessageStatic(s, iDebugLevel, (IPortIdentifier)Serial, e, filePath, memberName, callingLineNum);
+            ShowAndLogDebugMessageStatic(s, iDebugLevel, Serial, e, filePath, memberName, callingLineNum);
         }
 
         private static void ShowAndLogDebugMessageStatic(string s, EDebugLevel iDebugLevel, IPortIdentifier port, Exception e = null,
@@ -72,7 +72,7 @@ namespace GarroVik.Communication.LIN.BL
         {
             ShowAndLogDebugMessageStatic(
                 new Lazy<string>(() => s + " : " + ((data != null && data.Length != 0) ? BitConverter.ToString(data) : "null|empty")),
-                iDebugLevel, (IPortIdentifier)Serial, null, filePath, memberName, callingLineNum);
+                iDebugLevel, Serial, null, filePath, memberName, callingLineNum);
         }
 
         #endregion
@@ -1440,7 +1440,7 @@ namespace GarroVik.Communication.LIN.BL
                 ShowAndLogDebugMessageStatic(
                     $"{nameof(GetProductLine)}()",
                     EDebugLevel.CRITICAL,
-                    (IPortIdentifier)oLINPort,
+                    oLINPort,
                     e);
 
                 return new SCommunicationError(
