@@ -140,7 +140,6 @@ namespace GarroVik.Communication.UART.Accessory
 					return true;
 				}
 			}
-			_ = sCommunicationError.IsError;
 			return false;
 		}
 

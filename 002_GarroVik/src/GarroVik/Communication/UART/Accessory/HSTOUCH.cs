@@ -45,7 +45,6 @@ namespace GarroVik.Communication.UART.Accessory
 
 		protected override SCommunicationError InitSerialInterfaceInternal()
 		{
-			new SCommunicationError();
 			// The adapter is switched to HS bus handset mode on every init. The returned result is
 			// always no error.
 			USB2LOGICdrive.SwitchMode(oSerial, USB2LOGICdrive.EUSB2LogicDriveMode.USB2HSBUS, USB2LOGICdrive.EUSB2LogicDriveHSBusMode.HANDSET);
@@ -78,7 +77,6 @@ namespace GarroVik.Communication.UART.Accessory
 
 		private SCommunicationError SendPCConnected()
 		{
-			new SCommunicationError();
 			byte[] bData = CMD_SET_CONNECT_PC;
 			byte[] aReadData = new byte[1];
 			SCommunicationError result = TransferData(bData, CMD_SET_CONNECT_PC_LENGTH, out aReadData);
@@ -90,7 +88,6 @@ namespace GarroVik.Communication.UART.Accessory
 
 		private SCommunicationError SendPCDisconnect()
 		{
-			new SCommunicationError();
 			byte[] bData = CMD_SET_DISCONNECT_PC;
 			byte[] aReadData = new byte[1];
 			return TransferData(bData, CMD_SET_DISCONNECT_PC_LENGTH, out aReadData);
