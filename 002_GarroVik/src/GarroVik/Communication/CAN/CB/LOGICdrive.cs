@@ -25,7 +25,7 @@ namespace GarroVik.Communication.CAN.CB {
         /// Controlbox LOGICdrive
         /// </summary>
         public LOGICdrive(Wrapper.Interfaces.IPortWrapper oSerialInterfaceInstance)
-            : base(oSerialInterfaceInstance, GarroVik.Communication.Base.DataTypes.EDevice.LOGICdrive, "LOGICdrive") {
+            : base(oSerialInterfaceInstance, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER) {
         }
 
         /// <summary>
@@ -33,7 +33,7 @@ namespace GarroVik.Communication.CAN.CB {
         /// </summary>
         /// <param name="aSlaveAddress">Addresse der Hardwarebox an die die Telegramme gerichtet werden</param>
         public LOGICdrive(Wrapper.Interfaces.IPortWrapper oSerialInterfaceInstance, byte[] aSlaveAddress)
-            : base(oSerialInterfaceInstance, aSlaveAddress, GarroVik.Communication.Base.DataTypes.EDevice.LOGICdrive, "LOGICdrive") {
+            : base(oSerialInterfaceInstance, aSlaveAddress, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER) {
         }
     }
 }

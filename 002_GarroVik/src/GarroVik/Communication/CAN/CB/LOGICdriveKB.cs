@@ -26,7 +26,7 @@ namespace GarroVik.Communication.CAN.CB {
         /// Controlbox LOGICdriveKB
         /// </summary>
         public LOGICdriveKB(Wrapper.Interfaces.IPortWrapper oSerialInterfaceInstance)
-            : base(oSerialInterfaceInstance, GarroVik.Communication.Base.DataTypes.EDevice.LOGICdrive_KB, "LOGICdrive-KB") {
+            : base(oSerialInterfaceInstance, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER) {
         }
 
         /// <summary>
@@ -34,7 +34,7 @@ namespace GarroVik.Communication.CAN.CB {
         /// </summary>
         /// <param name="aSlaveAddress">Addresse der Hardwarebox an die die Telegramme gerichtet werden</param>
         public LOGICdriveKB(Wrapper.Interfaces.IPortWrapper oSerialInterfaceInstance, byte[] aSlaveAddress)
-            : base(oSerialInterfaceInstance, aSlaveAddress, GarroVik.Communication.Base.DataTypes.EDevice.LOGICdrive_KB, "LOGICdrive-KB") {
+            : base(oSerialInterfaceInstance, aSlaveAddress, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER) {
         }
     }
 }

@@ -18,7 +18,7 @@ namespace GarroVik.Communication.UART.Accessory
 		/// Uses the base defaults for bus type and CAN flag. Only the device identity is set here.
 		/// </summary>
 		public HSCLAZ(IPortWrapper oSerialInterfaceInstance)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSCLAZ, "HSC-LAZ")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 		}
 

@@ -32,7 +32,7 @@ namespace GarroVik.Communication.UART.Accessory
 		private int CMD_ANSWER_SIMULATED_ISALIVE_LENGTH;
 
 		public HSCOV(IPortWrapper oSerialInterfaceInstance)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSCOV, "HSC-OV")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 			// The expected reply length is the low nibble of the first answer byte: 151 & 0xF = 7.
 			// Only the first 2 of those 7 bytes are compared.

@@ -18,7 +18,7 @@ namespace GarroVik.Communication.UART.Accessory
 		internal const GarroVik.Communication.Base.DataTypes.EDeviceClasses C_DEVICECLASS_TYPE = GarroVik.Communication.Base.DataTypes.EDeviceClasses.DORTERIOHandsetDevices;
 
 		public HSTOUCH(IPortWrapper oSerialInterfaceInstance, bool bIsCANDevice)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH, "HSTOUCH")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 			// The CAN flag decides the default bus type: CAN when set, UART otherwise.
 			GarroVik.Communication.Base.DataTypes.EBUSType eBUSType = (bIsCANDevice ? EBUSType.CAN : EBUSType.UART);
@@ -30,7 +30,7 @@ namespace GarroVik.Communication.UART.Accessory
 		/// Lets the CAN flag and the bus type be set independently.
 		/// </summary>
 		public HSTOUCH(IPortWrapper oSerialInterfaceInstance, bool bIsCANDevice, EBUSType oBusType)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH, "HSTOUCH")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 			IsCANDevice = bIsCANDevice;
 			BusType = oBusType;

@@ -21,7 +21,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     internal const EDeviceClasses C_DEVICECLASS_TYPE = EDeviceClasses.DORTERIOHandsetDevices;
 
     public HSTOUCH2(IPortWrapper oSerialInterfaceInstance)
-        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH_UI, "HSTOUCH")
+        : base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
     {
         // The one-argument constructor always selects UART. Use the other overload to pick a
         // different bus type.
@@ -31,7 +31,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     }
 
     public HSTOUCH2(IPortWrapper oSerialInterfaceInstance, EBUSType oBusType)
-        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.HSTOUCH_UI, "HSTOUCH")
+        : base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
     {
         IsCANDevice = false;
         BusType = oBusType;

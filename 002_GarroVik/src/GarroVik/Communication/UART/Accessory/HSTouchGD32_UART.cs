@@ -21,7 +21,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     internal const EDeviceClasses C_DEVICECLASS_TYPE = EDeviceClasses.DORTERIOHandsetDevices;
 
     public HSTouchGD32_UART(IPortWrapper oSerialInterfaceInstance)
-        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.TOUCH_FX_GD32_UART, "Touch FX")
+        : base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
     {
         // The one-argument constructor always selects UART. Use the other overload to pick a
         // different bus type.
@@ -31,7 +31,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     }
 
     public HSTouchGD32_UART(IPortWrapper oSerialInterfaceInstance, EBUSType oBusType)
-        : base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.TOUCH_FX_GD32_UART, "Touch FX")
+        : base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
     {
         IsCANDevice = false;
         BusType = oBusType;

@@ -17,7 +17,7 @@ namespace GarroVik.Communication.UART.Accessory
 		internal const GarroVik.Communication.Base.DataTypes.EDeviceClasses C_DEVICECLASS_TYPE = GarroVik.Communication.Base.DataTypes.EDeviceClasses.DORTERIOHandsetDevices;
 
 		public PaddleGD32_UART(IPortWrapper oSerialInterfaceInstance)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.PADDLE_GD32_UART, "Paddle GD32")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 			// Defaults to UART. The other constructor lets the caller choose the bus.
 			GarroVik.Communication.Base.DataTypes.EBUSType eBUSType = EBUSType.UART;
@@ -26,7 +26,7 @@ namespace GarroVik.Communication.UART.Accessory
 		}
 
 		public PaddleGD32_UART(IPortWrapper oSerialInterfaceInstance, GarroVik.Communication.Base.DataTypes.EBUSType oBusType)
-			: base(oSerialInterfaceInstance, EDeviceClasses.DORTERIOHandsetDevices, EDevice.PADDLE_GD32_UART, "Paddle GD32")
+			: base(oSerialInterfaceInstance, C_DEVICECLASS_TYPE, C_CONTROLBOX_ENUM, C_CONTROLBOX_IDENTIFIER)
 		{
 			IsCANDevice = false;
 			BusType = oBusType;
