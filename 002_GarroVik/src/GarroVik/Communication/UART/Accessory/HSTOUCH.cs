@@ -117,7 +117,7 @@ namespace GarroVik.Communication.UART.Accessory
 		public static bool CheckParameterStructure(byte[] aReadData)
 		{
 			byte bChecksum = 0;
-			if (aReadData.Length != 0 && aReadData[0] == 202)
+			if (aReadData.Length != 0 && aReadData[0] == C_MAGICNUMBER)
 			{
 				int iSizeImmunityParameter = 0;
 				int parameterImageSizeUsed = HSTOUCH.GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
@@ -175,7 +175,7 @@ namespace GarroVik.Communication.UART.Accessory
 			int iSizeUsed = -1;
 			try
 			{
-				if (aReadData.Length >= 4 && aReadData[0] == 202)
+				if (aReadData.Length >= 4 && aReadData[0] == C_MAGICNUMBER)
 				{
 					int iBlockCount = aReadData[1];
 					iSizeUsed = 1;
@@ -213,7 +213,7 @@ namespace GarroVik.Communication.UART.Accessory
 			{
 				iSizeUsed = -1;
 			}
-			if (iSizeUsed > 254)
+			if (iSizeUsed > C_OVERALL_PARAMETER_IMAGE_SIZE)
 			{
 				return -2;
 			}

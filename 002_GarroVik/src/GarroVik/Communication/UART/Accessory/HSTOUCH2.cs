@@ -136,7 +136,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     public static bool CheckParameterStructure(byte[] aReadData)
     {
         byte bChecksum = 0;
-        if (aReadData.Length != 0 && aReadData[0] == 202)
+        if (aReadData.Length != 0 && aReadData[0] == C_MAGICNUMBER)
         {
             int iSizeImmunityParameter = 0;
             int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
@@ -191,7 +191,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
         try
         {
             // Fewer than 4 bytes or a wrong marker leaves the result at -1.
-            if (aReadData.Length >= 4 && aReadData[0] == 202)
+            if (aReadData.Length >= 4 && aReadData[0] == C_MAGICNUMBER)
             {
                 int iBlockCount = aReadData[1];
                 iSizeUsed = 1;
@@ -231,7 +231,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
         }
         // Sizes above 254 give -2 so callers can tell an oversize layout apart from an unreadable
         // one (-1).
-        if (iSizeUsed > 254)
+        if (iSizeUsed > C_OVERALL_PARAMETER_IMAGE_SIZE)
         {
             return -2;
         }

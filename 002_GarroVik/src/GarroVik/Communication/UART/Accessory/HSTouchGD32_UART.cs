@@ -132,7 +132,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     public static bool CheckParameterStructure(byte[] aReadData)
     {
         byte bChecksum = 0;
-        if (aReadData.Length != 0 && aReadData[0] == 202)
+        if (aReadData.Length != 0 && aReadData[0] == C_MAGICNUMBER)
         {
             int iSizeImmunityParameter = 0;
             int parameterImageSizeUsed = GetParameterImageSizeUsed(aReadData, ref iSizeImmunityParameter);
@@ -186,7 +186,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
         try
         {
             // A short array or wrong marker returns -1.
-            if (aReadData.Length >= 4 && aReadData[0] == 202)
+            if (aReadData.Length >= 4 && aReadData[0] == C_MAGICNUMBER)
             {
                 int iBlockCount = aReadData[1];
                 iSizeUsed = 1;
@@ -225,7 +225,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
             iSizeUsed = -1;
         }
         // -2 marks a computed size larger than 254 bytes.
-        if (iSizeUsed > 254)
+        if (iSizeUsed > C_OVERALL_PARAMETER_IMAGE_SIZE)
         {
             return -2;
         }

@@ -94,7 +94,7 @@ namespace GarroVik.Communication.UART.Accessory
 		public static bool CheckParameterStructure(byte[] aReadData)
 		{
 			byte bChecksum = 0;
-			if (aReadData.Length != 0 && aReadData[0] == 202)
+			if (aReadData.Length != 0 && aReadData[0] == C_MAGICNUMBER)
 			{
 				int iSizeImmunityParameter = 0;
 				// The returned size includes the 8-byte tail block only when that block's own
@@ -162,7 +162,7 @@ namespace GarroVik.Communication.UART.Accessory
 			int iSizeUsed = -1;
 			try
 			{
-				if (aReadData.Length >= 4 && aReadData[0] == 202)
+				if (aReadData.Length >= 4 && aReadData[0] == C_MAGICNUMBER)
 				{
 					int iBlockCount = aReadData[1];
 					iSizeUsed = 1;
@@ -200,7 +200,7 @@ namespace GarroVik.Communication.UART.Accessory
 			{
 				iSizeUsed = -1;
 			}
-			if (iSizeUsed > 254)
+			if (iSizeUsed > C_OVERALL_PARAMETER_IMAGE_SIZE)
 			{
 				return -2;
 			}
