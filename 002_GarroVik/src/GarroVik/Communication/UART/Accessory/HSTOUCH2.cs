@@ -107,7 +107,6 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
 
     private SCommunicationError SendPCConnected()
     {
-        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "SendPCConnected", 184);
         byte[] data = CMD_SET_CONNECT_PC;
         SCommunicationError result = TransferData(data, CMD_SET_CONNECT_PC_LENGTH, out byte[] _, 0, false);
         // Gives the handset 100 ms after the connect command before the next transfer.
@@ -117,14 +116,12 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
 
     private SCommunicationError SendPCDisconnect()
     {
-        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "SendPCDisconnect", 202);
         byte[] data = CMD_SET_DISCONNECT_PC;
         return TransferData(data, CMD_SET_DISCONNECT_PC_LENGTH, out byte[] _, 0, false);
     }
 
     public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
     {
-        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "Read", 226);
         return base.Read(out aReadData, lAddress, iBytesToRead);
     }
 

@@ -97,7 +97,6 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     private SCommunicationError SendPCConnected()
     {
         byte[] data = CMD_SET_CONNECT_PC;
-        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "SendPCConnected", 185);
         SCommunicationError result = TransferData(data, CMD_SET_CONNECT_PC_LENGTH, out byte[] _, 0, false);
         // Gives the handset 100 ms after the connect command before the next transfer.
         System.Threading.Thread.Sleep(100);
@@ -107,7 +106,6 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     private SCommunicationError SendPCDisconnect()
     {
         byte[] data = CMD_SET_DISCONNECT_PC;
-        new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "SendPCDisconnect", 203);
         return TransferData(data, CMD_SET_DISCONNECT_PC_LENGTH, out byte[] _, 0, false);
     }
 
