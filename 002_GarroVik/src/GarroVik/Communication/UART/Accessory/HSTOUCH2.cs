@@ -60,7 +60,7 @@ public class HSTOUCH2 : UnknownDORTERIOControlUnit
     protected override SCommunicationError InitSerialInterfaceInternal()
     {
         WakeUp();
-        return new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTOUCH2.cs", "InitSerialInterfaceInternal", 106);
+        return new SCommunicationError(ECommunicationError.NoError);
     }
 
     internal override bool SupportIdentifyCommand => false;

@@ -58,7 +58,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
     /// </summary>
     protected override SCommunicationError InitSerialInterfaceInternal()
     {
-        return new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "InitSerialInterfaceInternal", 110);
+        return new SCommunicationError(ECommunicationError.NoError);
     }
 
     internal override bool SupportIdentifyCommand => false;
@@ -111,7 +111,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
 
     public override SCommunicationError Read(out byte[] aReadData, long lAddress, int iBytesToRead)
     {
-        SCommunicationError result = new SCommunicationError(ECommunicationError.NoError, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "Read", 226);
+        SCommunicationError result = new SCommunicationError(ECommunicationError.NoError);
         result = base.Read(out aReadData, lAddress, iBytesToRead);
         // Base errors are returned unchanged. On success a fresh NoError result is built that
         // keeps only the byte count the base read reported.
@@ -120,7 +120,7 @@ public class HSTouchGD32_UART : UnknownDORTERIOControlUnit
             return result;
         }
         int affectedDataBytesOrElements = result.AffectedDataBytesOrElements;
-        return new SCommunicationError(ECommunicationError.NoError, affectedDataBytesOrElements, "Communication\\UART\\Accessory\\clsHSTouchGD32_UART.cs", "Read", 236);
+        return new SCommunicationError(ECommunicationError.NoError, affectedDataBytesOrElements);
     }
 
     /// <summary>
