@@ -861,7 +861,7 @@ namespace GarroVik.Communication.Base.Accessory
             for (i = lAddress; i <= (lAddress + iBytesToRead - 1); i += 4)
             {// Relative Server Adress
 
-                iBytesToReadInternal = (int)(iBytesToRead - iReadBytes);
+                iBytesToReadInternal = iBytesToRead - iReadBytes;
 
                 // Send command with address of next (max 4) bytes to read
                 aCommandBytes = CMD_READ; // These have byte-length s= 2
@@ -869,7 +869,7 @@ namespace GarroVik.Communication.Base.Accessory
 
                 if (iBytesToReadInternal < 4)
                 {
-                    iBytesReadTemp = (int)(iBytesToReadInternal);
+                    iBytesReadTemp = iBytesToReadInternal;
                 }
                 else
                 {
@@ -1077,7 +1077,7 @@ namespace GarroVik.Communication.Base.Accessory
             // 0xFF up to the fixed 4 data bytes, but only the real count is sent in byte 2.
             for (i = lAddress; i <= (lAddress + iBytesToWrite - 1); i += 4)
             {
-                iBytesToWriteInternal = (int)(iBytesToWrite - iWrittenBytes);
+                iBytesToWriteInternal = iBytesToWrite - iWrittenBytes;
 
                 // Send command with address of next (max 4) bytes to read
                 aCommandBytes = CMD_WRITE;
@@ -1085,7 +1085,7 @@ namespace GarroVik.Communication.Base.Accessory
 
                 if (iBytesToWriteInternal < 4)
                 {
-                    iPWriteBytesTemp = (int)(iBytesToWriteInternal);
+                    iPWriteBytesTemp = iBytesToWriteInternal;
                 }
                 else
                 {

@@ -77,7 +77,7 @@ namespace GarroVik.Communication.CAN.BL
 				USB2LOGICdrive.Connect(Serial);
 
 				// Sending SystemWakeUp (= UartWakeUp) before comopen
-				SendSystemWakeUp(Serial, (int)65000);
+				SendSystemWakeUp(Serial, 65000);
 
 				// Buffers are discarded after the wake-up so bytes sent or received at the old
 				// settings do not reach the bootloader exchange.

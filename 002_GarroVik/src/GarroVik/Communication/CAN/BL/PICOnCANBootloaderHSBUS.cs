@@ -79,7 +79,7 @@ namespace GarroVik.Communication.CAN.BL
 				USB2LOGICdrive.Connect(Serial);
 
 				// Sending SystemWakeUp (= UartWakeUp) before comopen
-				SendSystemWakeUp(Serial, (int)65000);
+				SendSystemWakeUp(Serial, 65000);
 
 				// Buffers are cleared after the wake-up so stale bytes from before the settings
 				// change are not read as bootloader replies.

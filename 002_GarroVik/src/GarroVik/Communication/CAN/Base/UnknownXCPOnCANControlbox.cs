@@ -476,7 +476,7 @@ namespace GarroVik.Communication.CAN.Base
                 ShowAndLogDebugMessage("TransferData(): SEND , send " + aSend[0].ToString() + ", dump", EDebugLevel.RAW_DEVICE, aSend);
                 oRetVal = TransferRawPacket(aSend, aSend.Length, out aReceive, iBytesToReceive);
                 iBytesReceived = oRetVal.AffectedDataBytesOrElements;
-                oPackInf = ((oRetVal.HasInternalPacketInfo) ? (SPacketInfo)oRetVal.InternalPacketInfo : new SPacketInfo(EDeviceClasses.None));
+                oPackInf = ((oRetVal.HasInternalPacketInfo) ? oRetVal.InternalPacketInfo : new SPacketInfo(EDeviceClasses.None));
                 // Commands that expect no reply return the raw transfer result directly, with no
                 // format or checksum checks.
                 if (iBytesToReceive == 0)

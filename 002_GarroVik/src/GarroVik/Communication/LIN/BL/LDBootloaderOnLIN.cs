@@ -101,8 +101,8 @@ namespace GarroVik.Communication.LIN.BL
                 Serial.Parity = Parity.None;
                 Serial.DataBits = 8;
                 Serial.StopBits = StopBits.One;
-                Serial.ReadTimeout = (int)iTimeoutRead;
-                Serial.WriteTimeout = (int)iTimeoutWrite;
+                Serial.ReadTimeout = iTimeoutRead;
+                Serial.WriteTimeout = iTimeoutWrite;
                 // The mode is only recorded after a successful switch; on failure the next call
                 // tries the whole setup again.
                 if (((ISharedPortWrapperLIN)Serial).SwitchMode(ELINType.UART).IsError)

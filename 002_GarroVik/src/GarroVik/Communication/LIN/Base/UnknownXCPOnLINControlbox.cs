@@ -1254,7 +1254,7 @@ namespace GarroVik.Communication.LIN.Base
         /// </summary>
         internal override void UserCmdCommunicationTiming()
         {
-            ReadTimeout = (int)100;
+            ReadTimeout = 100;
         }
 
         protected override SCommunicationError BeginParameterDownloadFactory()
@@ -1949,7 +1949,7 @@ namespace GarroVik.Communication.LIN.Base
                         Array.Resize(ref aWriteData, 4);
                     }
 
-                    dictMergeFWParam.Add((int)iParameterID, (long)BitConverter.ToInt32(aWriteData, 0));
+                    dictMergeFWParam.Add(iParameterID, (long)BitConverter.ToInt32(aWriteData, 0));
                 }
             }
             else
@@ -2447,7 +2447,7 @@ namespace GarroVik.Communication.LIN.Base
                     break;
                 }
             }
-            Thread.Sleep((int)C_WEEDING_TIMEOUT);
+            Thread.Sleep(C_WEEDING_TIMEOUT);
             return iRetVal;
         }
 
