@@ -599,7 +599,7 @@ namespace GarroVik.Communication.Wrapper.Adapter
 
             // The checksum covers every byte except the last slot, which receives it. Here that
             // means the header and the two time bytes.
-            Byte Checksum = ControlBoxXCP.CalculateCheckSum(CMDBytes, (Int32)(CMDBytes.Length - 1));
+            Byte Checksum = ControlBoxXCP.CalculateCheckSum(CMDBytes, CMDBytes.Length - 1);
             CMDBytes[4] = Checksum;
 
             try
@@ -670,7 +670,7 @@ namespace GarroVik.Communication.Wrapper.Adapter
             Array.Resize(ref CMDBytes, 4);
 
             // The checksum is computed over the first three bytes and stored in the fourth.
-            Byte Checksum = ControlBoxXCP.CalculateCheckSum(CMDBytes, (Int32)(CMDBytes.Length - 1));
+            Byte Checksum = ControlBoxXCP.CalculateCheckSum(CMDBytes, CMDBytes.Length - 1);
             CMDBytes[3] = Checksum;
 
             try

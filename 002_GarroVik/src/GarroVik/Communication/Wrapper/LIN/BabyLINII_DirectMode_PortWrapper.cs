@@ -1392,7 +1392,7 @@ namespace GarroVik.Communication.Wrapper.LIN
             int retval = 0;
             byte[] btbuffer = new byte[10];
 
-            string strLog = ((int)iPID).ToString("X2") + " : ";
+            string strLog = iPID.ToString("X2") + " : ";
 
             // if count (payload) is above 9 byte, then increase size of buffer image
             if (aBuffer.Length > 9)
@@ -2133,7 +2133,7 @@ namespace GarroVik.Communication.Wrapper.LIN
                     }
                 }
             }
-            i = (UInt32)~i;
+            i = ~i;
             return (Byte)(i);
         }
 

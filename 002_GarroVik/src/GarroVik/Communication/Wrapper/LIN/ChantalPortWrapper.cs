@@ -1403,12 +1403,12 @@ namespace GarroVik.Communication.Wrapper.LIN
 				}
 				if (aPackage[1] != (Byte)eChannel ||
 					aPackage[2] != (Byte)eCmd ||
-					aPackage[3] != (Byte)Convert.ToByte(eSubCmd) ||
+					aPackage[3] != Convert.ToByte(eSubCmd) ||
 					aPackage[4] < iBytesToRead)
 				{
 					return new SCommunicationError(ECommunicationError.CRC_ERROR);
 				}
-				aReadData = new Byte[(Byte)aPackage[4]];
+				aReadData = new Byte[aPackage[4]];
 				Array.Copy(aPackage, 5, aReadData, 0, aReadData.Length);
 
 				this.dtLastReceivedPackage = DateTime.Now;
@@ -1418,7 +1418,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 			}
 			else if(aLastErrorPackage != null)
 			{
-				aReadData = new byte[(byte)aLastErrorPackage[4]];
+				aReadData = new byte[aLastErrorPackage[4]];
 				Array.Copy(aLastErrorPackage, 5, aReadData, 0, aReadData.Length);
 				aLastErrorPackage = null;
 			}
@@ -1439,7 +1439,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 			ShowAndLogDebugMessage("Write: " + eChannel.ToString() + ", " + eCmd.ToString() + ", " + eSubCmd.ToString() + ", " + BitConverter.ToString(aWriteData), EDebugLevel.INFORMATION);
 			aPackage[0] = (byte)eChannel;
 			aPackage[1] = (byte)eCmd;
-			aPackage[2] = (byte)Convert.ToByte(eSubCmd);
+			aPackage[2] = Convert.ToByte(eSubCmd);
 			aPackage[3] = (byte)iBytesToWrite;
 			Array.Copy(aWriteData, 0, aPackage, 4, iBytesToWrite);
 			this.Write(aPackage);
@@ -1472,8 +1472,8 @@ namespace GarroVik.Communication.Wrapper.LIN
 				// A table-driven CRC-8, taken a nibble at a time: this line processes the high
 				// nibble of the byte, the next line the low nibble, each through the 16-entry
 				// table. Initial value 0xFF.
-				iCrc = (UInt32)(0xFF & (aCrc8TableStandard[(0xFF & (iCrc ^ aData[iCnt])) >> 4] ^ (iCrc << 4)));
-				iCrc = (UInt32)(0xFF & (aCrc8TableStandard[((0xFF & (iCrc ^ (aData[iCnt] << 4)))) >> 4] ^ (iCrc << 4)));
+				iCrc = 0xFF & (aCrc8TableStandard[(0xFF & (iCrc ^ aData[iCnt])) >> 4] ^ (iCrc << 4));
+				iCrc = 0xFF & (aCrc8TableStandard[((0xFF & (iCrc ^ (aData[iCnt] << 4)))) >> 4] ^ (iCrc << 4));
 			}
 			return (byte)iCrc;
 		}

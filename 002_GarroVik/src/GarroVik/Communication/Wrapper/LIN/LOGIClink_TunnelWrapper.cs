@@ -655,7 +655,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 
 			// bIsOpen from the scan is provisional; only the outcome of Connect decides the final
 			// state.
-			if (Connect() != (int)True)
+			if (Connect() != True)
 			{
 				bIsOpen = false;
 				base.Close();
@@ -789,7 +789,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 					return TryAgain;
 				}
 				bIsOpen = true;
-				return (int)True;
+				return True;
 			}
 			if (iResult == ll_status_t.ll_status_ok)
 			{
@@ -1669,7 +1669,7 @@ namespace GarroVik.Communication.Wrapper.LIN
 		/// </returns>
 		public override int Identify()
 		{
-			return (LOGIClink.Identify() == ll_status_t.ll_status_ok) ? (int)True : (int)False;
+			return (LOGIClink.Identify() == ll_status_t.ll_status_ok) ? True : False;
 		}
 
 		#region Callback Eventhandler
