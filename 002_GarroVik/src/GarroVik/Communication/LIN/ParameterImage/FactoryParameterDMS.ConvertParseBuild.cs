@@ -343,7 +343,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                     {
                                         case EFWParameterType.PARAMETER:
 
-                                            lValue = ExtractedFirmwareValue64(btEEPROM, oElem.SignedEn, (Int32)(iPointerToStartOfPayload + iOffset), oElem.Bitcount);
+                                            lValue = ExtractedFirmwareValue64(btEEPROM, oElem.SignedEn, iPointerToStartOfPayload + iOffset, oElem.Bitcount);
 
                                             // Parameter 7107 also keeps its raw bytes as
                                             // production data, read from the same payload
@@ -380,7 +380,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                                 // not read again in this method. Values come from
                                                 // ExtractedFirmwareValue64 on the full image.
                                                 Byte[] btValue = new byte[oElem.Bitcount / 8];
-                                                Array.Copy(btEEPROM, (Int32)(iPointerToStartOfPayload + iOffset), btValue, 0, btValue.Length);
+                                                Array.Copy(btEEPROM, iPointerToStartOfPayload + iOffset, btValue, 0, btValue.Length);
                                                 // Inside a COMPLEX element the child position is a
                                                 // bit address: (payload start + byte offset) * 8 +
                                                 // the child's Bitoffset. For example, payload start
@@ -571,7 +571,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                     this.ParameterSetDefinitionsDict[oConfigVersion].ContainsKey(7107)
                    )
                 {
-                    Array.Copy(btEEPROM, (Int32)(iOffset), btarProductionData, 0, 32);
+                    Array.Copy(btEEPROM, iOffset, btarProductionData, 0, 32);
 
                 }
             }

@@ -111,7 +111,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
                                                     _dictPayload.Add(kvpEntry.Key, kvpEntry.Value);
                                                 }
                                             }
-                                            this._GetPayloadDataInternal_dictReCalculatedPCValues.Add(fw, Convert.ToDecimal(param.ConvertFunctionToPC(param, (Dictionary<int, long>)_dictPayload)));
+                                            this._GetPayloadDataInternal_dictReCalculatedPCValues.Add(fw, Convert.ToDecimal(param.ConvertFunctionToPC(param, _dictPayload)));
                                         }
                                     }
                                 }
@@ -665,7 +665,7 @@ namespace GarroVik.Communication.LIN.ParameterImage
             }
             if (signed)
             {
-                result = ((long)((long)1 << (iBitcount - 1)) * (-1)) + result;
+                result = (((long)1 << (iBitcount - 1)) * (-1)) + result;
             }
             return result;
         }
@@ -755,16 +755,16 @@ namespace GarroVik.Communication.LIN.ParameterImage
                 bitarValueNew[i] = bit;
                 if ((signed) && (i < (iBitcount - 1)))
                 {
-                    result += bit ? (int)1 << i : (int)0;
+                    result += bit ? 1 << i : 0;
                 }
                 else if (!signed)
                 {
-                    result += bit ? (int)1 << i : (int)0;
+                    result += bit ? 1 << i : 0;
                 }
             }
             if (signed)
             {
-                result = ((int)((int)1 << (iBitcount - 1)) * (-1)) + result;
+                result = ((1 << (iBitcount - 1)) * (-1)) + result;
             }
             return result;
         }

@@ -4219,17 +4219,17 @@ namespace GarroVik.Communication.LIN.ParameterImage
 			}
 
             // The charge and discharge selectors are registered as calculation bases.
-            lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 92) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
-            lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 94) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+            lstBaseParameterFWCalc.AddRange((new[] { 7100 + 92 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+            lstBaseParameterFWCalc.AddRange((new[] { 7100 + 94 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
             
 
             // The CSA gain (7158) and shunt calibration (7161) are recorded together with each
             // denominator: 7163, 7166, 7169 and 7172.
-            lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 58), (int)(7100 + 61), (int)(7100 + 63) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
-			lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 58), (int)(7100 + 61), (int)(7100 + 66) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
-			lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 58), (int)(7100 + 61), (int)(7100 + 69) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
-			lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 58), (int)(7100 + 61), (int)(7100 + 72) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
-			lstBaseParameterFWCalc.AddRange((new[] { (int)(7100 + 61) }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+            lstBaseParameterFWCalc.AddRange((new[] { 7100 + 58, 7100 + 61, 7100 + 63 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+			lstBaseParameterFWCalc.AddRange((new[] { 7100 + 58, 7100 + 61, 7100 + 66 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+			lstBaseParameterFWCalc.AddRange((new[] { 7100 + 58, 7100 + 61, 7100 + 69 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+			lstBaseParameterFWCalc.AddRange((new[] { 7100 + 58, 7100 + 61, 7100 + 72 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
+			lstBaseParameterFWCalc.AddRange((new[] { 7100 + 61 }).Where(x => !lstBaseParameterFWCalc.Contains(x)));
 
 			// Distinct leaves each ID once, even though the groups above repeat 7158 and 7161.
 			lstBaseParameterFWCalc = lstBaseParameterFWCalc.Distinct().ToList();
