@@ -196,7 +196,7 @@ namespace GarroVik.FlashTool.AppHeader
 				#endregion bit mask for DefaultParameterSetIncluded
 
 				#region bit mask for NumberMemoPositions
-				NumberMemoPositions = (Int32)Tools.maskBinary(bParamStorageLocHeaderFlags[0], 4, C_MEMOPOSITIONS_BITLENGTH);
+				NumberMemoPositions = Tools.maskBinary(bParamStorageLocHeaderFlags[0], 4, C_MEMOPOSITIONS_BITLENGTH);
 				#endregion bit mask for NumberMemoPositions
 
 
@@ -207,11 +207,11 @@ namespace GarroVik.FlashTool.AppHeader
 				#region bit mask for NumberMFChannels
 				// In revision 2 the MF count is the high nibble and the PWM count the low nibble;
 				// revision 3 swaps them.
-				NumberMFChannels = (Int32)Tools.maskBinary(bNumMFNumPWMChannels[0], 4, C_NUMMFCHANNELS_BITLENGTH);
+				NumberMFChannels = Tools.maskBinary(bNumMFNumPWMChannels[0], 4, C_NUMMFCHANNELS_BITLENGTH);
 				#endregion 
 
 				#region bit mask for NumberPWMChannels				 
-				NumberPWMChannels = (Int32)Tools.maskBinary(bNumMFNumPWMChannels[0], 0, C_NUMPWMCHANNELS_BITLENGTH);
+				NumberPWMChannels = Tools.maskBinary(bNumMFNumPWMChannels[0], 0, C_NUMPWMCHANNELS_BITLENGTH);
 				#endregion
 
 
@@ -220,11 +220,11 @@ namespace GarroVik.FlashTool.AppHeader
 				Array.Copy(FlashImageData, iOSVersionAdr + 4 + 2 + 2 + PointerLength + 1 + 1, bNumMFNumPWMGroups, 0, bNumMFNumPWMGroups.Length);
 
 				#region bit mask for NumberMFGroups
-				NumberMFGroups = (Int32)Tools.maskBinary(bNumMFNumPWMGroups[0], 4, C_NUMMFGROUPS_BITLENGTH);            
+				NumberMFGroups = Tools.maskBinary(bNumMFNumPWMGroups[0], 4, C_NUMMFGROUPS_BITLENGTH);            
 				#endregion 
 
 				#region bit mask for NumberPWMGroups				               
-				NumberPWMGroups = (Int32)Tools.maskBinary(bNumMFNumPWMGroups[0], 0, C_NUMPWMGROUPS_BITLENGTH);
+				NumberPWMGroups = Tools.maskBinary(bNumMFNumPWMGroups[0], 0, C_NUMPWMGROUPS_BITLENGTH);
 				#endregion
 
 

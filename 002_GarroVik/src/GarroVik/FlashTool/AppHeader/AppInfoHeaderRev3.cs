@@ -228,7 +228,7 @@ namespace GarroVik.FlashTool.AppHeader
 				#endregion bit mask for DefaultParameterSetIncluded
 
 				#region bit mask for NumberMemoPositions
-				NumberMemoPositions = (Int32)Tools.maskBinary(bParamStorageLocHeaderFlags[0], 4, C_MEMOPOSITIONS_BITLENGTH);
+				NumberMemoPositions = Tools.maskBinary(bParamStorageLocHeaderFlags[0], 4, C_MEMOPOSITIONS_BITLENGTH);
 				#endregion bit mask for NumberMemoPositions
 
 				// Get number of MF, PWM Channels 
@@ -238,11 +238,11 @@ namespace GarroVik.FlashTool.AppHeader
 				Array.Copy(FlashImageData, iMCUCoreFreqPointer + 4 + 2 + 1, bNumPWMNumMFChannels, 0, bNumPWMNumMFChannels.Length);
 
 				#region bit mask for NumberPWMChannels				 
-				NumberPWMChannels = (Int32)Tools.maskBinary(bNumPWMNumMFChannels[0], 4, C_NUMPWMCHANNELS_BITLENGTH);
+				NumberPWMChannels = Tools.maskBinary(bNumPWMNumMFChannels[0], 4, C_NUMPWMCHANNELS_BITLENGTH);
 				#endregion
 
 				#region bit mask for NumberMFChannels
-				NumberMFChannels = (Int32)Tools.maskBinary(bNumPWMNumMFChannels[0], 0, C_NUMMFCHANNELS_BITLENGTH);
+				NumberMFChannels = Tools.maskBinary(bNumPWMNumMFChannels[0], 0, C_NUMMFCHANNELS_BITLENGTH);
 				#endregion 
 
 
@@ -251,11 +251,11 @@ namespace GarroVik.FlashTool.AppHeader
 				Array.Copy(FlashImageData, iMCUCoreFreqPointer + 4 + 2 + 1 + 1, bNumPWMNumMFGroups, 0, bNumPWMNumMFGroups.Length);
 
 				#region bit mask for NumberPWMGroups				               
-				NumberPWMGroups = (Int32)Tools.maskBinary(bNumPWMNumMFGroups[0], 4, C_NUMPWMGROUPS_BITLENGTH);
+				NumberPWMGroups = Tools.maskBinary(bNumPWMNumMFGroups[0], 4, C_NUMPWMGROUPS_BITLENGTH);
 				#endregion
 
 				#region bit mask for NumberMFGroups
-				NumberMFGroups = (Int32)Tools.maskBinary(bNumPWMNumMFGroups[0], 0, C_NUMMFGROUPS_BITLENGTH);
+				NumberMFGroups = Tools.maskBinary(bNumPWMNumMFGroups[0], 0, C_NUMMFGROUPS_BITLENGTH);
 				#endregion 
 
 

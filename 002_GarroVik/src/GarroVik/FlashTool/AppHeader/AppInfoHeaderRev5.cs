@@ -129,7 +129,7 @@ namespace GarroVik.FlashTool.AppHeader
                 // For example, with AddressOffset 0x08000000, pointer 0x08001234 becomes index
                 // 0x1234, provided that is below the modulo. Every pointer read below goes through
                 // this same conversion.
-                iTableStartAddress = (int)(iTableStartAddress - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                iTableStartAddress = (iTableStartAddress - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                 string strAppVersionError = "";
                 // 8 / 2 is integer arithmetic and gives 4 version parts. The offsets that follow
@@ -137,10 +137,10 @@ namespace GarroVik.FlashTool.AppHeader
                 // OSType +8, OSVersion +10, Config +14, Factory +18, Adaptive +22, CASType +26,
                 // CASVersion +27, DORTERIOType +29, DORTERIOVersion +30, product table +32. With padding 0,
                 // every offset from OSVersion onward is one byte lower.
-                AppVersion = getVersion((iTableStartAddress), bBigEndian, (int)(8 / 2), ref strAppVersionError);
+                AppVersion = getVersion((iTableStartAddress), bBigEndian, 8 / 2, ref strAppVersionError);
 
                 string strDiagVersionError = "";
-                DiagVersion = getVersion((iTableStartAddress) + 3 * 2, bBigEndian, (int)(4 / 2), ref strDiagVersionError);
+                DiagVersion = getVersion((iTableStartAddress) + 3 * 2, bBigEndian, 4 / 2, ref strDiagVersionError);
 
                 // 2 / 2 makes this a one-byte read. The padding byte follows it on families that
                 // use padding.
@@ -151,19 +151,19 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strOSVersionError = "";
                 OSVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + iUnusedMCUPaddingInMultiproductTablesLength,
-                                       bBigEndian, (int)(6 / 2), ref strOSVersionError);
+                                       bBigEndian, 6 / 2, ref strOSVersionError);
 
                 string strConfigVersionError = "";
                 ConfigVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength,
-                                       bBigEndian, (int)(6 / 2), ref strConfigVersionError);
+                                       bBigEndian, 6 / 2, ref strConfigVersionError);
 
                 string strFactoryParameterVersionError = "";
                 FactoryParameterVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4,
-                                       bBigEndian, (int)(6 / 2), ref strFactoryParameterVersionError);
+                                       bBigEndian, 6 / 2, ref strFactoryParameterVersionError);
 
                 string strAdaptiveParameterVersionError = "";
                 AdaptiveParameterVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4,
-                                       bBigEndian, (int)(6 / 2), ref strAdaptiveParameterVersionError);
+                                       bBigEndian, 6 / 2, ref strAdaptiveParameterVersionError);
 
                 CASType = (ECASType)Tools.ConvertByteArray2Int(FlashImageData,
                                                         (iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4,
@@ -171,7 +171,7 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strCASVersionError = "";
                 CASVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1,
-                                       bBigEndian, (int)(4 / 2), ref strCASVersionError);
+                                       bBigEndian, 4 / 2, ref strCASVersionError);
 
                 DORTERIOType = (ELDPType)Tools.ConvertByteArray2Int(FlashImageData,
                                                         (iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1 + 2,
@@ -179,7 +179,7 @@ namespace GarroVik.FlashTool.AppHeader
 
                 string strDORTERIOVersionError = "";
                 DORTERIOVersion = getVersion((iTableStartAddress) + 3 * 2 + 2 + 1 + 4 + iUnusedMCUPaddingInMultiproductTablesLength + 4 + 4 + 4 + 1 + 2 + 1,
-                                       bBigEndian, (int)(4 / 2), ref strDORTERIOVersionError);
+                                       bBigEndian, 4 / 2, ref strDORTERIOVersionError);
 
                 #region Product Type Info
                 // This offset must stay equal to the DORTERIOVersion offset plus its 2 bytes. If a
@@ -206,7 +206,7 @@ namespace GarroVik.FlashTool.AppHeader
                     int iProductOffset = Tools.getAlignedOffsetForByte((iProductTableOffset + 1 + m * iProductEntryTableLength), iMCUTypeLength);
                     int iProductInfoTableOffset = Tools.ConvertByteArray2Int(FlashImageData, iProductOffset, iMCUTypeLength, this.Endian == EEndian.BigEndian);
 
-                    iProductInfoTableOffset = (int)(iProductInfoTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                    iProductInfoTableOffset = (iProductInfoTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                     // ProductLine and FirmwareType are overwritten on every iteration, so only the
                     // last product and the last firmware info are kept.
@@ -219,7 +219,7 @@ namespace GarroVik.FlashTool.AppHeader
                         int iFWProductInfoOffset = Tools.getAlignedOffsetForByte((iProductInfoTableOffset + iFWProductInfoHeaderLength + (n * iFWProductInfoHeaderEntryLength)), iMCUTypeLength);
                         int iFWProductInfoTableOffset = Tools.ConvertByteArray2Int(FlashImageData, iFWProductInfoOffset, iMCUTypeLength, bBigEndian);
 
-                        iFWProductInfoTableOffset = (int)(iFWProductInfoTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iFWProductInfoTableOffset = (iFWProductInfoTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                         FirmwareType = (EFWPlatformType)Tools.ConvertByteArray2Int(FlashImageData, iFWProductInfoTableOffset, 1, bBigEndian);
 
@@ -227,7 +227,7 @@ namespace GarroVik.FlashTool.AppHeader
                         int iSupportedProductsTableOffsetOffset = Tools.getAlignedOffsetForByte((iFWProductInfoTableOffset + 1 + 1), iMCUTypeLength); // [1 Byte for Firmware Type] + [1 Byte for NumberOfSupportedProducts]
                         int iSupportedProductsTableOffset = Tools.ConvertByteArray2Int(FlashImageData, iSupportedProductsTableOffsetOffset, iMCUTypeLength, bBigEndian);
 
-                        iSupportedProductsTableOffset = (int)(iSupportedProductsTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iSupportedProductsTableOffset = (iSupportedProductsTableOffset - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                         // The list is recreated for each firmware info entry. After the loops it
                         // holds only the supported products of the last entry read. A count of
@@ -307,20 +307,20 @@ namespace GarroVik.FlashTool.AppHeader
 
                 int iAppName = Tools.ConvertByteArray2Int(FlashImageData, iBuildInfoPtrArRmDestPath, iMCUTypeLength, bBigEndian);
 
-                iAppName = (int)(iAppName - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                iAppName = (iAppName - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
                 // Device names are read with a 32-byte limit. The SVN and change-list strings
                 // below use 255.
-                DeviceOrFirmwareName = getName((int)iAppName, 32);
+                DeviceOrFirmwareName = getName(iAppName, 32);
 
 
                 int iBuildDate = 0;
                 int iBuildTime = 0;
 
                 iBuildDate = Tools.ConvertByteArray2Int(FlashImageData, iBuildInfoPtrArRmDestPath + iMCUTypeLength, iMCUTypeLength, bBigEndian);
-                iBuildDate = (int)(iBuildDate - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                iBuildDate = (iBuildDate - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                 iBuildTime = Tools.ConvertByteArray2Int(FlashImageData, iBuildInfoPtrArRmDestPath + iMCUTypeLength * 2, iMCUTypeLength, bBigEndian);
-                iBuildTime = (int)(iBuildTime - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                iBuildTime = (iBuildTime - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                 BuildDateString = getBuildDate(iBuildDate);
                 BuildTimeString = getBuildTime(iBuildTime);
@@ -333,7 +333,7 @@ namespace GarroVik.FlashTool.AppHeader
                 int iSVN_URL_PtrOffset = iBuildInfoPtrArRmDestPath + iMCUTypeLength * 3;
 
                 int iSVN_URL_Ptr = Tools.ConvertByteArray2Int(FlashImageData, iSVN_URL_PtrOffset, iMCUTypeLength, bBigEndian);
-                iSVN_URL_Ptr = (int)(iSVN_URL_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                iSVN_URL_Ptr = (iSVN_URL_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                 string sSVN_URL = getStringFromByteArray(iSVN_URL_Ptr, 255);
 
@@ -365,22 +365,22 @@ namespace GarroVik.FlashTool.AppHeader
                     // guaranteed to be 0.
                     if (iSVNChangeListPtr != 0)
                     {
-                        iSVNChangeListPtr = (int)(iSVNChangeListPtr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iSVNChangeListPtr = (iSVNChangeListPtr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                         int iUserName_Ptr = Tools.ConvertByteArray2Int(FlashImageData, iSVNChangeListPtr, iMCUTypeLength, bBigEndian);
-                        iUserName_Ptr = (int)(iUserName_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iUserName_Ptr = (iUserName_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
-                        UserName = getStringFromByteArray((int)iUserName_Ptr, 255);
+                        UserName = getStringFromByteArray(iUserName_Ptr, 255);
 
 
                         int iComputerName_Ptr = Tools.ConvertByteArray2Int(FlashImageData, iSVNChangeListPtr + iMCUTypeLength, iMCUTypeLength, bBigEndian);
-                        iComputerName_Ptr = (int)(iComputerName_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iComputerName_Ptr = (iComputerName_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
-                        ComputerName = getStringFromByteArray((int)iComputerName_Ptr, 255);
+                        ComputerName = getStringFromByteArray(iComputerName_Ptr, 255);
 
 
                         int iProjectRoot_Ptr = Tools.ConvertByteArray2Int(FlashImageData, iSVNChangeListPtr + (iMCUTypeLength * 2), iMCUTypeLength, bBigEndian);
-                        iProjectRoot_Ptr = (int)(iProjectRoot_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iProjectRoot_Ptr = (iProjectRoot_Ptr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                         ProjectRoot = getStringFromByteArray(iProjectRoot_Ptr, 255);
 
@@ -389,10 +389,10 @@ namespace GarroVik.FlashTool.AppHeader
                         // after it is aligned again.
                         NumberOfChangedFiles = Tools.ConvertByteArray2Int(FlashImageData, iSVNChangeListPtr + (iMCUTypeLength * 3), 4 / 2, bBigEndian);
 
-                        int iArrayPointerOffset = Tools.getAlignedOffsetForByte((iSVNChangeListPtr + (iMCUTypeLength * 3) + (int)(4 / 2)), iMCUTypeLength);
+                        int iArrayPointerOffset = Tools.getAlignedOffsetForByte((iSVNChangeListPtr + (iMCUTypeLength * 3) + 4 / 2), iMCUTypeLength);
 
                         int iArrayPointer = Tools.ConvertByteArray2Int(FlashImageData, iArrayPointerOffset, iMCUTypeLength, bBigEndian);
-                        iArrayPointer = (int)(iArrayPointer - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                        iArrayPointer = (iArrayPointer - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
                         ListOfChangedFiles = new List<string>();
 
@@ -400,10 +400,10 @@ namespace GarroVik.FlashTool.AppHeader
                         // one pointer width apart.
                         for (int i = 0; i < NumberOfChangedFiles; i++)
                         {
-                            int iArrayEntryOffset = Tools.getAlignedOffsetForByte(iArrayPointer + (iMCUTypeLength * (int)(i)), iMCUTypeLength);
+                            int iArrayEntryOffset = Tools.getAlignedOffsetForByte(iArrayPointer + (iMCUTypeLength * i), iMCUTypeLength);
                             int iPtrArRmDestPath_SVN_Filename = Tools.ConvertByteArray2Int(FlashImageData, iArrayEntryOffset, iMCUTypeLength, bBigEndian);
-                            iPtrArRmDestPath_SVN_Filename = (int)(iPtrArRmDestPath_SVN_Filename - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
-                            string strSVN_Filename = getStringFromByteArray((int)iPtrArRmDestPath_SVN_Filename, 255);
+                            iPtrArRmDestPath_SVN_Filename = (iPtrArRmDestPath_SVN_Filename - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+                            string strSVN_Filename = getStringFromByteArray(iPtrArRmDestPath_SVN_Filename, 255);
                             ListOfChangedFiles.Add(strSVN_Filename);
                         }
                     }
@@ -455,7 +455,7 @@ namespace GarroVik.FlashTool.AppHeader
                                                     iActualTableEntryPointer + 2 + 2,
                                                     iPointerLength, bBigEndian);
 
-            iProductTypeNamePtr = (int)(iProductTypeNamePtr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
+            iProductTypeNamePtr = (iProductTypeNamePtr - FlashAppHeaderInfoParser.AddressOffset) % FlashAppHeaderInfoParser.StartAddressModulo;
 
 
             //ProductType

@@ -98,7 +98,7 @@ namespace GarroVik.FlashTool.AppHeader
                 // The flags byte packs three fields: bits 0-1 alignment model, bits 2-3 pointer
                 // model, bits 4-7 alignment limit. Example: 0x46 gives alignment model 2, pointer
                 // model 1, limit 4.
-                AlignmentLimit = (int)(this.FlashImageData[AppHeaderByteArrayAddress + MagicNumberLength + 1 + 2] & 0xF0) >> 4;// MASK ->bits 4,5,6,7
+                AlignmentLimit = (this.FlashImageData[AppHeaderByteArrayAddress + MagicNumberLength + 1 + 2] & 0xF0) >> 4;// MASK ->bits 4,5,6,7
 
                 // A non-zero alignment limit overrides the pointer length as the alignment step
                 // for every getAlignedOffsetForByte call below; zero falls back to the pointer
@@ -117,7 +117,7 @@ namespace GarroVik.FlashTool.AppHeader
               
                 // The header base pointer follows the flags byte directly and is read with the
                 // pointer length just chosen, so the pointer model must be decoded first.
-                appHeaderBaseAddress = (int)GarroVik.Communication.Utilities.Tools.ConvertByteArray2Int(
+                appHeaderBaseAddress = GarroVik.Communication.Utilities.Tools.ConvertByteArray2Int(
                     FlashImageData, AppHeaderByteArrayAddress + MagicNumberLength + 1 + 2 + 1,
                     iPointerLength, bBigEndian, false);
 

@@ -237,7 +237,7 @@ namespace GarroVik.FlashTool.Flasher
                             byte[] firmContainer = { };
                             int picCount = (int)Math.Ceiling((double)this.FlashData.FlashImageSize / this.FlashData.PageSize);
                             firmContainer = new byte[picCount * (this.FlashData.PageSize)];
-                            Array.Copy(this.FlashData.FlashImageData, this.FlashData.FirstAddressInByteArray, firmContainer, 0, (int)this.FlashData.FlashImageSize);
+                            Array.Copy(this.FlashData.FlashImageData, this.FlashData.FirstAddressInByteArray, firmContainer, 0, this.FlashData.FlashImageSize);
                             return firmContainer;
                     
                     }

@@ -645,7 +645,7 @@ namespace GarroVik.FlashTool.Parser
                     }
 
                     // move over one bit each time
-                    data = (UInt32)((data << 1) & 0xFFFF);
+                    data = (data << 1) & 0xFFFF;
                 }
             }
 
