@@ -294,7 +294,7 @@ namespace GarroVik.Communication
                                 // far.
                                 liSortedPortList.Add(Convert.ToInt32(s.Remove(0, 3)), s);
                                 if (slCOMPortHandler != null)
-                                    slCOMPortHandler.Add(s, ((System.Management.ManagementObject)ManObj)["PNPDeviceID"].ToString());
+                                    slCOMPortHandler.Add(s, ManObj["PNPDeviceID"].ToString());
                                 // Each PnP entity is matched to at most one port name.
                                 break;
                             }
@@ -630,7 +630,7 @@ namespace GarroVik.Communication
                         // also throw here, because SortedList.Add rejects a duplicate key.
                         liSortedPortList.Add(Convert.ToInt32(portVal.Remove(0, 3)), portVal);
                         if (slCOMPortHandler != null)
-                            slCOMPortHandler.Add(portVal, ((System.Management.ManagementObject)ManObj)["PNPDeviceID"].ToString());
+                            slCOMPortHandler.Add(portVal, ManObj["PNPDeviceID"].ToString());
                     }
                 }
                 catch (System.Management.ManagementException WMIEx)
@@ -844,7 +844,7 @@ namespace GarroVik.Communication
                                 liSortedPortList.Add(id, s);
                             // Add throws if two PnP entities end with the same "(COMn)", even
                             // though the sorted list above skips duplicates.
-                            slCOMPortHandler.Add(s, ((System.Management.ManagementObject)ManObj)["PNPDeviceID"].ToString());
+                            slCOMPortHandler.Add(s, ManObj["PNPDeviceID"].ToString());
                         }
                     }
                 }

@@ -630,7 +630,7 @@ namespace GarroVik.Communication.Accessory
             oResult = SetMTA(enAddress, iBytesToRead, 0, out bRequestCRC6);
             if (oResult.IsError) return oResult;
 
-            oResult = PDPUpload(out aReadData, iBytesToRead, (byte)bRequestCRC6);
+            oResult = PDPUpload(out aReadData, iBytesToRead, bRequestCRC6);
             if (oResult.IsError) return oResult;
 
             // A read that returns fewer bytes than requested is treated as a failure, even when
@@ -673,7 +673,7 @@ namespace GarroVik.Communication.Accessory
             oResult = SetMTA(EDataLocation, lAddress, iBytesToRead, false, out bRequestCRC6, 0);
             if (oResult.IsError) return oResult;
 
-            oResult = PDPUpload(out aReadData, iBytesToRead, (byte)bRequestCRC6);
+            oResult = PDPUpload(out aReadData, iBytesToRead, bRequestCRC6);
             if (oResult.IsError) return oResult;
 
             if (oResult.AffectedDataBytesOrElements != iBytesToRead)
@@ -1097,7 +1097,7 @@ namespace GarroVik.Communication.Accessory
             }
 
             // Second message
-            aSendData2[0] = (byte)ADDRESS_READ_WRITE_2;
+            aSendData2[0] = ADDRESS_READ_WRITE_2;
             aSendData2[1] = bCRC6Request;
             aSendData2[2] = (byte)((bWrite) ? 1 : 0);
             aSendData2[3] = (byte)((iBytesToReadWrite & 0xFF00) >> 8);
@@ -1238,7 +1238,7 @@ namespace GarroVik.Communication.Accessory
             oResult = TransferData(new byte[0], 0, out aReceiveData, PDPPackageSize);
             if (oResult.IsError) return oResult;
 
-            if ((byte)(aReceiveData[0]) != (byte)READ_WRITE_RESPONSE)
+            if (aReceiveData[0] != READ_WRITE_RESPONSE)
             {
                 return new SCommunicationError(ECommunicationError.DATA_ERROR, new SCommunicationError.SErrorSpecifier<byte[]>(aReceiveData));
             }

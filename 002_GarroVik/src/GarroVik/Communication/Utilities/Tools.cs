@@ -84,7 +84,7 @@ namespace GarroVik.Communication.Utilities
 				else                                           // 32-Bit
 				{
 					if (bSigned)
-						iValue = (int)BitConverter.ToInt32(bArray, 0);
+						iValue = BitConverter.ToInt32(bArray, 0);
 					else
 						iValue = (int)BitConverter.ToUInt32(bArray, 0);
 				}

@@ -97,7 +97,7 @@ namespace GarroVik.Communication.Base_Types.Device
                 foreach (SRestriction sRestriction in header.supportedProducts)
                 {
 
-                    SRestriction restriction = (SRestriction)sRestriction;
+                    SRestriction restriction = sRestriction;
                     writer.Write(restriction.ProductId);
                     writer.Write(restriction.MinVersion.Major);
                     writer.Write(restriction.MinVersion.Minor);

@@ -53,7 +53,7 @@ namespace GarroVik.Communication.UART.Accessory.DataTypes
         /// <summary>
         /// Bits 26 to 30 have no property. Bit 31 is read as CMD.
         /// </summary>
-        public bool CMD => Convert.ToBoolean(((uint)Data >> 31) & 1);
+        public bool CMD => Convert.ToBoolean((Data >> 31) & 1);
 
         public override string ToString()
         {

@@ -730,7 +730,7 @@ namespace GarroVik.Communication.UART.DataTypes.Parameter
             uint mask = (1u << bitLength) - 1u; //shifting
             uint hrr1 = hrr & mask;
             // Narrowing to byte drops anything above bit 7, so lengths over 8 are cut off.
-            return (byte)((uint)hrr1);
+            return (byte)hrr1;
         }
 
         /* ------------------------------------------------------------------
