@@ -302,7 +302,7 @@ namespace GarroVik.Communication
                     EDebugLevel.CRITICAL, ex);
                 return new SCommunicationError(ECommunicationError.ERR_EXCEPTION, ex, "Communication\\clsCommunication.cs", "Open", 1283);
             }
-            return new SCommunicationError(ECommunicationError.ERR_NONE, "Communication\\clsCommunication.cs", "Open", 1286);
+            return new SCommunicationError(ECommunicationError.ERR_NONE);
         }
 
 
@@ -333,7 +333,7 @@ namespace GarroVik.Communication
                     EDebugLevel.CRITICAL, ex);
                 return new SCommunicationError(ECommunicationError.ERR_EXCEPTION, ex, "Communication\\clsCommunication.cs", "Close", 1320);
             }
-            return new SCommunicationError(ECommunicationError.ERR_NONE, "Communication\\clsCommunication.cs", "Close", 1323);
+            return new SCommunicationError(ECommunicationError.ERR_NONE);
         }
 
 

@@ -50,7 +50,7 @@ namespace GarroVik.FlashTool.PortTypeFlasher
 
         internal override ECommunicationError FlashFirmware(EDeviceClasses oLimitToDeviceClass)
         {
-            SCommunicationError sScEr = new SCommunicationError(ECommunicationError.OK, "Communication\\FlashTool\\PortTypeFlasher\\clsFlasherCOM.cs", "FlashFirmware", 78);
+            SCommunicationError sScEr = new SCommunicationError(ECommunicationError.OK);
             ECommunicationError result = ECommunicationError.OK;
 
             DateTime oInitTimestamp = DateTime.Now;
