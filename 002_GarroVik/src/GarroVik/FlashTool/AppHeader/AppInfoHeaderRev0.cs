@@ -43,7 +43,7 @@ namespace GarroVik.FlashTool.AppHeader
 		/// </summary>
 		public override bool parseAppHeaderInfo()
 		{	
-			var b = true;
+			var bParsingResult = true;
 			try
 			{
 				var nAppVersInfo_Addr = 0;
@@ -91,13 +91,13 @@ namespace GarroVik.FlashTool.AppHeader
 				productInfoTableEntry.MaxKnownHWRev = -1;
 
 				SupportedProductInfoList.Add(productInfoTableEntry);
-				b = true;
+				bParsingResult = true;
 			}
 			catch (Exception)
 			{
-				b = false;
+				bParsingResult = false;
 			}
-			return b;
+			return bParsingResult;
 		}
 
 		public override string ToString()

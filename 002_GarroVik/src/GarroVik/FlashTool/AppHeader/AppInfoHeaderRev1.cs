@@ -48,7 +48,7 @@ namespace GarroVik.FlashTool.AppHeader
         #region Public API
 		public override bool parseAppHeaderInfo()
 		{
-			var b = true;
+			var bParsingResult = true;
 			try
 			{
 				var nAppVersInfo_Addr = 0;
@@ -128,13 +128,13 @@ namespace GarroVik.FlashTool.AppHeader
 				productInfoTableEntry.MinKnownHWRev = -1;
 				productInfoTableEntry.MaxKnownHWRev = -1;
 				SupportedProductInfoList.Add(productInfoTableEntry);
-				b = true;
+				bParsingResult = true;
 			}
 			catch (Exception)
 			{
-				b = false;
+				bParsingResult = false;
 			}
-			return b;
+			return bParsingResult;
 		}
 
 		public override string ToString()
