@@ -85,7 +85,7 @@ namespace GarroVik.Communication.UART.Accessory
 			{
 				// A short 100 ms timeout with 2 raw retries and no data retries keeps the probe
 				// quick when nothing answers.
-				ReadTimeout = 100;
+				ReadTimeout = TIMEOUT_CONNECTION_CHECK;
 			}
 			catch (Exception)
 			{
