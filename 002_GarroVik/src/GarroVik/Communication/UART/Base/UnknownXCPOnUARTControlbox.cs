@@ -1170,7 +1170,7 @@ namespace GarroVik.Communication.UART.Base
          }
          else if (blnReceiveError)
          {
-            return new SCommunicationError(ECommunicationError.RECEIVE_ERRORPACKET, new SCommunicationError.SErrorSpecifier<EXCPErrorPacketCode>((EXCPErrorPacketCode)(object)oPacketInfoError.ErrorCode), oPacketInfoError);
+            return new SCommunicationError(ECommunicationError.RECEIVE_ERRORPACKET, new SCommunicationError.SErrorSpecifier<EXCPErrorPacketCode>((EXCPErrorPacketCode)oPacketInfoError.ErrorCode), oPacketInfoError);
          }
          else if (blnReceivePacketLengthError)
          {
