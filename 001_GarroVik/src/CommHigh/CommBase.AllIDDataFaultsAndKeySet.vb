@@ -112,12 +112,12 @@ Partial Public Class CommBase
                                 If Not comErrorCheckCB.Item2.IsError Then
                                     iIDDataLength = 0
                                     ' The retry does not receive eReadErrorCode, so the dictionary
-                                    ' keeps the first attempt's code. oError is overwritten here,
-                                    ' so a successful retry replaces a failure recorded for an
+                                    ' keeps the first attempt's code. Its result goes to comError,
+                                    ' so a successful retry keeps a failure recorded for an
                                     ' earlier ID.
-                                    oError = ReadIDDataLowLevel(oConnectedControlboxInfo, oIDData, aId, iIDDataLength, 1, CType(&HFF, EXCPErrorPacketCode)) 'Default Value for TBE coverage
+                                    comError = ReadIDDataLowLevel(oConnectedControlboxInfo, oIDData, aId, iIDDataLength, 1, CType(&HFF, EXCPErrorPacketCode)) 'Default Value for TBE coverage
 
-                                    If Not oError.IsError AndAlso iIDDataLength >= 0 Then
+                                    If Not comError.IsError AndAlso iIDDataLength >= 0 Then
                                         oConnectedControlboxInfo.setControlboxIDData(oIDData, aId)
                                     Else
                                         'We attempted to read the default value for this ID in case it did not exist. Apparently it does not touch it further and we will set it to nothing
