@@ -54,6 +54,17 @@ Public Class SimBoxJobTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub KillIDCodesWithoutAFlashImageIsRefused()
+        Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)
+        Try
+            Assert.True(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
+            Assert.Equal(GarroVik.enCommunicationErrors.FlashImageNotLoadedError, oCmd.SetFirst().SendKillIDCodeBootloaderCommand().OverallResult.Item1)
+        Finally
+            oCmd.SetAll().DisconnectControlboxCloseCOMPort()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NoBoxOnTheBusIsNotDetected()
         SimLinBus.Attach()
         Dim oCmd As New CommCMD(New GarroVik.clsSessionData(), "LIN1", False)

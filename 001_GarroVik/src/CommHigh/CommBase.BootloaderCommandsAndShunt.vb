@@ -86,14 +86,16 @@ Partial Public Class CommBase
                 Me.CheckCBIsAlive(oConnectedControlboxInfo, False, EDeviceClasses.NONE)
             End If
 
-            ' A True result from KillIDCodes is treated as failure.
-            If Me.CommData?.Flasher(0).KillIDCodes() Then
+            ' A result other than NoError from KillIDCodes is treated as failure.
+            rError = New SCommunicationError(Me.CommData.Flasher(0).KillIDCodes())
+            If rError.IsError Then
                 mError = enCommunicationErrors.KillIDCodesError
             Else
                 'KillIDCodes was successful
             End If
         Else
             mError = enCommunicationErrors.FlashImageNotLoadedError
+            rError = New SCommunicationError(ECommunicationError.FLASHIMAGE_NOTLOADED_ERROR)
         End If
         
         If rError.IsError Then
