@@ -241,9 +241,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             Dim aDongleDataImage() As Byte = Me.DongleDataImage.Clone
             For i = 0 To aDongleDataImage.Length - 1
                 If (aDongleDataImage(i) <> aDongleDataImageReference(i)) Then
-                    ' On a mismatch, EpromImage gets the expected data and Me.DongleDataImage
-                    ' keeps the data read back.
-                    Me.EpromImage = aDongleDataImageReference
+                    ' On a mismatch, Me.DongleDataImage gets back the expected data, not the
+                    ' data read back.
+                    Me.DongleDataImage = aDongleDataImageReference
                     Return enCommunicationErrors.VerificationError
                 End If
             Next

@@ -329,9 +329,9 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
                 ' compare uploaded data
                 '----------------------------------
                 If bytarDongleDataCheck(iDataIndex) <> bytarDongleData(iDataIndex) Then
-                    ' On a mismatch, EpromImage receives the image as it was before the upload,
-                    ' not the bytes read back from the box.
-                    Me.EpromImage = bytarDongleData
+                    ' On a mismatch, DongleDataImage gets back the image as it was before the
+                    ' upload, not the bytes read back from the box.
+                    Me.DongleDataImage = bytarDongleData
                     Return enCommunicationErrors.VerificationError
                 End If
             Next
