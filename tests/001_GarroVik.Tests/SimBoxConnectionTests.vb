@@ -109,4 +109,14 @@ Public Class SimBoxConnectionTests : Implements IDisposable
         Assert.Equal("SIM-DMS", lstName.Single().Item2)
     End Sub
 
+    <Fact>
+    Public Sub IdSweepFilesNoIdThatWasReadAsFailed()
+        Assert.True(oCmd.InitControlboxOpenPort(False, EDeviceClasses.XCPOnLINDevices))
+        Assert.Equal(GarroVik.enCommunicationErrors.OK, oCmd.SetFirst().ConnectControlbox().OverallResult.Item1)
+        Dim oResult As (List(Of GarroVik.CBCommunicationDataElement.IDataElement), Dictionary(Of GarroVik.Communication.Base.CB.ControlBoxXCP.EXCPErrorPacketCode, List(Of ECBIDData))) = Nothing
+        oCmd.CommHandler.GetCBIDData(oCmd.CommHandler.FirstConnectedControlboxInfo, (True, False, Nothing), oResult)
+        ' the version is read (see above), so no failure list holds it
+        Assert.DoesNotContain(ECBIDData.APP_VERSION, oResult.Item2.Values.SelectMany(Function(l) l))
+    End Sub
+
 End Class

@@ -137,10 +137,10 @@ Partial Public Class CommBase
                         End If
                     End If
 
-                    ' The 0xFF preset is not a defined EXCPErrorPacketCode, so an ID is left out
-                    ' of the dictionary only when the first read set no code. Any defined code
-                    ' files the ID under it, even when a later retry recovered the value.
-                    If Not (eReadErrorCode = CType(255, EXCPErrorPacketCode) AndAlso Not [Enum].IsDefined(GetType(EXCPErrorPacketCode), eReadErrorCode)) Then
+                    ' The 0xFF preset is the defined code NOT_SET, so an ID is left out of the
+                    ' dictionary only when the first read set no code. Any other code files the
+                    ' ID under it, even when a later retry recovered the value.
+                    If Not (eReadErrorCode = CType(255, EXCPErrorPacketCode) AndAlso [Enum].IsDefined(GetType(EXCPErrorPacketCode), eReadErrorCode)) Then
                         ' Add key only when a new error occurs: first check the key, then add to list
                         If Not dictFailedToReadIDs.ContainsKey(eReadErrorCode) Then
                             dictFailedToReadIDs.Add(eReadErrorCode, New List(Of ECBIDData))
