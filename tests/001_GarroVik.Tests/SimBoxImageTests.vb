@@ -82,6 +82,23 @@ Public Class SimBoxImageTests : Implements IDisposable
         Assert.Equal(iResets + 1, oBox.Resets)
     End Sub
 
+    ''' <summary>A box of a device type the factory read lets through but holds no factory layout for.</summary>
+    Private Class StsBox : Inherits GarroVik.Communication.Base.CB.ControlBox
+        Public Sub New()
+            MyBase.New(GarroVik.Communication.Base.DataTypes.EDeviceClasses.None, GarroVik.Communication.Base.DataTypes.EDevice.STS, "STS")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub FactoryDataOfAnStsBoxIsNotSupported()
+        Dim oInfo As New clsConnectedControlboxInfo(New StsBox(), New GarroVik.clsSessionData())
+        Dim dictData As Dictionary(Of clsConnectedControlboxInfo, Tuple(Of Version, Dictionary(Of Integer, Decimal))) = Nothing
+        Dim dictErrors As Dictionary(Of clsConnectedControlboxInfo, GarroVik.enCommunicationErrors) = Nothing
+        Assert.Equal(GarroVik.enCommunicationErrors.CB_FUNCTION_NOT_ALLOWED_NOT_SUPPORTED_CB,
+                     oHandler.uploadFactoryImageAllConnectedControlboxListConfigVersionIndependend(dictData, False, dictErrors, New List(Of clsConnectedControlboxInfo) From {oInfo}))
+        Assert.Empty(dictData)
+    End Sub
+
     ''' <summary>The example in its own process (a UART box on a pseudo-terminal needs the modem-line stand-in preloaded).</summary>
     Private Shared Function Example(ParamArray args As String()) As String
         Dim strFolder As String = IO.Path.GetDirectoryName(GetType(SimBoxImageTests).Assembly.Location)

@@ -491,6 +491,10 @@ Namespace CommHigh
                         oFactory = New Communication.LIN.ParameterImage.FactoryParameterDMS
                     Case EDevice.DMD_INLINE
                         oFactory = New Communication.LIN.ParameterImage.FactoryParameterDMDInline
+                    Case Else
+                        ' No factory parameter layout is known for STS, so it is rejected like
+                        ' the other device types.
+                        Return enCommunicationErrors.CB_FUNCTION_NOT_ALLOWED_NOT_SUPPORTED_CB
                 End Select
 
                 If bSendConnect Then
