@@ -87,4 +87,37 @@ Public Class SimBoxJobTests : Implements IDisposable
         End Try
     End Sub
 
+    ''' <summary>Runs a GUI-handler call on its own task; it must return within a minute (the handler waits five).</summary>
+    Private Shared Function Within(Of T)(fCall As Func(Of T)) As T
+        Dim oCall As Task(Of T) = Task.Run(fCall)
+        Assert.True(oCall.Wait(TimeSpan.FromMinutes(1)), "the call did not return")
+        Return oCall.Result
+    End Function
+
+    <Fact>
+    Public Sub GuiHandlerWritesAndReadsTheFactoryImage()
+        Dim oHandler = New clsCommHigh(New GarroVik.clsSessionData()).CommunicationGUIHandler
+        Dim NONE = clsCommunicationGUIHandler.enCCThreadHandling.NONE
+        oHandler.COMPort = "LIN1"
+        Try
+            Assert.True(oHandler.initControlbox(NONE, False, EDeviceClasses.XCPOnLINDevices))
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.connectControlbox(NONE))
+            Dim aImage As Byte() = CType(oBox.Eeprom.Clone(), Byte())
+            aImage(&H10) = 42
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, Within(Function() oHandler.downloadFactoryImage(NONE, aImage)))
+            Assert.Equal(42, oBox.Eeprom(&H10))
+            Dim aRead(&H1F) As Byte
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, Within(Function() oHandler.readFactoryDataFromCB(NONE, aRead)))
+            Assert.Equal(42, aRead(&H10))
+            ' the list write writes the caller's data to each box, to be committed after
+            aImage(&H11) = 33
+            Dim dictWritten As Dictionary(Of clsConnectedControlboxInfo, Integer) = Nothing
+            Assert.Equal(484, Within(Function() oHandler.writeFactoryDataToCBAllConnectedControlboxList(NONE, CType(aImage.Clone(), Byte()), True, dictWritten)))
+            Assert.Equal(GarroVik.enCommunicationErrors.OK, oHandler.commitWrittenFactoryDataToCBAllConnectedControlboxList(NONE))
+            Assert.Equal(aImage.Take(484), oBox.Eeprom.Take(484))
+        Finally
+            Within(Function() oHandler.disconnectControlbox(NONE, True))
+        End Try
+    End Sub
+
 End Class

@@ -244,7 +244,9 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, aDataWrite)
+                                ' The base task for the first connected box; this method already
+                                ' holds padlock, so the task must not call a locking overload.
+                                CommunicationError = downloadFactoryImage(aDataWrite)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -281,7 +283,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oConnectedControlboxInfo, aDataWrite, bCommit, bBeginParameterDownload)
+                                CommunicationError = downloadFactoryImage(oConnectedControlboxInfo, aDataWrite, bCommit, bBeginParameterDownload, LastCommitError)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to CommunciationError
                 Else
@@ -339,10 +341,10 @@ Namespace CommHigh
                                 End If
 
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
-                                    ' The fourth argument False is the only difference from
+                                    ' The commit flag False is the only difference from
                                     ' downloadVerifyFactoryImageAllConnectedControlboxList, which
                                     ' passes True.
-                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oKey, aDataWrite, False, bSendConnect)
+                                    CommunicationError = downloadFactoryImage(oKey, aDataWrite, False, bSendConnect, LastCommitError)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
@@ -403,9 +405,9 @@ Namespace CommHigh
                                 End If
 
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
-                                    ' Passes True as the fourth argument, where the plain download
+                                    ' Passes True as the commit flag, where the plain download
                                     ' for all boxes passes False.
-                                    CommunicationError = downloadFactoryImage(enCCThreadHandling.NONE, oKey, aDataWrite, True, bSendConnect)
+                                    CommunicationError = downloadFactoryImage(oKey, aDataWrite, True, bSendConnect, LastCommitError)
                                     dict.Add(oKey, CommunicationError)
                                 Next
 
@@ -449,7 +451,7 @@ Namespace CommHigh
             SyncLock padlock
 
                 If Task.Run(Sub()
-                                intOffset = writeFactoryDataToCB(enCCThreadHandling.NONE, aDataWrite, bBeginParameterDownload)
+                                intOffset = writeFactoryDataToCB(FirstConnectedControlboxInfo, aDataWrite, bBeginParameterDownload)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                     ' no changes to intOffset
                 Else
@@ -495,6 +497,8 @@ Namespace CommHigh
                 ' A zero-length array, so an empty box list returns an empty aDataWrite rather
                 ' than Nothing.
                 Dim aDataWriteTemp(-1) As Byte
+                ' The caller's data, because the ByRef parameter cannot be used inside the lambda.
+                Dim aDataWriteSource As Byte() = aDataWrite
                 Dim dictTemp As Dictionary(Of clsConnectedControlboxInfo, Integer)
 
                 ' Local, because the ByRef dictionary cannot be used inside the lambda.
@@ -517,11 +521,12 @@ Namespace CommHigh
 
                                 For Each oKey As clsConnectedControlboxInfo In oKeyList
                                     'Set amount of bytes to write.
-                                    ReDim aDataWriteTemp(483)
-                                    intOffset = writeFactoryDataToCB(enCCThreadHandling.NONE, aDataWriteTemp, bBeginParameterDownload)
+                                    aDataWriteTemp = CType(aDataWriteSource.Clone(), Byte())
+                                    ReDim Preserve aDataWriteTemp(483)
+                                    intOffset = writeFactoryDataToCB(oKey, aDataWriteTemp, bBeginParameterDownload)
                                     ' After this, the buffer is all zeros. Each box's pass starts
-                                    ' from a fresh 484-byte array (indexes 0 to 483) created by
-                                    ' the ReDim above.
+                                    ' from a fresh 484-byte copy of the caller's data (indexes 0
+                                    ' to 483) made above.
                                     Array.Clear(aDataWriteTemp, 0, aDataWriteTemp.Length)
                                     ' The offset is stored whether the write succeeded or not. A
                                     ' value of 0 or below marks a failed write.
@@ -867,12 +872,12 @@ Namespace CommHigh
             pauseCCThreadIfNecessary(oCCThreadHandling)
 
             SyncLock padlock
-                ' A zero-length array. aDataRead receives whatever aData holds after the wait,
-                ' which is this empty array if the task did not replace it.
-                Dim aData(-1) As Byte
+                ' The caller's array, whose length sets how many bytes are read. aDataRead
+                ' receives whatever aData holds after the wait.
+                Dim aData As Byte() = aDataRead
 
                 If Task.Run(Sub()
-                                CommunicationError = readFactoryDataFromCB(enCCThreadHandling.NONE, aData)
+                                CommunicationError = readFactoryDataFromCB(aData)
                             End Sub).Wait(TimeSpan.FromMilliseconds(300000)) = True Then
                 Else
                     ' The task is not cancelled, so the read may still complete after TimeoutError
@@ -945,7 +950,7 @@ Namespace CommHigh
                                     'Set amount of bytes to read. We just read the first 2 write-banks of data over the RAM-addresses.
                                     'Adjust length of the ByteArray
                                     ReDim Preserve aData(483)
-                                    CommunicationError = readFactoryDataFromCB(enCCThreadHandling.NONE, aData)
+                                    CommunicationError = readFactoryDataFromCB(oKey, aData)
                                     dictErrorsReadTemp.Add(oKey, CommunicationError)
                                     ' The data is stored even when the read failed, so check the
                                     ' matching entry in the error dictionary before using it.
