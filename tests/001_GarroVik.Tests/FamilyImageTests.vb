@@ -4,7 +4,8 @@ Imports GarroVik.Communication.Base.DataTypes
 
 ''' <summary>
 ''' EEPROM images of the LOGICdrive and LOGICdrive 2.0 families through clsEpromImageHandler:
-''' built from a parameter-set collection, parsed back, and refused when read as another family.
+''' built from a parameter-set collection, parsed back, and refused when read as another family; the
+''' parameter offsets their group layout (clsGroupHelper) gives.
 ''' </summary>
 Public Class FamilyImageTests
 
@@ -100,6 +101,16 @@ Public Class FamilyImageTests
         Dim oPSC = NewCollection()
         oPSC.Firmware.ConfigRevision = "1.2.4"
         Assert.Equal(enCommunicationErrors.eConfigVersionMismatch, clsEpromImageHandler.getInstance().parseEpromImage(New PSCreator(), EFirmwareFamily.LOGICdrive2_0Family, btImage, oPSC))
+    End Sub
+
+    <Theory>
+    <InlineData(enParameterDataType.BITFIELDCOMPOUND)>
+    <InlineData(enParameterDataType.PCC)>
+    Public Sub TopLevelArrayKeepsAnOffsetPerElement(enType As enParameterDataType)
+        Dim oParam As New clsFWParamCommon With {.ID = 5, .Order = 1, .ParameterTypeEn = enType, .Bitcount = 4, .Container_Size = 16, .ArrayEn = enParameterarray.NUMERIC, .ArraySizeNumeric = 3}
+        Dim oGroup As New clsFWParametergroup With {.ID = 1, .Order = 1, .FWParameterList = New List(Of clsFWParamCommon) From {oParam}}
+        Dim oHelper = New clsGroupHelper(oGroup, New clsFirmware(), New HardwareInfo()).FwParamHelper(5)
+        Assert.Equal({0, 4, 8}, {oHelper.getOffset(0, 0, 0), oHelper.getOffset(1, 0, 0), oHelper.getOffset(2, 0, 0)})
     End Sub
 
 End Class

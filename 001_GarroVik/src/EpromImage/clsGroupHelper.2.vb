@@ -646,6 +646,10 @@ Namespace EpromImage
                         Next
                     Case enParameterDataType.Complex_Parameter
                         For i = 0 To iArrayEntrys - 1
+                            ' At the top level the loop counter is the array slot.
+                            If oParent Is Nothing Then
+                                iArrayIndex = i
+                            End If
                             'no space at Level 1 between each parameter because of bitoffset
                             oFwComHlp.setOffset(iArrayIndex, 0, 0, iNewOffset)
                             iNewOffset += oFwComHlp.Bitcount
@@ -655,6 +659,10 @@ Namespace EpromImage
                     Case enParameterDataType.ComplexArrayParameter
                         'no space at Level 1 between each parameter because of bitoffset
                         For iX = 0 To iArrayEntrys - 1
+                            ' At the top level the loop counter is the array slot.
+                            If oParent Is Nothing Then
+                                iArrayIndex = iX
+                            End If
 
                             If oFwComHlp.FwParameterCommon.ArraySize_X > 0 Then
 

@@ -632,6 +632,10 @@ Public Class clsGroupHelper
                         iOffsetCopy += 1
                     Else
                         For arrayIndex As Integer = 0 To intFwArraySize - 1
+                            ' Top-level bitfield structs store each array element in its own slot.
+                            If oParent Is Nothing Then
+                                iArrayIndex = arrayIndex
+                            End If
                             oFwComHlp.setOffset(iArrayIndex, 0, 0, iOffsetCopy)
                             iOffsetCopy += oFwComHlp.Bitcount
                         Next
@@ -639,6 +643,10 @@ Public Class clsGroupHelper
 
                 Case enParameterDataType.PCC
                     For arrayIndex As Integer = 0 To intFwArraySize - 1
+                        ' Top-level PCC parameters store each array element in its own slot.
+                        If oParent Is Nothing Then
+                            iArrayIndex = arrayIndex
+                        End If
                         'Falls multidimensional Parameter.
 
                         If oFwComHlp.FwParameterCommon.ArraySize_X > 0 Then
