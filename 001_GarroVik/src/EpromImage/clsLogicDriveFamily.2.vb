@@ -823,7 +823,7 @@ Public Class clsLogicDriveFamily
         Dim uLengthPayloadData As UInt16
         If checkByteLimits(EEPROMImage, iStartAddress, C_POINTER_BYTES) Then
 
-            uLengthPayloadData = convertByteArray2UInt16(EEPROMImage, iStartAddress, C_POINTER_BYTES, False)
+            uLengthPayloadData = convertByteArray2UInt16(EEPROMImage, iStartAddress, C_LENGTH_PARAMETER_BLOCK_BYTES, False)
         Else
             uLengthPayloadData = 0
         End If
