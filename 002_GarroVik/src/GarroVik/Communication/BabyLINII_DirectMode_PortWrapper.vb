@@ -912,8 +912,8 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
             Me.ShowVerboseDebugMessage("Write: Return code: " & rc.ToString & " = " & BLC_getErrorString(rc), -1)
         End If
 
-        ' Returns the data length whatever rc is. A failed write is only logged.
-        Return aBuffer.Length
+        ' Returns the data length, or the error code when the bus write failed.
+        Return If(rc < 0, rc, aBuffer.Length)
 
     End Function
 
@@ -1000,17 +1000,21 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
                     Thread.Sleep(1)
                 End While
 
+                Dim iPrepareOffValue As Integer = 0
                 If Not Me.ChannelHandle = IntPtr.Zero Then
-                    ' When the handle is set, this call's result replaces any earlier code,
-                    ' including -99. An earlier step that failed then shows up only in the log.
-                    iReturnValue = de.lorrezo.BLC.BabyLin.BLC_dmPrepare(Me.ChannelHandle, 0)
+                    ' This call's result is returned only when every step before it succeeded, so
+                    ' a failed pulse, sync or data write, or -99, keeps its own code.
+                    iPrepareOffValue = de.lorrezo.BLC.BabyLin.BLC_dmPrepare(Me.ChannelHandle, 0)
+                    If iReturnValue >= 0 Then
+                        iReturnValue = iPrepareOffValue
+                    End If
 
                 End If
 
                 dtLastSend = Date.Now
 
-                If iReturnValue < 0 Then
-                    Me.ShowVerboseDebugMessage("Write_BLC_DirectModeWriteLIN - Prepare Off: " & iReturnValue.ToString & " = " & BLC_getErrorString(iReturnValue), -1)
+                If iPrepareOffValue < 0 Then
+                    Me.ShowVerboseDebugMessage("Write_BLC_DirectModeWriteLIN - Prepare Off: " & iPrepareOffValue.ToString & " = " & BLC_getErrorString(iPrepareOffValue), -1)
                 End If
 
                 ' Counts sync plus aBuffer as echoed bytes that the next read has to skip. The

@@ -1511,18 +1511,24 @@ namespace GarroVik.Communication.Wrapper.LIN
                         Thread.Sleep(1);
                     }
 
-                    // Switch off master
+                    // Switch off master. Its result is returned only when every step before it
+                    // succeeded, so a failed pulse, sync or data write keeps its own code.
+                    int prepareOffResult = 0;
                     if (ChannelHandle != IntPtr.Zero)
                     {
-                        resultcode = BabyLin.BLC_dmPrepare(ChannelHandle, 0);
+                        prepareOffResult = BabyLin.BLC_dmPrepare(ChannelHandle, 0);
+                        if (resultcode >= 0)
+                        {
+                            resultcode = prepareOffResult;
+                        }
                     }
 
                     // The time is stamped after the wait and the master-off step, so the next
                     // frame's gap counts from the real end of this one.
                     dtLastSend = DateTime.Now;
-                    if (resultcode < 0)
+                    if (prepareOffResult < 0)
                     {
-                        ShowAndLogDebugMessage("Write_BLC_DirectModeWriteLIN - Prepare Off: " + resultcode.ToString() + " = " + BabyLin.BLC_getErrorString(resultcode), EDebugLevel.ERROR);
+                        ShowAndLogDebugMessage("Write_BLC_DirectModeWriteLIN - Prepare Off: " + prepareOffResult.ToString() + " = " + BabyLin.BLC_getErrorString(prepareOffResult), EDebugLevel.ERROR);
                     }
 
                     // Every byte sent, sync included, comes back as echo ahead of the next
