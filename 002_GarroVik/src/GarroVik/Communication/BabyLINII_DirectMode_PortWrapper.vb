@@ -978,6 +978,7 @@ Partial Public Class BabyLINII_DirectMode_PortWrapper
                     End If
                 Else
                     Me.ShowVerboseDebugMessage("ChannelHandle = IntPtr.Zero ", -1)
+                    iReturnValue = -105
                 End If
 
             Catch ex As Exception
