@@ -1939,6 +1939,9 @@ Namespace Garrovik.Communication
                         ' Only the packet whose PID equals the list's first PID carries a
                         ' timestamp.
                         bIsFirstODTEntry = (iPID = DAQFirstPID(iDAQList))
+                        ' DAQODTList numbers the ODTs of each list from 0, so the PID becomes
+                        ' relative to the list's first PID.
+                        iPID -= DAQFirstPID(iDAQList)
                     End If
 
                 Case EnumIdentificationFieldType.RELATIVE_ODT_NUMBER_ABSOLUTE_DAQ_LIST_NUMBER_BYTE
