@@ -1081,7 +1081,7 @@ Namespace GarroVik.Communication
             Dim oStopWatch As New Stopwatch
             oStopWatch.Start()
             Dim dtEndTimeOfSyncOpWatch As DateTime = DateTime.Now.AddMilliseconds(500)
-            While Me.bReadSuccessMessageStopAllSuccessfully = False And dtEndTimeOfSyncOpWatch < DateTime.Now
+            While Me.bReadSuccessMessageStopAllSuccessfully = False And DateTime.Now < dtEndTimeOfSyncOpWatch
                 System.Threading.Thread.Sleep(1)
             End While
             oStopWatch.Stop()
