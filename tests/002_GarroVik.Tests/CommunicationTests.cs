@@ -344,6 +344,14 @@ namespace GarroVik.Communication.Tests
             Array.Copy(aImage, aShort, aShort.Length);
             Assert.False(new FactoryParameterDMS().Parse(oVersion, aShort, out _, out _));
         }
+
+        [Fact]
+        public void ThreadedConversionFromAnUnknownVersionFails()
+        {
+            FactoryParameterDMS oDms = new FactoryParameterDMS { UseThreading = true };
+            Assert.False(oDms.ConvertParameterImage(new Version(9, 9, 9), new Dictionary<int, decimal>(), new Version(1, 5, 0), out _, out _, out List<string> lstErrors));
+            Assert.Single(lstErrors);
+        }
     }
 
     /// <summary>Parameter download to a PDP unit on LIN, against a scripted unit.</summary>

@@ -344,9 +344,12 @@ Namespace GarroVik.Communication
             Dim lstInternalErrors As New List(Of String)
 
             ''--------------- Run in Threadpool Thread
-            If System.Threading.Tasks.Task.Run(Function() ConvertParameterImageInternal(oSourceConfigVersion, dictSourcePCValues, oTargetConfigVersion, dictMissingOrMergePCParameter, dictInternalParsedPCValues, lstInternalmissingParameter, lstInternalErrors)).Wait(TimeSpan.FromMilliseconds(1000)) = False Then
+            Dim oConvertTask = System.Threading.Tasks.Task.Run(Function() ConvertParameterImageInternal(oSourceConfigVersion, dictSourcePCValues, oTargetConfigVersion, dictMissingOrMergePCParameter, dictInternalParsedPCValues, lstInternalmissingParameter, lstInternalErrors))
+            If oConvertTask.Wait(TimeSpan.FromMilliseconds(1000)) = False Then
                 ''--------------- If time exceeds then return false
                 boolResult = False
+            Else
+                boolResult = oConvertTask.Result
             End If
 
             dictParsedPCValues = dictInternalParsedPCValues

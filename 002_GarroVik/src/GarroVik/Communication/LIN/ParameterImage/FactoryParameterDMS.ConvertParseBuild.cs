@@ -55,15 +55,20 @@ namespace GarroVik.Communication.LIN.ParameterImage
             List<string> lstErrorsTMP = new List<string>();
 
             //run parse operation as task, with a timeout of 1 sec
-            if (!Task.Run(() => this.ConvertParameterImageInternal(oSourceConfigVersion,
+            Task<Boolean> oConvertTask = Task.Run(() => this.ConvertParameterImageInternal(oSourceConfigVersion,
                                                                         dictSourcePCValues,
                                                                         oTargetConfigVersion,
                                                                         dictMissingOrMergePCParameter,
                                                                         out dictParsedPCValuesTMP,
                                                                         out missingParameterTMP,
-                                                                        out lstErrorsTMP)).Wait(TimeSpan.FromMilliseconds(1000)))
+                                                                        out lstErrorsTMP));
+            if (!oConvertTask.Wait(TimeSpan.FromMilliseconds(1000)))
             {
                 bResult = false;
+            }
+            else
+            {
+                bResult = oConvertTask.Result;
             }
 
             // The outputs are copied from locals because a lambda cannot capture out parameters.
