@@ -2280,7 +2280,7 @@ Namespace GarroVik.Communication
                 oParameterSetDef.Bitoffset = 0
                 oParameterSetDef.Min = 0
                 oParameterSetDef.Max = 100
-                oParameterSetDef.Scaling = -7
+                oParameterSetDef.Scaling = 0
                 oParameterSetDef.Multiplier = 0
                 oParameterSetDef.ACL = EnumAccessControl.READ_WRITE
                 oParameterSetDef.CustomerVisibility = EnumAccessControl.NO_ACCESS

@@ -2520,7 +2520,7 @@ Namespace GarroVik.Communication
                     .Bitoffset = 0
                     .Min = 0
                     .Max = 100
-                    .Scaling = -7
+                    .Scaling = 0
                     .Multiplier = 0
                     .ACL = EnumAccessControl.READ_WRITE
                     .CustomerVisibility = EnumAccessControl.NO_ACCESS

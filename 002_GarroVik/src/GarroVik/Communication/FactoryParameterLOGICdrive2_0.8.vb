@@ -2386,7 +2386,7 @@ Partial Public Class FactoryParameterLOGICdrive2_0
 			sParam.Bitoffset = 0
 			sParam.Min = 0
 			sParam.Max = 100
-			sParam.Scaling = -7
+			sParam.Scaling = 0
 			sParam.Multiplier = 0
 			sParam.ACL = EnumAccessControl.READ_WRITE
 			sParam.CustomerVisibility = EnumAccessControl.NO_ACCESS
