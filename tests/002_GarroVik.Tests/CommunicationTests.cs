@@ -529,6 +529,17 @@ namespace GarroVik.Communication.Tests
         }
     }
 
+    public class TestDeviceTests
+    {
+        [Fact]
+        public void ConnectModeKeepsTheChosenMode()
+        {
+            var oDevice = new UART.TestDevice.TestDevice("COM3");
+            oDevice.ConnectMode = UART.TestDevice.TestDevice.EConnectModeTT.AutoDisconnectOnTimeout;
+            Assert.Equal(UART.TestDevice.TestDevice.EConnectModeTT.AutoDisconnectOnTimeout, oDevice.ConnectMode);
+        }
+    }
+
     public class ProductTableTests
     {
         [Fact]

@@ -109,7 +109,7 @@ namespace GarroVik.Communication.UART.TestDevice
 
         public EConnectModeTT ConnectMode
         {
-            get {  EConnectModeTT EReturnMode = EConnectModeTT.Persistent; EConnectMode = EReturnMode; return EReturnMode;  }
+            get { return EConnectMode; }
             set { EConnectMode = value; }
         }
 
