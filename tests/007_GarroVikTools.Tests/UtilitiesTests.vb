@@ -141,6 +141,14 @@ Public Class UtilitiesTests
         Assert.Equal(&H12FF0A, clsConvert.convertByteArray2Int32(bytes, 0, 3))
     End Sub
 
+    <Fact>
+    Public Sub ConvertWrapsSixtyFourBitValuesExactly()
+        Assert.Equal(-1L, clsConvert.convertUInt64ToInt64(ULong.MaxValue))
+        Assert.Equal(Long.MinValue + 1, clsConvert.convertUInt64ToInt64(9223372036854775809UL))
+        Assert.Equal(ULong.MaxValue, clsConvert.convertInt64ToUInt64(-1))
+        Assert.Equal(9223372036854775807UL, clsConvert.convertInt64ToUInt64(Long.MaxValue))
+    End Sub
+
     Public Class Item
         Public Property Name As String
         Public Property Size As Integer

@@ -79,10 +79,10 @@ Public Class clsConvert
         Return CType(((i + 4294967296) Mod 4294967296), UInteger)
     End Function
     Public Shared Function convertUInt64ToInt64(ByVal u As ULong) As Long
-        Return CType(((u + 2 ^ 63) Mod 2 ^ 64 - 2 ^ 63), Long)
+        Return CType(((u + 9223372036854775808D) Mod 18446744073709551616D - 9223372036854775808D), Long)
     End Function
     Public Shared Function convertInt64ToUInt64(ByVal i As Long) As ULong
-        Return CType((i + 2 ^ 64) Mod 2 ^ 64, ULong)
+        Return CType((i + 18446744073709551616D) Mod 18446744073709551616D, ULong)
     End Function
     ''' <summary>
     ''' Rounds up: 12 bits need 2 bytes, and 0 bits need 0.
