@@ -149,6 +149,13 @@ Public Class UtilitiesTests
         Assert.Equal(9223372036854775807UL, clsConvert.convertInt64ToUInt64(Long.MaxValue))
     End Sub
 
+    <Fact>
+    Public Sub HtmlConverterEscapesTheAmpersand()
+        Dim t = GetType(clsConvert).Assembly.GetType("GarroVik.Tools.Utilities.clsHTMLCharacterConverter")
+        Dim conv = t.GetProperty("GetInstance").GetValue(Nothing)
+        Assert.Equal("a?x=1&amp;y=&amp;lt;&lt;", t.GetMethod("cleanupString").Invoke(conv, {"a?x=1&y=&lt;<"}))
+    End Sub
+
     Public Class Item
         Public Property Name As String
         Public Property Size As Integer

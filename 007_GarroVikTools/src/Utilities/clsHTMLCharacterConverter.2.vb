@@ -34,8 +34,9 @@ Namespace Utilities
         ''' </summary>
         Private Sub createDictionary()
             ' Dictionary.Add throws on a duplicate key, so each character may appear only once in
-            ' this table. Only the characters listed here are replaced; all others, including '&',
-            ' are copied unchanged.
+            ' this table. Only the characters listed here are replaced; all others are copied
+            ' unchanged.
+            dicCriticalElements.Add(Chr(38), "&amp;")
             dicCriticalElements.Add(Chr(34), "&quot;")
             dicCriticalElements.Add(Chr(62), "&gt;")
             dicCriticalElements.Add(Chr(60), "&lt;")

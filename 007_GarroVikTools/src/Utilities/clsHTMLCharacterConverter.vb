@@ -30,8 +30,9 @@ Namespace Utilities
         ''' constructor, and so getInstance, fail.
         ''' </summary>
         Private Sub createDictionary()
-            ' The table has no entries for & or the apostrophe, so both are copied as is. Entities
-            ' already in the input also pass through unchanged.
+            ' The table has no entry for the apostrophe, so it is copied as is. Entities already in
+            ' the input have their & escaped and so show as typed.
+            dicCriticalElements.Add("&"c, "&amp;")
             dicCriticalElements.Add(""""c, "&quot;")
             dicCriticalElements.Add(">"c, "&gt;")
             dicCriticalElements.Add("<"c, "&lt;")
