@@ -156,6 +156,11 @@ Public Class UtilitiesTests
         Assert.Equal("a?x=1&amp;y=&amp;lt;&lt;", t.GetMethod("cleanupString").Invoke(conv, {"a?x=1&y=&lt;<"}))
     End Sub
 
+    <Fact>
+    Public Sub SysInfoTellsWindows10OrHigherByTheMajorVersion()
+        Assert.Equal(Environment.OSVersion.Version.Major >= 10, clsSysInfo.isStartedOnWindows10OrHigher())
+    End Sub
+
     Public Class Item
         Public Property Name As String
         Public Property Size As Integer

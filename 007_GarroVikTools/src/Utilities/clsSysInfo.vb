@@ -431,7 +431,7 @@ Namespace Utilities
         End Function
 
         Public Shared Function isStartedOnWindows10OrHigher() As Boolean
-            Return (Environment.OSVersion.Version.Major < 10)
+            Return (Environment.OSVersion.Version.Major >= 10)
         End Function
 
         Public Shared Function isStartedOnWindows10() As Boolean
