@@ -142,7 +142,9 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
-    Public Sub ConvertWrapsSixtyFourBitValuesExactly()
+    Public Sub ConvertWrapsThirtyTwoAndSixtyFourBitValuesExactly()
+        Dim u32 As UInteger = 3000000000UI
+        Assert.Equal(-1294967296, clsConvert.convertUInt32ToInt32(u32))
         Assert.Equal(-1L, clsConvert.convertUInt64ToInt64(ULong.MaxValue))
         Assert.Equal(Long.MinValue + 1, clsConvert.convertUInt64ToInt64(9223372036854775809UL))
         Assert.Equal(ULong.MaxValue, clsConvert.convertInt64ToUInt64(-1))

@@ -69,8 +69,8 @@ Public Class clsConvert
     Public Shared Function convertInt16ToUInt16(ByVal i As Short) As UShort
         Return CType((i + 65536) Mod 65536, UShort)
     End Function
-    Public Shared Function convertUInt32ToInt32(ByVal u As UShort) As Short
-        Return CType(((u + 2147483648) Mod 4294967296 - 2147483648), Short)
+    Public Shared Function convertUInt32ToInt32(ByVal u As UInteger) As Integer
+        Return CType(((u + 2147483648) Mod 4294967296 - 2147483648), Integer)
     End Function
     ''' <summary>
     ''' The Long literal keeps the sum from overflowing: -1 gives 4294967295.
