@@ -73,4 +73,17 @@ Public Class DiagnosisTests
         Assert.Equal("1.2.3", oBack.ExtendedParameterConfigRevList.Single().ConfigRevision)
     End Sub
 
+    Private Class CBIDDataWithoutEntries
+        Inherits clsCBIDDataAbstract
+    End Class
+
+    <Fact>
+    Public Sub DynamicIDDataLengthIsItsMinimumLength()
+        Dim oParser As New CBIDDataWithoutEntries()
+        Dim bDynamic As Boolean
+        Assert.Equal(24, oParser.getLength(Communication.Base.DataTypes.ECBIDData.NETWORK_NODE_ID, Communication.Base.DataTypes.EDevice.Unknown, bDynamic))
+        Assert.True(bDynamic)
+        Assert.Equal(24, oParser.createByteArrayForControlboxID(Communication.Base.DataTypes.ECBIDData.NETWORK_NODE_ID, Communication.Base.DataTypes.EDevice.Unknown).Length)
+    End Sub
+
 End Class

@@ -81,14 +81,14 @@ Namespace CBCommunicationDataElement
         ''' <returns>the defined length of a given ControlboxID enum value</returns>
         Public Function getLength(ByVal oCBID As enCBIDData, Optional ByRef bDynamicLength As Boolean = False) As Integer
             Dim intCharLen As Integer = 0
-            ' If the enum field carries DynamicLengthFieldsAttribute, the number of those
-            ' attributes is returned instead of the catalog length. An id that is not a named enum
+            ' If the enum field carries DynamicLengthFieldsAttribute, its minimum length is
+            ' returned instead of the catalog length. An id that is not a named enum
             ' member gives no field here and throws.
             intCharLen = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(ControlBox.DynamicLengthFieldsAttribute), False).Length
             bDynamicLength = (intCharLen > 0)
 
             If bDynamicLength = True Then
-                Return intCharLen
+                Return CType(GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(ControlBox.DynamicLengthFieldsAttribute), False)(0), ControlBox.DynamicLengthFieldsAttribute).MinLength
             End If
 
             ' A non-dynamic id that is missing from the catalog throws KeyNotFoundException.

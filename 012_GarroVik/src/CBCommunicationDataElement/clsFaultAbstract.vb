@@ -796,7 +796,7 @@ Namespace CBCommunicationDataElement
             bDynamicLength = (Length > 0)
 
             If bDynamicLength Then
-                Return Length
+                Return CType(DynamicLengthFieldAttributeArray(0), Global.GarroVik.Communication.Base.DataTypes.DynamicLengthFieldsAttribute).MinLength
             ElseIf ((oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_LP) Or _
                     (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_35_BD) Or _
                     (oDeviceType = Global.GarroVik.Communication.Base.DataTypes.EDevice.lngTCControlBoxA5200_39_BD)) _
