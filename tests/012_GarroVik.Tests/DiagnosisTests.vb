@@ -73,6 +73,18 @@ Public Class DiagnosisTests
         Assert.Equal("1.2.3", oBack.ExtendedParameterConfigRevList.Single().ConfigRevision)
     End Sub
 
+    <Fact>
+    Public Sub LDReportListsEachExtendedConfigRevisionWithItsOwnValues()
+        Dim oSession As New clsSessionData()
+        oSession.ControlboxList = New List(Of clsControlbox) From {New clsControlbox With {.ID = 4, .DeviceTypeEn = Communication.Base.DataTypes.EDevice.LOGIClink, .FirmwarePlatformEn = enFirmwarePlatform.LogicDriveFamily}}
+        Dim oDiag As New clsDiagnosisDataFile(oSession) With {.ID = 1, .FK_ControlboxID = 4, .ControlboxDeviceType = Communication.Base.DataTypes.EDevice.LOGIClink, .FWRevision = "3.1.0", .ConfigRevision = "9.9.9"}
+        oDiag.ExtendedParameterConfigRevList = New List(Of clsDiagnosisExtendedParameterConfigRev) From {
+            New clsDiagnosisExtendedParameterConfigRev With {.ConfigRevision = "1.2.3", .BuildNr = 4}}
+        Dim strReport As String = oDiag.ToString(True)
+        Assert.Contains("ConfigRevision: " & vbTab & vbTab & "1.2.3", strReport)
+        Assert.Contains("BuildNr: " & vbTab & vbTab & "4", strReport)
+    End Sub
+
     Private Class CBIDDataWithoutEntries
         Inherits clsCBIDDataAbstract
     End Class

@@ -719,8 +719,8 @@ Public Class clsDiagnosisDataFile
 
                 If Me.ExtendedParameterConfigRevList.Count > 0 Then
                     For Each oInfo As clsDiagnosisExtendedParameterConfigRev In Me.ExtendedParameterConfigRevList
-                        strReturn += "ConfigRevision: " & vbTab & vbTab & Me.ConfigRevision & vbNewLine
-                        strReturn += "BuildNr: " & vbTab & vbTab & Me.BuildNr & vbNewLine
+                        strReturn += "ConfigRevision: " & vbTab & vbTab & oInfo.ConfigRevision & vbNewLine
+                        strReturn += "BuildNr: " & vbTab & vbTab & oInfo.BuildNr & vbNewLine
                         strReturn += "-----------------------------------------------------------------------------------------------" & vbNewLine
                         strReturn += vbNewLine
                         strReturn += vbNewLine
