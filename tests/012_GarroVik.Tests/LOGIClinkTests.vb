@@ -48,6 +48,16 @@ Public Class LOGIClinkTests
     End Sub
 
     <Fact>
+    Public Sub EnumValueWithoutEnumerationTextIsCheckedAsNumber()
+        Dim oEnum As New ObjectData.LogicLinkParameter With {.UseEnum = True}
+        oEnum.Value = "0"
+        Assert.Equal("0", oEnum.Value)
+        Dim oFlags As New ObjectData.LogicLinkParameter With {.UseEnumFlags = True}
+        oFlags.Value = "0"
+        Assert.Equal("0", oFlags.Value)
+    End Sub
+
+    <Fact>
     Public Sub ParameterSetSavedAsLLPFileLoadsBack()
         Dim oCollection As New LogicLinkParameterCollection(Function(s, d) d, New Version(1, 2))
         Dim enLayer = Communication.Accessory.LOGIClink.EParameterLayers.RUNTIME_PARAMETER

@@ -1403,7 +1403,7 @@ Public Class LogicLinkParameter
                     End If
                 Next
             End If
-        ElseIf (bUseEnumFlags) Then
+        ElseIf (bUseEnumFlags AndAlso (LLEnum IsNot Nothing)) Then
             If (sInput Is Nothing OrElse sInput.Length = 0) Then
                 sInput = "0"
             End If
@@ -1425,7 +1425,7 @@ Public Class LogicLinkParameter
             Else
                 Return False
             End If
-        ElseIf (bUseEnum) Then
+        ElseIf (bUseEnum AndAlso (LLEnum IsNot Nothing)) Then
             Dim bFound As Boolean = False
             If (sInput Is Nothing OrElse sInput.Length = 0) Then
                 sInput = "0"
