@@ -180,4 +180,23 @@ Public Class ModelTests
         Assert.Equal("slow", oRule.solveString(5, 1, 1, oPS))
     End Sub
 
+    Private Class FixedPCCalculator
+        Inherits clsPCFWCalculatorFormulaEngine
+        Public Overrides Function calculate(oFW As clsFirmware, oParamSet As clsParameterSet, Optional intIndex As Integer = 1, Optional intArrayIndex_X As Integer = 1, Optional intArrayIndex_Y As Integer = 1, Optional oCalcDirectionEnum As enCalcDirection = enCalcDirection.NOT_SPECIFIED) As String
+            Return "7"
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub FirmwareChangeRecalculatingAPCRowReportsSuccess()
+        Dim oFW As New clsFirmware
+        Dim oGeneric As New clsPCParameterGeneric With {.ID = 3}
+        oGeneric.setPCParamCommon(New clsPCParamCommon(5, "Speed"))
+        oFW.addPCParameterGenericHT(oGeneric)
+        oFW.addPCParamFirmwareMappingHT(New FixedPCCalculator With {.FK_PCParameter_extID = 3})
+        Dim oRow As New clsParameterSetDetail With {.FK_Parameter_defID = 5, .MappingTypeEnum = enPCFWRelationtype.PC_PARAM_IN_DATENZEILE, .PCValueType = GetType(Decimal)}
+        Assert.True(oRow.recalculate(oFW, enNotifyDirection.FW_VALUE_CHANGED, New clsParameterSetDetail))
+        Assert.Equal(7D, oRow.PCValueDec)
+    End Sub
+
 End Class

@@ -933,7 +933,7 @@ Namespace ObjectData
                     intPC_ID = Me.FK_Parameter_defID
 
                     strCalculate = oFW.getPCParamFirmwareMappingHT(intPC_ID).calculate(oFW, oParamSet, oPSetDetailBase.ArrayIndex, oPSetDetailBase.ArrayIndex_X, oPSetDetailBase.ArrayIndex_Y, enCalcDirection.PC_FROM_FW_PARAMETERS)
-                    bSuccess = Not setPCValueFromString(strCalculate)
+                    bSuccess = setPCValueFromString(strCalculate)
 
                 Case Else
                     Return False
