@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Reflection;
 using System.Text;
 using GarroVik.Communication.Accessory;
@@ -503,6 +504,47 @@ namespace GarroVik.Communication.Tests
             RecordingLDBootloader oLD = new RecordingLDBootloader();
             Assert.False(oLD.WritePages(aImage, EEndian.LittleEndian, 256, 0x10000, 0, 0x10000, 0, new List<Base.BL.DataTypes.SFlashDataRange>(), 300, 0).IsError);
             Assert.Equal(new[] { 256, 512, 768 }, oLD.Pages);
+        }
+    }
+
+    public class LogiclinkScanTests
+    {
+        /// <summary>A core firmware file of the LOGIClink stand-in: 12-byte header, no image, CRC-32.</summary>
+        private static string CoreFirmwareFile(byte bMajor, byte bMinor)
+        {
+            byte[] aHeader = { 0, bMajor, bMinor, 0, 0, 1, 1, 0, 0, 0, 0, 0 };
+            string sFile = System.IO.Path.GetTempFileName();
+            System.IO.File.WriteAllBytes(sFile, aHeader.Concat(BitConverter.GetBytes(Base_Types.Device.CRCFunctions.CalculateCRC32(aHeader))).ToArray());
+            return sFile;
+        }
+
+        private static void FlashCore(byte bMajor, byte bMinor)
+        {
+            var oApi = Wrapper.LogicLink.LOGIClinkAPI.GetInstance;
+            Assert.Equal(LOGIClinkAPINet.ll_status_t.ll_status_ok, oApi.Connect(LOGIClinkAPINet.ll_intf.ll_intf_flag_usb, LOGIClinkAPINet.LOGIClink.DongleAddress));
+            try
+            {
+                Assert.Equal(LOGIClinkAPINet.ll_status_t.ll_status_ok, oApi.UpdateFirmware(CoreFirmwareFile(bMajor, bMinor)));
+            }
+            finally
+            {
+                oApi.Disconnect();
+            }
+        }
+
+        [Fact]
+        public void AdapterWithFirmwareTwoZeroIsListedAsLinTunnel()
+        {
+            // 2.0 is above the lowest firmware 1.2 the tunnel takes
+            FlashCore(2, 0);
+            try
+            {
+                Assert.Contains("LIN-LL0", Wrapper.LIN.LOGIClink_TunnelWrapper.GetLOGIClinkLINPortsDisplayable());
+            }
+            finally
+            {
+                FlashCore(1, 2);
+            }
         }
     }
 

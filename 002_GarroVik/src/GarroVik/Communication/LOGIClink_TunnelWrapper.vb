@@ -668,8 +668,8 @@ Namespace GarroVik.Communication
 				Dim major, minor, hidden, changes As UInteger
 				Dim iStatus As Byte
 				If LogicLink.Connect(e.intf, e.ID) = ll_status_t.LL_STATUS_OK Then
-					' Major and minor are checked separately, so 2.0 or 3.1 do not pass.
-					If LOGIClink.GetFwVersion(CType(0, ll_device_t), major, minor, hidden, changes, iStatus) = ll_status_t.LL_STATUS_OK AndAlso major >= 1 AndAlso minor >= 2 Then
+					' Firmware below 1.2 is not listed; a higher major passes with any minor.
+					If LOGIClink.GetFwVersion(CType(0, ll_device_t), major, minor, hidden, changes, iStatus) = ll_status_t.LL_STATUS_OK AndAlso (major > 1 OrElse (major = 1 AndAlso minor >= 2)) Then
 
 						If dicAvailableLOGIClinkLIN Is Nothing Then
 							dicAvailableLOGIClinkLIN = New ConcurrentDictionary(Of String, SInterface)

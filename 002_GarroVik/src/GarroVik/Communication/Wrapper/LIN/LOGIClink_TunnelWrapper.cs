@@ -854,8 +854,9 @@ namespace GarroVik.Communication.Wrapper.LIN
 					return;
 				if (LOGIClink.GetFwVersion(ll_device_t.ll_device_all, out uint ui_product_id, out uint ui_lib_version, out uint ui_fw_version, out uint ui_hw_version, out byte type) == ll_status_t.ll_status_ok)
 				{
-					// Adapters below product id 1 or library version 2 are not listed.
-					if ((ui_product_id >= 1) && (ui_lib_version >= 2))
+					// Adapters below version 1.2 (product id 1, library version 2) are not listed; a
+					// higher product id passes with any library version.
+					if ((ui_product_id > 1) || ((ui_product_id == 1) && (ui_lib_version >= 2)))
 					{
 						if (dicAvailableLOGIClinkLIN == null)
 							dicAvailableLOGIClinkLIN = new ConcurrentDictionary<string, LOGIClink_PortWrapper.SInterface>();
