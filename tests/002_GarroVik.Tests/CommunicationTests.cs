@@ -548,6 +548,29 @@ namespace GarroVik.Communication.Tests
         }
     }
 
+    public class MisadexLinTimeoutTests
+    {
+        private sealed class RecalcBootloader : LIN.BL.UnknownMISADEXBootloaderOnLIN
+        {
+            public RecalcBootloader(Wrapper.LIN.ISharedPortWrapperLIN oPort) : base(oPort, 0) { }
+            public void Recalc(bool bLastRunWasRead) => RecalcTimeoutForTranferData(8, bLastRunWasRead, 10);
+        }
+
+        [Fact]
+        public void PortSetUpAgainAfterAReadRunKeepsTheTimeoutsApplied()
+        {
+            Communication oComm = new Communication();
+            oComm.PortName = "LIN-LL0";
+            RecalcBootloader oBL = new RecalcBootloader((Wrapper.LIN.ISharedPortWrapperLIN)oComm.SerialPort);
+            oBL.Recalc(true);
+            int iRead = oComm.SerialPort.ReadTimeout, iWrite = oComm.SerialPort.WriteTimeout;
+            Assert.True(iRead > iWrite);
+            oBL.InitSerialInterface();
+            Assert.Equal(iRead, oComm.SerialPort.ReadTimeout);
+            Assert.Equal(iWrite, oComm.SerialPort.WriteTimeout);
+        }
+    }
+
     public class CanTransferTests
     {
         /// <summary>A CAN box (send address 01 02, receive address 03 04) whose replies carry a wrong checksum.</summary>

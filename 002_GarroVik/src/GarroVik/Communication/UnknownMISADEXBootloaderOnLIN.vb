@@ -899,8 +899,8 @@ Namespace GarroVik.Communication
                 ShowVerboseDebugMessage("Set Timeout for LastRunWasRead=true -> Write: " & iTimeoutResponse.ToString & " - Read: " & iTimeoutRequest.ToString, -1, False)
                 Me.LINSerial.ReadTimeout = iTimeoutRequest
                 Me.LINSerial.WriteTimeout = iTimeoutResponse
-                Me.iTimeoutWrite = iTimeoutRequest
-                Me.iTimeoutRead = iTimeoutResponse
+                Me.iTimeoutWrite = iTimeoutResponse
+                Me.iTimeoutRead = iTimeoutRequest
                 Return
             End If
 

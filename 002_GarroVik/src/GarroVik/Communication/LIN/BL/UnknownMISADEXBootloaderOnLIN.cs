@@ -982,8 +982,8 @@ namespace GarroVik.Communication.LIN.BL
 				this.ShowAndLogDebugMessage("Set Timeout for LastRunWasRead=true -> Write: " + iReadTime.ToString() + " - Read: " + iWriteTime.ToString(), EDebugLevel.INFORMATION);
 				LINSerial.ReadTimeout = iWriteTime;
 				LINSerial.WriteTimeout = iReadTime;
-				this.iTimeoutWrite = iWriteTime;
-				this.iTimeoutRead = iReadTime;
+				this.iTimeoutWrite = iReadTime;
+				this.iTimeoutRead = iWriteTime;
 			}
 			else
 			{
