@@ -335,7 +335,11 @@ Public Class USB2LogicDrive
                     Next
                     If PositiveResponseOnCommand = True Then
                         rc = 0      ' OK
+                    Else
+                        rc = -4
                     End If
+                Else
+                    rc = -4
                 End If
             Else
                 rc = -4
