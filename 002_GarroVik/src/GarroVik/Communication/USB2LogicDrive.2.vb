@@ -199,8 +199,8 @@ Public Class USB2LogicDrive
     ''' <remarks></remarks>
     Public Shared Function SwitchUSB2LogicDriveMode(ByVal oSerial As IPortWrapper, ByVal enMode As EnumUSB2LogicDriveMode, ByVal enHSBusMode As EnumUSB2LogicDriveHSBusMode) As Integer
         ' Nothing sets rc to 0. Return codes are -3 for an unknown mode, -2 for no reply within
-        ' TIMEOUT_READ, -4 for a reply mismatch and -10 for an exception; when the HS bus switch
-        ' runs, its result is passed through.
+        ' TIMEOUT_READ, -4 for a short or mismatched reply and -10 for an exception; when the HS
+        ' bus switch runs, its result is passed through.
         Dim rc As Integer = Nothing
         Dim ByteReceived() As Byte
         Dim buffer() As Byte = New Byte(POSITIVE_RESPONSE_ON_COMMAND.Length - 1) {}
@@ -274,7 +274,11 @@ Public Class USB2LogicDrive
                     Else
                         rc = -4
                     End If
+                Else
+                    rc = -4
                 End If
+            Else
+                rc = -4
             End If
         Catch ex As Exception
             Return -10
