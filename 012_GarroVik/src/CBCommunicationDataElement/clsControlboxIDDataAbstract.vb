@@ -84,11 +84,12 @@ Namespace CBCommunicationDataElement
             ' If the enum field carries DynamicLengthFieldsAttribute, its minimum length is
             ' returned instead of the catalog length. An id that is not a named enum
             ' member gives no field here and throws.
-            intCharLen = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(ControlBox.DynamicLengthFieldsAttribute), False).Length
+            Dim aDynamicLengthAttributes As Object() = GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(ControlBox.DynamicLengthFieldsAttribute), False)
+            intCharLen = aDynamicLengthAttributes.Length
             bDynamicLength = (intCharLen > 0)
 
             If bDynamicLength = True Then
-                Return CType(GetType(enCBIDData).GetField(oCBID.ToString).GetCustomAttributes(GetType(ControlBox.DynamicLengthFieldsAttribute), False)(0), ControlBox.DynamicLengthFieldsAttribute).MinLength
+                Return CType(aDynamicLengthAttributes(0), ControlBox.DynamicLengthFieldsAttribute).MinLength
             End If
 
             ' A non-dynamic id that is missing from the catalog throws KeyNotFoundException.
