@@ -235,10 +235,9 @@ namespace GarroVik.Tools2.Misc
                 Marshal.Copy(fontData, 0, fontPtr, fontData.Length);
 
                 // Font zu Collection hinzufügen
+                // The memory is not freed: the collection and the fonts made from it read it as
+                // long as they are used.
                 privateFonts.AddMemoryFont(fontPtr, fontData.Length);
-
-                // Memory freigeben
-                Marshal.FreeCoTaskMem(fontPtr);
 
                 // Ersten Font aus der Collection zurückgeben
                 if (privateFonts.Families.Length > 0)
