@@ -44,5 +44,21 @@ namespace GarroVik.Tools2.Tests
             Assert.NotEqual("Activation", masked);
             Assert.Equal("Activation", clsConvert.XorString(masked, "k3"));
         }
+
+        [Fact]
+        public void UnparsableDateLeavesTheThreadCultureAsItWas()
+        {
+            var old = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("en-US");
+            try
+            {
+                Assert.Throws<FormatException>(() => clsConvert.ConvertDateTimeToCulture("no date", "de-DE", "en-US"));
+                Assert.Equal("en-US", System.Threading.Thread.CurrentThread.CurrentCulture.Name);
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = old;
+            }
+        }
     }
 }

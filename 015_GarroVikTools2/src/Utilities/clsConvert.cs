@@ -87,21 +87,21 @@ namespace GarroVik.Tools2.Utilities
             CultureInfo newCulture = CultureInfo.CreateSpecificCulture(strNameOutputCulture);
             CultureInfo cultureOld = CultureInfo.CurrentCulture;
 
-            Thread.CurrentThread.CurrentCulture = cultureInput;
-            // NoCurrentDateDefault gives a time-only string DateTime's minimum date instead of
-            // today.
-            DateTime dtDateTime = DateTime.Parse(strDateTime, cultureInput, DateTimeStyles.NoCurrentDateDefault);
-            // ToShortDateString, ToShortTimeString and ToString format with the thread's
-            // CurrentCulture, hence the switch to the output culture.
-            Thread.CurrentThread.CurrentCulture = newCulture;
             try
             {
+                Thread.CurrentThread.CurrentCulture = cultureInput;
+                // NoCurrentDateDefault gives a time-only string DateTime's minimum date instead of
+                // today.
+                DateTime dtDateTime = DateTime.Parse(strDateTime, cultureInput, DateTimeStyles.NoCurrentDateDefault);
+                // ToShortDateString, ToShortTimeString and ToString format with the thread's
+                // CurrentCulture, hence the switch to the output culture.
+                Thread.CurrentThread.CurrentCulture = newCulture;
                 // The empty format gives the general date and time, "D" the long date.
                 return bShort ? (bDateTime ? dtDateTime.ToShortDateString() + " " + dtDateTime.ToShortTimeString() : dtDateTime.ToShortDateString()) : dtDateTime.ToString(bDateTime ? "" : "D");
             }
             finally
             {
-                // Restores the caller's culture even if formatting throws.
+                // Restores the caller's culture even if parsing or formatting throws.
                 Thread.CurrentThread.CurrentCulture = cultureOld;
             }
         }
