@@ -48,5 +48,16 @@ namespace GarroVik.Tools2.Tests
             Assert.Equal("&5. " + longPath.Substring(0, 23) + " .. " + longPath.Substring(longPath.Length - 42), shown[4]);
             Assert.Equal(longPath, menu.DropDownItems[4].ToolTipText);
         }
+
+        [Fact]
+        public void RemovingTheLastPathHidesItsItemAndDisablesTheMenu()
+        {
+            var menu = new ToolStripMenuItem("Recent files");
+            var mru = new clsMRU(menu);
+            mru.addMRUFilePath("a.lpt");
+            mru.removeMRUFilePath("a.lpt");
+            Assert.Empty(Shown(menu));
+            Assert.False(menu.Enabled);
+        }
     }
 }

@@ -215,7 +215,7 @@ namespace GarroVik.Tools2.Utilities
 
         private void buildMRU()
         {
-            // With an empty list, nothing in the menu is changed here.
+            // With an empty list, every slot is hidden and the menu is disabled again.
             if (this.alMRUList.Count > 0)
             {
                 // Enable the MRU Menu Item
@@ -275,6 +275,11 @@ namespace GarroVik.Tools2.Utilities
                         }
                     }
                 }
+            }
+            else
+            {
+                this.hideAllMRUs();
+                this.oMRUMenu.Enabled = false;
             }
         }
 
