@@ -79,5 +79,15 @@ namespace GarroVik.Tools2.Tests
             Assert.False(clsZipFileHandler.ExtractInnerFileToTempFile(zip, entry.FileName, ref temp));
             Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), entry.FileName)));
         }
+
+        [Fact]
+        public void SaveToMemoryNeedsNoZipFileOnDisk()
+        {
+            byte[] data = null;
+            string text = null;
+            Assert.Equal(Errors.OK, clsZipFileHandler.SaveZipFileToMemory("in memory", Path.Combine(dir, "none.zip"), "m.xml", "", ref data));
+            Assert.Equal(Errors.OK, clsZipFileHandler.LoadZipFile(ref text, data, "m.xml", ""));
+            Assert.Equal("in memory", text);
+        }
     }
 }

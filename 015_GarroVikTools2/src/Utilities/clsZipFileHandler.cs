@@ -54,10 +54,6 @@ namespace GarroVik.Tools2.Utilities
                 {
                     enFileCommStatus = enCommunicationErrors.FILE_SAVE_ERROR;
                 }
-                else if (!(File.Exists(strZipFileName)))
-                {
-                    enFileCommStatus = enCommunicationErrors.FILE_SAVE_ERROR;
-                }
                 output = msZipOutputData.ToArray();
                 msZipOutputData.Close();
             }
