@@ -293,4 +293,16 @@ Public Class UtilitiesTests
         File.Delete(strFile)
     End Sub
 
+    <Fact>
+    Public Sub UnparsableDateLeavesTheThreadCultureAsItWas()
+        Dim oOld = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
+        Try
+            Assert.Throws(Of FormatException)(Function() clsConvert.convertDateTimeToCulture("no date", "de-DE", "en-US"))
+            Assert.Equal("en-US", System.Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = oOld
+        End Try
+    End Sub
+
 End Class

@@ -1558,8 +1558,14 @@ Public Class clsConvert
         System.Threading.Thread.CurrentThread.CurrentCulture = culture1
 
         ' NoCurrentDateDefault gives a time-only string the date 0001-01-01 instead of today. An
-        ' unparsable string throws FormatException to the caller.
-        Dim dtmValue As Date = DateTime.Parse(strDateTime, culture1, System.Globalization.DateTimeStyles.NoCurrentDateDefault)
+        ' unparsable string throws FormatException to the caller, with the caller's culture back.
+        Dim dtmValue As Date
+        Try
+            dtmValue = DateTime.Parse(strDateTime, culture1, System.Globalization.DateTimeStyles.NoCurrentDateDefault)
+        Catch
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture3
+            Throw
+        End Try
         System.Threading.Thread.CurrentThread.CurrentCulture = culture2
         ' bShort with bDateTime gives short date plus short time. bShort alone gives the short
         ' date. bDateTime alone gives the general DateTime.ToString form, and neither gives the
