@@ -234,15 +234,20 @@ namespace GarroVik.Tools2.Misc
                 IntPtr fontPtr = Marshal.AllocCoTaskMem(fontData.Length);
                 Marshal.Copy(fontData, 0, fontPtr, fontData.Length);
 
+                // The families loaded before, to tell the one this file adds.
+                string[] knownFamilies = privateFonts.Families.Select(f => f.Name).ToArray();
+
                 // Font zu Collection hinzufügen
                 // The memory is not freed: the collection and the fonts made from it read it as
                 // long as they are used.
                 privateFonts.AddMemoryFont(fontPtr, fontData.Length);
 
-                // Ersten Font aus der Collection zurückgeben
-                if (privateFonts.Families.Length > 0)
+                // The family this file added; a file whose family was loaded before adds none,
+                // and then the collection's first family is returned.
+                FontFamily loadedFamily = privateFonts.Families.FirstOrDefault(f => !knownFamilies.Contains(f.Name)) ?? privateFonts.Families.FirstOrDefault();
+                if (loadedFamily != null)
                 {
-                    return new Font(privateFonts.Families[0], size);
+                    return new Font(loadedFamily, size);
                 }
             }
             catch (Exception ex)
