@@ -366,6 +366,7 @@ Namespace CommHigh
 
                 ' check if images are of same size
                 If bEpromImageStore.Length <> EpromImage.Length Then
+                    EpromImage = bEpromImageStore
                     If bDongle Then
                         Return enCommunicationErrors.ERR_COMPARE_EEPROM_DONGLE_FW_UPDATE
                     Else
