@@ -186,6 +186,7 @@ Partial Public Class CommBase
             If swDongleData.Length <> CommData.DongleDataImage.Length Then
                 ' A size change counts as a mismatch. For example, writing 145 bytes and reading
                 ' back a revision-2 image of 148 bytes fails here.
+                CommData.DongleDataImage = swDongleData
                 VerifyDongleDataUploadCompareCheck = New SCommunicationError(ECommunicationError.DONGLE_COMPARISON_CHECK_FAILED)
                 Exit Function
             End If

@@ -237,7 +237,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
         iRet = Me.uploadDongleData(oConnectedControlboxInfo)
         If (iRet = enCommunicationErrors.NoError) Then
             'Compare check
-            If (aDongleDataImageReference.Length <> Me.DongleDataImage.Length) Then Return enCommunicationErrors.VerificationError
+            If (aDongleDataImageReference.Length <> Me.DongleDataImage.Length) Then
+                Me.DongleDataImage = aDongleDataImageReference
+                Return enCommunicationErrors.VerificationError
+            End If
             Dim aDongleDataImage() As Byte = Me.DongleDataImage.Clone
             For i = 0 To aDongleDataImage.Length - 1
                 If (aDongleDataImage(i) <> aDongleDataImageReference(i)) Then

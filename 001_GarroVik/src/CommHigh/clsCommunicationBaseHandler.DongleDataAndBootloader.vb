@@ -319,7 +319,10 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
             '----------------------------------
             ' Check if something was uploaded
             '----------------------------------
-            If bytarDongleData.Length <> Me.DongleDataImage.Length Then Return enCommunicationErrors.VerificationError
+            If bytarDongleData.Length <> Me.DongleDataImage.Length Then
+                Me.DongleDataImage = bytarDongleData
+                Return enCommunicationErrors.VerificationError
+            End If
 
             Dim bytarDongleDataCheck() As Byte = CType(Me.DongleDataImage.Clone, Byte())
 
