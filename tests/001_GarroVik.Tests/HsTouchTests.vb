@@ -45,4 +45,20 @@ Public Class HsTouchTests
         Assert.Equal(2, r.Code)
     End Sub
 
+    ''' <summary>A handset of the HSB0 family's B02 kind (none is simulated; its structure version is 0.0.0.0).</summary>
+    Private Class B02Handset : Inherits GarroVik.Communication.Base.CB.ControlBox
+        Public Sub New()
+            MyBase.New(GarroVik.Communication.Base.DataTypes.EDeviceClasses.None, GarroVik.Communication.Base.DataTypes.EDevice.IXDALIN_HS_B02, "B02")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub HandsetParametersOfAnotherStructureVersionAreNotWrittenToAB02Handset()
+        Dim oHandler As GarroVik.CommHigh.clsCommunicationCMDHandler = New GarroVik.CommHigh.clsCommHigh(New GarroVik.clsSessionData()).CommunicationCMDHandler
+        Dim oInfo As New GarroVik.CommHigh.clsConnectedControlboxInfo(New B02Handset(), New GarroVik.clsSessionData())
+        Dim oParameter As New GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.STouchParameter(GarroVik.SQLDBXMLStore.clsXmlZipFileHandler.EnDeviceFamily.TOUCH_UI, "1.7.0", "CA02")
+        Assert.Equal(GarroVik.enCommunicationErrors.ERR_DIFFERENT_REVISION,
+                     oHandler.downloadHSTouchParameterAllConnectedControlboxList(oParameter, Nothing, New List(Of GarroVik.CommHigh.clsConnectedControlboxInfo) From {oInfo}))
+    End Sub
+
 End Class

@@ -536,7 +536,7 @@ Partial Public MustInherit Class clsCommunicationBaseHandler
 
             End If
 
-            If deviceType = EnDeviceFamily.TOUCH_UI AndAlso (oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.IXDALIN_HS_B01 OrElse oConnectedControlboxInfo.Controlbox.DeviceType <> EDevice.IXDALIN_HS_B02) Then
+            If deviceType = EnDeviceFamily.TOUCH_UI AndAlso (oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.HSTOUCH_UI OrElse oConnectedControlboxInfo.Controlbox.DeviceType = EDevice.IXDALIN_HS_B02) Then
                 ' check if structure version is correct for B0
                 If (oConnectedControlboxInfo.Controlbox.ControlboxVersionInfo.ConfigVersion.CompareTo(structureVersion) <> 0) Then
                     eComError = enCommunicationErrors.ERR_DIFFERENT_REVISION
