@@ -113,4 +113,17 @@ Public Class FamilyImageTests
         Assert.Equal({0, 4, 8}, {oHelper.getOffset(0, 0, 0), oHelper.getOffset(1, 0, 0), oHelper.getOffset(2, 0, 0)})
     End Sub
 
+    <Fact>
+    Public Sub LogicDrive2LocalImageParsesItsValue()
+        Dim oPSC = NewCollection()
+        Dim oParam As New clsFWParamCommon With {.ID = 5, .Order = 1, .ParameterTypeEn = enParameterDataType.BITFIELD, .Bitcount = 1, .ArrayEn = enParameterarray.NONE}
+        oPSC.Firmware.FWParameterGroupList = New List(Of clsFWParametergroup) From {New clsFWParametergroup With {.ID = 2, .Order = 2, .IsLocalGroup = True, .FWParameterList = New List(Of clsFWParamCommon) From {oParam}}}
+        Dim oDetail As New clsParameterSetDetail With {.FK_F_ParameterID = 5, .ArrayIndex = 1, .ArrayIndex_X = 1, .ArrayIndex_Y = 1}
+        Dim oGeneric As New clsFirmwareParameterGeneric(1, 1, 1) With {.FWParameterCommonID = 5}
+        oGeneric.addParameterSetDetail3D(oDetail)
+        oPSC.ParameterSetList(0).add_FW_FWParameterGenericHT(oGeneric)
+        Assert.Equal(enCommunicationErrors.OK, clsEpromImageHandler.getInstance().parseLCLImage(New PSCreator(), EFirmwareFamily.LOGICdrive2_0Family, oPSC.Firmware, New Byte() {1}))
+        Assert.Equal(1, oDetail.FirmwareValue)
+    End Sub
+
 End Class

@@ -206,6 +206,11 @@ Namespace EpromImage
                     Try
                         Me.iNumberOfParamGroups = Me.Firmware.FWParameterGroupListLCL().Count
                         initFwGroupHelper(Me.Firmware.FWParameterGroupListLCL())
+                        ' One local payload object per group, made from the first parameter set.
+                        Me.slPayloadLCL = New SortedList(Of Integer, clsPayload)
+                        For Each oFwPg As clsFWParametergroup In Me.Firmware.FWParameterGroupListLCL()
+                            Me.slPayloadLCL.Add(oFwPg.Order, New clsPayload(Me.Firmware, Me.ParameterSetCollection.ParameterSetList(0), oFwPg, Me.HardwareInfo))
+                        Next
                         'init global payload data informations for the parametergroups
                         initPayloadData(oImageType, 0)
 
@@ -300,7 +305,7 @@ Namespace EpromImage
                     For Each fwParamgroup As clsFWParametergroup In Me.slFwParametergroup.Values
                         ' Local images have no header, so starts accumulate from 0 by payload
                         ' length. Every local group order must already be in slPayloadLCL, which
-                        ' initPayLoad fills; a missing order throws KeyNotFoundException.
+                        ' the local parse fills; a missing order throws KeyNotFoundException.
                         oPayload = Me.slPayloadLCL(fwParamgroup.Order)
                         oPayload.StartAddress = iTempOffset
                         'payload object must be added to the other list for further access
