@@ -126,4 +126,25 @@ Public Class FamilyImageTests
         Assert.Equal(1, oDetail.FirmwareValue)
     End Sub
 
+    <Fact>
+    Public Sub LogicDriveImageKeepsTheLastMetadataByte()
+        Dim oPSC = NewCollection()
+        oPSC.Firmware.MetadataFWInterlock.MetadataList = New List(Of clsMetadataElement) From {New clsMetadataElement With {.MetadataType = 7, .Value = "ab"}}
+        Dim btImage As Byte() = Nothing
+        Assert.True(clsEpromImageHandler.getInstance().buildEEPROMImage(New PSCreator(), EFirmwareFamily.LOGICdriveFamily, oPSC, btImage))
+        ' The last record ends at the payload without a closing separator: "7:abc".
+        btImage(Text.Encoding.ASCII.GetString(btImage).IndexOf("7:ab" & ChrW(&H1D)) + 4) = CByte(AscW("c"c))
+        clsControlboxImage.getLastTwoBytesFromInt(GarroVik.Tools.Utilities.clsCRC.calcCrc16(btImage, 0, btImage.Length - 2)).CopyTo(btImage, btImage.Length - 2)
+        Dim oParsed = NewCollection()
+        ' The templates a session loads for the records of this scope.
+        Dim lstTemplates = GarroVik.clsSessionData.MetadataTemplateList
+        GarroVik.clsSessionData.MetadataTemplateList = New List(Of clsMetadataTemplate) From {New clsMetadataTemplate With {.ParameterStructureEn = enParameterStructureType.FWInterlock, .MetadataScopeEn = enMetadataScope.PARAMETERSET, .MetadataTypeEn = enMetadataType.PARAMFILE}}
+        Try
+            Assert.Equal(enCommunicationErrors.OK, clsEpromImageHandler.getInstance().parseEpromImage(New PSCreator(), EFirmwareFamily.LOGICdriveFamily, btImage, oParsed))
+        Finally
+            GarroVik.clsSessionData.MetadataTemplateList = lstTemplates
+        End Try
+        Assert.Equal("abc", oParsed.Firmware.MetadataFWInterlock.MetadataList.Single().Value)
+    End Sub
+
 End Class

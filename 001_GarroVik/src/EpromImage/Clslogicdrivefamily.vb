@@ -777,7 +777,7 @@ Namespace EpromImage
             ' holds at least one byte; otherwise lstMetaDataForPSC is left as it is.
             If iPointerToMetadataStart <= iPointerToPayloadDataStart - 1 Then
                 Dim bMetadata As Byte()
-                bMetadata = clsControlboxImage.getByteBlockFromByteArray(EEPROMImage, iPointerToMetadataStart, iPointerToPayloadDataStart - 1)
+                bMetadata = clsControlboxImage.getByteBlockFromByteArray(EEPROMImage, iPointerToMetadataStart, iPointerToPayloadDataStart)
                 lstMetaDataForPSC = clsControlboxImage.parseMetdata(OD.enParameterStructureType.FWInterlock, OD.enMetadataScope.PARAMETERSET, bMetadata)
             End If
         End Sub

@@ -374,7 +374,7 @@ Namespace EpromImage
             ' free-space pointer keep their earlier values.
             If lngMetaDataLastByte >= lngMetaDataFirstByte And lngMetaDataFirstByte >= 28 Then 'metadata available
                 Dim lngMetaDataLength As Integer = 0
-                Dim bMetaData As Byte() = clsControlboxImage.getByteBlockFromByteArray(Me.EEPROMImage, lngMetaDataFirstByte, lngMetaDataLastByte)
+                Dim bMetaData As Byte() = clsControlboxImage.getByteBlockFromByteArray(Me.EEPROMImage, lngMetaDataFirstByte, lngMetaDataLastByte + 1)
                 Me.lstMetaDataForPSC = clsControlboxImage.parseMetdata(ObjectData.enParameterStructureType.MultiPS, ObjectData.enMetadataScope.PARAMETERSETCOLLECTION, bMetaData)
                 lngMetaDataLength = bMetaData.Length
                 Me.iPointerToFreeSpaceDataStart = Me.iPointerToMetadataStart + lngMetaDataLength

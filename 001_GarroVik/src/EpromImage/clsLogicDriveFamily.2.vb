@@ -900,7 +900,7 @@ Public Class clsLogicDriveFamily
         ' When the payload starts directly after the MFT there is no metadata, and
         ' lstMetaDataForPSC keeps its previous content.
         If iMetaEnd >= iMetaStart Then
-            bMetadata = getByteBlockFromByteArray(EEPROMImage, iMetaStart, iMetaEnd)
+            bMetadata = getByteBlockFromByteArray(EEPROMImage, iMetaStart, iMetaEnd + 1)
             lstMetaDataForPSC = parseMetdata(enParameterStructureType.enParameterImage, enMetadataScope.enLocaldata, bMetadata)
         End If
     End Sub
