@@ -251,8 +251,8 @@ Namespace GarroVik.Communication
 
         ''' <summary>
         ''' Stops the current mode and starts the new one. Even when the target is the current mode,
-        ''' the start sequence runs again, though without a stop first. enLINMode changes only if no
-        ''' error came back.
+        ''' the start sequence runs again, though without a stop first. Once the old mode is stopped
+        ''' enLINMode is None; it becomes the new mode only if no error came back.
         ''' </summary>
         Public Function SwitchMode(ByVal oSerial As IPortWrapper, ByVal enNewBabyLINMode As ISharedPortWrapperLIN.enumLINType) As SCommunicationError Implements ISharedPortWrapperLIN.SwitchMode
 
@@ -284,6 +284,7 @@ Namespace GarroVik.Communication
                     If Result.IsError Then
                         Return Result
                     End If
+                    enLINMode = ISharedPortWrapperLIN.enumLINType.None
                 End If
 
                 ' A target of None still stops the old mode. The error is returned directly, so
