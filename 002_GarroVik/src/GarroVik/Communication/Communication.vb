@@ -810,6 +810,9 @@ Namespace Garrovik.Communication
                 Case EnumBootloaderClass.PIC
                     Dim bootloader As PICBootloader = New PICBootloader(SerialPort)
                     Me.Bootloader = bootloader
+                Case EnumBootloaderClass.FASTLIN_BOOTROM
+                    Dim bootloader As FastLINBootROMBootloader = New FastLINBootROMBootloader(SerialPort)
+                    Me.Bootloader = bootloader
                 Case EnumBootloaderClass.LOGICLINK_API_FLASHER
                     Dim bootloader As LogicLink = New LogicLink(SerialPort)
                     Me.Bootloader = bootloader
@@ -899,6 +902,10 @@ Namespace Garrovik.Communication
                 'old PIC bootloader
                 If oRetVal = EnumBootloaderClass.None _
                 AndAlso (oBootloaderClass And EnumBootloaderClass.PIC) = EnumBootloaderClass.PIC Then oRetVal = GetConnectedPICBootloader()
+
+                'FastLIN BootROM
+                If oRetVal = EnumBootloaderClass.None _
+                AndAlso (oBootloaderClass And EnumBootloaderClass.FASTLIN_BOOTROM) = EnumBootloaderClass.FASTLIN_BOOTROM Then oRetVal = GetConnectedFastLINBootloader()
 
             End If
 
