@@ -546,6 +546,23 @@ namespace GarroVik.Communication.Tests
                 FlashCore(1, 2);
             }
         }
+
+        [Fact]
+        public void UptimeReachesTheCaller()
+        {
+            var oApi = Wrapper.LogicLink.LOGIClinkAPI.GetInstance;
+            Assert.Equal(LOGIClinkAPINet.ll_status_t.ll_status_ok, oApi.Connect(LOGIClinkAPINet.ll_intf.ll_intf_flag_usb, LOGIClinkAPINet.LOGIClink.DongleAddress));
+            try
+            {
+                System.Threading.Thread.Sleep(1100);
+                Assert.Equal(LOGIClinkAPINet.ll_status_t.ll_status_ok, oApi.GetUptime(out uint uUptime));
+                Assert.True(uUptime >= 1);
+            }
+            finally
+            {
+                oApi.Disconnect();
+            }
+        }
     }
 
     public class MisadexLinTimeoutTests

@@ -147,7 +147,7 @@ Public Class LOGIClinkAPI
         Return oWrapper.GetLLSerialNumber(uSerial, uHwRev, enVerion)
     End Function
 
-    Public Function GetUptime(ByVal uUptime As UInteger) As ll_status_t
+    Public Function GetUptime(ByRef uUptime As UInteger) As ll_status_t
 
         If oWrapper Is Nothing Then
             Return CType(-204, ll_status_t)

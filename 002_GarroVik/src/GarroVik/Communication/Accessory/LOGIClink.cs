@@ -386,11 +386,11 @@ namespace GarroVik.Communication.Accessory
         /// </summary>
         public override bool IsAlive()
         {
-            // The uptime value is passed in, not read back, so only the returned status matters
+            // The uptime value is read back but not used, so only the returned status matters
             // here.
             uint loopme = 0;
 
-            return LOGIClinkDevice.GetUptime(loopme) == LOGIClinkAPINet.ll_status_t.Ok;
+            return LOGIClinkDevice.GetUptime(out loopme) == LOGIClinkAPINet.ll_status_t.Ok;
         }
 
         public override bool IsOnline()

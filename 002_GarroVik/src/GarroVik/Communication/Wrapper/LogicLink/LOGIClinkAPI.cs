@@ -220,8 +220,9 @@ namespace GarroVik.Communication.Wrapper.LogicLink
             return oWrapper == null ? LOGIClinkAPINet.ll_status_t.LL_STATUS_NONE : oWrapper.GetFwVersion(enDevice, out iMajor, out iMinor, out iPatch, out iInternalVersion, out localChanges);
         }
 
-        public LOGIClinkAPINet.ll_status_t GetUptime(uint uUptime)
+        public LOGIClinkAPINet.ll_status_t GetUptime(out uint uUptime)
         {
+            uUptime = 0;
             return oWrapper == null ? LOGIClinkAPINet.ll_status_t.LL_STATUS_NONE : oWrapper.GetUptime(ref uUptime);
         }
 
