@@ -480,7 +480,7 @@ Public Class LOGIClinkAPI
         Return Me.oWrapper.LINWriteDirect(aSendBuffer)
     End Function
 
-    Public Function LINReadDirect(ByVal aReadBuffer() As Byte, ByVal iCount As Byte, ByVal uTimeout As UShort) As ll_status_t
+    Public Function LINReadDirect(ByRef aReadBuffer() As Byte, ByVal iCount As Byte, ByVal uTimeout As UShort) As ll_status_t
         If oWrapper Is Nothing Then
             Return CType(-204, ll_status_t)
         End If
