@@ -1730,7 +1730,7 @@ Namespace Garrovik.Communication
             If oBootloaderInfo.HasEncryption Then
                 If (btarMacData IsNot Nothing) AndAlso (btarMacData.Length > 0) Then
                     If ((iOffset + iByteCount) Mod oBootloaderInfo.DeviceDB.WriteFlashBlockSize) = 0 Then
-                        lstFlashBytes.Add(btarMacData((((iOffset + iByteCount) / oBootloaderInfo.DeviceDB.WriteFlashBlockSize)) - 1))
+                        lstFlashBytes.Add(btarMacData((iOffset + iByteCount) / oBootloaderInfo.DeviceDB.WriteFlashBlockSize))
                     End If
                 Else
                     Return (-70)

@@ -2236,7 +2236,7 @@ Namespace GarroVik.Communication
 					If btarMacData IsNot Nothing AndAlso btarMacData.Length > 0 Then
 						' Add MAC if data chunk is filled with code
 						If ((iOffset + iByteCount) Mod oPICBootloaderInfo.DeviceDB.WriteFlashBlockSize = 0) Then
-							lstAggregatedData.Add(btarMacData(CInt((iOffset + iByteCount) / oPICBootloaderInfo.DeviceDB.WriteFlashBlockSize - 1)))
+							lstAggregatedData.Add(btarMacData(CInt((iOffset + iByteCount) / oPICBootloaderInfo.DeviceDB.WriteFlashBlockSize)))
 						End If
 					Else
 						' No MACs for write to encrypted flash memory

@@ -1559,7 +1559,7 @@ namespace GarroVik.Communication.Base.BL
                     }
                     if ((iOffset + iByteCount) % oPIC.DeviceDB.WriteFlashBlockSize == 0)
                     {
-                        lstAggregatedData.Add(aMacData[(int)Math.Round((double)(iOffset + iByteCount) / oPIC.DeviceDB.WriteFlashBlockSize - 1)]);
+                        lstAggregatedData.Add(aMacData[(int)Math.Round((double)(iOffset + iByteCount) / oPIC.DeviceDB.WriteFlashBlockSize)]);
                     }
                 }
 
