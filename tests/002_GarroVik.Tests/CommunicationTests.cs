@@ -308,6 +308,12 @@ namespace GarroVik.Communication.Tests
         }
 
         [Fact]
+        public void ImageWithAnotherMagicWordHasNoValidHeader()
+        {
+            Assert.False(new COMAPCTneo_FactoryFWImage_V100(new byte[256]).ValidMFTHeader);
+        }
+
+        [Fact]
         public void VersionHeaderLeavesPayloadEmpty()
         {
             FactoryFwImage oImage = new FactoryFwImage(EFactoryImageStructure.VERSION_CRC, EDevice.Unknown, new Version(1, 2, 3));

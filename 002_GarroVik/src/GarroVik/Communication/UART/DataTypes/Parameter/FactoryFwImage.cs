@@ -257,8 +257,6 @@ namespace GarroVik.Communication.UART.DataTypes.Parameter
                 // device's magic number.
                 ushort iMagicWord = ConvertByteArray2UInt16(btEEPROM, 0, 2);
                 HardwareInfo oInfo = GetHardwareInfo(deviceType);
-                // When the magic word does not match, nothing is parsed and the method still
-                // returns true.
                 if (iMagicWord == (UInt16)oInfo.MagicNumber)
                 {
                     SEEPROMImageParsedElements oParsedEEPROMImageElements = MFTHeaderDMS.ParseMFTElements(btEEPROM);
@@ -292,9 +290,14 @@ namespace GarroVik.Communication.UART.DataTypes.Parameter
                     }
                     else
                     {
-                        lstErrors.Add("Error: Invalid Magic number");
+                        lstErrors.Add("Error: Mft CRC pointer of the factory parameter image is out of range");
                         return false;
                     }
+                }
+                else
+                {
+                    lstErrors.Add("Error: Invalid Magic number");
+                    return false;
                 }
             }
             catch (System.Exception ex)
