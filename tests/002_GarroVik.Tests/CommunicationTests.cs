@@ -626,6 +626,13 @@ namespace GarroVik.Communication.Tests
             oDevice.ConnectMode = UART.TestDevice.TestDevice.EConnectModeTT.AutoDisconnectOnTimeout;
             Assert.Equal(UART.TestDevice.TestDevice.EConnectModeTT.AutoDisconnectOnTimeout, oDevice.ConnectMode);
         }
+
+        [Fact]
+        public void ProductInfoWriteWithoutAManualConnectConnectsFirst()
+        {
+            var oDevice = new UART.TestDevice.TestDevice("COM99") { ConnectRetries = 0 };
+            Assert.Equal(ECommunicationError.DIRECT_CONNECT_ERROR, oDevice.WriteInternalProductInfo("0123456789ABCDEF").ErrorCode);
+        }
     }
 
     public class ProductTableTests

@@ -582,10 +582,9 @@ Success:
 
             '-------------------------
             'Convert from input-string into a byte-array of raw data
-            Comm.GetConnectedDevice(Communication.EnumDeviceClass.ControlBox, False, False)
-
             'Enable write-access
-            Comm.ControlBox.Connect()
+            SError = ConnectInternal()
+            If SError.IsError Then Return SError
             '==> releases the write-lock by the ctrlbox
 
             'Converting...

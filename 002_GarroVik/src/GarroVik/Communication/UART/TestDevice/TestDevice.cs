@@ -574,9 +574,8 @@ namespace GarroVik.Communication.UART.TestDevice
                 }
             }
 
-            EDevice tmp = Comm.GetConnectedDevice(EDeviceClasses.XCPDevices, false, out bool bIsXCPDevice);
-
-            Comm.ControlBox.Connect();
+            SResult = ConnectInternal(true);
+            if (SResult.IsError) return SResult;
 
             //prepare data:
             byte[] data = new byte[8];
